@@ -1,0 +1,50 @@
+Partial Class FrmGradeCountRpt
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents rvGradeCountRpt As Microsoft.Reporting.WinForms.ReportViewer
+    Friend WithEvents CboAssessType As ComboBox
+    Friend WithEvents GrpGrade As GroupBox
+    Friend WithEvents txtGradeNo As TextBox
+    Friend WithEvents BtnGradeno As Button
+    Friend WithEvents CboGrade As ComboBox
+    Friend WithEvents Label6 As Label
+    Friend WithEvents rbnLesserE As RadioButton
+    Friend WithEvents rbnGreaterE As RadioButton
+    Friend WithEvents rbnEqual As RadioButton
+    Friend WithEvents Label1 As Label
+    Friend WithEvents cboCourse As ComboBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents CboDivison As ComboBox
+    Friend WithEvents Label4 As Label
+    Friend WithEvents cboSubject As ComboBox
+    Friend WithEvents Label12 As Label
+    Friend WithEvents cboTerm As ComboBox
+    Friend WithEvents Label11 As Label
+    Friend WithEvents btnView As Button
+    Friend WithEvents GroupBox7 As GroupBox
+    Friend WithEvents Label10 As Label
+    Friend WithEvents rbnStudent As RadioButton
+    Friend WithEvents rbnDivision As RadioButton
+    Friend WithEvents rbnCourse As RadioButton
+    Friend WithEvents GrpGender As GroupBox
+    Friend WithEvents Label13 As Label
+    Friend WithEvents rbnFemale As RadioButton
+    Friend WithEvents rbnMale As RadioButton
+    Friend WithEvents rbnAll As RadioButton
+    Friend WithEvents Label3 As Label
+    Friend WithEvents cboSection As ComboBox
+    Friend WithEvents lblAssess As Label
+    Friend WithEvents Label5 As Label
+    Friend WithEvents Label9 As Label
+    Friend WithEvents CboStudent As ComboBox
+    Friend WithEvents Label16 As Label
+    Friend WithEvents btnRefresh As Button
+    Friend WithEvents btnClose As Button
+    Friend WithEvents Label15 As Label
+    Friend WithEvents GroupBox6 As GroupBox
+    Friend WithEvents rbnAssess As RadioButton
+    Friend WithEvents Label14 As Label
+    Friend WithEvents rbnTerm As RadioButton
+    Friend WithEvents rbnPeriAssess As RadioButton
+    Friend WithEvents Label8 As Label
+End Class

@@ -1,0 +1,56 @@
+Partial Class frmAssessmentTrialMerge
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents cboDivison As System.Windows.Forms.ComboBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents cboCourse As System.Windows.Forms.ComboBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents cboTerm As System.Windows.Forms.ComboBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents cboSubject As System.Windows.Forms.ComboBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents cboAssessment As System.Windows.Forms.ComboBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents chklbTrial As System.Windows.Forms.CheckedListBox
+    Friend WithEvents rbBest As System.Windows.Forms.RadioButton
+    Friend WithEvents rbtAverage As System.Windows.Forms.RadioButton
+    Friend WithEvents btnClose As System.Windows.Forms.Button
+    Friend WithEvents btnRefresh As System.Windows.Forms.Button
+    Friend WithEvents btnGenerate As System.Windows.Forms.Button
+    Friend WithEvents btnPopupTeacher As System.Windows.Forms.Button
+    Friend WithEvents dtpDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents cboTeacher As System.Windows.Forms.ComboBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents txtMaxMark As System.Windows.Forms.TextBox
+    Friend WithEvents LaMaxMark As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents cboTrial As System.Windows.Forms.ComboBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents cboAssessPromo As System.Windows.Forms.ComboBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents pnlCustom As System.Windows.Forms.Panel
+    Friend WithEvents chkCustomSelectAll As System.Windows.Forms.CheckBox
+    Friend WithEvents btnCustomCancel As System.Windows.Forms.Button
+    Friend WithEvents btnCustomOK As System.Windows.Forms.Button
+    Friend WithEvents lstCustom As System.Windows.Forms.ListView
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents LaPbPer As System.Windows.Forms.Label
+    Friend WithEvents txtAvgBest As System.Windows.Forms.TextBox
+    Friend WithEvents lblAvgBest As System.Windows.Forms.Label
+    Friend WithEvents rbtAvgofBest As System.Windows.Forms.RadioButton
+    Friend WithEvents lblOptionMandatory As System.Windows.Forms.Label
+    Friend WithEvents cboOption As System.Windows.Forms.ComboBox
+End Class

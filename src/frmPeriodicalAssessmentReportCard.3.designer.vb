@@ -1,0 +1,4 @@
+Partial Class frmPeriodicalAssessmentReportCard
+    Inherits System.Windows.Forms.Form
+
+End Class

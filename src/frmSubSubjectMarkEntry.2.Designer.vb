@@ -1,0 +1,51 @@
+Partial Class frmSubSubjectMarkEntry
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents dtpDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents btnView As System.Windows.Forms.Button
+    Friend WithEvents Label17 As Label
+    Friend WithEvents Label16 As Label
+    Friend WithEvents Label15 As Label
+    Friend WithEvents lblOptionMandatory As Label
+    Friend WithEvents Label13 As Label
+    Friend WithEvents Label12 As Label
+    Friend WithEvents Label11 As Label
+    Friend WithEvents btnClose As Button
+    Friend WithEvents btnRefresh As Button
+    Friend WithEvents btnDelete As Button
+    Friend WithEvents btnSave As Button
+    Friend WithEvents Label7 As Label
+    Friend WithEvents txtMaxMark As TextBox
+    Friend WithEvents cboTrial As ComboBox
+    Friend WithEvents cboTerm As ComboBox
+    Friend WithEvents btnPopupTeacher As Button
+    Friend WithEvents cboTeacher As ComboBox
+    Friend WithEvents cboAssessment As ComboBox
+    Friend WithEvents Label20 As Label
+    Friend WithEvents cboSubSubject As ComboBox
+    Friend WithEvents cboSubject As ComboBox
+    Friend WithEvents cboPart As ComboBox
+    Friend WithEvents cboDivision As ComboBox
+    Friend WithEvents cboCourse As ComboBox
+    Friend WithEvents chkAvoidStudents As CheckBox
+    Friend WithEvents Label21 As Label
+    Friend WithEvents lblMaxMark As Label
+    Friend WithEvents btnImport As Button
+    Friend WithEvents Label10 As Label
+    Friend WithEvents dgvTrialMarkEntry As DataGridView
+    Friend WithEvents Label4 As Label
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents Label1 As Label
+    Friend WithEvents chkBlankRpt As CheckBox
+    Friend WithEvents Label8 As Label
+    Friend WithEvents Label6 As Label
+    Friend WithEvents btnExport As Button
+    Friend WithEvents Label19 As Label
+    Friend WithEvents gbTrialMarkEntry As GroupBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents btnCheckedTeacher As Button
+    Friend WithEvents cboCheckedBy As ComboBox
+End Class

@@ -1,0 +1,50 @@
+Partial Class frmTrialMarkEntry
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents gbTrialMarkEntry As System.Windows.Forms.GroupBox
+    Friend WithEvents chkAvoidStudents As System.Windows.Forms.CheckBox
+    Friend WithEvents lblMaxMark As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txtMaxMark As System.Windows.Forms.TextBox
+    Friend WithEvents cboTrial As System.Windows.Forms.ComboBox
+    Friend WithEvents cboAssessment As System.Windows.Forms.ComboBox
+    Friend WithEvents cboOption As System.Windows.Forms.ComboBox
+    Friend WithEvents cboSubject As System.Windows.Forms.ComboBox
+    Friend WithEvents cboPart As System.Windows.Forms.ComboBox
+    Friend WithEvents cboDivision As System.Windows.Forms.ComboBox
+    Friend WithEvents cboCourse As System.Windows.Forms.ComboBox
+    Friend WithEvents cboTerm As System.Windows.Forms.ComboBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents lblOptionMandatory As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents dgvTrialMarkEntry As System.Windows.Forms.DataGridView
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents cboTeacher As System.Windows.Forms.ComboBox
+    Friend WithEvents btnClose As System.Windows.Forms.Button
+    Friend WithEvents btnRefresh As System.Windows.Forms.Button
+    Friend WithEvents btnDelete As System.Windows.Forms.Button
+    Friend WithEvents btnSave As System.Windows.Forms.Button
+    Friend WithEvents btnView As System.Windows.Forms.Button
+    Friend WithEvents dtpDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents btnPopupTeacher As System.Windows.Forms.Button
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnExport As System.Windows.Forms.Button
+    Friend WithEvents btnImport As System.Windows.Forms.Button
+    Friend WithEvents chkBlankRpt As System.Windows.Forms.CheckBox
+    Friend WithEvents btnCheckedTeacher As System.Windows.Forms.Button
+End Class

@@ -1,0 +1,52 @@
+Partial Class frmTrialReportCard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkStudentPhoto As System.Windows.Forms.CheckBox
+    Friend WithEvents chkLogo As System.Windows.Forms.CheckBox
+    Friend WithEvents rdbAsPerProportion As System.Windows.Forms.RadioButton
+    Friend WithEvents rdbManualHW As System.Windows.Forms.RadioButton
+    Friend WithEvents chkPrinciSignature As System.Windows.Forms.CheckBox
+    Friend WithEvents btnSelStudents As System.Windows.Forms.Button
+    Friend WithEvents txtStudent As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents cboTerm As System.Windows.Forms.ComboBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents cboDivision As System.Windows.Forms.ComboBox
+    Friend WithEvents cboCourse As System.Windows.Forms.ComboBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents course As System.Windows.Forms.Label
+    Friend WithEvents grpPhotoSettings As System.Windows.Forms.GroupBox
+    Friend WithEvents grpLogoSettings As System.Windows.Forms.GroupBox
+    Friend WithEvents txtPhotoLeft As System.Windows.Forms.TextBox
+    Friend WithEvents txtPhotoTop As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtLogoWidth As System.Windows.Forms.TextBox
+    Friend WithEvents txtLogoHeight As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents txtLogoLeft As System.Windows.Forms.TextBox
+    Friend WithEvents txtLogoTop As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtPhotoWidth As System.Windows.Forms.TextBox
+    Friend WithEvents txtPhotoHeight As System.Windows.Forms.TextBox
+    Friend WithEvents lblManuaelWidth As System.Windows.Forms.Label
+    Friend WithEvents lblManualHeight As System.Windows.Forms.Label
+    Friend WithEvents grpGraphSettings As System.Windows.Forms.GroupBox
+    Friend WithEvents txtGraphWidth As System.Windows.Forms.TextBox
+    Friend WithEvents txtGraphLeft As System.Windows.Forms.TextBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents txtGraphHeightPholder As System.Windows.Forms.TextBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents txtGraphHeight As System.Windows.Forms.TextBox
+End Class

@@ -1,0 +1,54 @@
+Partial Class frmTrialReportCard
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents btnPrint As System.Windows.Forms.Button
+    Friend WithEvents btnClose As System.Windows.Forms.Button
+    Friend WithEvents btnRefresh As System.Windows.Forms.Button
+    Friend WithEvents btnExport As System.Windows.Forms.Button
+    Friend WithEvents chkRemarks As System.Windows.Forms.CheckBox
+    Friend WithEvents rdbConvertedTo As System.Windows.Forms.RadioButton
+    Friend WithEvents rdbActualMark As System.Windows.Forms.RadioButton
+    Friend WithEvents txtPhotoHeightWidth As System.Windows.Forms.TextBox
+    Friend WithEvents chkGraph As System.Windows.Forms.CheckBox
+    Friend WithEvents txtLogoPlaceHolder As System.Windows.Forms.TextBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkSchoolName As System.Windows.Forms.CheckBox
+    Friend WithEvents grpCbseLogo As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtCbseLogoWidth As System.Windows.Forms.TextBox
+    Friend WithEvents txtCbseLogoHeight As System.Windows.Forms.TextBox
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents txtCbseLogoLeft As System.Windows.Forms.TextBox
+    Friend WithEvents txtCbseLogoTop As System.Windows.Forms.TextBox
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents chkCBSELogo As System.Windows.Forms.CheckBox
+    Friend WithEvents rdbStudentPhotoWidth As System.Windows.Forms.RadioButton
+    Friend WithEvents rdbStudentPhotoHeight As System.Windows.Forms.RadioButton
+    Friend WithEvents rdbColor As System.Windows.Forms.RadioButton
+    Friend WithEvents rdbPattern As System.Windows.Forms.RadioButton
+    Friend WithEvents chkShowOnlyGrade As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAddress As System.Windows.Forms.CheckBox
+    Friend WithEvents rdbBothActualAnConverted As System.Windows.Forms.RadioButton
+    Friend WithEvents btnUpload As System.Windows.Forms.Button
+    Friend WithEvents chkShowRank As System.Windows.Forms.CheckBox
+    Friend WithEvents btnDefaultValues As System.Windows.Forms.Button
+    Friend WithEvents txtReportName As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents lblStudPer As System.Windows.Forms.Label
+    Friend WithEvents lblStudCount As System.Windows.Forms.Label
+    Friend WithEvents pgBarAssessment As System.Windows.Forms.ProgressBar
+    Friend WithEvents txtAssessment As System.Windows.Forms.TextBox
+    Friend WithEvents btnSelAssessment As System.Windows.Forms.Button
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents lblConvertedVal As System.Windows.Forms.Label
+    Friend WithEvents trackBar As System.Windows.Forms.TrackBar
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents lblTrackBarValue As System.Windows.Forms.Label
+    Friend WithEvents rdbDivisionwiseRank As System.Windows.Forms.RadioButton
+    Friend WithEvents rdbCourseWiseRank As System.Windows.Forms.RadioButton
+End Class
