@@ -10,7 +10,7 @@
 ' Usage: mono SetupData.exe <programFolder> <runFolder>
 Imports Mono.Data.Sqlite
 
-Module SetupData
+Public Module SetupData
 
     Function Main(ByVal args() As String) As Integer
         If args.Length < 2 Then
