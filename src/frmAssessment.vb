@@ -51,7 +51,7 @@ Public Class frmAssessment
     Private Sub refreshForm()
         assId = -1
         Call fillGrid()
-        editMode = changeMode(Me, cnstFormCaption)
+        editMode = changeMode(Me, cnstFormCaption, False)
         Call uTxtClear(txtAssName, txtAssShort)
         rdbAssInternal.Checked = True
         rdbAssInternal.Font = New System.Drawing.Font("Microsoft Sans Serif", 10.0!, System.Drawing.FontStyle.Bold)

@@ -28,7 +28,7 @@ Public Class frmAssessmentTool
         toolId = -1
         ' Button states are set again after the mode change, so they always follow the user's
         ' permissions.
-        editMode = changeMode(Me, cnstFormCaption)
+        editMode = changeMode(Me, cnstFormCaption, False)
         btnSave.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.SaveAction)
         btnDelete.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.DeleteAction)
     End Sub

@@ -63,7 +63,7 @@ Public Class frmAssessmentTrial
         trialId = -1
         fillGrid()
         fillAssessment()
-        editmode = changeMode(Me, cnstFormCaption)
+        editmode = changeMode(Me, cnstFormCaption, False)
         uTxtClear({txtTrial})
         ' Loading a record that courses already use may have disabled the combo, so it is enabled
         ' again here.

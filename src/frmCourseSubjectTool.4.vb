@@ -219,7 +219,7 @@ Partial Public Class frmCourseSubjectTool
         Dim commScalar As New OleDbCommand
         Dim termId As Long
 
-        termId = getTermId()
+        getTermId()
 
         Dim strQuery As String = "SELECT 1" & vbNewLine & _
         "FROM (USACoursePart INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId) " & _
