@@ -1,6 +1,6 @@
 Imports VB = Microsoft.VisualBasic
 
-Module mdlMsgBox
+Partial Module mdlMsgBox
     Public Function uMsgBoxDelete(ByVal Formcaption As String, ByVal DeleteName As String) As Boolean
         If MsgBox("Are you sure you want to delete " & DeleteName & "?", VB.MsgBoxStyle.Question + vbYesNo + VB.MsgBoxStyle.DefaultButton2, "Confirm " & Formcaption & " Delete") = VB.MsgBoxResult.Yes Then
             uMsgBoxDelete = True
@@ -25,13 +25,14 @@ Module mdlMsgBox
         End If
     End Function
 
-    Public Sub uMsgI(ByVal msg As String)
-        VB.MsgBox(msg, MsgBoxStyle.Information)
-    End Sub
+    ' uMsgI and uMsgE stand in mdlMsgBox.vb too: one copy is built (that one).
+    '    Public Sub uMsgI(ByVal msg As String)
+    '        VB.MsgBox(msg, MsgBoxStyle.Information)
+    '    End Sub
 
-    Public Sub uMsgE(ByVal msg As String)
-        VB.MsgBox(msg, MsgBoxStyle.Exclamation)
-    End Sub
+    '    Public Sub uMsgE(ByVal msg As String)
+    '        VB.MsgBox(msg, MsgBoxStyle.Exclamation)
+    '    End Sub
 
     Public Sub uMsgD(Optional ByVal msgReason As String = "in 'New' Mode")
         uMsgE("Deletion is not possible " & msgReason)

@@ -1,4 +1,4 @@
-Module mdlMsgBox
+Partial Module mdlMsgBox
     Public Sub uMsgE(ByVal text As Object)
 
         MsgBox(text, vbCritical, "Alert")
