@@ -1,5 +1,7 @@
 Partial Public Class MainMenu
     Inherits System.Windows.Forms.Form
+    Private dt, dtTemp, dtSubChild, dtchild As DataTable
+    Public mainMenuflagFas, mainMenuflagPac As Boolean
 
     ''' <summary>
     ''' Hides main-menu entries the logged-in role may not open. Leaf items are checked against the

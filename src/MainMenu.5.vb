@@ -108,7 +108,7 @@ Partial Public Class MainMenu
     ''' Clears the signed-in state held outside this window, so a later login cannot reuse the
     ''' previous user, form name or action.
     ''' </summary>
-    Private Sub MainMenu_Closed(sender As Object, e As System.EventArgs)
+    Private Sub MainMenu_Closed(sender As Object, e As System.EventArgs) Handles Me.Closed
         isAuthenticatedUser = ""
         frmUserLogin.strFormName = ""
         strAction = ""

@@ -1,5 +1,6 @@
 Partial Class MainMenu
     Inherits System.Windows.Forms.Form
+    Private components As System.ComponentModel.IContainer
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  

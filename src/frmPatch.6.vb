@@ -555,6 +555,28 @@ Partial Public Class frmPatch
         End Try
     End Sub
     ''' <summary>
+    ''' Missing from the first commit, written from its caller: after the settings were copied to the
+    ''' _Temp tables and emptied, this seeds again, inside tranObj, the default layout the patch gives
+    ''' a new year: the three parts of courses six to ten and the trials of the tabulation method.
+    ''' </summary>
+    Private Sub ResetSettings(ByVal tranObj As OleDb.OleDbTransaction)
+        Dim courses() As String = {gcnstCourseSix, gcnstCourseSeven, gcnstCourseEight, gcnstCourseNine, gcnstCourseTen}
+        For i As Integer = 0 To courses.Length - 1
+            Dim courseId As Long = getCourseId(conSchool, courses(i), tranObj)
+            Dim scaleId As Long = IIf(i < 3, gcnstThreePointScaleId, gcnstFifthPointScaleId)
+            If courseId <> -1 Then
+                addUSACoursePart(conSchool, 101 + 3 * i, courseId, gcnstPart1Id, gcnstEightPointScaleId, "M", tranObj)
+                addUSACoursePart(conSchool, 102 + 3 * i, courseId, gcnstPart2Id, scaleId, "G", tranObj)
+                addUSACoursePart(conSchool, 103 + 3 * i, courseId, gcnstPart3Id, scaleId, "G", tranObj)
+            End If
+        Next
+        Dim trials() As String = {"PPT1", "PPT2", "PPT3", "MA1", "MA2", "MA3", "PF1"}
+        Dim assessments() As Long = {7, 7, 7, 8, 8, 8, 9}
+        For i As Integer = 0 To trials.Length - 1
+            addUSATrialMaster(501 + i, trials(i), assessments(i), conSchool, tranObj)
+        Next
+    End Sub
+    ''' <summary>
     ''' Each _Temp table is created only if it is missing, so a rerun skips tables left from an
     ''' earlier attempt. No relations are set on these tables. Their column lists match the
     ''' corresponding live tables, for example USACourseSubjectTrialTool and

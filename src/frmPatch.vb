@@ -354,7 +354,7 @@ Partial Public Class frmPatch
                 addUSASubjectMaster(gcnstArtEducationId, "Art Education", "AE", con, "501", "N")
                 addUSASubjectMaster(gcnstHealthAndPhysicalEducationId, "Health & Physical Education",
                                     "PHE", con, "502", "N")
-                addUSASubjectMaster(gcnstDisciplineId, "Discipline", , con, , "N")
+                addUSASubjectMaster(gcnstDisciplineId, "Discipline", "", con, , "N")
             End If
         End If
     End Sub

@@ -178,7 +178,7 @@ Module mdlCombo
     Public Sub clearcombo(ByVal obj As Object, ByVal keycode As Long)
         ' Only the Delete key clears the selection. obj is late-bound and must expose
         ' SelectedIndex.
-        If keycode = CShort(vbKeyDelete) Then
+        If keycode = CShort(Keys.Delete) Then
             obj.SelectedIndex = -1
         End If
     End Sub

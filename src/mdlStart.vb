@@ -171,6 +171,7 @@ Module mdlStart
     Public Const gCnstFalse As String = "}xƒŠ|"
     'Constants for comboitem Select
     Public Const gCnstSelect As Long = -99999
+    Public Const gSelectNoId As Long = gCnstSelect
     Public Const gCnstAll As Long = -9999
     Public Const gCnstCustom As Long = -9998
     Public Const gCnstBlank As Long = -9997
