@@ -65,8 +65,8 @@ Module WebServer
             S3(ctx, urlPath.TrimStart("/"c), req, body)
         ElseIf urlPath.StartsWith("/AdministrativeTools/", StringComparison.OrdinalIgnoreCase) Then
             Website(ctx, urlPath.Substring(21).ToLowerInvariant(), q, req, body)
-        ElseIf urlPath.StartsWith("/essonline/", StringComparison.OrdinalIgnoreCase) Then
-            Portal(ctx, urlPath.Substring(11).ToLowerInvariant(), q, req, body)
+        ElseIf req.HttpMethod = "POST" AndAlso (urlPath.EndsWith("/login") OrElse urlPath.EndsWith("/upload")) Then
+            Portal(ctx, urlPath.Substring(urlPath.LastIndexOf("/"c) + 1), q, req, body)
         ElseIf urlPath = "/" Then
             Reply(ctx, 200, "<html><body>ok</body></html>")
         Else
@@ -115,7 +115,7 @@ Module WebServer
         End Select
     End Sub
 
-    ' ---- eSS Online portal: /essonline/login, /essonline/upload ---------------------------------
+    ' ---- eSS Online portal: POST <base>login, <base>upload --------------------------------------
     ' Accounts are lines "schoolId=password" in <store>/portal/accounts.txt; requests carry them
     ' as HTTP Basic authorization.
     Sub Portal(ctx As HttpListenerContext, page As String, q As Dictionary(Of String, String), req As HttpListenerRequest, body As Byte())
