@@ -31,7 +31,9 @@ Public Class frmUserLogin
             client.UploadString(baseAddress & "login", "POST", "")
         Catch ex As WebException
             Me.Cursor = Cursors.Default
-            uMsgE("Sign in failed." & vbCrLf & ex.Message)
+            Dim reply As String = ex.Message
+            If ex.Response IsNot Nothing Then reply = New IO.StreamReader(ex.Response.GetResponseStream()).ReadToEnd()
+            uMsgE("Sign in failed." & vbCrLf & reply)
             txtPassword.Focus()
             Exit Sub
         Finally
