@@ -22,17 +22,17 @@ Public Class frmUserLogin
             txtPassword.Focus()
             Exit Sub
         End If
-        Dim baseAddress As String = getParams("ESS_ONLINE_BASEADDRESS", conReg, Nothing)
+        Dim baseAddress As String = "" & getParams("ESS_ONLINE_BASEADDRESS", conReg, Nothing)
         If Not baseAddress.EndsWith("/") Then baseAddress = baseAddress & "/"
         Dim client As New WebClient
         client.Headers(HttpRequestHeader.Authorization) = "Basic " & Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(getParams("ESS_ONLINE_SCHOOL_ID", conReg, Nothing) & ":" & txtPassword.Text))
         Try
             Me.Cursor = Cursors.WaitCursor
             client.UploadString(baseAddress & "login", "POST", "")
-        Catch ex As WebException
+        Catch ex As Exception
             Me.Cursor = Cursors.Default
             Dim reply As String = ex.Message
-            If ex.Response IsNot Nothing Then reply = New IO.StreamReader(ex.Response.GetResponseStream()).ReadToEnd()
+            If TypeOf ex Is WebException AndAlso CType(ex, WebException).Response IsNot Nothing Then reply = New IO.StreamReader(CType(ex, WebException).Response.GetResponseStream()).ReadToEnd()
             uMsgE("Sign in failed." & vbCrLf & reply)
             txtPassword.Focus()
             Exit Sub
