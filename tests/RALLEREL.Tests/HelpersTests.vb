@@ -13,7 +13,7 @@ Public Class HelpersTests
 
     <Fact>
     Public Sub DecimalBoxRefusesSecondPointAndExtraDecimals()
-        TestData.BehindLicence()
+        StartBehindLicenceCheck()
         Dim f As New frmAttendance   ' txtMaxMark: decimalTextBox(sender, False, e, 1, False)
         f.txtMaxMark.Text = "12"
         f.txtMaxMark.SelectionStart = 2
@@ -29,7 +29,7 @@ Public Class HelpersTests
 
     <Fact>
     Public Sub PickerReturnsTheTickedRows()
-        TestData.BehindLicence()
+        StartBehindLicenceCheck()
         With frmSelectPanel1
             .LoadSelectDet("AdmissionNo", "Name", "AdmissionNoActual", "ClassNo", "''", "''", "''", "''", "''", "''", "''")
             .currTable = "Students"
