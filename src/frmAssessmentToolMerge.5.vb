@@ -226,7 +226,7 @@ Partial Public Class frmAssessmentToolMerge
         End If
 
         ' Runs on the transaction so it sees rows written earlier in the same transaction.
-        Return getDataTable(sqlQuery, tranObj:=tranObj)
+        Return getDataTable(sqlQuery, sqlTran:=tranObj)
 
     End Function
 End Class

@@ -359,7 +359,7 @@ Partial Public Class frmSubSubjectMarkEntry
     Private Sub setCellValues(ByVal xlsheet As Microsoft.Office.Interop.Excel.Worksheet, ByVal rowNum As String, ByVal colNum As String, ByVal merge As Boolean, _
     ByVal bold As Boolean, ByVal fontSize As Integer, _
     ByVal HAlign As Boolean, _
-    ByVal val As String, ByVal wrap As Boolean, Optional ByVal italics As Boolean = False)
+    ByVal val As String, Optional ByVal wrap As Boolean = False, Optional ByVal italics As Boolean = False)
         Dim rng As Microsoft.Office.Interop.Excel.Range
         rng = xlsheet.Cells(rowNum, colNum)
         If merge = True Then rng.Merge()

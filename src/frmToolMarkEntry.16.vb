@@ -11,7 +11,7 @@ Partial Public Class frmToolMarkEntry
     ''' blocks run inside the caller's transaction.
     ''' </summary>
     Private Sub deleteConversion(ByVal tranObj As OleDb.OleDbTransaction) 'Conversion of Mark
-        Dim cmd As New OleDb.OleDbCommand, dr As OleDb.OleDbDataReader, sql As String, par As ParameterCollection
+        Dim cmd As New OleDb.OleDbCommand, dr As OleDb.OleDbDataReader, sql As String
         Dim dr2 As DataRow(), dtTmp2, dtFAId, dtTFAId, dtFAAId, dtTemp As DataTable
         If Me.cboPart.Tag = gcnstPart1Id Then
             dtTmp2 = New DataTable : dtFAId = New DataTable : dtTFAId = New DataTable : dtTemp = New DataTable
@@ -84,7 +84,7 @@ Partial Public Class frmToolMarkEntry
     ''' PexistConvert, TexistConvert and PValues for deleteConversion.
     ''' </summary>
     Private Function delConversionChecking() As Boolean
-        Dim cmd As New OleDb.OleDbCommand, dr As OleDb.OleDbDataReader, sql, sql2 As String, par As ParameterCollection
+        Dim cmd As New OleDb.OleDbCommand, dr As OleDb.OleDbDataReader, sql, sql2 As String
         ' Flags are reset on every call so a previous selection cannot trigger deletes.
         PexistConvert = False : TexistConvert = False
         If Me.cboPart.Tag = gcnstPart1Id Then
