@@ -14,6 +14,7 @@ Partial Public Class frmRemarksEntryMarkDetails
         Dim k As Integer = 0
         Dim AbsentChar As String = ""
         Dim GrTotal As Decimal = 0
+        Dim TERMTOTALORIGINAL As Decimal = 0
         Dim GrPercent As Decimal = 0
         Dim GrTotalMark As Decimal = 0
         Dim TermOneGrade As String = ""

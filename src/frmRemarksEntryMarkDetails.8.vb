@@ -82,7 +82,61 @@ Partial Public Class frmRemarksEntryMarkDetails
             Return False
         End If
     End Function
-    Private Sub frmRemarksEntryMarkDetails_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    ''' <summary>
+    ''' The calling form (frmRemarksEntry) by name: its public fields give the category, course,
+    ''' division, term, assessment and student whose marks are shown.
+    ''' </summary>
+    Public WriteOnly Property FrmName As String
+        Set(value As String)
+            Dim frm As Object = Application.OpenForms(value)
+            Catagory = frm.Catagory
+            CourseId = frm.CourseId
+            DivisionId = frm.DivisionId
+            TermId = frm.TermId
+            AdmnNo = frm.AdmnNo
+            Ass_PeriodicID = frm.Ass_PeriodicID
+            Term = frm.Term
+            confirmCourse9Or10 = frm.confirmCourse9Or10
+        End Set
+    End Property
+
+    ''' <summary>Fills the grid for the category; VALID tells the caller whether marks were found.</summary>
+    Private Sub view()
+        InitGrid()
+        Select Case Catagory
+            Case "Assessment" : AssessmentDetails()
+            Case "Periodic" : PeriodicDetails()
+            Case "Term" : TermDetails()
+            Case "Final"
+                FillTermcbo()
+                FinalDetails()
+        End Select
+    End Sub
+
+    ''' <summary>The student's marks of the chosen assessment and term, one row per course subject.</summary>
+    Private Sub AssessmentDetails()
+        Dim cmd As New OleDb.OleDbCommand("SELECT USATrialMarkEntry.CourseSubjectId, USACourseSubjectAssessment.ConsiderPromotion, USATrialMarkEntryDet.Attendance," &
+            " USATrialMarkEntryDet.Mark, USACourseSubjectTrial.MaxMark, USAGradeMaster.GradeName" &
+            " FROM ((USATrialMarkEntry INNER JOIN USATrialMarkEntryDet ON USATrialMarkEntry.TrialEntryId = USATrialMarkEntryDet.TrialEntryId)" &
+            " INNER JOIN (USACourseSubjectTrial INNER JOIN USACourseSubjectAssessment ON USACourseSubjectTrial.CourseSubjectAssessmentId = USACourseSubjectAssessment.CourseSubjectAssessmentId)" &
+            " ON USATrialMarkEntry.CourseSubjectTrialId = USACourseSubjectTrial.CourseSubjectTrialId)" &
+            " LEFT JOIN USAGradeMaster ON USATrialMarkEntryDet.GradeId = USAGradeMaster.GradeId" &
+            " WHERE USATrialMarkEntryDet.AdmissionNo = ? AND USACourseSubjectTrial.TrialId = ? AND USATrialMarkEntry.TermId = ?", conSchool)
+        cmd.Parameters.AddWithValue("AdmissionNo", CLng(AdmnNo))
+        cmd.Parameters.AddWithValue("TrialId", CLng(Ass_PeriodicID))
+        cmd.Parameters.AddWithValue("TermId", CLng(TermId))
+        dtStudentMarkDetails = New DataTable
+        Call New OleDb.OleDbDataAdapter(cmd).Fill(dtStudentMarkDetails)
+        If dtStudentMarkDetails.Rows.Count > 0 Then
+            getSubjectsAss()
+            FillGridAss()
+            VALID = 1
+        Else
+            uMsgE("Mark Entry not generated")
+            VALID = 0
+        End If
+    End Sub
+    Private Sub frmRemarksEntryMarkDetails_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' Any other Catagory leaves the form title unchanged.
             If Catagory = "Assessment" Then
@@ -101,7 +155,7 @@ Partial Public Class frmRemarksEntryMarkDetails
             errorTrap(ex.Message, "Item")
         End Try
     End Sub
-    Private Sub cboTerm_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As EventArgs)
+    Private Sub cboTerm_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As EventArgs) Handles cboTerm.SelectedIndexChanged
         Try
             ' This acts only when cboTerm has focus, so changes to the selection made in code do
             ' not rebuild the grid.
@@ -114,7 +168,7 @@ Partial Public Class frmRemarksEntryMarkDetails
             errorTrap(ex.Message, "Item")
         End Try
     End Sub
-    Private Sub btnClose_Click(sender As Object, e As EventArgs)
+    Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         Try
             Me.Close()
         Catch ex As Exception

@@ -5,8 +5,8 @@ Partial Public Class frmRemarksEntryMarkDetails
 
     Friend WithEvents dgvRemarksMarkDetails As System.Windows.Forms.DataGridView
 
-    Private ColumnWidth As List(Of Double)
-    Private HeaderList As List(Of String)
+    Private ColumnWidth As New List(Of Double)
+    Private HeaderList As New List(Of String)
 
     Private CourseId As String
     Private TermId As String
