@@ -1,0 +1,153 @@
+Imports System.Data.OleDb
+Imports System.Windows.Forms
+Imports RALLEREL
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' Mark entry jobs (frmTrialMarkEntry), driven the way mnuTrialMarkEntry opens the screen. Each test
+''' starts behind the licence check through the shared helper TestData.BehindLicence (fresh data,
+''' conReg/conSchool open, administrator logged in) and inserts its own course settings: one course
+''' and division with two students, a Part-1 subject with one assessment of maximum mark 25.
+''' </summary>
+Public Class MarkEntryTests
+    Const CourseId As Integer = 901, DivisionId As Integer = 901, CoursePartId As Integer = 901
+    Const CourseSubjectId As Integer = 901, CourseSubjectAssessmentId As Integer = 901
+    Const TermId As Integer = 901, TrialId As Integer = 901, CourseSubjectTrialId As Integer = 901
+
+    Private Shared Sub Exec(sql As String, ParamArray values() As Object)
+        Dim cmd As New OleDbCommand(sql, conSchool)
+        For Each v As Object In values
+            cmd.Parameters.AddWithValue("p" & cmd.Parameters.Count, v)
+        Next
+        cmd.ExecuteNonQuery()
+    End Sub
+
+    Private Shared Sub AddCourseSettings()
+        Exec("INSERT INTO Courses (CourseID, Description, CourseOrder) VALUES (?,?,?)", CourseId, "Test Course", 1)
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (?,?,?,?)", DivisionId, CourseId, "A", 1)
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (?,?,?,?,?,?,?)", 9001, "9001", "Anu", 1, CourseId, DivisionId, False)
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (?,?,?,?,?,?,?)", 9002, "9002", "Biju", 2, CourseId, DivisionId, False)
+        If Not isExistingRecord("USAPartMaster", "PartId=" & gcnstPart1Id) Then
+            Exec("INSERT INTO USAPartMaster (PartId, PartName, Description, PartOrder) VALUES (?,?,?,?)", CInt(gcnstPart1Id), "Part-1", "Scholastic", 1)
+        End If
+        Exec("INSERT INTO USAGradeTypeMaster (GradeTypeId, GradeTypeName) VALUES (?,?)", 901, "Test Scale")
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (?,?,?,?,?,?,?)", 9011, 1, "A", 901, 2, 50, 100)
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (?,?,?,?,?,?,?)", 9012, 2, "B", 901, 1, 0, 49)
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?,?,?,?,?)", CoursePartId, CourseId, CInt(gcnstPart1Id), 901, "M")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 901, "Test Subject", "TST", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", CourseSubjectId, CoursePartId, 901, 1, "Y")
+        Exec("INSERT INTO USAAssessmentMaster (AssessmentId, AssessmentName, AssessmentShort, AssessmentType) VALUES (?,?,?,?)", 901, "Test Assessment", "TA", "I")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", CourseSubjectAssessmentId, CourseSubjectId, 901, 100, 1, "Y")
+        Exec("INSERT INTO USATermMaster (TermId, TermName, TermOrder) VALUES (?,?,?)", TermId, "Test Term", 1)
+        Exec("INSERT INTO USATrialMaster (TrialId, TrialName, AssessmentId) VALUES (?,?,?)", TrialId, "Unit Test 1", 901)
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, 1, 25)
+    End Sub
+
+    ''' <summary>Closes the message boxes the screen shows (Mono's MessageBox is a modal form) and keeps their text.</summary>
+    Private Shared Function CatchMessages() As List(Of String)
+        Dim texts As New List(Of String)
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                   If f.Modal AndAlso TypeOf f IsNot frmTrialMarkEntryDescription Then
+                                       texts.Add(String.Join(" ", f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f)))))
+                                       f.Close()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Return texts
+    End Function
+
+    Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
+        frm.ActiveControl = cbo
+        cbo.SelectedValue = value
+    End Sub
+
+    ''' <summary>Opens the screen as its menu handler does and picks the test course's assessment.</summary>
+    Private Shared Function OpenAndView() As frmTrialMarkEntry
+        Dim frm As New frmTrialMarkEntry
+        frm.Show()
+        Choose(frm, frm.cboCourse, CourseId)
+        Choose(frm, frm.cboDivision, DivisionId)
+        Choose(frm, frm.cboPart, CoursePartId)
+        Choose(frm, frm.cboSubject, CourseSubjectId)
+        Choose(frm, frm.cboAssessment, CourseSubjectAssessmentId)
+        Choose(frm, frm.cboTerm, TermId)
+        Choose(frm, frm.cboTrial, TrialId)
+        frm.btnView.PerformClick()
+        Return frm
+    End Function
+
+    ''' <summary>Types into the grid's editing box of a cell, as the user does.</summary>
+    Private Shared Function EditCell(frm As frmTrialMarkEntry, row As Integer, col As Integer) As TextBox
+        With frm.dgvTrialMarkEntry
+            .CurrentCell = .Rows(row).Cells(col)
+            .BeginEdit(True)
+            Return CType(.EditingControl, TextBox)
+        End With
+    End Function
+
+    Private Shared Function SavedMarks() As DataTable
+        Return getDataTable("SELECT USATrialMarkEntryDet.AdmissionNo, USATrialMarkEntryDet.Mark, USATrialMarkEntryDet.Attendance FROM USATrialMarkEntry INNER JOIN USATrialMarkEntryDet ON USATrialMarkEntry.TrialEntryId = USATrialMarkEntryDet.TrialEntryId WHERE USATrialMarkEntry.CourseSubjectTrialId=" & CourseSubjectTrialId & " ORDER BY USATrialMarkEntryDet.AdmissionNo", conSchool)
+    End Function
+
+    <Fact>
+    Public Sub TrialMarksAreSavedAndFoundOnReopen()
+        TestData.BehindLicence()
+        AddCourseSettings()
+        CatchMessages()
+        Dim frm = OpenAndView()
+        Assert.Equal("25", frm.txtMaxMark.Text)
+        EditCell(frm, 0, 5).Text = "18"
+        frm.dgvTrialMarkEntry.EndEdit()
+        EditCell(frm, 1, 5).Text = "20.5"
+        frm.dgvTrialMarkEntry.EndEdit()
+        frm.btnSave.PerformClick()
+        frm.Close()
+
+        Dim marks = SavedMarks()
+        Assert.Equal(2, marks.Rows.Count)
+        Assert.Equal(18D, CDec(marks.Rows(0)("Mark")))
+        Assert.Equal(20.5D, CDec(marks.Rows(1)("Mark")))
+
+        frm = OpenAndView()
+        Assert.Equal(18D, CDec(frm.dgvTrialMarkEntry.Rows(0).Cells(5).Value))
+        Assert.Equal(72D, CDec(frm.dgvTrialMarkEntry.Rows(0).Cells(6).Value))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AbsentStudentIsSavedWithoutMark()
+        TestData.BehindLicence()
+        AddCourseSettings()
+        CatchMessages()
+        Dim frm = OpenAndView()
+        EditCell(frm, 0, 5).Text = "10"
+        frm.dgvTrialMarkEntry.EndEdit()
+        Dim attendance = EditCell(frm, 1, 4)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(attendance, {New KeyEventArgs(Keys.A)})
+        frm.dgvTrialMarkEntry.EndEdit()
+        frm.btnSave.PerformClick()
+        frm.Close()
+
+        Dim marks = SavedMarks()
+        Assert.Equal("A", CStr(marks.Rows(1)("Attendance")))
+        Assert.True(IsDBNull(marks.Rows(1)("Mark")))
+    End Sub
+
+    <Fact>
+    Public Sub MarkAboveMaximumIsRefused()
+        TestData.BehindLicence()
+        AddCourseSettings()
+        Dim messages = CatchMessages()
+        Dim frm = OpenAndView()
+        EditCell(frm, 0, 5).Text = "30"
+        Application.DoEvents()
+        frm.dgvTrialMarkEntry.EndEdit()
+        Assert.Contains(messages, Function(m) m.Contains("Check Mark"))
+        Assert.True(String.IsNullOrEmpty(CStr(frm.dgvTrialMarkEntry.Rows(0).Cells(5).Value)))
+        frm.Close()
+    End Sub
+End Class
