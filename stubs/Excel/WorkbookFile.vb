@@ -189,9 +189,11 @@ Namespace Microsoft.Office.Interop.Excel
 
         Friend Shared Sub Write(ByVal sheets As List(Of Worksheet), ByVal path As String)
             Const linesPerPage As Integer = 64
-            Dim lines As New List(Of String)
+            ' Each sheet starts a new page; empty rows are left out.
+            Dim pageLines As New List(Of List(Of String))
             For Each ws As Worksheet In sheets
                 Dim u As Range = ws.UsedRange
+                Dim lines As New List(Of String)
                 For r As Integer = u.R1 To u.R2
                     Dim cells As New List(Of String)
                     For c As Integer = u.C1 To u.C2
@@ -200,20 +202,19 @@ Namespace Microsoft.Office.Interop.Excel
                     Dim line As String = String.Join("  ", cells).TrimEnd()
                     If line <> "" Then lines.Add(line)
                 Next
-                ' Each sheet starts a new page.
-                Do While lines.Count Mod linesPerPage <> 0
-                    lines.Add("")
-                Loop
+                For i As Integer = 0 To Math.Max(0, lines.Count - 1) Step linesPerPage
+                    pageLines.Add(lines.Skip(i).Take(linesPerPage).ToList())
+                Next
             Next
-            If lines.Count = 0 Then lines.Add("")
-            Dim pages As Integer = (lines.Count + linesPerPage - 1) \ linesPerPage
+            If pageLines.Count = 0 Then pageLines.Add(New List(Of String))
+            Dim pages As Integer = pageLines.Count
             Dim objs As New List(Of String)
             objs.Add("<< /Type /Catalog /Pages 2 0 R >>")
             objs.Add("<< /Type /Pages /Kids [" & String.Join(" ", Enumerable.Range(0, pages).Select(Function(p) (4 + 2 * p) & " 0 R")) & "] /Count " & pages & " >>")
             objs.Add("<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding /WinAnsiEncoding >>")
             For p As Integer = 0 To pages - 1
                 Dim sb As New Text.StringBuilder("BT /F1 9 Tf 12 TL 36 806 Td" & vbLf)
-                For Each l As String In lines.Skip(p * linesPerPage).Take(linesPerPage)
+                For Each l As String In pageLines(p)
                     sb.Append("(" & l.Replace("\", "\\").Replace("(", "\(").Replace(")", "\)").Replace(vbCr, " ").Replace(vbLf, " ") & ") Tj T*" & vbLf)
                 Next
                 sb.Append("ET")
