@@ -144,7 +144,7 @@ Namespace Microsoft.Office.Interop.Excel
                              Optional ByVal AddToMru As Object = Nothing, Optional ByVal Local As Object = Nothing, Optional ByVal CorruptLoad As Object = Nothing) As Workbook
             Dim book As New Workbook(_app, IO.Path.GetFileName(Filename))
             WorkbookFile.Read(book, Filename)
-            book.FullName = IO.Path.GetFullPath(Filename)
+            book.FullName = Filename
             book.Sheets.Activate(1)
             Books.Add(book)
             _app.ActiveBook = book
@@ -222,7 +222,7 @@ Namespace Microsoft.Office.Interop.Excel
                           Optional ByVal Local As Object = Nothing)
             Dim target As String = If(WorkbookFile.Given(Filename), CStr(Filename), If(FullName, Name))
             WorkbookFile.Write(Me, target)
-            FullName = IO.Path.GetFullPath(target)
+            FullName = target
             Name = IO.Path.GetFileName(target)
             Saved = True
         End Sub

@@ -552,12 +552,13 @@ Namespace Microsoft.Office.Interop.Excel
             End Set
         End Property
 
+        ''' <summary>The cell style: its WrapText / alignment apply to the whole sheet, as changing Excel's Normal style does.</summary>
         Public Property Style As Object
             Get
-                Return GetFmt("Style", "Normal")
+                Return New Style(New Range(_sheet, 1, 1, Worksheet.MaxRows, Worksheet.MaxCols), CStr(GetFmt("Style", "Normal")))
             End Get
             Set(ByVal v As Object)
-                SetFmt("Style", v)
+                SetFmt("Style", If(TypeOf v Is Style, CType(v, Style).Name, v))
             End Set
         End Property
 
@@ -869,6 +870,43 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
             Set(ByVal v As Object)
                 SetP("TintAndShade", v)
+            End Set
+        End Property
+    End Class
+
+    Public Class Style
+        Inherits FormatPart
+        Public ReadOnly Property Name As String
+
+        Friend Sub New(ByVal whole As Range, ByVal styleName As String)
+            MyBase.New(whole, "")
+            Name = styleName
+        End Sub
+
+        Public Property WrapText As Object
+            Get
+                Return GetP("WrapText", False)
+            End Get
+            Set(ByVal v As Object)
+                SetP("WrapText", v)
+            End Set
+        End Property
+
+        Public Property HorizontalAlignment As Object
+            Get
+                Return GetP("HorizontalAlignment", XlHAlign.xlHAlignGeneral)
+            End Get
+            Set(ByVal v As Object)
+                SetP("HorizontalAlignment", v)
+            End Set
+        End Property
+
+        Public Property VerticalAlignment As Object
+            Get
+                Return GetP("VerticalAlignment", XlVAlign.xlVAlignBottom)
+            End Get
+            Set(ByVal v As Object)
+                SetP("VerticalAlignment", v)
             End Set
         End Property
     End Class

@@ -17,9 +17,8 @@ Namespace Microsoft.Office.Interop.Excel
 
         ''' <summary>Writes the workbook as OpenXML whatever the extension (.xls too), as Excel 2007+ content.</summary>
         Friend Shared Sub Write(ByVal book As Workbook, ByVal path As String)
-            Dim full As String = IO.Path.GetFullPath(path)
-            If IO.File.Exists(full) Then IO.File.Delete(full)
-            Using doc As SpreadsheetDocument = SpreadsheetDocument.Create(full, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook)
+            If IO.File.Exists(path) Then IO.File.Delete(path)
+            Using doc As SpreadsheetDocument = SpreadsheetDocument.Create(path, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook)
                 Dim wbp As WorkbookPart = doc.AddWorkbookPart()
                 wbp.Workbook = New S.Workbook()
                 wbp.AddNewPart(Of WorkbookStylesPart)().Stylesheet = New S.Stylesheet(
@@ -238,7 +237,7 @@ Namespace Microsoft.Office.Interop.Excel
                     put(o.ToString("0000000000") & " 00000 n " & vbLf)
                 Next
                 put("trailer" & vbLf & "<< /Size " & (objs.Count + 1) & " /Root 1 0 R >>" & vbLf & "startxref" & vbLf & xref & vbLf & "%%EOF" & vbLf)
-                IO.File.WriteAllBytes(IO.Path.GetFullPath(path), ms.ToArray())
+                IO.File.WriteAllBytes(path, ms.ToArray())
             End Using
         End Sub
 
