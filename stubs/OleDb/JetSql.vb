@@ -1,0 +1,779 @@
+' Replacement of the Jet (Access) engine behind System.Data.OleDb: translates Jet's SQL, as the
+' program writes it, into SQLite's, and types values the way Jet returns them.
+Imports System.Globalization
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports Mono.Data.Sqlite
+
+Namespace Global.System.Data.OleDb
+
+    Friend NotInheritable Class JetStatement
+        Friend Sql As String
+        Friend ParameterCount As Integer
+        Friend Trims As New List(Of Boolean)
+
+        Friend Function TrimParameter(n As Integer) As Boolean
+            Return n < Trims.Count AndAlso Trims(n)
+        End Function
+    End Class
+
+    Friend NotInheritable Class JetSql
+
+        Private Enum K
+            Word
+            Name
+            Str
+            Num
+            Param
+            Op
+            LP
+            RP
+            Comma
+        End Enum
+
+        Private Class Tok
+            Friend Kind As K
+            Friend Text As String
+            Sub New(kind As K, text As String)
+                Me.Kind = kind
+                Me.Text = text
+            End Sub
+            Function Is_(word As String) As Boolean
+                Return Kind = K.Word AndAlso String.Equals(Text, word, StringComparison.OrdinalIgnoreCase)
+            End Function
+        End Class
+
+        Private Shared ReadOnly FunctionNames As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
+            {"ISNULL", "JISNULL"}, {"NZ", "JNZ"}, {"VAL", "JVAL"}, {"CSTR", "JCSTR"}, {"CLNG", "JCLNG"},
+            {"CINT", "JCINT"}, {"CDBL", "JCDBL"}, {"CSNG", "JCDBL"}, {"CCUR", "JCDBL"}, {"CDATE", "JCDATE"}, {"CBOOL", "JCBOOL"},
+            {"FORMAT", "JFORMAT"}, {"SWITCH", "JSWITCH"}, {"MID", "JMID"}, {"LEFT", "JLEFT"}, {"RIGHT", "JRIGHT"},
+            {"LEN", "JLEN"}, {"TRIM", "JTRIM"}, {"UCASE", "JUCASE"}, {"LCASE", "JLCASE"}, {"INSTR", "JINSTR"},
+            {"ROUND", "JROUND"}, {"INT", "JINT"}, {"FIX", "JFIX"}, {"STR", "JSTR"}, {"CHR", "JCHR"},
+            {"DATE", "JDATE"}, {"NOW", "JNOW"}, {"YEAR", "JYEAR"}, {"MONTH", "JMONTH"}, {"DAY", "JDAY"},
+            {"DATEDIFF", "JDATEDIFF"}, {"DATEADD", "JDATEADD"}, {"IIF", "JIIF"}}
+
+        ' Words that end an operand of "&" or "+".
+        Private Shared ReadOnly Bounds As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
+            "SELECT", "FROM", "WHERE", "AND", "OR", "NOT", "AS", "ON", "WHEN", "THEN", "ELSE", "END", "BY",
+            "HAVING", "LIKE", "IN", "BETWEEN", "IS", "ORDER", "GROUP", "SET", "VALUES", "UNION", "ALL",
+            "DISTINCT", "DESC", "ASC", "INTO", "JOIN", "INNER", "OUTER", "LIMIT", "CASE", "ESCAPE", "XOR"}
+
+        Private Shared ReadOnly Comparisons As New HashSet(Of String) From {"=", "<>", "!=", "<", ">", "<=", ">=", ";"}
+
+        ' ---- translation ----
+
+        Friend Shared Function Translate(sql As String, cn As SqliteConnection) As List(Of JetStatement)
+            Dim toks = Tokenize(sql)
+            While toks.Count > 0 AndAlso toks(toks.Count - 1).Text = ";"
+                toks.RemoveAt(toks.Count - 1)
+            End While
+            Dim result As New List(Of JetStatement)
+            If toks.Count = 0 Then Throw New OleDbException("Invalid SQL statement; expected 'DELETE', 'INSERT', 'PROCEDURE', 'SELECT', or 'UPDATE'.")
+            If toks(0).Is_("CREATE") AndAlso toks.Count > 1 AndAlso toks(1).Is_("TABLE") Then
+                result.Add(Render(CreateTable(toks)))
+                Return result
+            End If
+            If toks(0).Is_("ALTER") AndAlso toks.Count > 3 AndAlso toks(1).Is_("TABLE") Then
+                For Each s In AlterTable(toks, cn)
+                    result.Add(Render(s))
+                Next
+                Return result
+            End If
+            If toks(0).Is_("CREATE") Then
+                ' CREATE [UNIQUE] INDEX ... [WITH PRIMARY | DISALLOW NULL | IGNORE NULL]
+                Dim w = toks.FindIndex(Function(t) t.Is_("WITH"))
+                If w > 0 Then toks.RemoveRange(w, toks.Count - w)
+                result.Add(Render(toks))
+                Return result
+            End If
+            Expressions(toks)
+            If toks(0).Is_("DELETE") Then toks = Delete(toks)
+            If toks(0).Is_("UPDATE") Then toks = Update(toks)
+            result.Add(Render(toks))
+            Return result
+        End Function
+
+        Private Shared Function Tokenize(sql As String) As List(Of Tok)
+            Dim list As New List(Of Tok)
+            Dim i = 0
+            Dim n = sql.Length
+            While i < n
+                Dim c = sql(i)
+                If Char.IsWhiteSpace(c) Then
+                    i += 1
+                ElseIf c = "'"c OrElse c = """"c Then
+                    Dim sb As New StringBuilder
+                    Dim j = i + 1
+                    While True
+                        If j >= n Then Throw New OleDbException("Syntax error in string in query expression '" & sql.Substring(i) & "'.")
+                        If sql(j) = c Then
+                            If j + 1 < n AndAlso sql(j + 1) = c Then
+                                sb.Append(c)
+                                j += 2
+                                Continue While
+                            End If
+                            Exit While
+                        End If
+                        sb.Append(sql(j))
+                        j += 1
+                    End While
+                    list.Add(New Tok(K.Str, sb.ToString()))
+                    i = j + 1
+                ElseIf c = "#"c Then
+                    Dim j = sql.IndexOf("#"c, i + 1)
+                    If j < 0 Then Throw New OleDbException("Syntax error in date in query expression '" & sql.Substring(i) & "'.")
+                    Dim d As Date
+                    If Not Date.TryParse(sql.Substring(i + 1, j - i - 1), CultureInfo.GetCultureInfo("en-US"), DateTimeStyles.AllowWhiteSpaces, d) Then
+                        d = ParseDate(sql.Substring(i + 1, j - i - 1))
+                    End If
+                    list.Add(New Tok(K.Str, IsoText(d)))
+                    i = j + 1
+                ElseIf c = "["c Then
+                    Dim j = sql.IndexOf("]"c, i + 1)
+                    If j < 0 Then j = n - 1
+                    list.Add(New Tok(K.Name, sql.Substring(i, j - i + 1)))
+                    i = j + 1
+                ElseIf Char.IsLetter(c) OrElse c = "_"c Then
+                    Dim j = i + 1
+                    While j < n AndAlso (Char.IsLetterOrDigit(sql(j)) OrElse sql(j) = "_"c OrElse sql(j) = "$"c)
+                        j += 1
+                    End While
+                    list.Add(New Tok(K.Word, sql.Substring(i, j - i)))
+                    i = j
+                ElseIf Char.IsDigit(c) OrElse (c = "."c AndAlso i + 1 < n AndAlso Char.IsDigit(sql(i + 1)) AndAlso (list.Count = 0 OrElse list(list.Count - 1).Kind <> K.Word AndAlso list(list.Count - 1).Kind <> K.Name AndAlso list(list.Count - 1).Kind <> K.RP)) Then
+                    Dim m = Regex.Match(sql.Substring(i), "^(\d*\.?\d+|\d+\.)([eE][+-]?\d+)?")
+                    list.Add(New Tok(K.Num, m.Value))
+                    i += m.Length
+                ElseIf c = "?"c Then
+                    list.Add(New Tok(K.Param, "?"))
+                    i += 1
+                ElseIf c = "("c Then
+                    list.Add(New Tok(K.LP, "("))
+                    i += 1
+                ElseIf c = ")"c Then
+                    list.Add(New Tok(K.RP, ")"))
+                    i += 1
+                ElseIf c = ","c Then
+                    list.Add(New Tok(K.Comma, ","))
+                    i += 1
+                Else
+                    Dim two = If(i + 1 < n, sql.Substring(i, 2), "")
+                    If two = "<>" OrElse two = "<=" OrElse two = ">=" OrElse two = "!=" Then
+                        list.Add(New Tok(K.Op, two))
+                        i += 2
+                    Else
+                        list.Add(New Tok(K.Op, c.ToString()))
+                        i += 1
+                    End If
+                End If
+            End While
+            Return list
+        End Function
+
+        Private Shared Function Render(toks As List(Of Tok)) As JetStatement
+            Dim st As New JetStatement
+            Dim sb As New StringBuilder
+            Dim prev As Tok = Nothing
+            Dim inWhere = False
+            For Each t In toks
+                If prev IsNot Nothing AndAlso Not (t.Text = "." AndAlso t.Kind = K.Op) AndAlso Not (prev.Text = "." AndAlso prev.Kind = K.Op) Then sb.Append(" "c)
+                Select Case t.Kind
+                    Case K.Str
+                        Dim s = t.Text
+                        If inWhere AndAlso prev IsNot Nothing AndAlso (prev.Text = "=" OrElse prev.Text = "<>") Then s = s.TrimEnd(" "c)
+                        sb.Append("'").Append(s.Replace("'", "''")).Append("'")
+                    Case K.Param
+                        st.ParameterCount += 1
+                        st.Trims.Add(inWhere AndAlso prev IsNot Nothing AndAlso (prev.Text = "=" OrElse prev.Text = "<>"))
+                        sb.Append("@p").Append(st.ParameterCount)
+                    Case Else
+                        If t.Is_("WHERE") OrElse t.Is_("ON") OrElse t.Is_("HAVING") Then inWhere = True
+                        If t.Is_("SET") OrElse t.Is_("VALUES") Then inWhere = False
+                        sb.Append(t.Text)
+                End Select
+                prev = t
+            Next
+            st.Sql = sb.ToString()
+            Return st
+        End Function
+
+        ' Literals, True/False, functions, TOP, DISTINCTROW, "&" and text "+".
+        Private Shared Sub Expressions(toks As List(Of Tok))
+            Dim limits As New Dictionary(Of Integer, String)
+            Dim depth = 0
+            Dim i = 0
+            While i < toks.Count
+                Dim t = toks(i)
+                Dim prevDot = i > 0 AndAlso toks(i - 1).Text = "."
+                Dim nextLP = i + 1 < toks.Count AndAlso toks(i + 1).Kind = K.LP
+                If t.Kind = K.LP Then
+                    depth += 1
+                ElseIf t.Kind = K.RP Then
+                    If limits.ContainsKey(depth) Then
+                        toks.Insert(i, New Tok(K.Word, "LIMIT " & limits(depth)))
+                        limits.Remove(depth)
+                        i += 1
+                    End If
+                    depth -= 1
+                ElseIf t.Kind = K.Str Then
+                    Dim d As Date
+                    If TryShortDate(t.Text, d) Then t.Text = IsoText(d)
+                ElseIf t.Kind = K.Word AndAlso Not prevDot Then
+                    If t.Is_("TRUE") Then
+                        t.Kind = K.Num : t.Text = "-1"
+                    ElseIf t.Is_("FALSE") Then
+                        t.Kind = K.Num : t.Text = "0"
+                    ElseIf t.Is_("DISTINCTROW") Then
+                        t.Text = "DISTINCT"
+                    ElseIf t.Is_("UNION") AndAlso limits.ContainsKey(depth) Then
+                        toks.Insert(i, New Tok(K.Word, "LIMIT " & limits(depth)))
+                        limits.Remove(depth)
+                        i += 1
+                    ElseIf t.Is_("TOP") AndAlso i + 1 < toks.Count AndAlso toks(i + 1).Kind = K.Num AndAlso i > 0 AndAlso (toks(i - 1).Is_("SELECT") OrElse toks(i - 1).Is_("DISTINCT") OrElse toks(i - 1).Is_("DISTINCTROW")) Then
+                        limits(depth) = toks(i + 1).Text
+                        toks.RemoveRange(i, 2)
+                        If i < toks.Count AndAlso toks(i).Is_("PERCENT") Then toks.RemoveAt(i)
+                        Continue While
+                    ElseIf t.Is_("MOD") Then
+                        t.Kind = K.Op : t.Text = "%"
+                    ElseIf nextLP AndAlso FunctionNames.ContainsKey(t.Text) Then
+                        t.Text = FunctionNames(t.Text)
+                    ElseIf nextLP AndAlso (t.Is_("UCASE") OrElse t.Is_("LCASE")) Then
+                        t.Text = If(t.Is_("UCASE"), "upper", "lower")
+                    End If
+                ElseIf t.Kind = K.Op AndAlso t.Text = "\" Then
+                    t.Text = "/"
+                End If
+                i += 1
+            End While
+            If limits.ContainsKey(0) Then toks.Add(New Tok(K.Word, "LIMIT " & limits(0)))
+            Chains(toks, "&", "JCAT", False)
+            Chains(toks, "+", "JPLUS", True)
+        End Sub
+
+        Private Shared Function IsBound(t As Tok) As Boolean
+            If t.Kind = K.Comma OrElse t.Kind = K.LP OrElse t.Kind = K.RP Then Return True
+            If t.Kind = K.Op AndAlso Comparisons.Contains(t.Text) Then Return True
+            Return t.Kind = K.Word AndAlso Bounds.Contains(t.Text)
+        End Function
+
+        ' Rewrites "a op b op c" into "fn(a, b, c)"; with onlyText, only where an operand is a text literal.
+        Private Shared Sub Chains(toks As List(Of Tok), op As String, fn As String, onlyText As Boolean)
+            Dim i = 0
+            While i < toks.Count
+                If Not (toks(i).Kind = K.Op AndAlso toks(i).Text = op) Then
+                    i += 1
+                    Continue While
+                End If
+                ' left operand
+                Dim s = i - 1
+                While s >= 0
+                    If toks(s).Kind = K.RP Then
+                        s = Match(toks, s, -1) - 1
+                        Continue While
+                    End If
+                    If IsBound(toks(s)) Then Exit While
+                    s -= 1
+                End While
+                s += 1
+                ' operands to the right
+                Dim ops As New List(Of Integer) From {i}
+                Dim e = i + 1
+                While e < toks.Count
+                    If toks(e).Kind = K.LP Then
+                        e = Match(toks, e, 1) + 1
+                        Continue While
+                    End If
+                    If toks(e).Kind = K.Op AndAlso toks(e).Text = op Then
+                        ops.Add(e)
+                    ElseIf IsBound(toks(e)) Then
+                        Exit While
+                    End If
+                    e += 1
+                End While
+                If s >= i OrElse e <= ops(ops.Count - 1) + 1 Then
+                    i += 1
+                    Continue While
+                End If
+                If onlyText Then
+                    Dim hasText = False
+                    Dim bounds As New List(Of Integer)(ops)
+                    bounds.Insert(0, s - 1)
+                    bounds.Add(e)
+                    For b = 0 To bounds.Count - 2
+                        If bounds(b + 1) - bounds(b) = 2 AndAlso toks(bounds(b) + 1).Kind = K.Str Then hasText = True
+                    Next
+                    If Not hasText Then
+                        i = ops(ops.Count - 1) + 1
+                        Continue While
+                    End If
+                End If
+                For Each o In ops
+                    toks(o) = New Tok(K.Comma, ",")
+                Next
+                toks.Insert(e, New Tok(K.RP, ")"))
+                toks.Insert(s, New Tok(K.LP, "("))
+                toks.Insert(s, New Tok(K.Word, fn))
+                i = s
+            End While
+        End Sub
+
+        Private Shared Function Match(toks As List(Of Tok), i As Integer, dir As Integer) As Integer
+            Dim depth = 0
+            While i >= 0 AndAlso i < toks.Count
+                If toks(i).Kind = K.LP Then depth += 1
+                If toks(i).Kind = K.RP Then depth -= 1
+                If depth = 0 Then Return i
+                i += dir
+            End While
+            Return If(dir < 0, 0, toks.Count - 1)
+        End Function
+
+        ' Index of the first word at parenthesis level 0 from start, or -1.
+        Private Shared Function TopLevel(toks As List(Of Tok), word As String, start As Integer) As Integer
+            Dim depth = 0
+            For i = start To toks.Count - 1
+                If toks(i).Kind = K.LP Then depth += 1
+                If toks(i).Kind = K.RP Then depth -= 1
+                If depth = 0 AndAlso toks(i).Is_(word) Then Return i
+            Next
+            Return -1
+        End Function
+
+        Private Shared Function Words(ParamArray text() As String) As List(Of Tok)
+            Dim l As New List(Of Tok)
+            For Each s In text
+                l.Add(New Tok(If(s = "(", K.LP, If(s = ")", K.RP, If(s = ".", K.Op, K.Word))), s))
+            Next
+            Return l
+        End Function
+
+        ' DELETE T.* FROM joins WHERE ... / DELETE * FROM T
+        Private Shared Function Delete(toks As List(Of Tok)) As List(Of Tok)
+            Dim f = TopLevel(toks, "FROM", 1)
+            If f < 0 Then Return toks
+            Dim target As Tok = Nothing
+            If f >= 4 AndAlso toks(f - 1).Text = "*" AndAlso toks(f - 2).Text = "." Then target = toks(f - 3)
+            Dim w = TopLevel(toks, "WHERE", f)
+            Dim source = toks.GetRange(f + 1, If(w < 0, toks.Count, w) - f - 1)
+            Dim cond = If(w < 0, New List(Of Tok), toks.GetRange(w, toks.Count - w))
+            Dim r = Words("DELETE", "FROM")
+            If source.Count = 1 OrElse target Is Nothing Then
+                r.AddRange(source)
+                r.AddRange(cond)
+                Return r
+            End If
+            r.Add(target)
+            r.AddRange(Words("WHERE", "rowid", "IN", "(", "SELECT"))
+            r.Add(target)
+            r.AddRange(Words(".", "rowid", "FROM"))
+            r.AddRange(source)
+            r.AddRange(cond)
+            r.Add(New Tok(K.RP, ")"))
+            Return r
+        End Function
+
+        ' UPDATE joins SET T.a = x WHERE ...: SQLite updates one table, the rows chosen by the join.
+        Private Shared Function Update(toks As List(Of Tok)) As List(Of Tok)
+            Dim s = TopLevel(toks, "SET", 1)
+            If s < 0 Then Return toks
+            Dim w = TopLevel(toks, "WHERE", s)
+            Dim source = toks.GetRange(1, s - 1)
+            Dim sets = toks.GetRange(s + 1, If(w < 0, toks.Count, w) - s - 1)
+            Dim cond = If(w < 0, New List(Of Tok), toks.GetRange(w, toks.Count - w))
+            ' take qualifiers off the assigned columns
+            Dim target As Tok = Nothing
+            Dim depth = 0
+            Dim i = 0
+            Dim atStart = True
+            While i < sets.Count
+                If atStart AndAlso i + 2 < sets.Count AndAlso sets(i + 1).Text = "." AndAlso (sets(i + 2).Kind = K.Word OrElse sets(i + 2).Kind = K.Name) Then
+                    If target Is Nothing Then target = sets(i)
+                    sets.RemoveRange(i, 2)
+                End If
+                atStart = False
+                If sets(i).Kind = K.LP Then depth += 1
+                If sets(i).Kind = K.RP Then depth -= 1
+                If depth = 0 AndAlso sets(i).Kind = K.Comma Then atStart = True
+                i += 1
+            End While
+            Dim joined = source.Exists(Function(t) t.Is_("JOIN"))
+            Dim r = Words("UPDATE")
+            If Not joined Then
+                r.AddRange(source)
+                r.Add(New Tok(K.Word, "SET"))
+                r.AddRange(sets)
+                r.AddRange(cond)
+                Return r
+            End If
+            If target Is Nothing Then Throw New OleDbException("Operation must use an updateable query.")
+            r.Add(target)
+            r.Add(New Tok(K.Word, "SET"))
+            r.AddRange(sets)
+            r.AddRange(Words("WHERE", "rowid", "IN", "(", "SELECT"))
+            r.Add(target)
+            r.AddRange(Words(".", "rowid", "FROM"))
+            r.AddRange(source)
+            r.AddRange(cond)
+            r.Add(New Tok(K.RP, ")"))
+            Return r
+        End Function
+
+        ' ---- DDL ----
+
+        Private Shared Function CreateTable(toks As List(Of Tok)) As List(Of Tok)
+            Dim r As New List(Of Tok)
+            Dim depth = 0
+            Dim colStart = True
+            Dim i = 0
+            While i < toks.Count
+                Dim t = toks(i)
+                If t.Kind = K.LP Then depth += 1
+                If t.Kind = K.RP Then depth -= 1
+                If depth = 1 AndAlso colStart AndAlso (t.Kind = K.Word OrElse t.Kind = K.Name) AndAlso Not t.Is_("CONSTRAINT") AndAlso Not t.Is_("PRIMARY") AndAlso Not t.Is_("FOREIGN") AndAlso Not t.Is_("UNIQUE") Then
+                    r.Add(t)
+                    i += 1
+                    i = ColumnType(toks, i, r, True)
+                    colStart = False
+                    Continue While
+                End If
+                colStart = (depth = 1 AndAlso t.Kind = K.Comma) OrElse (depth = 1 AndAlso t.Kind = K.LP AndAlso r.Count = 3)
+                r.Add(t)
+                i += 1
+            End While
+            Return r
+        End Function
+
+        ' Copies a Jet column type at toks(i) into r; COUNTER becomes SQLite's AUTOINCREMENT key,
+        ' text types compare without regard to case, as Jet's do.
+        Private Shared Function ColumnType(toks As List(Of Tok), i As Integer, r As List(Of Tok), keepNotNull As Boolean) As Integer
+            If i >= toks.Count Then Return i
+            Dim t = toks(i)
+            Dim name = t.Text.ToUpperInvariant()
+            If name = "COUNTER" OrElse name = "AUTOINCREMENT" OrElse name = "IDENTITY" Then
+                r.AddRange(Words("INTEGER", "PRIMARY", "KEY", "AUTOINCREMENT"))
+                i += 1
+                If i < toks.Count AndAlso toks(i).Kind = K.LP Then i = Match(toks, i, 1) + 1
+                ' drop a PRIMARY KEY written after it
+                While i < toks.Count AndAlso Not (toks(i).Kind = K.Comma OrElse toks(i).Kind = K.RP)
+                    If toks(i).Is_("PRIMARY") AndAlso i + 1 < toks.Count AndAlso toks(i + 1).Is_("KEY") Then
+                        i += 2
+                    Else
+                        r.Add(toks(i))
+                        i += 1
+                    End If
+                End While
+                Return i
+            End If
+            r.Add(t)
+            i += 1
+            If i < toks.Count AndAlso toks(i).Kind = K.LP Then
+                Dim e = Match(toks, i, 1)
+                r.AddRange(toks.GetRange(i, e - i + 1))
+                i = e + 1
+            End If
+            Dim text = TypeOfDeclared(name) Is GetType(String)
+            While i < toks.Count AndAlso Not (toks(i).Kind = K.Comma OrElse toks(i).Kind = K.RP)
+                If Not keepNotNull AndAlso toks(i).Is_("NOT") AndAlso i + 1 < toks.Count AndAlso toks(i + 1).Is_("NULL") Then
+                    i += 2
+                Else
+                    r.Add(toks(i))
+                    i += 1
+                End If
+            End While
+            If text Then r.AddRange(Words("COLLATE", "NOCASE"))
+            Return i
+        End Function
+
+        Private Shared Function AlterTable(toks As List(Of Tok), cn As SqliteConnection) As List(Of List(Of Tok))
+            Dim table = toks(2)
+            Dim result As New List(Of List(Of Tok))
+            Dim i = 3
+            Dim action = toks(i).Text.ToUpperInvariant()
+            i += 1
+            If action = "ADD" AndAlso i < toks.Count AndAlso toks(i).Is_("CONSTRAINT") Then
+                ' Relations are kept by the program's own checks; SQLite only checks both tables.
+                Dim kind = If(i + 2 < toks.Count, toks(i + 2).Text.ToUpperInvariant(), "")
+                If kind = "FOREIGN" Then
+                    Dim ref = toks.FindIndex(Function(x) x.Is_("REFERENCES"))
+                    Dim probe = Words("SELECT", "1", "FROM")
+                    probe.Add(table)
+                    probe.AddRange(Words("WHERE", "0"))
+                    result.Add(probe)
+                    If ref > 0 AndAlso ref + 1 < toks.Count Then
+                        probe = Words("SELECT", "1", "FROM")
+                        probe.Add(toks(ref + 1))
+                        probe.AddRange(Words("WHERE", "0"))
+                        result.Add(probe)
+                    End If
+                Else
+                    Dim lp = toks.FindIndex(i, Function(x) x.Kind = K.LP)
+                    Dim r = Words("CREATE", "UNIQUE", "INDEX")
+                    r.Add(toks(i + 1))
+                    r.Add(New Tok(K.Word, "ON"))
+                    r.Add(table)
+                    r.AddRange(toks.GetRange(lp, Match(toks, lp, 1) - lp + 1))
+                    result.Add(r)
+                End If
+                Return result
+            End If
+            If action = "DROP" AndAlso i < toks.Count AndAlso toks(i).Is_("CONSTRAINT") Then
+                Dim r = Words("DROP", "INDEX", "IF", "EXISTS")
+                r.Add(toks(i + 1))
+                result.Add(r)
+                Return result
+            End If
+            If i < toks.Count AndAlso toks(i).Is_("COLUMN") Then i += 1
+            Dim column = toks(i)
+            i += 1
+            If action = "ADD" Then
+                Dim r = Words("ALTER", "TABLE")
+                r.Add(table)
+                r.AddRange(Words("ADD", "COLUMN"))
+                r.Add(column)
+                ColumnType(toks, i, r, False)
+                result.Add(r)
+            ElseIf action = "DROP" Then
+                Dim r = Words("ALTER", "TABLE")
+                r.Add(table)
+                r.AddRange(Words("DROP", "COLUMN"))
+                r.Add(column)
+                result.Add(r)
+            ElseIf action = "ALTER" Then
+                Dim def As New List(Of Tok)
+                ColumnType(toks, i, def, True)
+                result.AddRange(Rebuild(cn, Unquote(table.Text), Unquote(column.Text), def))
+            Else
+                Throw New OleDbException("Syntax error in ALTER TABLE statement.")
+            End If
+            Return result
+        End Function
+
+        Private Shared Function Unquote(s As String) As String
+            If s.StartsWith("[") AndAlso s.EndsWith("]") Then Return s.Substring(1, s.Length - 2)
+            Return s
+        End Function
+
+        ' ALTER COLUMN: SQLite keeps a column's type in the table's definition, so the table is
+        ' made again with the new type and its rows and indexes copied over.
+        Private Shared Function Rebuild(cn As SqliteConnection, table As String, column As String, def As List(Of Tok)) As List(Of List(Of Tok))
+            Dim cols As New List(Of String)
+            Dim defs As New List(Of String)
+            Dim pks As New List(Of String)
+            Dim found = False
+            Dim realName = table
+            Using c = cn.CreateCommand()
+                c.CommandText = "SELECT name FROM sqlite_master WHERE type='table' AND name=@t COLLATE NOCASE"
+                c.Parameters.Add(New SqliteParameter("@t", table))
+                Dim n = c.ExecuteScalar()
+                If n Is Nothing Then Throw New OleDbException("Cannot find table or constraint.")
+                realName = CStr(n)
+            End Using
+            Using c = cn.CreateCommand()
+                c.CommandText = "PRAGMA table_info(""" & realName.Replace("""", """""") & """)"
+                Using r = c.ExecuteReader()
+                    While r.Read()
+                        Dim name = CStr(r("name"))
+                        Dim q = "[" & name & "]"
+                        cols.Add(q)
+                        If String.Equals(name, column, StringComparison.OrdinalIgnoreCase) Then
+                            found = True
+                            defs.Add(q & " " & Render(def).Sql)
+                        Else
+                            Dim d = q & " " & CStr(r("type"))
+                            If Convert.ToInt64(r("notnull")) <> 0 Then d &= " NOT NULL"
+                            If Not TypeOf r("dflt_value") Is DBNull Then d &= " DEFAULT " & CStr(r("dflt_value"))
+                            defs.Add(d)
+                        End If
+                        If Convert.ToInt64(r("pk")) > 0 Then pks.Add(q)
+                    End While
+                End Using
+            End Using
+            If Not found Then Throw New OleDbException("Field '" & column & "' does not exist in table '" & table & "'.")
+            Dim indexes As New List(Of String)
+            Using c = cn.CreateCommand()
+                c.CommandText = "SELECT sql FROM sqlite_master WHERE type='index' AND tbl_name=@t AND sql IS NOT NULL"
+                c.Parameters.Add(New SqliteParameter("@t", realName))
+                Using r = c.ExecuteReader()
+                    While r.Read()
+                        indexes.Add(CStr(r(0)))
+                    End While
+                End Using
+            End Using
+            If pks.Count > 0 Then defs.Add("PRIMARY KEY (" & String.Join(",", pks) & ")")
+            Dim tmp = "[" & realName & "_jetalter]"
+            Dim list As New List(Of String) From {
+                "CREATE TABLE " & tmp & " (" & String.Join(", ", defs) & ")",
+                "INSERT INTO " & tmp & " SELECT " & String.Join(",", cols) & " FROM [" & realName & "]",
+                "DROP TABLE [" & realName & "]",
+                "ALTER TABLE " & tmp & " RENAME TO [" & realName & "]"}
+            list.AddRange(indexes)
+            Dim result As New List(Of List(Of Tok))
+            For Each s In list
+                result.Add(New List(Of Tok) From {New Tok(K.Word, s)})
+            Next
+            Return result
+        End Function
+
+        ' ---- values ----
+
+        Private Const IsoFormat As String = "yyyy-MM-dd HH:mm:ss"
+
+        Friend Shared Function IsoText(d As Date) As String
+            Return d.ToString(IsoFormat, CultureInfo.InvariantCulture)
+        End Function
+
+        Friend Shared Function TryIsoDate(s As String, ByRef d As Date) As Boolean
+            If s Is Nothing OrElse s.Length < 10 OrElse s(4) <> "-"c Then Return False
+            Return Date.TryParseExact(s, New String() {IsoFormat, "yyyy-MM-dd", "yyyy-MM-dd HH:mm:ss.FFFFFFF", "yyyy-MM-ddTHH:mm:ss", "yyyy-MM-ddTHH:mm:ss.FFFFFFF"}, CultureInfo.InvariantCulture, DateTimeStyles.None, d)
+        End Function
+
+        ' The 'dd/MMM/yyyy' text that sqlDate writes (month by name, in the current culture or English).
+        Friend Shared Function TryShortDate(s As String, ByRef d As Date) As Boolean
+            If s.Length < 8 OrElse s.Length > 30 OrElse Not Regex.IsMatch(s, "^\d{1,2}[-/ ][^\d\s/-]{3,}[-/ ]\d{4}( \d{1,2}:\d{2}(:\d{2})?( ?[AaPp][Mm])?)?$") Then Return False
+            Dim fmts = New String() {"dd/MMM/yyyy", "d/MMM/yyyy", "dd-MMM-yyyy", "d-MMM-yyyy", "dd MMM yyyy", "dd/MMM/yyyy HH:mm:ss", "dd/MMM/yyyy hh:mm:ss tt", "dd/MMMM/yyyy"}
+            Return Date.TryParseExact(s, fmts, CultureInfo.CurrentCulture, DateTimeStyles.AllowWhiteSpaces, d) OrElse
+                   Date.TryParseExact(s, fmts, CultureInfo.InvariantCulture, DateTimeStyles.AllowWhiteSpaces, d)
+        End Function
+
+        Friend Shared Function ParseDate(s As String) As Date
+            Dim d As Date
+            If TryIsoDate(s, d) OrElse TryShortDate(s, d) Then Return d
+            If Date.TryParse(s, CultureInfo.GetCultureInfo("en-US"), DateTimeStyles.AllowWhiteSpaces, d) Then Return d
+            If Date.TryParse(s, CultureInfo.CurrentCulture, DateTimeStyles.AllowWhiteSpaces, d) Then Return d
+            Throw New OleDbException("Syntax error in date in query expression '#" & s & "#'.")
+        End Function
+
+        ' A parameter's value as SQLite stores it: dates as text, Booleans as -1/0.
+        Friend Shared Function ToStorage(v As Object, trimText As Boolean) As Object
+            If v Is Nothing OrElse v Is DBNull.Value Then Return DBNull.Value
+            If TypeOf v Is Boolean Then Return If(CBool(v), -1L, 0L)
+            If TypeOf v Is Date Then Return IsoText(CDate(v))
+            If TypeOf v Is Decimal Then Return CDbl(v)
+            If TypeOf v Is Single Then Return CDbl(CSng(v))
+            If TypeOf v Is Byte OrElse TypeOf v Is Short OrElse TypeOf v Is Integer Then Return Convert.ToInt64(v)
+            If TypeOf v Is Char Then Return v.ToString()
+            If TypeOf v Is String Then
+                Dim s = CStr(v)
+                Dim d As Date
+                If TryShortDate(s, d) Then Return IsoText(d)
+                If trimText Then Return s.TrimEnd(" "c)
+                Return s
+            End If
+            If TypeOf v Is [Enum] Then Return Convert.ToInt64(v)
+            Return v
+        End Function
+
+        ' The stored value, without Mono.Data.Sqlite's own conversion by declared type.
+        Friend Shared Function ReadRaw(r As SqliteDataReader, i As Integer) As Object
+            Try
+                Return r.GetValue(i)
+            Catch ex As FormatException
+                Return r.GetString(i)
+            Catch ex As InvalidCastException
+                Return r.GetString(i)
+            End Try
+        End Function
+
+        Friend Shared Function TypeOfDeclared(declared As String) As Type
+            If String.IsNullOrEmpty(declared) Then Return Nothing
+            Dim name = declared.ToUpperInvariant().Trim()
+            Dim p = name.IndexOfAny(New Char() {"("c, " "c})
+            If p > 0 Then name = name.Substring(0, p)
+            Select Case name
+                Case "COUNTER", "AUTOINCREMENT", "LONG", "INTEGER", "INT", "INT4", "IDENTITY", "MEDIUMINT"
+                    Return GetType(Integer)
+                Case "SHORT", "SMALLINT", "INT2"
+                    Return GetType(Short)
+                Case "BYTE", "TINYINT"
+                    Return GetType(Byte)
+                Case "BIGINT", "INT8"
+                    Return GetType(Long)
+                Case "YESNO", "BIT", "BOOLEAN", "BOOL", "LOGICAL"
+                    Return GetType(Boolean)
+                Case "CURRENCY", "MONEY", "DECIMAL", "NUMERIC", "DEC"
+                    Return GetType(Decimal)
+                Case "DOUBLE", "FLOAT", "REAL", "NUMBER", "FLOAT8"
+                    Return GetType(Double)
+                Case "SINGLE", "FLOAT4"
+                    Return GetType(Single)
+                Case "DATETIME", "DATE", "TIME", "TIMESTAMP", "SMALLDATETIME"
+                    Return GetType(Date)
+                Case "TEXT", "MEMO", "VARCHAR", "CHAR", "NVARCHAR", "NCHAR", "LONGTEXT", "STRING", "CHARACTER", "NTEXT", "LONGCHAR", "NOTE", "CLOB", "VARCHAR2"
+                    Return GetType(String)
+                Case "BLOB", "BINARY", "VARBINARY", "IMAGE", "OLEOBJECT", "LONGBINARY", "GENERAL"
+                    Return GetType(Byte())
+            End Select
+            Return Nothing
+        End Function
+
+        ' The type of a column with no declared type, from its values: whole numbers as Int32
+        ' (Int64 if one does not fit), other numbers as Double, date texts as Date, else String.
+        Friend Shared Function InferType(rows As List(Of Object()), i As Integer) As Type
+            Dim anyInt = False, anyBig = False, anyReal = False, anyText = False, allDates = True, anyBlob = False
+            For Each row In rows
+                Dim v = row(i)
+                If v Is Nothing OrElse v Is DBNull.Value Then Continue For
+                If TypeOf v Is Long OrElse TypeOf v Is Integer OrElse TypeOf v Is Short OrElse TypeOf v Is Byte Then
+                    anyInt = True
+                    Dim l = Convert.ToInt64(v)
+                    If l > Integer.MaxValue OrElse l < Integer.MinValue Then anyBig = True
+                ElseIf TypeOf v Is Double OrElse TypeOf v Is Single OrElse TypeOf v Is Decimal Then
+                    anyReal = True
+                ElseIf TypeOf v Is Byte() Then
+                    anyBlob = True
+                ElseIf TypeOf v Is Date Then
+                    anyText = True
+                Else
+                    anyText = True
+                    Dim d As Date
+                    If allDates AndAlso Not TryIsoDate(Convert.ToString(v, CultureInfo.InvariantCulture), d) Then allDates = False
+                End If
+            Next
+            If anyText Then Return If(allDates AndAlso Not anyInt AndAlso Not anyReal, GetType(Date), GetType(String))
+            If anyBlob Then Return GetType(Byte())
+            If anyReal Then Return GetType(Double)
+            If anyBig Then Return GetType(Long)
+            If anyInt Then Return GetType(Integer)
+            Return GetType(String)
+        End Function
+
+        Friend Shared Function ToJet(v As Object, t As Type) As Object
+            If v Is Nothing OrElse v Is DBNull.Value Then Return DBNull.Value
+            If v.GetType() Is t Then Return v
+            Try
+                If t Is GetType(Date) Then
+                    If TypeOf v Is String Then Return ParseDate(CStr(v))
+                    If TypeOf v Is Double OrElse TypeOf v Is Long Then Return Date.FromOADate(Convert.ToDouble(v))
+                    Return Convert.ToDateTime(v)
+                End If
+                If t Is GetType(Boolean) Then
+                    If TypeOf v Is String Then Return JetFunctions.Truth(v)
+                    Return Convert.ToDouble(v) <> 0
+                End If
+                If t Is GetType(String) Then
+                    If TypeOf v Is Date Then Return JetFunctions.Text(IsoText(CDate(v)))
+                    If TypeOf v Is Byte() Then Return Encoding.UTF8.GetString(CType(v, Byte()))
+                    Return JetFunctions.Text(v)
+                End If
+                If t Is GetType(Byte()) Then Return v
+                If TypeOf v Is String Then v = JetFunctions.Num(v)
+                If TypeOf v Is Boolean Then v = If(CBool(v), -1, 0)
+                If t Is GetType(Integer) OrElse t Is GetType(Short) OrElse t Is GetType(Byte) OrElse t Is GetType(Long) Then
+                    If TypeOf v Is Double OrElse TypeOf v Is Decimal OrElse TypeOf v Is Single Then v = Math.Round(Convert.ToDouble(v))
+                End If
+                Return Convert.ChangeType(v, t, CultureInfo.InvariantCulture)
+            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is OverflowException OrElse TypeOf ex Is InvalidCastException
+                Return v
+            End Try
+        End Function
+
+        Friend Shared Function Message(ex As SqliteException) As String
+            Dim m = ex.Message
+            Dim nl = m.IndexOfAny(New Char() {ControlChars.Cr, ControlChars.Lf})
+            If nl >= 0 AndAlso nl < m.Length - 1 Then m = m.Substring(nl + 1).Trim()
+            Return m
+        End Function
+    End Class
+
+End Namespace
