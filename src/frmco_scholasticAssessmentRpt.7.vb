@@ -5,7 +5,7 @@ Partial Public Class frmco_scholasticAssessmentRpt
     Private Function fillCourseSubject() As DataTable
         Dim strCondition As String = " 1 = 1"
         Dim strSub As String = ""
-        Dim trialId As Long = getTrialId()
+        getTrialId()
         ' -9999 is the "all" entry; then every listed subject Id goes into an IN list.
         If cboSubject.SelectedValue <> -9999 Then
             strCondition &= " AND USACourseSubject.CourseSubjectId=" & cboSubject.SelectedValue

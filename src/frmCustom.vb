@@ -1,0 +1,18 @@
+''' <summary>
+''' The custom list that clsCustomArray fills and reads (no form of this name, nor one holding these
+''' members under another name, is in the first commit); written from its caller with only the
+''' members it uses.
+''' </summary>
+Public Class frmCustom
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents lstCustom As New System.Windows.Forms.ListView With {.CheckBoxes = True, .View = View.Details, .Dock = DockStyle.Fill}
+    Public index As Integer
+
+    Public Sub New()
+        lstCustom.Columns.Add("")
+        lstCustom.Columns.Add("Id")
+        lstCustom.Columns.Add("Name")
+        Controls.Add(lstCustom)
+    End Sub
+End Class
