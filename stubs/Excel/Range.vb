@@ -158,7 +158,7 @@ Namespace Microsoft.Office.Interop.Excel
                 If s = "" Then Return Nothing
                 If s.StartsWith("'") Then Return s.Substring(1)
                 Dim d As Double
-                If Not s.StartsWith("=") AndAlso Not Equals(New Range(_sheet, r, c, r, c).GetFmt("NumberFormat", "General"), "@") AndAlso
+                If Not s.StartsWith("=") AndAlso s.Any(AddressOf Char.IsDigit) AndAlso Not Equals(New Range(_sheet, r, c, r, c).GetFmt("NumberFormat", "General"), "@") AndAlso
                    Double.TryParse(s.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, d) Then Return d
                 Return s
             End If

@@ -49,13 +49,10 @@ Namespace Microsoft.Office.Interop.Excel
                     For Each kv As KeyValuePair(Of Long, CellData) In ws.Cellz.Where(Function(k) k.Value.Value IsNot Nothing).OrderBy(Function(k) k.Key)
                         Dim r As Integer = CInt(kv.Key \ 16385)
                         If Not rows.ContainsKey(r) Then rows(r) = New S.Row With {.RowIndex = CUInt(r)}
+                        rows(r).Append(MakeCell(Range.ColumnLetters(CInt(kv.Key Mod 16385)) & r, kv.Value.Value))
                     Next
                     Dim sd As New S.SheetData()
                     For Each rowPair As KeyValuePair(Of Integer, S.Row) In rows
-                        Dim r As Integer = rowPair.Key
-                        For Each kv As KeyValuePair(Of Long, CellData) In ws.Cellz.Where(Function(k) k.Key \ 16385 = r AndAlso k.Value.Value IsNot Nothing).OrderBy(Function(k) k.Key)
-                            rowPair.Value.Append(MakeCell(Range.ColumnLetters(CInt(kv.Key Mod 16385)) & r, kv.Value.Value))
-                        Next
                         sd.Append(rowPair.Value)
                     Next
                     x.Append(sd)
