@@ -276,7 +276,7 @@ Partial Public Class frmCoScholasticReportCard
         End If
     End Function
     Private Sub setCellValues(ByVal xlsheet As Microsoft.Office.Interop.Excel.Worksheet, ByVal rowNum As String, ByVal colNum As String, ByVal merge As Boolean, ByVal bold As Boolean, ByVal fontSize As Integer, _
-                                ByVal HAlign As Boolean, ByVal val As String, ByVal wrap As Boolean, ByVal rgbColors As String, Optional ByVal italics As Boolean = False)
+                                ByVal HAlign As Boolean, ByVal val As String, Optional ByVal wrap As Boolean = False, Optional ByVal rgbColors As String = "", Optional ByVal italics As Boolean = False)
         ' Range(cell1, cell2) takes two corner addresses, so rowNum and colNum are cell references
         ' such as "A1" and "D1". Passing the same value twice addresses one cell.
         Dim xRange As Microsoft.Office.Interop.Excel.Range = xlsheet.Range(rowNum, colNum)

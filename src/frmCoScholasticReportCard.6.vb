@@ -97,7 +97,7 @@ Partial Public Class frmCoScholasticReportCard
                 Else
                     shXl.Rows(xRow).RowHeight = "14.25"
                 End If
-                setCellValues_v2(shXl, "C" & xRow, "M" & xRow, True, False, 10, False, dtPart2Subjects.Rows(x)("SubjectName"), False, rgbColor)
+                setCellValues(shXl, "C" & xRow, "M" & xRow, True, False, 10, False, dtPart2Subjects.Rows(x)("SubjectName"), False, rgbColor)
                 shXl.Range("C" & xRow, "M" & xRow).Cells.WrapText = True
                 If drNoTools.Length > 0 Then
                     setCellValues(shXl, "N" & xRow, "P" & xRow, True, True, 10, True, drNoTools(0)("OverAllGrade"), False, rgbColor)
@@ -123,7 +123,7 @@ Partial Public Class frmCoScholasticReportCard
                             shXl.Rows(xRow).RowHeight = "14.25"
                         End If
                         ' The three leading spaces indent each tool under its subject.
-                        setCellValues_v2(shXl, "C" & xRow, "M" & xRow, True, False, 10, False, "   " & drs(y)("ToolName"), False, rgbColor)
+                        setCellValues(shXl, "C" & xRow, "M" & xRow, True, False, 10, False, "   " & drs(y)("ToolName"), False, rgbColor)
                         shXl.Range("C" & xRow, "F" & xRow).Cells.WrapText = True
                         If drWithTools.Length > 0 Then
                             If IsDBNull(drWithTools(0)("ToolGrade")) Then

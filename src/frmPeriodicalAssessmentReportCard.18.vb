@@ -4,8 +4,9 @@ Imports Microsoft.Reporting.WinForms
 Partial Public Class frmPeriodicalAssessmentReportCard
     Inherits System.Windows.Forms.Form
 
-    Dim dtStudentMarkDetails, dtAssessment, dtStudentOptionDetails, _
-            dtGraphValues, dtGraph, dtSubjects As DataTable
+    ' These six tables are declared (As New DataTable) in frmPeriodicalAssessmentReportCard.vb; one copy is built.
+    'Dim dtStudentMarkDetails, dtAssessment, dtStudentOptionDetails, _
+    '        dtGraphValues, dtGraph, dtSubjects As DataTable
 
     ''' <summary>
     ''' Writes the assessment grade table for one student, starting at row xRow, and returns the

@@ -514,7 +514,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
     ''' comma-separated parts, such as "255,255,255" for white. Fewer than three parts throws an
     ''' exception.
     ''' </summary>
-    Private Sub setCellValues(xlsheet As Excel.Worksheet, rowNum As String, colNum As String, merge As Boolean, bold As Boolean, fontSize As Integer, HAlign As Boolean, val As String, wrap As Boolean, rgbColors As String)
+    Private Sub setCellValues(xlsheet As Excel.Worksheet, rowNum As String, colNum As String, merge As Boolean, bold As Boolean, fontSize As Integer, Optional HAlign As Boolean = False, Optional val As String = "", Optional wrap As Boolean = False, Optional rgbColors As String = "")
         Dim xlRange As Excel.Range = xlsheet.Range(rowNum, colNum)
         If merge = True Then
             ' The merge happens before the value is written so that the value fills the whole

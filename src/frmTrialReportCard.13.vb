@@ -336,7 +336,7 @@ Partial Public Class frmTrialReportCard
                 If chkStudentPhoto.Checked = True Then
                     ' The photo file is named by AdmissionNo with no extension. If it is absent
                     ' the card has no photo and nothing else moves.
-                    If IO.File.Exists(gDataPath & "linkedFiles/" & dtStudentPersonalDetails.Rows(s).Item("AdmissionNo")) = True Then
+                    If System.IO.File.Exists(gDataPath & "linkedFiles/" & dtStudentPersonalDetails.Rows(s).Item("AdmissionNo")) = True Then
                         ' Manual mode places the photo at a fixed offset and size in centimetres
                         ' from column D of the first details row.
                         If rdbManualHW.Checked = True Then

@@ -243,7 +243,7 @@ Partial Public Class frmTrialReportCard
     ''' widths 10, 12, 8 sets columns 3, 4 and 5. Excel column indices start at 1, so FirstCol of 0
     ''' or less changes nothing. An empty width list also changes nothing.
     ''' </summary>
-    Private Sub xlSetColumnWidth(ByVal xlsheet As Excel.Worksheet, ByVal FirstCol As Integer, ByVal ParamArray widths As Decimal())
+    Private Sub xlSetColumnWidth(ByVal xlsheet As Excel.Worksheet, ByVal FirstCol As Integer, ByVal ParamArray widths As Double())
         ' Performance enhanced function for setting column-width
         ' Takes optional amount of column-widths
         Dim index As Integer = FirstCol

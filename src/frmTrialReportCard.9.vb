@@ -215,7 +215,7 @@ Partial Public Class frmTrialReportCard
     ''' for example "255,255,0", or the indexing below fails.
     ''' </summary>
     Private Sub setCellValues(xlsheet As excel.Worksheet, rowNum As String, colNum As String, merge As Boolean,
-                              bold As Boolean, fontSize As Integer, HAlign As Boolean, val As String, wrap As Boolean, rgbColors As String, Optional italics As Boolean = False)
+                              bold As Boolean, fontSize As Integer, HAlign As Boolean, val As String, Optional wrap As Boolean = False, Optional rgbColors As String = "", Optional italics As Boolean = False)
         Dim Range As excel.Range
         Range = xlsheet.Cells(rowNum, colNum)
         If merge Then
