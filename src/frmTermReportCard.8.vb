@@ -2098,7 +2098,7 @@ Partial Public Class frmTermReportCard
                         ' Excel is closed before the upload. The PDF on disk is what goes to S3,
                         ' under the key AdmissionNo_TermReportCard.
                         clearExcelObjects(appXL, wbXl, chartSheet, xsheet, missing)
-                        uploadStatus = uploadFilestoAmazonS3("Term Report Card", uploadfolder & "\TermReportCard_" & dtStudentPersonalDetails.Rows(as_i)("AdmissionNo") & ".pdf", dtStudentPersonalDetails.Rows(as_i)("AdmissionNo") & "_TermReportCard")
+                        uploadStatus = clsAmazonS3.uploadFilestoAmazonS3("Term Report Card", uploadfolder & "\TermReportCard_" & dtStudentPersonalDetails.Rows(as_i)("AdmissionNo") & ".pdf", dtStudentPersonalDetails.Rows(as_i)("AdmissionNo") & "_TermReportCard")
 
                     End If
                     ' The eSSOnline PDF is named from strFileName rather than the admission

@@ -164,6 +164,7 @@ Partial Public Class frmTermReportCard
     Private promotionMethod As String
     Private subjectWisePromotionMethod As Boolean = False
     Dim newTabulation As Boolean = False
+    Dim topHeading, secondHeadingRow, totalMarksHeadingRowStart, totalMarksHeadingRowEnd, blnSecondTime As Boolean
 
 #End Region
 

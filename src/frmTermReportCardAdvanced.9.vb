@@ -80,7 +80,7 @@ Partial Public Class frmTermReportCardAdvanced
 
         ' cboTermRemark.Tag, like the other Tag values used in these queries, is placed inside
         ' IN(...), so it must be a non-empty comma-separated list of ids.
-        strQry = "  SELECT * FROM USATrialRemarksEntry  WHERE AdmissionNo IN (" & strSelCont & ") And USATrialRemarksEntry.CategoryId= " & enuRemarksCategory.Term_Teacher_Remarks & "  And USATrialRemarksEntry.TermId IN(" & cboTermRemark.Tag & ")"
+        strQry = "  SELECT * FROM USATrialRemarksEntry  WHERE AdmissionNo IN (" & strSelCont & ") And USATrialRemarksEntry.CategoryId= " & genumRemarksCategory.RmCatTerm & "  And USATrialRemarksEntry.TermId IN(" & cboTermRemark.Tag & ")"
         dtRemarks = getDataTable(strQry, conSchool)
         If dtRemarks.Rows.Count > 0 Then
             termRemarks = ""
