@@ -88,7 +88,9 @@ Module mdlConnection
         ' 12, the length of the "OLD VERSION_" suffix.
         Dim vBackFolder As Integer = Len("OLD VERSION_")
 
-        strQry = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + exePath + "\DEFAULTS\winServer;Persist Security Info=False;Jet OLEDB:Database Password=" & Decrypt("›¦¥^«™œ¦§« ¤ ª« š")
+        ' The winServer password literal lost three characters in the source (they show as spaces,
+        ' which Decrypt's Chr cannot take), and winServer as set up here has no password.
+        strQry = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + exePath + "\DEFAULTS\winServer;Persist Security Info=False"
 
         If Not con Is Nothing AndAlso con.State = ConnectionState.Open Then con.Close()
         con.ConnectionString = strQry

@@ -94,3 +94,8 @@ CREATE TABLE SMSPackUserDetails (
   SenderID TEXT(50),
   IsActive YESNO DEFAULT 0
 );
+-- The one-row table the combo fillers (mdlCombo) select their --SELECT--/All/Custom entries from.
+CREATE TABLE Alls (
+  AllsID LONG
+);
+INSERT INTO Alls (AllsID) VALUES (1);

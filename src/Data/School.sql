@@ -104,3 +104,18 @@ CREATE TABLE SMSPackUserDetails (
   SenderID TEXT(50),
   IsActive TEXT(1)
 );
+-- The one-row table the combo fillers (mdlCombo) select their --SELECT--/All/Custom entries from.
+CREATE TABLE Alls (
+  AllsID LONG
+);
+INSERT INTO Alls (AllsID) VALUES (1);
+-- The tables frmPatch relates the USA tables to (setRelation): students, staff and courses.
+CREATE TABLE StudentsUSA (
+  AdmissionNo LONG NOT NULL PRIMARY KEY
+);
+CREATE TABLE StaffsRel (
+  StaffId LONG NOT NULL PRIMARY KEY
+);
+CREATE TABLE Courses_Rel (
+  CourseId LONG NOT NULL PRIMARY KEY
+);
