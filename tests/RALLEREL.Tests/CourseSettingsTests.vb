@@ -1,4 +1,3 @@
-Imports System.Data.OleDb
 Imports RALLEREL
 Imports Xunit
 
@@ -10,8 +9,8 @@ Imports Xunit
 Public Class CourseSettingsTests
 
     Private Shared Sub AddCourse()
-        Call New OleDbCommand("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (1, 'Primary', 1)", conSchool).ExecuteNonQuery()
-        Call New OleDbCommand("INSERT INTO Courses (CourseID, Description, ConfirmCourse, CourseOrder, SectionID) VALUES (1, 'I', 'I', 1, 1)", conSchool).ExecuteNonQuery()
+        Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (1, 'Primary', 1)")
+        Exec("INSERT INTO Courses (CourseID, Description, ConfirmCourse, CourseOrder, SectionID) VALUES (1, 'I', 'I', 1, 1)")
     End Sub
 
     Private Shared Sub PickValue(ByVal cbo As ComboBox, ByVal id As Long)
@@ -26,7 +25,7 @@ Public Class CourseSettingsTests
 
     <Fact>
     Public Sub CoursePart_LinksCourseWithPartAndRefusesTheSameLinkTwice()
-        TestData.StartBehindLicenceCheck()
+        TestData.StartPatched()
         AddCourse()
         Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmCoursePart)
         For attempt As Integer = 1 To 2

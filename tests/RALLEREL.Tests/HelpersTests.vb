@@ -30,7 +30,7 @@ Public Class HelpersTests
     <Fact>
     Public Sub PickerReturnsTheTickedRows()
         StartBehindLicenceCheck()
-        With frmSelectPanel1
+        With Global.RALLEREL.My.MyProject.Forms.frmSelectPanel1
             .LoadSelectDet("AdmissionNo", "Name", "AdmissionNoActual", "ClassNo", "''", "''", "''", "''", "''", "''", "''")
             .currTable = "Students"
             .currOrderBy = "ClassNo,Name"

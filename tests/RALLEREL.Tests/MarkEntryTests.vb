@@ -1,4 +1,3 @@
-Imports System.Data.OleDb
 Imports System.Windows.Forms
 Imports RALLEREL
 Imports System.Reflection
@@ -6,7 +5,7 @@ Imports Xunit
 
 ''' <summary>
 ''' Mark entry jobs (frmTrialMarkEntry), driven the way mnuTrialMarkEntry opens the screen. Each test
-''' starts behind the licence check through the shared helper TestData.BehindLicence (fresh data,
+''' starts behind the licence check through the shared helper TestData.StartPatched (fresh data,
 ''' conReg/conSchool open, administrator logged in) and inserts its own course settings: one course
 ''' and division with two students, a Part-1 subject with one assessment of maximum mark 25.
 ''' </summary>
@@ -14,14 +13,6 @@ Public Class MarkEntryTests
     Const CourseId As Integer = 901, DivisionId As Integer = 901, CoursePartId As Integer = 901
     Const CourseSubjectId As Integer = 901, CourseSubjectAssessmentId As Integer = 901
     Const TermId As Integer = 901, TrialId As Integer = 901, CourseSubjectTrialId As Integer = 901
-
-    Private Shared Sub Exec(sql As String, ParamArray values() As Object)
-        Dim cmd As New OleDbCommand(sql, conSchool)
-        For Each v As Object In values
-            cmd.Parameters.AddWithValue("p" & cmd.Parameters.Count, v)
-        Next
-        cmd.ExecuteNonQuery()
-    End Sub
 
     Private Shared Sub AddCourseSettings()
         Exec("INSERT INTO Courses (CourseID, Description, CourseOrder) VALUES (?,?,?)", CourseId, "Test Course", 1)
@@ -95,7 +86,7 @@ Public Class MarkEntryTests
 
     <Fact>
     Public Sub TrialMarksAreSavedAndFoundOnReopen()
-        TestData.BehindLicence()
+        StartPatched()
         AddCourseSettings()
         CatchMessages()
         Dim frm = OpenAndView()
@@ -120,7 +111,7 @@ Public Class MarkEntryTests
 
     <Fact>
     Public Sub AbsentStudentIsSavedWithoutMark()
-        TestData.BehindLicence()
+        StartPatched()
         AddCourseSettings()
         CatchMessages()
         Dim frm = OpenAndView()
@@ -139,7 +130,7 @@ Public Class MarkEntryTests
 
     <Fact>
     Public Sub MarkAboveMaximumIsRefused()
-        TestData.BehindLicence()
+        StartPatched()
         AddCourseSettings()
         Dim messages = CatchMessages()
         Dim frm = OpenAndView()

@@ -1,4 +1,3 @@
-Imports System.Data.OleDb
 Imports RALLEREL
 Imports Xunit
 
@@ -11,7 +10,7 @@ Imports Xunit
 Public Class MastersTests
 
     Friend Shared Function Count(ByVal sql As String) As Integer
-        Return CInt(New OleDbCommand(sql, conSchool).ExecuteScalar())
+        Return CInt(Exec(sql))
     End Function
 
     ''' <summary>Opens a form the way its MainMenu handler does.</summary>
@@ -40,7 +39,7 @@ Public Class MastersTests
 
     <Fact>
     Public Sub AssessmentType_AddsAndRefusesDuplicate()
-        TestData.StartBehindLicenceCheck()
+        TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmAssessment)
         f.txtAssName.Text = "Oral Test" : f.txtAssShort.Text = "OT" : f.rdbAssInternal.Checked = True
         f.btnSave.PerformClick()
@@ -53,7 +52,7 @@ Public Class MastersTests
 
     <Fact>
     Public Sub AssessmentTool_AddsAndRefusesEmptyName()
-        TestData.StartBehindLicenceCheck()
+        TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmAssessmentTool)
         f.txtToolName.Text = "  "
         f.btnSave.PerformClick()
@@ -66,7 +65,7 @@ Public Class MastersTests
 
     <Fact>
     Public Sub AssessmentCriteria_Adds()
-        TestData.StartBehindLicenceCheck()
+        TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmAssessmentCriteria)
         f.txtAssementCriteria.Text = "Neatness"
         f.btnSave.PerformClick()
@@ -76,7 +75,7 @@ Public Class MastersTests
 
     <Fact>
     Public Sub Assessment_AddsUnderAType()
-        TestData.StartBehindLicenceCheck()
+        TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmAssessmentTrial)
         f.txtTrial.Text = "Unit Test X"
         PickFirst(f.cboAssessment)
@@ -87,7 +86,7 @@ Public Class MastersTests
 
     <Fact>
     Public Sub Subject_AddsRefusesDuplicateAndNewModeDelete()
-        TestData.StartBehindLicenceCheck()
+        TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSubject)
         f.txtSubjectName.Text = "Computer Science" : f.txtShortName.Text = "CS" : f.txtSubjectCode.Text = "083"
         f.btnSave.PerformClick()
@@ -102,7 +101,7 @@ Public Class MastersTests
 
     <Fact>
     Public Sub Grade_AddsToAScale()
-        TestData.StartBehindLicenceCheck()
+        TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmGrade)
         PickFirst(f.cboType)
         f.txtGrade.Text = "Z9" : f.txtOrder.Text = "99" : f.txtPoint.Text = "1"
@@ -113,7 +112,7 @@ Public Class MastersTests
 
     <Fact>
     Public Sub GradingScale_AddsAndRefusesDuplicate()
-        TestData.StartBehindLicenceCheck()
+        TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmGradingScale)
         f.txtGradeType.Text = "Ten Point"
         f.btnSave.PerformClick()
@@ -126,7 +125,7 @@ Public Class MastersTests
 
     <Fact>
     Public Sub Remarks_AddsToACategory()
-        TestData.StartBehindLicenceCheck()
+        TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmRemarks)
         PickFirst(f.cboCategory)
         f.txtRemarks.Text = "Keeps trying"
@@ -137,7 +136,7 @@ Public Class MastersTests
 
     <Fact>
     Public Sub PeriodicAssessmentGroup_AddsPromotionBased()
-        TestData.StartBehindLicenceCheck()
+        TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicAssessment)
         f.txtPeriodicAssessment.Text = "Monthly" : f.rbtCPYes.Checked = True
         f.btnSave.PerformClick()

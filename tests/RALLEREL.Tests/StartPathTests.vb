@@ -19,10 +19,10 @@ Public Class StartPathTests
     Public Sub RightPasswordOpensMainMenu()
         StartBehindLicenceCheck()
         loginForm(AdminPassword).btnLogin.PerformClick()
-        Assert.True(MainMenu.Visible)
-        Assert.Contains(gSchoolFirstName, MainMenu.Text)
-        Assert.EndsWith(gLoginUserName, MainMenu.Text)
-        Assert.Equal(gAcademicYearDesc, MainMenu.stripAcademicYr.Text)
+        Assert.True(Global.RALLEREL.My.MyProject.Forms.MainMenu.Visible)
+        Assert.Contains(gSchoolFirstName, Global.RALLEREL.My.MyProject.Forms.MainMenu.Text)
+        Assert.EndsWith(gLoginUserName, Global.RALLEREL.My.MyProject.Forms.MainMenu.Text)
+        Assert.Equal(gAcademicYearDesc, Global.RALLEREL.My.MyProject.Forms.MainMenu.stripAcademicYr.Text)
     End Sub
 
     <Fact>
@@ -31,7 +31,7 @@ Public Class StartPathTests
         Dim f = loginForm("not the password")
         f.btnLogin.PerformClick()
         Assert.Equal(1, Messages.Count)
-        Assert.False(MainMenu.Visible)
+        Assert.False(Global.RALLEREL.My.MyProject.Forms.MainMenu.Visible)
         Assert.Equal(f.txtPassword.Text.Length, f.txtPassword.SelectionLength)
     End Sub
 
@@ -40,16 +40,16 @@ Public Class StartPathTests
         StartBehindLicenceCheck()
         loginForm("").btnLogin.PerformClick()
         Assert.Equal(1, Messages.Count)
-        Assert.False(MainMenu.Visible)
+        Assert.False(Global.RALLEREL.My.MyProject.Forms.MainMenu.Visible)
     End Sub
 
     <Fact>
     Public Sub MainMenuHidesMenusWithoutUserOptions()
         StartBehindLicenceCheck()
         gLoginUserPowerId = 2   ' Teacher: no UserOption rows in the seed
-        MainMenu.Show()
-        Assert.False(MainMenu.mnuEntries.Enabled)
-        Assert.False(MainMenu.mnuReports.Enabled)
+        Global.RALLEREL.My.MyProject.Forms.MainMenu.Show()
+        Assert.False(Global.RALLEREL.My.MyProject.Forms.MainMenu.mnuEntries.Enabled)
+        Assert.False(Global.RALLEREL.My.MyProject.Forms.MainMenu.mnuReports.Enabled)
     End Sub
 
 End Class

@@ -61,6 +61,31 @@ Public Module TestData
     End Sub
 
     ''' <summary>
+    ''' StartBehindLicenceCheck, then the patch (mnuPatch), so the USA* tables and their predefined
+    ''' rows exist as they do after the first login.
+    ''' </summary>
+    Public Sub StartPatched(Optional ByVal yearDesc As String = "2019-2020")
+        StartBehindLicenceCheck(yearDesc)
+        Global.RALLEREL.My.MyProject.Forms.frmPatch.runPatch()
+        Messages.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' Runs one statement of a test's own input on the year's database, values bound to its ? marks
+    ''' in order, and returns its first value (ExecuteScalar).
+    ''' </summary>
+    Public Function Exec(ByVal sql As String, ParamArray values() As Object) As Object
+        Dim cmd As Common.DbCommand = conSchool.CreateCommand()
+        cmd.CommandText = sql
+        For Each v As Object In values
+            Dim p As Common.DbParameter = cmd.CreateParameter()
+            p.Value = v
+            cmd.Parameters.Add(p)
+        Next
+        Return cmd.ExecuteScalar()
+    End Function
+
+    ''' <summary>
     ''' Closes message boxes as they open (a timer on the test's thread ticks inside their modal
     ''' loop) and records their text in Messages.
     ''' </summary>
