@@ -62,7 +62,7 @@ Namespace Global.System.Data.OleDb
 
         ' ---- translation ----
 
-        Friend Shared Function Translate(sql As String, cn As SqliteConnection) As List(Of JetStatement)
+        Friend Shared Function Translate(sql As String, cn As SqliteConnection, Optional values As List(Of Object) = Nothing) As List(Of JetStatement)
             Dim toks = Tokenize(sql)
             While toks.Count > 0 AndAlso toks(toks.Count - 1).Text = ";"
                 toks.RemoveAt(toks.Count - 1)
@@ -89,7 +89,7 @@ Namespace Global.System.Data.OleDb
             Expressions(toks)
             If toks(0).Is_("DELETE") Then toks = Delete(toks)
             If toks(0).Is_("UPDATE") Then toks = Update(toks)
-            result.Add(Render(toks))
+            result.Add(Render(toks, values))
             Return result
         End Function
 
@@ -170,7 +170,9 @@ Namespace Global.System.Data.OleDb
             Return list
         End Function
 
-        Private Shared Function Render(toks As List(Of Tok)) As JetStatement
+        ' Text compared with "=" or "<>" in a condition is compared as Jet does: without regard to
+        ' case and to trailing spaces.
+        Private Shared Function Render(toks As List(Of Tok), Optional values As List(Of Object) = Nothing) As JetStatement
             Dim st As New JetStatement
             Dim sb As New StringBuilder
             Dim prev As Tok = Nothing
@@ -180,12 +182,16 @@ Namespace Global.System.Data.OleDb
                 Select Case t.Kind
                     Case K.Str
                         Dim s = t.Text
-                        If inWhere AndAlso prev IsNot Nothing AndAlso (prev.Text = "=" OrElse prev.Text = "<>") Then s = s.TrimEnd(" "c)
+                        Dim compared = inWhere AndAlso prev IsNot Nothing AndAlso (prev.Text = "=" OrElse prev.Text = "<>")
+                        If compared Then s = s.TrimEnd(" "c)
                         sb.Append("'").Append(s.Replace("'", "''")).Append("'")
+                        If compared Then sb.Append(" COLLATE NOCASE")
                     Case K.Param
                         st.ParameterCount += 1
-                        st.Trims.Add(inWhere AndAlso prev IsNot Nothing AndAlso (prev.Text = "=" OrElse prev.Text = "<>"))
+                        Dim compared = inWhere AndAlso prev IsNot Nothing AndAlso (prev.Text = "=" OrElse prev.Text = "<>")
+                        st.Trims.Add(compared)
                         sb.Append("@p").Append(st.ParameterCount)
+                        If compared AndAlso values IsNot Nothing AndAlso st.ParameterCount <= values.Count AndAlso TypeOf values(st.ParameterCount - 1) Is String Then sb.Append(" COLLATE NOCASE")
                     Case Else
                         If t.Is_("WHERE") OrElse t.Is_("ON") OrElse t.Is_("HAVING") Then inWhere = True
                         If t.Is_("SET") OrElse t.Is_("VALUES") Then inWhere = False

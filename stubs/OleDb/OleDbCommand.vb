@@ -114,6 +114,7 @@ Namespace Global.System.Data.OleDb
             Dim result As Integer = 0
             Run(Function(c)
                     result = c.ExecuteNonQuery()
+                    If Not (c.CommandText.StartsWith("INSERT", StringComparison.OrdinalIgnoreCase) OrElse c.CommandText.StartsWith("UPDATE", StringComparison.OrdinalIgnoreCase) OrElse c.CommandText.StartsWith("DELETE", StringComparison.OrdinalIgnoreCase)) Then result = 0
                     Return Nothing
                 End Function)
             Return result
@@ -159,7 +160,7 @@ Namespace Global.System.Data.OleDb
                 values.Add(p.Value)
             Next
             Try
-                Dim statements = JetSql.Translate(_commandText, _connection.Sqlite)
+                Dim statements = JetSql.Translate(_commandText, _connection.Sqlite, values)
                 For i = 0 To statements.Count - 1
                     Using c = _connection.Sqlite.CreateCommand()
                         c.CommandText = statements(i).Sql
@@ -361,8 +362,15 @@ Namespace Global.System.Data.OleDb
             _affected = r.RecordsAffected
             If r.FieldCount = 0 Then Return
             Dim declared As New List(Of String)
+            Dim expr = 1000
             For i = 0 To r.FieldCount - 1
-                _names.Add(r.GetName(i))
+                ' An expression without an alias is named Expr1000, Expr1001, ... as Jet names it.
+                Dim name = r.GetName(i)
+                If name = "" OrElse Char.IsDigit(name(0)) OrElse name.IndexOfAny("()'+-*/|@<>=".ToCharArray()) >= 0 Then
+                    name = "Expr" & expr
+                    expr += 1
+                End If
+                _names.Add(name)
                 Dim dt As String = ""
                 Try
                     dt = r.GetDataTypeName(i)
