@@ -1,0 +1,122 @@
+' The Jet dialect rules the program's queries rest on, through its own mdlDatabase functions
+' (getDataTable, saveRecords, getParams/setParams, getNewId) on fresh data, the connections
+' opened the way frmLogin opens them (getPath on winServer, Register.mdb, the year's database).
+Imports Xunit
+
+Public Class JetDialectTests
+    Public Sub New()
+        TestData.FreshData()
+        gDataPath = getPath()
+        If conReg.State = ConnectionState.Open Then conReg.Close()
+        conReg.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & gDataPath & "Register.mdb;Persist Security Info=False"
+        conReg.Open()
+        If conSchool.State = ConnectionState.Open Then conSchool.Close()
+        ' The year's file is named as frmPatch spells it; the file on disk differs in case.
+        conSchool.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & gDataPath & "SCHOOL1920.MDB;Persist Security Info=False"
+        conSchool.Open()
+    End Sub
+
+    Private Sub AddStudent(no As Integer, name As String, gName As String, terminated As String, Optional tran As Object = Nothing)
+        Dim h As New Hashtable
+        h.Add("AdmissionNo", no)
+        h.Add("Name", strSQL(name))
+        h.Add("GName", If(gName Is Nothing, Nothing, strSQL(gName)))
+        h.Add("TerminationStatus", terminated)
+        saveRecords("Students", h, "", conSchool, tran)
+    End Sub
+
+    <Fact>
+    Public Sub AmpersandAndIIfOverNull()
+        AddStudent(1, "Ann", "Bob", "False")
+        AddStudent(2, "Cid", Nothing, "False")
+        Dim dt = getDataTable("SELECT AdmissionNo, Name & ' / ' & GName AS Both, IIf(IsNull(GName), 'none', GName) AS Guardian FROM Students ORDER BY AdmissionNo", conSchool)
+        Assert.Equal("Ann / Bob", dt.Rows(0)("Both"))
+        Assert.Equal("Cid / ", dt.Rows(1)("Both"))
+        Assert.Equal("Bob", dt.Rows(0)("Guardian"))
+        Assert.Equal("none", dt.Rows(1)("Guardian"))
+    End Sub
+
+    <Fact>
+    Public Sub YesNoWrittenThreeWaysReadsBackTrue()
+        AddStudent(1, "Ann", Nothing, "True")
+        AddStudent(2, "Bob", Nothing, "CInt(True)")
+        AddStudent(3, "Cid", Nothing, "False")
+        Dim cmd As Object = conSchool.CreateCommand()
+        cmd.CommandText = "UPDATE Students SET TerminationStatus=? WHERE AdmissionNo=?"
+        cmd.Parameters.AddWithValue("@TerminationStatus", True)
+        cmd.Parameters.AddWithValue("@AdmissionNo", 3)
+        cmd.ExecuteNonQuery()
+
+        Dim dt = getDataTable("SELECT AdmissionNo, TerminationStatus FROM Students ORDER BY AdmissionNo", conSchool)
+        Assert.Equal(GetType(Boolean), dt.Columns("TerminationStatus").DataType)
+        For Each row As DataRow In dt.Rows
+            Assert.True(CBool(row("TerminationStatus")))
+        Next
+        Assert.Equal(3, dt.Rows.Count)
+        Assert.Equal(3, getDataTable("SELECT COUNT(*) FROM Students WHERE TerminationStatus = -1 AND TerminationStatus = True", conSchool).Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub DateLiteralsComparedWithStoredDates()
+        Dim h As New Hashtable
+        h.Add("AdmissionNo", 7)
+        h.Add("DOB", sqlDate(New Date(2010, 3, 5)))
+        h.Add("AdmissionDate", "#06/01/2019#")
+        saveRecords("StudentRegister", h, "", conReg)
+
+        Dim dt = getDataTable("SELECT AdmissionNo, DOB FROM StudentRegister WHERE DOB = #03/05/2010# AND AdmissionDate >= " & sqlDate(New Date(2019, 6, 1)), conReg)
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal(New Date(2010, 3, 5), dt.Rows(0)("DOB"))
+        Assert.Equal("2019-2020", getDataTable("SELECT Description FROM AcademicYear WHERE StartDate <= #7/1/2019# AND EndDate >= #7/1/2019#", conReg).Rows(0)(0))
+    End Sub
+
+    <Fact>
+    Public Sub TopAndPositionalParameters()
+        parameterNewEntry("JETTEST", "a", "dialect test", "U", "RALLEREL", conReg)
+        setParams("JETTEST", "b", conReg)
+        Assert.Equal("b", getParams("JETTEST", conReg))
+
+        Dim dt = getDataTable("SELECT TOP 2 Description FROM AcademicYear ORDER BY AcademicYearID DESC", conReg)
+        Assert.Equal(2, dt.Rows.Count)
+        Assert.Equal("2020-2021", dt.Rows(0)("Description"))
+    End Sub
+
+    <Fact>
+    Public Sub RolledBackTransactionLeavesNoRow()
+        Assert.Equal(1, getNewId("AdmissionNo", "Students"))
+        Dim tran = conSchool.BeginTransaction()
+        AddStudent(5, "Ann", Nothing, "False", tran)
+        Assert.Equal(6, getNewId("AdmissionNo", "Students", conSchool, tran))
+        tran.Rollback()
+        Assert.Equal(1, getNewId("AdmissionNo", "Students"))
+    End Sub
+
+    <Fact>
+    Public Sub JetDdlAndTypedValues()
+        Dim cmd As Object = conSchool.CreateCommand()
+        cmd.CommandText = "CREATE TABLE JetTypes (Id COUNTER, L LONG NOT NULL, S SHORT, B BYTE, F YESNO, C CURRENCY, D DOUBLE, T TEXT(20), M MEMO, W DATETIME)"
+        cmd.ExecuteNonQuery()
+        cmd.CommandText = "ALTER TABLE JetTypes ADD COLUMN X long NULL"
+        cmd.ExecuteNonQuery()
+        Dim h As New Hashtable
+        h.Add("L", 1) : h.Add("S", 2) : h.Add("B", 3) : h.Add("F", "True") : h.Add("C", 4.5)
+        h.Add("D", 6.25) : h.Add("T", "'t'") : h.Add("M", "'m'") : h.Add("W", sqlDate(New Date(2020, 1, 2)))
+        saveRecords("JetTypes", h, "", conSchool)
+
+        Dim row = getDataTable("SELECT * FROM JetTypes", conSchool).Rows(0)
+        Assert.Equal(1, row("Id"))
+        Assert.IsType(Of Integer)(row("L"))
+        Assert.IsType(Of Short)(row("S"))
+        Assert.IsType(Of Byte)(row("B"))
+        Assert.Equal(True, row("F"))
+        Assert.Equal(4.5D, row("C"))
+        Assert.Equal(6.25, row("D"))
+        Assert.Equal("m", row("M"))
+        Assert.Equal(New Date(2020, 1, 2), row("W"))
+        Assert.Equal(DBNull.Value, row("X"))
+
+        ' isTableExists (frmPatch) relies on this query failing for a missing table.
+        Dim ex = Assert.ThrowsAny(Of Exception)(Sub() getDataTable("SELECT 1 FROM NoSuchTable WHERE 1=2", conSchool))
+        Assert.Equal("System.Data.OleDb.OleDbException", ex.GetType().FullName)
+    End Sub
+End Class
