@@ -161,6 +161,9 @@ Namespace Global.System.Data.OleDb
             Next
             Try
                 Dim statements = JetSql.Translate(_commandText, _connection.Sqlite, values)
+                If statements.Count > 0 AndAlso statements(statements.Count - 1).ParameterCount > values.Count Then
+                    Throw New OleDbException("No value given for one or more required parameters.")
+                End If
                 For i = 0 To statements.Count - 1
                     Using c = _connection.Sqlite.CreateCommand()
                         c.CommandText = statements(i).Sql

@@ -73,11 +73,11 @@ Namespace Global.System.Data.OleDb
             _path = MapPath(source)
             If _path Is Nothing Then Throw New OleDbException("Could not find file '" & source & "'.")
             JetFunctions.Register()
-            Dim cn As New SqliteConnection("Data Source=" & _path & ";Version=3;Default Timeout=30")
+            Dim cn As New SqliteConnection("Data Source=" & _path & ";Version=3;Default Timeout=5")
             Try
                 cn.Open()
                 Using cmd = cn.CreateCommand()
-                    cmd.CommandText = "PRAGMA busy_timeout=30000"
+                    cmd.CommandText = "PRAGMA busy_timeout=5000"
                     cmd.ExecuteNonQuery()
                 End Using
             Catch ex As Exception
