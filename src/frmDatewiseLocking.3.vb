@@ -7,10 +7,9 @@ Partial Public Class frmDatewiseLocking
         Me.cboTrial.DataSource = Nothing
         Me.cboTrial.Items.Clear()
         If (Me.cboCourse.SelectedValue <> -99999L Or Me.cboCourse.SelectedValue <> Nothing) And (Me.cboAssessment.SelectedValue <> -99999L) And (Me.cboTerm.SelectedValue <> -99999L) Then
-            With mdlCombo
                 ' DISTINCT is needed because a trial joins once per course-subject-assessment row.
                 ' Without it, the same trial would appear once for each subject that uses it.
-                .ucboFillBySort( _
+                mdlCombo.ucboFillBySort( _
                     "DISTINCT USACourseSubjectTrial.TrialId", _
                     "USATrialMaster.TrialName", _
                     "USATrialMaster INNER JOIN " & _
@@ -23,12 +22,10 @@ Partial Public Class frmDatewiseLocking
                     " And USACourseSubjectAssessment.AssessmentId=" & Me.cboAssessment.SelectedValue & _
                     " And USACourseSubjectTrial.TermId=" & Me.cboTerm.SelectedValue, _
                     cboTrial, conSchool, False, False, True, False, False, 2, "Asc", "", Nothing)
-            End With
         Else
             ' If a selection equals -99999, WHERE 1=2 returns no rows. The combo then ends up
             ' empty instead of keeping trials from the previous selection.
-            With mdlCombo
-                .ucboFillBySort( _
+                mdlCombo.ucboFillBySort( _
                     "DISTINCT USACourseSubjectTrial.TrialId", _
                     "USATrialMaster.TrialName", _
                     "USATrialMaster INNER JOIN " & _
@@ -39,7 +36,6 @@ Partial Public Class frmDatewiseLocking
                         "On USATrialMaster.TrialId = USACourseSubjectTrial.TrialId " & _
                     "WHERE 1=2", _
                     cboTrial, conSchool, False, False, True, False, False, "2", "Asc", "", Nothing)
-            End With
         End If
     End Sub
 

@@ -1383,7 +1383,7 @@ Partial Public Class frmMarkEntryImport
                         ' Any later run-time error in this method also jumps to ExitSub.
                         On Error GoTo ExitSub
                         wsXl.SaveAs(openFileDialog.FileName)
-                        clearExcelObjects(appXL, wbXl, wsXl, Nothing)
+                        clearExcelObjects(appXL, wbXl, wsXl, Nothing, System.Reflection.Missing.Value)
 ExitSub:
                         ' Only error 1004 leads to the cleanup at AdmNoVali. After a
                         ' successful save Err.Number is 0 and execution continues after this
@@ -1399,7 +1399,7 @@ ExitSub:
                     Else
                         dtSubjectStatus.Rows.Add(userId, divisionId, courseSubid, optSubId, DBNull.Value, cboTerm.SelectedValue, cboTrial.SelectedValue, "Admission No. not present in Sheet1 of Tool file")
                     End If
-                    clearExcelObjects(appXL, wbXl, wsXl, Nothing)
+                    clearExcelObjects(appXL, wbXl, wsXl, Nothing, System.Reflection.Missing.Value)
                 End If
             Else
                 If optSubId = 0 Then
@@ -1410,7 +1410,7 @@ ExitSub:
 ' Reached by falling through from the invalid-sheet message, from the successful import and from a
 ' failed SaveAs. Each of these needs the Excel objects released.
 AdmNoVali:
-                clearExcelObjects(appXL, wbXl, wsXl, Nothing)
+                clearExcelObjects(appXL, wbXl, wsXl, Nothing, System.Reflection.Missing.Value)
 
             End If
             ' The workbook is deleted once processed, whatever the outcome of the checks

@@ -2066,7 +2066,7 @@ Partial Public Class frmMarkEntryImport
                         appXL.DisplayAlerts = False
                         On Error GoTo ErrPro
                         wsXl.SaveAs(objDialog.FileName)
-                        clearExcelObjects(appXL, wbXl, wsXl)
+                        clearExcelObjects(appXL, wbXl, wsXl, Nothing, System.Reflection.Missing.Value)
 ErrPro:
                         ' With no error, Err.Number is 0, so control jumps to DeleteFile and skips
                         ' the second clearExcelObjects call. Only error 1004 falls through to the
@@ -2087,7 +2087,7 @@ ErrPro:
                     End If
                     ' This jumps past the common clearExcelObjects call below, so the objects are
                     ' cleared once.
-                    clearExcelObjects(appXL, wbXl, wsXl)
+                    clearExcelObjects(appXL, wbXl, wsXl, Nothing, System.Reflection.Missing.Value)
                     GoTo DeleteFile
                 End If
             Else
@@ -2099,7 +2099,7 @@ ErrPro:
             End If
             ' This is reached after a completed import, after a failed checkValidExcel, and after
             ' a SaveAs error 1004.
-            clearExcelObjects(appXL, wbXl, wsXl)
+            clearExcelObjects(appXL, wbXl, wsXl, Nothing, System.Reflection.Missing.Value)
 DeleteFile:
             ' The workbook is deleted on every path that found the file, whether the import
             ' completed or a check failed. A missing file is only logged.

@@ -83,8 +83,8 @@ Partial Public Class frmMarkEntryUpload
             For m = 0 To dttool.Rows.Count - 1
                 setCellValues(wsXl, Alphabet(m + 3) & xRow + 3, Alphabet(m + 3) & xRow + 3, True, True, 11, True, dttool.Rows(m).Item("ToolName").ToString, True, False)
                 setCellValues(wsXl, Alphabet(m + 3) & xRow + 4, Alphabet(m + 3) & xRow + 4, True, True, 11, True, dttool.Rows(m).Item("MaxMark").ToString, True, False)
-                wsXl(Alphabet(m + 3) & xRow + 3).Orientation = 90
-                wsXl(Alphabet(m + 3) & xRow + 4).Font.Color = Drawing.Color.Blue
+                wsXl.Range(Alphabet(m + 3) & xRow + 3).Orientation = 90
+                wsXl.Range(Alphabet(m + 3) & xRow + 4).Font.Color = Drawing.Color.Blue
                 dwidth.Add(18)
             Next
             xlSetColumnWidth(wsXl, 1, dwidth.ToArray)
@@ -98,8 +98,8 @@ Partial Public Class frmMarkEntryUpload
             For m = 0 To dttool.Rows.Count - 1
                 setCellValues(wsXl, Alphabet(m + 2) & xRow + 3, Alphabet(m + 2) & xRow + 3, True, True, 11, True, dttool.Rows(m).Item("ToolName").ToString, True, False)
                 setCellValues(wsXl, Alphabet(m + 2) & xRow + 4, Alphabet(m + 2) & xRow + 4, True, True, 11, True, dt.Rows(0).Item(0).ToString, True, False)
-                wsXl(Alphabet(m + 2) & xRow + 3).Orientation = 90
-                wsXl(Alphabet(m + 2) & xRow + 4).Font.Color = Drawing.Color.Blue
+                wsXl.Range(Alphabet(m + 2) & xRow + 3).Orientation = 90
+                wsXl.Range(Alphabet(m + 2) & xRow + 4).Font.Color = Drawing.Color.Blue
                 dwidth.Add(18)
             Next
             xlSetColumnWidth(wsXl, 1, dwidth.ToArray)
@@ -110,7 +110,7 @@ Partial Public Class frmMarkEntryUpload
             setCellValues(wsXl, "B" & xRow + 3, "B" & xRow + 4, True, True, 11, False, "Name", True, False)
             For m = 0 To dttool.Rows.Count - 1
                 setCellValues(wsXl, Alphabet(m + 2) & xRow + 3, Alphabet(m + 2) & xRow + 4, True, True, 11, True, dttool.Rows(m).Item("ToolName").ToString, True, False)
-                wsXl(Alphabet(m + 2) & xRow + 3).Orientation = 90
+                wsXl.Range(Alphabet(m + 2) & xRow + 3).Orientation = 90
                 dwidth.Add(18)
             Next
             xlSetColumnWidth(wsXl, 1, dwidth.ToArray)

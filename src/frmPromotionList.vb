@@ -7,6 +7,12 @@ Imports System.Data.OleDb
 ''' </summary>
 Public Class frmPromotionList
 
+    ' The StatusId values viewReport stores for a failed and a passed student.
+    Enum statusEnum
+        Failed = 0
+        passed = 1
+    End Enum
+
     Dim reportPath As String
     Dim strstud As String
     Dim minPer As Integer

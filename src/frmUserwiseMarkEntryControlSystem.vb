@@ -1,0 +1,105 @@
+Imports System.Data.OleDb
+''' <summary>
+''' Userwise mark entry allotment (missing from the first commit; frmMarkEntryControlSystem's
+''' "Userwise Allotment" opens it): the subjects of a course a user may enter marks for in a
+''' division, kept in USAUserPower as the mark entry, upload and import screens read them.
+''' </summary>
+Public Class frmUserwiseMarkEntryControlSystem
+
+    Private Sub frmUserwiseMarkEntryControlSystem_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Try
+            showTitleIcon(Me)
+            ucboFillBySort("UserID", "Name", "Users where UserPowerID<>" & 1, cboUser, conReg, False, False, True, False, False, "2", "Asc", "")
+            ucboFillBySort("CourseID", "Description", "Courses", cboCourse, conSchool, False, False, True, False, False, "2", "Asc", "CourseOrder")
+            refreshLists()
+        Catch ex As Exception
+            errorTrap(ex.Message, "Item")
+        End Try
+    End Sub
+
+    Private Sub cboCourse_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboCourse.SelectedIndexChanged, cboDivision.SelectedIndexChanged, cboUser.SelectedIndexChanged
+        Try
+            If sender Is cboCourse Then
+                cboDivision.DataSource = Nothing
+                ucboFillBySort("DivisionID", "Description", "Divisions WHERE CourseID=" & Val(cboCourse.SelectedValue & ""), cboDivision, conSchool, False, False, True, False, False, "2", "Asc", "")
+            End If
+            refreshLists()
+        Catch ex As Exception
+            errorTrap(ex.Message, "Item")
+        End Try
+    End Sub
+
+    ''' <summary>The course's subjects to tick and the grid of the user's allotted subjects.</summary>
+    Private Sub refreshLists()
+        chkLstSubjects.DataSource = getRows("SELECT USACourseSubject.CourseSubjectId, USASubjectMaster.SubjectName FROM (USACoursePart INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId) INNER JOIN USASubjectMaster ON USACourseSubject.SubjectId = USASubjectMaster.SubjectId WHERE USACoursePart.CourseId=? ORDER BY USACourseSubject.SlOrder", Val(cboCourse.SelectedValue & ""))
+        chkLstSubjects.DisplayMember = "SubjectName"
+        chkLstSubjects.ValueMember = "CourseSubjectId"
+        dgvAllotted.DataSource = getRows("SELECT USAUserPower.PowerId, USASubjectMaster.SubjectName AS Subject FROM (USAUserPower INNER JOIN USACourseSubject ON USAUserPower.CourseSubjectId = USACourseSubject.CourseSubjectId) INNER JOIN USASubjectMaster ON USACourseSubject.SubjectId = USASubjectMaster.SubjectId WHERE USAUserPower.UserId=? AND USAUserPower.DivisionId=?", Val(cboUser.SelectedValue & ""), Val(cboDivision.SelectedValue & ""))
+        If dgvAllotted.Columns.Contains("PowerId") Then dgvAllotted.Columns("PowerId").Visible = False
+    End Sub
+
+    Private Function getRows(ByVal sql As String, ByVal ParamArray values() As Object) As DataTable
+        Dim cmd As New OleDbCommand(sql, conSchool)
+        For Each v As Object In values
+            cmd.Parameters.AddWithValue("@p" & cmd.Parameters.Count, CLng(v))
+        Next
+        Dim dt As New DataTable
+        Dim da As New OleDbDataAdapter(cmd)
+        da.Fill(dt)
+        Return dt
+    End Function
+
+    Private Function isValidAllot() As Boolean
+        If Val(cboUser.SelectedValue & "") <= 0 Then
+            uMsgE("Select User") : cboUser.Focus() : Return False
+        ElseIf Val(cboDivision.SelectedValue & "") <= 0 Then
+            uMsgE("Select Division") : cboDivision.Focus() : Return False
+        ElseIf chkLstSubjects.CheckedItems.Count = 0 Then
+            uMsgE("Select Subjects") : chkLstSubjects.Focus() : Return False
+        End If
+        Return True
+    End Function
+
+    ''' <summary>Allots (or, with allot False, takes back) the ticked subjects.</summary>
+    Private Sub saveAllotment(ByVal allot As Boolean)
+        If Not isValidAllot() Then Exit Sub
+        Dim tranObj As OleDbTransaction = conSchool.BeginTransaction
+        Try
+            For Each item As DataRowView In chkLstSubjects.CheckedItems
+                Dim cmd As New OleDbCommand("SELECT PowerId FROM USAUserPower WHERE UserId=? AND CourseSubjectId=? AND DivisionId=?", conSchool, tranObj)
+                cmd.Parameters.AddWithValue("@UserId", CLng(cboUser.SelectedValue))
+                cmd.Parameters.AddWithValue("@CourseSubjectId", CLng(item("CourseSubjectId")))
+                cmd.Parameters.AddWithValue("@DivisionId", CLng(cboDivision.SelectedValue))
+                Dim powerId As Object = cmd.ExecuteScalar()
+                If allot AndAlso powerId Is Nothing Then
+                    Dim ht As New Hashtable
+                    ht.Add("PowerId", getNewId("PowerId", "USAUserPower", conSchool, tranObj))
+                    ht.Add("UserId", cboUser.SelectedValue)
+                    ht.Add("CourseSubjectId", item("CourseSubjectId"))
+                    ht.Add("DivisionId", cboDivision.SelectedValue)
+                    saveRecords("USAUserPower", ht, "", conSchool, tranObj)
+                ElseIf Not allot AndAlso powerId IsNot Nothing Then
+                    deleteRecords("USAUserPower", "PowerId=" & CLng(powerId), conSchool, tranObj)
+                End If
+            Next
+            tranObj.Commit()
+            uMsgI(If(allot, "Successfully Allotted", "Successfully Deleted"))
+        Catch ex As Exception
+            tranObj.Rollback()
+            errorTrap(ex.Message, "Item")
+        End Try
+        refreshLists()
+    End Sub
+
+    Private Sub btnAllot_Click(sender As Object, e As EventArgs) Handles btnAllot.Click
+        saveAllotment(True)
+    End Sub
+
+    Private Sub btnDelete_Click(sender As Object, e As EventArgs) Handles btnDelete.Click
+        saveAllotment(False)
+    End Sub
+
+    Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
+        Me.Close()
+    End Sub
+End Class
