@@ -21,7 +21,7 @@ Public Class frmDatewiseSubSubjectLocking
         Try
             If sender Is cboCourse Then
                 cboDivision.DataSource = Nothing
-                ucboFillBySort("DivisionID", "Description", "Divisions WHERE CourseID=" & Val(cboCourse.SelectedValue & ""), cboDivision, conSchool, False, False, True, False, False, "2", "Asc", "")
+                ucboFillBySort("DivisionID", "Description", "Divisions WHERE CourseID=" & selId(cboCourse), cboDivision, conSchool, False, False, True, False, False, "2", "Asc", "")
             End If
             refreshLists()
         Catch ex As Exception
@@ -31,12 +31,12 @@ Public Class frmDatewiseSubSubjectLocking
 
     ''' <summary>The course's sub subjects per assessment, and the grid of the division's locks.</summary>
     Private Sub refreshLists()
-        Dim dt As DataTable = getRows("SELECT USACourseSubSubjectTrial.CourseSubSubjectTrialId, USACourseSubSubjectTrial.CourseSubjectTrialId, USACourseSubSubjectTrial.CourseSubjectId, USACourseSubSubjectTrial.SubjectId, USATermMaster.TermName, USATrialMaster.TrialName, USASubjectMaster.SubjectName FROM (((((USACoursePart INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId) INNER JOIN USACourseSubSubjectTrial ON USACourseSubject.CourseSubjectId = USACourseSubSubjectTrial.CourseSubjectId) INNER JOIN USASubjectMaster ON USACourseSubSubjectTrial.SubjectId = USASubjectMaster.SubjectId) INNER JOIN USACourseSubjectTrial ON USACourseSubSubjectTrial.CourseSubjectTrialId = USACourseSubjectTrial.CourseSubjectTrialId) INNER JOIN USATermMaster ON USACourseSubjectTrial.TermId = USATermMaster.TermId) INNER JOIN USATrialMaster ON USACourseSubjectTrial.TrialId = USATrialMaster.TrialId WHERE USACoursePart.CourseId=?", Val(cboCourse.SelectedValue & ""))
+        Dim dt As DataTable = getRows("SELECT USACourseSubSubjectTrial.CourseSubSubjectTrialId, USACourseSubSubjectTrial.CourseSubjectTrialId, USACourseSubSubjectTrial.CourseSubjectId, USACourseSubSubjectTrial.SubjectId, USATermMaster.TermName, USATrialMaster.TrialName, USASubjectMaster.SubjectName FROM (((((USACoursePart INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId) INNER JOIN USACourseSubSubjectTrial ON USACourseSubject.CourseSubjectId = USACourseSubSubjectTrial.CourseSubjectId) INNER JOIN USASubjectMaster ON USACourseSubSubjectTrial.SubjectId = USASubjectMaster.SubjectId) INNER JOIN USACourseSubjectTrial ON USACourseSubSubjectTrial.CourseSubjectTrialId = USACourseSubjectTrial.CourseSubjectTrialId) INNER JOIN USATermMaster ON USACourseSubjectTrial.TermId = USATermMaster.TermId) INNER JOIN USATrialMaster ON USACourseSubjectTrial.TrialId = USATrialMaster.TrialId WHERE USACoursePart.CourseId=?", selId(cboCourse))
         dt.Columns.Add("SubSubject", GetType(String), "TermName + ' - ' + TrialName + ' - ' + SubjectName")
         chkLstSubSubjects.DataSource = dt
         chkLstSubSubjects.DisplayMember = "SubSubject"
         chkLstSubSubjects.ValueMember = "CourseSubSubjectTrialId"
-        dgvLocked.DataSource = getRows("SELECT USAUserPowerFinalSubSubject.FinalSubSubjectId, USASubjectMaster.SubjectName AS SubSubject, USAUserPowerFinal.CourseSubjectTrialId AS Assessment, USAUserPowerFinalSubSubject.LockDate FROM (USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId) INNER JOIN USASubjectMaster ON USAUserPowerFinalSubSubject.SubSubjectId = USASubjectMaster.SubjectId WHERE USAUserPowerFinal.DivisionId=? AND USAUserPowerFinalSubSubject.Finalised='Y'", Val(cboDivision.SelectedValue & ""))
+        dgvLocked.DataSource = getRows("SELECT USAUserPowerFinalSubSubject.FinalSubSubjectId, USASubjectMaster.SubjectName AS SubSubject, USAUserPowerFinal.CourseSubjectTrialId AS Assessment, USAUserPowerFinalSubSubject.LockDate FROM (USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId) INNER JOIN USASubjectMaster ON USAUserPowerFinalSubSubject.SubSubjectId = USASubjectMaster.SubjectId WHERE USAUserPowerFinal.DivisionId=? AND USAUserPowerFinalSubSubject.Finalised='Y'", selId(cboDivision))
         If dgvLocked.Columns.Contains("FinalSubSubjectId") Then dgvLocked.Columns("FinalSubSubjectId").Visible = False
     End Sub
 
@@ -61,12 +61,12 @@ Public Class frmDatewiseSubSubjectLocking
 
     ''' <summary>Locks (from dtpDate) or, with lock False, unlocks the ticked sub subjects.</summary>
     Private Sub saveLocks(ByVal lock As Boolean)
-        If Val(cboDivision.SelectedValue & "") <= 0 Then
+        If selId(cboDivision) <= 0 Then
             uMsgE("Select Division") : cboDivision.Focus() : Exit Sub
         ElseIf chkLstSubSubjects.CheckedItems.Count = 0 Then
             uMsgE("Select Sub Subjects") : chkLstSubSubjects.Focus() : Exit Sub
         End If
-        Dim divisionId As Long = CLng(cboDivision.SelectedValue)
+        Dim divisionId As Long = selId(cboDivision)
         Dim tranObj As OleDbTransaction = conSchool.BeginTransaction
         Try
             For Each item As DataRowView In chkLstSubSubjects.CheckedItems
@@ -101,4 +101,9 @@ Public Class frmDatewiseSubSubjectLocking
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         Me.Close()
     End Sub
+    ''' <summary>The id a list shows, 0 while it is empty or being filled.</summary>
+    Private Function selId(ByVal cbo As ComboBox) As Long
+        If cbo.SelectedValue Is Nothing OrElse TypeOf cbo.SelectedValue Is DataRowView Then Return 0
+        Return CLng(cbo.SelectedValue)
+    End Function
 End Class

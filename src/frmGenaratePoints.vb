@@ -19,17 +19,17 @@ Public Class frmGenaratePoints
 
     Private Sub btnGenerate_Click(sender As Object, e As EventArgs) Handles btnGenerate.Click
         Try
-            If Val(cboCourse.SelectedValue & "") <= 0 Then
+            If selId(cboCourse) <= 0 Then
                 uMsgE("Select Course") : cboCourse.Focus() : Exit Sub
-            ElseIf Val(cboTerm.SelectedValue & "") <= 0 Then
+            ElseIf selId(cboTerm) <= 0 Then
                 uMsgE("Select Term") : cboTerm.Focus() : Exit Sub
             End If
             Dim cmd As New OleDbCommand("SELECT Students.AdmissionNo, Students.Name, Sum(USAGradeMaster.GradePoint) AS Points
                 FROM (((Students INNER JOIN USACourseFinalOverAll ON Students.AdmissionNo = USACourseFinalOverAll.AdmissionNo) INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) INNER JOIN USAGradeMaster ON USACourseFinalTerm.TermGradeId = USAGradeMaster.GradeId) INNER JOIN USACourseSubjectAssessment ON USACourseFinalOverAll.CourseSubjectId = USACourseSubjectAssessment.CourseSubjectId
                 WHERE Students.CourseID=? AND USACourseFinalTerm.TermId=? AND USACourseSubjectAssessment.ConsiderPromotion='Y'
                 GROUP BY Students.AdmissionNo, Students.Name ORDER BY Sum(USAGradeMaster.GradePoint) DESC, Students.Name", conSchool)
-            cmd.Parameters.AddWithValue("@CourseID", CLng(cboCourse.SelectedValue))
-            cmd.Parameters.AddWithValue("@TermId", CLng(cboTerm.SelectedValue))
+            cmd.Parameters.AddWithValue("@CourseID", selId(cboCourse))
+            cmd.Parameters.AddWithValue("@TermId", selId(cboTerm))
             Dim dt As New DataTable
             Dim da As New OleDbDataAdapter(cmd)
             da.Fill(dt)
@@ -43,4 +43,9 @@ Public Class frmGenaratePoints
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         Me.Close()
     End Sub
+    ''' <summary>The id a list shows, 0 while it is empty or being filled.</summary>
+    Private Function selId(ByVal cbo As ComboBox) As Long
+        If cbo.SelectedValue Is Nothing OrElse TypeOf cbo.SelectedValue Is DataRowView Then Return 0
+        Return CLng(cbo.SelectedValue)
+    End Function
 End Class

@@ -21,7 +21,7 @@ Public Class frmUserwiseMarkEntryControlSystem
         Try
             If sender Is cboCourse Then
                 cboDivision.DataSource = Nothing
-                ucboFillBySort("DivisionID", "Description", "Divisions WHERE CourseID=" & Val(cboCourse.SelectedValue & ""), cboDivision, conSchool, False, False, True, False, False, "2", "Asc", "")
+                ucboFillBySort("DivisionID", "Description", "Divisions WHERE CourseID=" & selId(cboCourse), cboDivision, conSchool, False, False, True, False, False, "2", "Asc", "")
             End If
             refreshLists()
         Catch ex As Exception
@@ -31,10 +31,10 @@ Public Class frmUserwiseMarkEntryControlSystem
 
     ''' <summary>The course's subjects to tick and the grid of the user's allotted subjects.</summary>
     Private Sub refreshLists()
-        chkLstSubjects.DataSource = getRows("SELECT USACourseSubject.CourseSubjectId, USASubjectMaster.SubjectName FROM (USACoursePart INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId) INNER JOIN USASubjectMaster ON USACourseSubject.SubjectId = USASubjectMaster.SubjectId WHERE USACoursePart.CourseId=? ORDER BY USACourseSubject.SlOrder", Val(cboCourse.SelectedValue & ""))
+        chkLstSubjects.DataSource = getRows("SELECT USACourseSubject.CourseSubjectId, USASubjectMaster.SubjectName FROM (USACoursePart INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId) INNER JOIN USASubjectMaster ON USACourseSubject.SubjectId = USASubjectMaster.SubjectId WHERE USACoursePart.CourseId=? ORDER BY USACourseSubject.SlOrder", selId(cboCourse))
         chkLstSubjects.DisplayMember = "SubjectName"
         chkLstSubjects.ValueMember = "CourseSubjectId"
-        dgvAllotted.DataSource = getRows("SELECT USAUserPower.PowerId, USASubjectMaster.SubjectName AS Subject FROM (USAUserPower INNER JOIN USACourseSubject ON USAUserPower.CourseSubjectId = USACourseSubject.CourseSubjectId) INNER JOIN USASubjectMaster ON USACourseSubject.SubjectId = USASubjectMaster.SubjectId WHERE USAUserPower.UserId=? AND USAUserPower.DivisionId=?", Val(cboUser.SelectedValue & ""), Val(cboDivision.SelectedValue & ""))
+        dgvAllotted.DataSource = getRows("SELECT USAUserPower.PowerId, USASubjectMaster.SubjectName AS Subject FROM (USAUserPower INNER JOIN USACourseSubject ON USAUserPower.CourseSubjectId = USACourseSubject.CourseSubjectId) INNER JOIN USASubjectMaster ON USACourseSubject.SubjectId = USASubjectMaster.SubjectId WHERE USAUserPower.UserId=? AND USAUserPower.DivisionId=?", selId(cboUser), selId(cboDivision))
         If dgvAllotted.Columns.Contains("PowerId") Then dgvAllotted.Columns("PowerId").Visible = False
     End Sub
 
@@ -50,9 +50,9 @@ Public Class frmUserwiseMarkEntryControlSystem
     End Function
 
     Private Function isValidAllot() As Boolean
-        If Val(cboUser.SelectedValue & "") <= 0 Then
+        If selId(cboUser) <= 0 Then
             uMsgE("Select User") : cboUser.Focus() : Return False
-        ElseIf Val(cboDivision.SelectedValue & "") <= 0 Then
+        ElseIf selId(cboDivision) <= 0 Then
             uMsgE("Select Division") : cboDivision.Focus() : Return False
         ElseIf chkLstSubjects.CheckedItems.Count = 0 Then
             uMsgE("Select Subjects") : chkLstSubjects.Focus() : Return False
@@ -67,16 +67,16 @@ Public Class frmUserwiseMarkEntryControlSystem
         Try
             For Each item As DataRowView In chkLstSubjects.CheckedItems
                 Dim cmd As New OleDbCommand("SELECT PowerId FROM USAUserPower WHERE UserId=? AND CourseSubjectId=? AND DivisionId=?", conSchool, tranObj)
-                cmd.Parameters.AddWithValue("@UserId", CLng(cboUser.SelectedValue))
+                cmd.Parameters.AddWithValue("@UserId", selId(cboUser))
                 cmd.Parameters.AddWithValue("@CourseSubjectId", CLng(item("CourseSubjectId")))
-                cmd.Parameters.AddWithValue("@DivisionId", CLng(cboDivision.SelectedValue))
+                cmd.Parameters.AddWithValue("@DivisionId", selId(cboDivision))
                 Dim powerId As Object = cmd.ExecuteScalar()
                 If allot AndAlso powerId Is Nothing Then
                     Dim ht As New Hashtable
                     ht.Add("PowerId", getNewId("PowerId", "USAUserPower", conSchool, tranObj))
-                    ht.Add("UserId", cboUser.SelectedValue)
+                    ht.Add("UserId", selId(cboUser))
                     ht.Add("CourseSubjectId", item("CourseSubjectId"))
-                    ht.Add("DivisionId", cboDivision.SelectedValue)
+                    ht.Add("DivisionId", selId(cboDivision))
                     saveRecords("USAUserPower", ht, "", conSchool, tranObj)
                 ElseIf Not allot AndAlso powerId IsNot Nothing Then
                     deleteRecords("USAUserPower", "PowerId=" & CLng(powerId), conSchool, tranObj)
@@ -102,4 +102,9 @@ Public Class frmUserwiseMarkEntryControlSystem
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         Me.Close()
     End Sub
+    ''' <summary>The id a list shows, 0 while it is empty or being filled.</summary>
+    Private Function selId(ByVal cbo As ComboBox) As Long
+        If cbo.SelectedValue Is Nothing OrElse TypeOf cbo.SelectedValue Is DataRowView Then Return 0
+        Return CLng(cbo.SelectedValue)
+    End Function
 End Class

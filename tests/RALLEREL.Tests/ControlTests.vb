@@ -1,0 +1,110 @@
+Imports RALLEREL
+Imports Xunit
+
+''' <summary>
+''' Control, utilities, exchange (issue 14): each job through its form's own buttons, behind the
+''' licence check (TestData.StartBehindLicenceCheck, then the patch for the USA* tables). Each test
+''' adds its own course, division, two students, a teacher and one subject with an assessment.
+''' </summary>
+Public Class ControlTests
+    Const CourseId As Integer = 801, DivisionId As Integer = 801, CoursePartId As Integer = 801
+    Const CourseSubjectId As Integer = 801, TermId As Integer = 801, TrialId As Integer = 801
+    Const CourseSubjectTrialId As Integer = 801, TeacherId As Integer = 802, SubSubjectId As Integer = 802
+
+    ' The program's own OleDb replacement, reached late-bound (its type names clash with System.Data's here).
+    Private Shared Sub Exec(ByVal con As Object, ByVal sql As String, ByVal ParamArray values() As Object)
+        Dim cmd As Object = con.CreateCommand()
+        cmd.CommandText = sql
+        For Each v As Object In values
+            cmd.Parameters.AddWithValue("p" & cmd.Parameters.Count, v)
+        Next
+        cmd.ExecuteNonQuery()
+    End Sub
+
+    Private Shared Function Count(ByVal sql As String) As Integer
+        Return getDataTable(sql, conSchool).Rows(0)(0)
+    End Function
+
+    Private Shared Sub Start()
+        StartBehindLicenceCheck()
+        Global.RALLEREL.My.MyProject.Forms.frmPatch.runPatch()
+        Messages.Clear()
+        Exec(conReg, "INSERT INTO Users (UserID, Name, UPassword, UserPowerID, StDefault) VALUES (?,?,?,?,?)", TeacherId, "teacher", Encrypt("t"), 2, False)
+        Exec(conSchool, "INSERT INTO Courses (CourseID, Description, CourseOrder) VALUES (?,?,?)", CourseId, "Test Course", 1)
+        Exec(conSchool, "INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (?,?,?,?)", DivisionId, CourseId, "A", 1)
+        For Each s In {New Object() {8001, "Anu", 1}, New Object() {8002, "Biju", 2}}
+            Exec(conSchool, "INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (?,?,?,?,?,?,?)", s(0), CStr(s(0)), s(1), s(2), CourseId, DivisionId, False)
+        Next
+        Exec(conSchool, "INSERT INTO USAGradeTypeMaster (GradeTypeId, GradeTypeName) VALUES (?,?)", 801, "Test Scale")
+        Exec(conSchool, "INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (?,?,?,?,?,?,?)", 8011, 1, "A", 801, 2, 50, 100)
+        Exec(conSchool, "INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (?,?,?,?,?,?,?)", 8012, 2, "B", 801, 1, 0, 49)
+        Exec(conSchool, "INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?,?,?,?,?)", CoursePartId, CourseId, CInt(gcnstPart1Id), 801, "M")
+        Exec(conSchool, "INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 801, "Test Subject", "TST", "N")
+        Exec(conSchool, "INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", SubSubjectId, "Reading", "RD", "N")
+        Exec(conSchool, "INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", CourseSubjectId, CoursePartId, 801, 1, "Y")
+        Exec(conSchool, "INSERT INTO USAAssessmentMaster (AssessmentId, AssessmentName, AssessmentShort, AssessmentType) VALUES (?,?,?,?)", 801, "Test Assessment", "TA", "I")
+        Exec(conSchool, "INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 801, CourseSubjectId, 801, 100, 1, "Y")
+        Exec(conSchool, "INSERT INTO USATermMaster (TermId, TermName, TermOrder) VALUES (?,?,?)", TermId, "Test Term", 1)
+        Exec(conSchool, "INSERT INTO USATrialMaster (TrialId, TrialName, AssessmentId) VALUES (?,?,?)", TrialId, "Unit Test 1", 801)
+        Exec(conSchool, "INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", CourseSubjectTrialId, 801, TermId, TrialId, 1, 25)
+    End Sub
+
+    Private Shared Sub Pick(ByVal frm As Form, ByVal cbo As ComboBox, ByVal id As Integer)
+        frm.ActiveControl = cbo
+        cbo.SelectedValue = id
+    End Sub
+
+    <Fact>
+    Public Sub UserwiseAllotment_AllotsTheTickedSubjectToTheUser()
+        Start()
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmUserwiseMarkEntryControlSystem
+        frm.Show()
+        Pick(frm, frm.cboUser, TeacherId)
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboDivision, DivisionId)
+        frm.chkLstSubjects.SetItemChecked(0, True)
+        frm.btnAllot.PerformClick()
+        frm.Close()
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USAUserPower WHERE UserId=" & TeacherId & " AND CourseSubjectId=" & CourseSubjectId & " AND DivisionId=" & DivisionId))
+        Assert.Contains("Successfully Allotted", Messages)
+    End Sub
+
+    <Fact>
+    Public Sub DatewiseSubSubjectLocking_LocksAndUnlocksFromTheDate()
+        Start()
+        Exec(conSchool, "INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore) VALUES (?,?,?,?,?)", 801, CourseSubjectTrialId, CourseSubjectId, SubSubjectId, 10)
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDatewiseSubSubjectLocking
+        frm.Show()
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboDivision, DivisionId)
+        frm.dtpDate.Value = New Date(2020, 1, 15)
+        frm.chkLstSubSubjects.SetItemChecked(0, True)
+        frm.btnLock.PerformClick()
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId WHERE USAUserPowerFinal.DivisionId=" & DivisionId & " AND USAUserPowerFinalSubSubject.SubSubjectId=" & SubSubjectId & " AND USAUserPowerFinalSubSubject.Finalised='Y'"))
+        Assert.Equal(1, frm.dgvLocked.Rows.Count)
+        frm.chkLstSubSubjects.SetItemChecked(0, True)
+        frm.btnUnlock.PerformClick()
+        frm.Close()
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USAUserPowerFinalSubSubject"))
+    End Sub
+
+    <Fact>
+    Public Sub GeneratePoints_SumsTheTermGradePointsPerStudent()
+        Start()
+        Exec(conSchool, "INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", 1, CourseSubjectId, 8001)
+        Exec(conSchool, "INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", 2, CourseSubjectId, 8002)
+        Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermMark, TermMaxMark, TermGradeId) VALUES (?,?,?,?,?,?)", 1, 1, TermId, 20, 25, 8011)
+        Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermMark, TermMaxMark, TermGradeId) VALUES (?,?,?,?,?,?)", 2, 2, TermId, 10, 25, 8012)
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmGenaratePoints
+        frm.Show()
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboTerm, TermId)
+        frm.btnGenerate.PerformClick()
+        Dim dt = CType(frm.dgvPoints.DataSource, DataTable)
+        frm.Close()
+        Assert.Equal(2, dt.Rows.Count)
+        Assert.Equal("Anu", CStr(dt.Rows(0)("Name")))
+        Assert.Equal(2.0, CDbl(dt.Rows(0)("Points")))
+        Assert.Equal(1.0, CDbl(dt.Rows(1)("Points")))
+    End Sub
+End Class
