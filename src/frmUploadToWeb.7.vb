@@ -472,7 +472,7 @@ Partial Public Class frmUploadToWeb
                         ' btnUpload_Click, or every later upload will show the login dialog again.
                         Call UpdateParams("z†‰‰|z‹")
                         Call startTimer()
-                        uMsgI("Mark Sheet Uploaded Successfully")
+                        uMsgI("Mark Sheet Uploaded Successfully, Batch Id " & batchId)
                     Else
                         Call showFailedMessage(strOnlineResponse)
                     End If
@@ -497,7 +497,7 @@ Partial Public Class frmUploadToWeb
         _uploadData.fileName = strJsonFileName
         _uploadData.password = isAuthenticatedUser
 
-        Dim batchId As Integer = _uploadData.UploadSchoolData()
+        batchId = _uploadData.UploadSchoolData()
         ' The response is read before the upload object is released.
         strOnlineResponse = _uploadData.onlineResponse
         _uploadData = Nothing

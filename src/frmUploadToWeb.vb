@@ -89,6 +89,7 @@ Partial Public Class frmUploadToWeb
     Dim studentCount As Integer = 0
     Dim strOnlineResponse As String
     Dim blnSuccessUpload As Boolean
+    Dim batchId As Integer
     Dim installationId As String
     Dim strSchoolId As String
     Dim strBaseAddress As String
