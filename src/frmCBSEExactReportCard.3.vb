@@ -333,16 +333,16 @@ Partial Public Class frmCBSEExactReportCard
             btnSelStudents.Focus()
             Return False
 
-        ElseIf chkCBSELogo.Checked And Not IO.File.Exists(CbscLogoPath) Then
+        ElseIf chkCBSELogo.Checked And Not System.IO.File.Exists(CbscLogoPath) Then
             uMsgE("CBSE Logo not set")
             Return False
-        ElseIf chkLogo.Checked And Not IO.File.Exists(schoolLogoPath) Then
+        ElseIf chkLogo.Checked And Not System.IO.File.Exists(schoolLogoPath) Then
             uMsgE("School Logo not set")
             Return False
-        ElseIf chkPrinciSignature.Checked And Not IO.File.Exists(signaturePath) Then
+        ElseIf chkPrinciSignature.Checked And Not System.IO.File.Exists(signaturePath) Then
             uMsgE("Principal Signature not set")
             Return False
-        ElseIf chkClassTeacherSignature.Checked And Not IO.File.Exists(classTeacherSignaturePath) Then
+        ElseIf chkClassTeacherSignature.Checked And Not System.IO.File.Exists(classTeacherSignaturePath) Then
             uMsgE("Class Teacher Signature Not Set")
             Return False
         ElseIf CBSELogoNotValid() Then

@@ -8,6 +8,9 @@ Imports Newtonsoft.Json
 Partial Public Class frmFinalReportCard
     Inherits System.Windows.Forms.Form
 
+    ' Working root of export: the portal folder under it is the one generate_Json_ReportCard lists.
+    Private Const tempDir As String = "C:\SCPRN"
+
     ''' <summary>
     ''' str picks the output. "U" writes one PDF per student and uploads it to Amazon S3.
     ''' "eSSOnline" writes one PDF per student into the portal upload folder and then builds the

@@ -210,7 +210,7 @@ Partial Class frmFinalReportCard
         rgbColor = "100, 76, 128"
 
         ' For this customer the title uses the course combo text instead of the class.
-        If customerId = syviTecCustomerId Then
+        If customerId = stIxnenexAcademyCustomerId Then
             setCellValues(shXL, "C" & xrow, innerBorderEnd & (xrow), True, True, 11, True, "Report Card for " & cboCourse.Text, False, rgbColor, False)
         Else
             setCellValues(shXL, "C" & xrow, innerBorderEnd & (xrow), True, True, 11, True, "Report Card for Class " & currentClass, False, rgbColor, False)

@@ -210,9 +210,9 @@ Partial Public Class frmFinalReportCard
     Private Sub setCellValues(ByVal xlsheet As Microsoft.Office.Interop.Excel.Worksheet, _
                                       ByVal rowNum As String, ByVal colNum As String, _
                                       ByVal merge As Boolean, ByVal bold As Boolean, _
-                                      ByVal fontSize As Integer, ByVal HAlign As Boolean, _
-                                      ByVal val As String, ByVal wrap As Boolean, _
-                                      ByVal rgbColors As String, Optional italics As Boolean = False)
+                                      ByVal fontSize As Integer, Optional ByVal HAlign As Boolean = False, _
+                                      Optional ByVal val As String = "", Optional ByVal wrap As Boolean = False, _
+                                      Optional ByVal rgbColors As String = "", Optional italics As Boolean = False)
         With xlsheet.Range(rowNum, colNum)
             ' Merging before writing puts the value into the merged area as a whole.
             If merge = True Then
