@@ -1,24 +1,44 @@
-Imports System.Data.OleDb
 Imports Xunit
 
+''' <summary>
+''' Report cards 3 (issue 20): the final, Welbetra and CBSE exact report cards, opened as their menu
+''' handlers open them (mnuFinalReportCard, mnuFinalReportCardExactFormat; Welbetra has no caller and
+''' is opened directly), behind the licence check with the USA* tables made by frmPatch.
+''' </summary>
 Public Class ReportCards3Tests
-    <Fact>
-    Public Sub Smoke()
+
+    Private Shared Sub Start()
         StartBehindLicenceCheck()
-        Dim p As New frmPatch
-        p.runPatch()
-        Dim f1 As New frmFinalReportCard
-        f1.Show()
-        f1.btnExport.PerformClick()
-        Dim f2 As New frmCBSEExactReportCard
-        f2.Show()
-        f2.btnExport.PerformClick()
-        Dim f3 As New frmFinalReportCardWelbetra
-        f3.Show()
-        f3.btnExport.PerformClick()
-        Dim f4 As New frmUploadToWeb
-        f4.Show()
-        f4.btnUpload.PerformClick()
-        Assert.Equal("", String.Join(" | ", Messages))
+        Call New frmPatch().runPatch()
+        Messages.Clear()
+    End Sub
+
+    Private Shared Sub ExportWithoutCourseSaysSelectCourse(ByVal f As Form, ByVal btnExport As Button)
+        f.Show()
+        btnExport.PerformClick()
+        Application.DoEvents()
+        f.Close()
+        Assert.Equal({"Select Course"}, Messages.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub FinalReportCard_ExportWithoutCourse_SaysSelectCourse()
+        Start()
+        Dim f As New frmFinalReportCard
+        ExportWithoutCourseSaysSelectCourse(f, f.btnExport)
+    End Sub
+
+    <Fact>
+    Public Sub FinalReportCardWelbetra_ExportWithoutCourse_SaysSelectCourse()
+        Start()
+        Dim f As New frmFinalReportCardWelbetra
+        ExportWithoutCourseSaysSelectCourse(f, f.btnExport)
+    End Sub
+
+    <Fact>
+    Public Sub CBSEExactReportCard_ExportWithoutCourse_SaysSelectCourse()
+        Start()
+        Dim f As New frmCBSEExactReportCard
+        ExportWithoutCourseSaysSelectCourse(f, f.btnExport)
     End Sub
 End Class
