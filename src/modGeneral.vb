@@ -622,7 +622,8 @@ Module mdlDataGridView
         Dim rowWidth As Double = (dgd.Width - 22) / colSum
         Dim idx As Integer = 0
         For Each elem In widths
-            dgd.Columns(idx).Width = elem * rowWidth
+            ' A width under the column's minimum is taken as the minimum (Mono refuses it otherwise).
+            dgd.Columns(idx).Width = Math.Max(elem * rowWidth, dgd.Columns(idx).MinimumWidth)
             If elem = 0 Then
                 dgd.Columns(idx).Visible = False
 

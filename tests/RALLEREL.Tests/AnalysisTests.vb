@@ -13,25 +13,9 @@ Public Class AnalysisTests
     Const CourseSubjectId As Integer = 901, CourseSubjectAssessmentId As Integer = 901, AssessmentId As Integer = 901
     Const TermId As Integer = 901, TrialId As Integer = 901, CourseSubjectTrialId As Integer = 901
 
-    Private Shared Sub Exec(sql As String, ParamArray values() As Object)
-        Dim cmd = conSchool.CreateCommand()
-        cmd.CommandText = sql
-        For Each v As Object In values
-            cmd.Parameters.AddWithValue("p" & cmd.Parameters.Count, v)
-        Next
-        cmd.ExecuteNonQuery()
-    End Sub
-
     ''' <summary>Fresh data behind the licence check, the patch's tables, one course's settings and marks.</summary>
     Private Shared Sub Start()
-        TestData.StartBehindLicenceCheck()
-        Global.RALLEREL.My.MyProject.Forms.frmPatch.runPatch()
-        TestData.Messages.Clear()
-        ' The one-row table the combo fillers read their "All"/"Select" entries from (not in School.sql yet).
-        If getDataTable("SELECT name FROM sqlite_master WHERE name='Alls'", conSchool, Nothing).Rows.Count = 0 Then
-            Exec("CREATE TABLE Alls (Id LONG)")
-            Exec("INSERT INTO Alls (Id) VALUES (1)")
-        End If
+        StartPatched()
         Exec("INSERT INTO Courses (CourseID, Description, CourseOrder) VALUES (?,?,?)", CourseId, "Test Course", 1)
         Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (?,?,?,?)", DivisionId, CourseId, "A", 1)
         Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (?,?,?,?,?,?,?)", 9001, "9001", "Anu", 1, CourseId, DivisionId, False)

@@ -35,22 +35,6 @@ Public Class MarkEntryTests
         Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, 1, 25)
     End Sub
 
-    ''' <summary>Closes the message boxes the screen shows (Mono's MessageBox is a modal form) and keeps their text.</summary>
-    Private Shared Function CatchMessages() As List(Of String)
-        Dim texts As New List(Of String)
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                   If f.Modal AndAlso TypeOf f IsNot frmTrialMarkEntryDescription Then
-                                       texts.Add(String.Join(" ", f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f)))))
-                                       f.Close()
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Return texts
-    End Function
-
     Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
         frm.ActiveControl = cbo
         cbo.SelectedValue = value
@@ -88,7 +72,6 @@ Public Class MarkEntryTests
     Public Sub TrialMarksAreSavedAndFoundOnReopen()
         StartPatched()
         AddCourseSettings()
-        CatchMessages()
         Dim frm = OpenAndView()
         Assert.Equal("25", frm.txtMaxMark.Text)
         EditCell(frm, 0, 5).Text = "18"
@@ -113,7 +96,6 @@ Public Class MarkEntryTests
     Public Sub AbsentStudentIsSavedWithoutMark()
         StartPatched()
         AddCourseSettings()
-        CatchMessages()
         Dim frm = OpenAndView()
         EditCell(frm, 0, 5).Text = "10"
         frm.dgvTrialMarkEntry.EndEdit()
@@ -132,7 +114,6 @@ Public Class MarkEntryTests
     Public Sub MarkAboveMaximumIsRefused()
         StartPatched()
         AddCourseSettings()
-        Dim messages = CatchMessages()
         Dim frm = OpenAndView()
         EditCell(frm, 0, 5).Text = "30"
         Application.DoEvents()

@@ -8,12 +8,6 @@ Imports Xunit
 ''' </summary>
 Public Class ReportCardTests
 
-    Private Shared Sub Exec(ByVal sql As String)
-        Dim cmd = conSchool.CreateCommand()
-        cmd.CommandText = sql
-        cmd.ExecuteNonQuery()
-    End Sub
-
     Private Shared Function Run(ByVal f As Form, ByVal name As String, ParamArray args() As Object) As Object
         Return f.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing,
                                      args.Select(Function(a) a.GetType()).ToArray(), Nothing).Invoke(f, args)

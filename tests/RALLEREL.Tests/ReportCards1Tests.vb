@@ -12,8 +12,13 @@ Imports Xunit
 ''' Jet replacement (see the cards1 report).
 ''' </summary>
 Public Class ReportCards1Tests
+    Implements IDisposable
 
     Private WithEvents pickerTimer As Timer
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If pickerTimer IsNot Nothing Then pickerTimer.Dispose()
+    End Sub
 
     ''' <summary>Ticks every row of the picker (frmSelectPanel1) when it opens, and presses OK.</summary>
     Private Sub pickerTimer_Tick(sender As Object, e As EventArgs) Handles pickerTimer.Tick
@@ -24,12 +29,6 @@ Public Class ReportCards1Tests
                 p.btnOK.PerformClick()
             End If
         Next
-    End Sub
-
-    Private Shared Sub Exec(ByVal sql As String)
-        Dim cmd = conSchool.CreateCommand()
-        cmd.CommandText = sql
-        cmd.ExecuteNonQuery()
     End Sub
 
     ''' <summary>Opens a form the way its MainMenu handler does (Show, BringToFront).</summary>

@@ -12,19 +12,8 @@ Public Class ReportsTests
     Const CourseSubjectId As Integer = 801, CourseSubjectAssessmentId As Integer = 801, AssessmentId As Integer = 801
     Const TermId As Integer = 801, TrialId As Integer = 801, CourseSubjectTrialId As Integer = 801
 
-    Private Shared Sub Exec(sql As String, ParamArray values() As Object)
-        Dim cmd = conSchool.CreateCommand()
-        cmd.CommandText = sql
-        For Each v As Object In values
-            cmd.Parameters.AddWithValue("p" & cmd.Parameters.Count, v)
-        Next
-        cmd.ExecuteNonQuery()
-    End Sub
-
     Private Shared Sub StartWithMarks()
-        StartBehindLicenceCheck()
-        Global.RALLEREL.My.MyProject.Forms.frmPatch.runPatch()
-        Messages.Clear()
+        StartPatched()
         Exec("INSERT INTO Courses (CourseID, Description, CourseOrder) VALUES (?,?,?)", CourseId, "Class X", 1)
         Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (?,?,?,?)", DivisionId, CourseId, "A", 1)
         Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (?,?,?,?,?,?,?)", 8001, "8001", "Anu", 1, CourseId, DivisionId, False)
