@@ -15,6 +15,7 @@ Public Class MastersTests
 
     ''' <summary>Opens a form the way its MainMenu handler does.</summary>
     Friend Shared Function Open(Of T As Form)(ByVal f As T) As T
+        If Not Global.RALLEREL.My.MyProject.Forms.MainMenu.Visible Then Global.RALLEREL.My.MyProject.Forms.MainMenu.Show()
         f.MdiParent = Global.RALLEREL.My.MyProject.Forms.MainMenu
         f.Show()
         f.BringToFront()
