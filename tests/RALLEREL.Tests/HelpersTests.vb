@@ -30,6 +30,8 @@ Public Class HelpersTests
     <Fact>
     Public Sub PickerReturnsTheTickedRows()
         StartBehindLicenceCheck()
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo) VALUES (1, 'A1', 'Anu', 1)")
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo) VALUES (2, 'A2', 'Binu', 2)")
         With Global.RALLEREL.My.MyProject.Forms.frmSelectPanel1
             .LoadSelectDet("AdmissionNo", "Name", "AdmissionNoActual", "ClassNo", "''", "''", "''", "''", "''", "''", "''")
             .currTable = "Students"
@@ -39,6 +41,7 @@ Public Class HelpersTests
             .currWhere = "1=1"
             .currFormHW(275, 600)
             .currCapName1 = "Name"
+            .currColWidth(3, 1, 1, 0, 0, 0, 0, 0, 0, 0)
             .currCols = 4
             .currCheck = ""
             .Show()
