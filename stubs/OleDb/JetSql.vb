@@ -131,7 +131,8 @@ Namespace Global.System.Data.OleDb
                 ElseIf c = "["c Then
                     Dim j = sql.IndexOf("]"c, i + 1)
                     If j < 0 Then j = n - 1
-                    list.Add(New Tok(K.Name, sql.Substring(i, j - i + 1)))
+                    ' [Table.Column] names the column of that table, as Jet reads it.
+                    list.Add(New Tok(K.Name, Regex.Replace(sql.Substring(i, j - i + 1), "^\[(\w+)\.(\w+)\]$", "[$1].[$2]")))
                     i = j + 1
                 ElseIf Char.IsLetter(c) OrElse c = "_"c Then
                     Dim j = i + 1
@@ -247,6 +248,9 @@ Namespace Global.System.Data.OleDb
                     ElseIf nextLP AndAlso (t.Is_("UCASE") OrElse t.Is_("LCASE")) Then
                         t.Text = If(t.Is_("UCASE"), "upper", "lower")
                     End If
+                ElseIf t.Kind = K.Op AndAlso t.Text = "/" Then
+                    ' Jet's "/" always divides as real numbers; SQLite's divides integers whole.
+                    t.Text = "* 1.0 /"
                 ElseIf t.Kind = K.Op AndAlso t.Text = "\" Then
                     t.Text = "/"
                 End If
