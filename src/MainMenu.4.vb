@@ -159,7 +159,7 @@ Partial Public Class MainMenu
     ''' The second button, No, is the default, so pressing Enter does not exit. Answering No cancels
     ''' the close and the window stays open. Answering Yes closes frmLogin rather than this form.
     ''' </summary>
-    Private Sub MainMenu_FormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub MainMenu_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If MsgBox("Are you sure to exit?", vbQuestion + vbYesNo + vbDefaultButton2) = vbYes Then
             frmLogin.Close()
         Else

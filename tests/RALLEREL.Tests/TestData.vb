@@ -1,6 +1,6 @@
 ' Shared test helper (data part): fresh data made by the setup command (src/Data/SetupData) and the
 ' start behind the licence check, set the way frmLogin sets it after its check. Message boxes the
-' program shows during a test are recorded in Messages and closed, so a test runs without a person.
+' program shows during a test are recorded in Messages and answered Yes (OK), so a test runs without a person.
 Imports System.IO
 Imports System.Reflection
 
@@ -25,8 +25,12 @@ Public Module TestData
         Global.SetupData.SetupData.Run(Application.StartupPath, RunFolder,
                                        Path.Combine(Path.GetDirectoryName(GetType(TestData).Assembly.Location), "sql"))
         Environment.CurrentDirectory = RunFolder
-        Messages.Clear()
         CloseMessageBoxes()
+        ' Each test starts with no screen of an earlier one open; a question on closing is answered Yes.
+        For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse().ToList()
+            f.Close()
+        Next
+        Messages.Clear()
     End Sub
 
     ''' <summary>
@@ -86,7 +90,7 @@ Public Module TestData
     End Function
 
     ''' <summary>
-    ''' Closes message boxes as they open (a timer on the test's thread ticks inside their modal
+    ''' Answers message boxes (Yes, or OK) as they open (a timer on the test's thread ticks inside their modal
     ''' loop) and records their text in Messages.
     ''' </summary>
     Public Sub CloseMessageBoxes()
@@ -100,7 +104,7 @@ Public Module TestData
             If f.GetType().Name = "MessageBoxForm" Then
                 Dim textField As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Messages.Add(If(textField Is Nothing, f.Text, CStr(textField.GetValue(f))))
-                f.Close()
+                f.DialogResult = DialogResult.Yes
             End If
         Next
     End Sub
