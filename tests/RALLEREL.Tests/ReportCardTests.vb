@@ -3,44 +3,95 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Term report cards (issue 19), behind the licence check (TestData.StartBehindLicenceCheck, the
-''' USA* tables made by frmPatch). Each test adds its own course, part, subject and trial rows.
+''' Term report card, multiple terms (issue 19: frmTermReportCardAdvanced), opened as
+''' mnuTermReportCardMultiple opens it, behind the licence check with the USA* tables made by
+''' frmPatch (TestData.StartPatched). Each test adds its own class (CardClass), its grading scale and
+''' the termly-conversion rows the card reads. Pickers and the Save As dialog are answered by Answer.
 ''' </summary>
 Public Class ReportCardTests
+    Implements IDisposable
+
+    Private WithEvents answerTimer As Timer
+    ''' <summary>The file name the Save As dialog is answered with.</summary>
+    Private saveAsName As String
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If answerTimer IsNot Nothing Then answerTimer.Dispose()
+    End Sub
+
+    ''' <summary>Ticks every student of the picker (frmSelectPanel1) and presses OK; types saveAsName into a Save As dialog and presses Save.</summary>
+    Private Sub answerTimer_Tick(sender As Object, e As EventArgs) Handles answerTimer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            Dim p = TryCast(f, frmSelectPanel1)
+            If p IsNot Nothing AndAlso p.Visible Then
+                p.chkSelectAll.Checked = True
+                p.btnOK.PerformClick()
+            ElseIf f.GetType().Name = "DialogForm" AndAlso f.Visible Then
+                CardClass.AnswerSaveAs(f, saveAsName)
+            End If
+        Next
+    End Sub
 
     Private Shared Function Run(ByVal f As Form, ByVal name As String, ParamArray args() As Object) As Object
         Return f.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing,
                                      args.Select(Function(a) a.GetType()).ToArray(), Nothing).Invoke(f, args)
     End Function
 
-    ''' <summary>Course 1 with English in Part 1 (grading scale of the first grade type), one assessment and its Term-1 trial.</summary>
-    Private Shared Function AddCourseWithTerm1Trial() As Long
-        Call New frmPatch().runPatch()
-        Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (1, 'Primary', 1)")
-        Exec("INSERT INTO Courses (CourseID, Description, ConfirmCourse, CourseOrder, SectionID) VALUES (1, 'I', 'I', 1, 1)")
-        Dim gradeTypeId As Long = getDataTable("SELECT MIN(GradeTypeId) AS Id FROM USAGradeMaster", conSchool, Nothing).Rows(0)("Id")
-        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (901, 1, " & gcnstPart1Id & ", " & gradeTypeId & ", 'M')")
-        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (901, 901, " & gcnstEnglishId & ", 1, 'Y')")
-        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (901, 901, 1, 100, 1, 'Y')")
-        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (901, 901, " & gcnstTerm1Id & ", 1, 1, 100)")
-        Return gradeTypeId
+    ''' <summary>The class and the screen, with course, division and Term-1 chosen as the user does.</summary>
+    Private Function OpenWithClass(ByVal withMarks As Boolean) As frmTermReportCardAdvanced
+        StartPatched()
+        CardClass.Make(withMarks)
+        answerTimer = New Timer With {.Interval = 100}
+        answerTimer.Start()
+        Dim f As frmTermReportCardAdvanced = CardClass.Open(Global.RALLEREL.My.MyProject.Forms.frmTermReportCardAdvanced)
+        CardClass.Choose(f, f.cboCourse, CardClass.CourseId)
+        CardClass.Choose(f, f.cboDivision, CardClass.DivisionId)
+        CardClass.Choose(f, f.cboTerm, gcnstTerm1Id)
+        Return f
     End Function
 
-    <Fact(Skip:="Open: the test does not yet choose the course the way the screen fills its list")>
+    <Fact>
     Public Sub Advanced_GradingScaleLookup_GivesTheGradeWhoseBandHoldsTheRoundedPercentage()
-        TestData.StartBehindLicenceCheck()
-        Dim gradeTypeId As Long = AddCourseWithTerm1Trial()
-        Dim f As frmTermReportCardAdvanced = Global.RALLEREL.My.MyProject.Forms.frmTermReportCardAdvanced
-        f.MdiParent = Global.RALLEREL.My.MyProject.Forms.MainMenu
-        f.Show()
-        f.cboCourse.SelectedValue = 1
-        f.cboTerm.Tag = CStr(gcnstTerm1Id)
+        Dim f = OpenWithClass(False)
         Run(f, "getGradeTypeCholastic")
-        Dim bands As DataTable = getDataTable("SELECT GradeName, MinPercentage, MaxPercentage FROM USAGradeMaster WHERE GradeTypeId=" & gradeTypeId & " ORDER BY MinPercentage", conSchool, Nothing)
-        For Each band As DataRow In bands.Rows
-            Assert.Equal(CStr(band("GradeName")), CStr(Run(f, "getGrade", CDec(band("MinPercentage")))))
-            Assert.Equal(CStr(band("GradeName")), CStr(Run(f, "getGrade", CDec(band("MaxPercentage")) + 0.4D)))
-        Next
+        Assert.Equal("A", CStr(Run(f, "getGrade", 50D)))
+        Assert.Equal("A", CStr(Run(f, "getGrade", 100.4D)))
+        Assert.Equal("A", CStr(Run(f, "getGrade", 49.5D)))
+        Assert.Equal("B", CStr(Run(f, "getGrade", 49.4D)))
+        Assert.Equal("B", CStr(Run(f, "getGrade", 0D)))
         f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub Advanced_Export_SavesEachStudentsCardWithMarksTotalsAndGrade()
+        Dim f = OpenWithClass(True)
+        CardClass.Choose(f, f.cboAttendanceTerm, gcnstTerm1Id)
+        f.btnSelStudents.PerformClick()
+        saveAsName = IO.Path.Combine(RunFolder, "TermCard.xlsx")
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Dim card As List(Of String) = CardClass.ReadBack(saveAsName)
+        Assert.Contains("Name : Anu", card)
+        Assert.Contains("Name : Binu", card)
+        ' Anu: Test Subject 60/80 (term mark 75, A), Maths 36/80 (45, B): 120/200, 60%, A.
+        Assert.Equal(2, card.Where(Function(c) c = "Test Subject").Count)
+        Assert.Contains("120/200", card)
+        Assert.Contains("60", card)
+        ' Binu: 40/80 (50, A) and 20/80 (25, B): 75/200, 37.5% shown rounded, B.
+        Assert.Contains("75/200", card)
+        Assert.Contains("38", card)
+        Assert.Contains("Attendance : 40/50 (80%)", card)
+        ' The promotion rule: a subject graded below the school's minimum (B in Maths) needs improvement.
+        Assert.Equal(2, card.Where(Function(c) c = "Result :    Needs Improvement").Count)
+    End Sub
+
+    <Fact>
+    Public Sub Advanced_ClassWithoutConvertedMarks_SaysMarkEntryNotGenerated()
+        Dim f = OpenWithClass(False)
+        f.btnSelStudents.PerformClick()
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Equal({"Mark Entry not generated for Term-1"}, Messages.ToArray())
     End Sub
 End Class
