@@ -10,7 +10,7 @@ Imports RALLEREL
 Public Module CardClass
     Public Const CourseId As Integer = 901, DivisionId As Integer = 901
 
-    ''' <summary>Mark out of 80 and term mark out of 100 of each student (1001 Anu, 1002 Binu) in each subject (901, 902).</summary>
+    ''' <summary>Mark out of 80, its percentage of each student (1001 Anu, 1002 Binu) in each subject (901, 902).</summary>
     Private ReadOnly Marks(,) As Object = {{1001, 901, 60, 75, 9011}, {1001, 902, 36, 45, 9012},
                                           {1002, 901, 40, 50, 9011}, {1002, 902, 20, 25, 9012}}
 
@@ -44,7 +44,7 @@ Public Module CardClass
             Dim finalId As Integer = 900 + i
             Exec("INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", finalId, Marks(i, 1), Marks(i, 0))
             Exec("INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TerminalMark, TerminalMaxMark, TerminalMarkInPer, TermMark, TermMaxMark, TermMarkInPer, TermGradeId, PromotionGradeId) VALUES (?,?,?,?,?,?,?,?,?,?,?)",
-                 finalId, finalId, CInt(gcnstTerm1Id), Marks(i, 2), 80, Marks(i, 3), Marks(i, 3), 100, Marks(i, 3), Marks(i, 4), Marks(i, 4))
+                 finalId, finalId, CInt(gcnstTerm1Id), Marks(i, 2), 80, Marks(i, 3), Marks(i, 2), 80, Marks(i, 3), Marks(i, 4), Marks(i, 4))
             Exec("INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, Mark, MaxMark, AssessmentGradeId) VALUES (?,?,?,?,?,?)", finalId, finalId, 4, Marks(i, 2), 80, Marks(i, 4))
         Next
         Exec("INSERT INTO USAAttendanceMaster (AttendanceId, DivisionId, MaxDays, TermId) VALUES (?,?,?,?)", 901, DivisionId, 50, CInt(gcnstTerm1Id))

@@ -74,12 +74,12 @@ Public Class ReportCardTests
         Dim card As List(Of String) = CardClass.ReadBack(saveAsName)
         Assert.Contains("Name : Anu", card)
         Assert.Contains("Name : Binu", card)
-        ' Anu: Test Subject 60/80 (term mark 75, A), Maths 36/80 (45, B): 120/200, 60%, A.
+        ' Anu: Test Subject 60/80 (A), Maths 36/80 (B): 96/160, 60%, A.
         Assert.Equal(2, card.Where(Function(c) c = "Test Subject").Count)
-        Assert.Contains("120/200", card)
+        Assert.Contains("96/160", card)
         Assert.Contains("60", card)
-        ' Binu: 40/80 (50, A) and 20/80 (25, B): 75/200, 37.5% shown rounded, B.
-        Assert.Contains("75/200", card)
+        ' Binu: 40/80 (A) and 20/80 (B): 60/160, 37.5% shown rounded, B.
+        Assert.Contains("60/160", card)
         Assert.Contains("38", card)
         Assert.Contains("Attendance : 40/50 (80%)", card)
         ' The promotion rule: a subject graded below the school's minimum (B in Maths) needs improvement.

@@ -6,6 +6,41 @@ Imports Xunit
 ''' is opened directly), behind the licence check with the USA* tables made by frmPatch.
 ''' </summary>
 Public Class ReportCards3Tests
+    Implements IDisposable
+
+    Private WithEvents answerTimer As Timer
+    Private saveAsName As String
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If answerTimer IsNot Nothing Then answerTimer.Dispose()
+    End Sub
+
+    ''' <summary>Ticks every student of the picker (frmSelectPanel1) and presses OK; answers a Save As dialog with saveAsName.</summary>
+    Private Sub answerTimer_Tick(sender As Object, e As EventArgs) Handles answerTimer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            Dim p = TryCast(f, frmSelectPanel1)
+            If p IsNot Nothing AndAlso p.Visible Then
+                p.chkSelectAll.Checked = True
+                p.btnOK.PerformClick()
+            ElseIf f.GetType().Name = "DialogForm" AndAlso f.Visible Then
+                CardClass.AnswerSaveAs(f, saveAsName)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>The class (CardClass) with its termly conversion; the card's course, division and students chosen as the user does; Export pressed; the saved card read back.</summary>
+    Private Function ExportCard(ByVal f As Form, ByVal cboCourse As ComboBox, ByVal cboDivision As ComboBox, ByVal btnSelStudents As Button, ByVal btnExport As Button) As List(Of String)
+        answerTimer = New Timer With {.Interval = 100}
+        answerTimer.Start()
+        CardClass.Choose(f, cboCourse, CardClass.CourseId)
+        CardClass.Choose(f, cboDivision, CardClass.DivisionId)
+        btnSelStudents.PerformClick()
+        saveAsName = IO.Path.Combine(RunFolder, f.Name & ".xlsx")
+        btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Return CardClass.ReadBack(saveAsName)
+    End Function
 
     Private Shared Sub Start()
         StartBehindLicenceCheck()
@@ -26,6 +61,18 @@ Public Class ReportCards3Tests
         Start()
         Dim f As New frmFinalReportCard
         ExportWithoutCourseSaysSelectCourse(f, f.btnExport)
+    End Sub
+
+    <Fact>
+    Public Sub FinalReportCard_Export_SavesEachStudentsCardWithTheConvertedMarks()
+        StartPatched()
+        CardClass.Make(True)
+        Dim f = CardClass.Open(Global.RALLEREL.My.MyProject.Forms.frmFinalReportCard)
+        Dim card = ExportCard(f, f.cboCourse, f.cboDivision, f.btnSelStudents, f.btnExport)
+        ' One card per student: the Term-1 mark and term total out of 80 of each subject, and its grade.
+        Assert.Equal({"Anu", "Binu"}, card.Where(Function(c) c = "Anu" Or c = "Binu").ToArray())
+        Assert.Equal({"Test Subject", "60", "60", "A", "Maths", "36", "36", "B"}, card.SkipWhile(Function(c) c <> "Test Subject").Take(8).ToArray())
+        Assert.Contains("Attendance : 45/50  (90%)", card)
     End Sub
 
     <Fact>
