@@ -38,7 +38,8 @@ Namespace Global.eSSOnline
             Dim folder As String = ""
             ' The report card forms write under C:\LORRATRA or C:\SCPRN.
             For Each root As String In New String() {"C:\LORRATRA", "C:\SCPRN"}
-                If File.Exists(root & "\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\JSON_REPORTCARDS\" & jsonFileName) Then
+                ' The check sees the file where opening it finds it (Mono reads "\" as a separator only when opening).
+                If File.Exists((root & "\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\JSON_REPORTCARDS\" & jsonFileName).Replace("\"c, Path.DirectorySeparatorChar)) Then
                     folder = root & "\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\"
                     Exit For
                 End If

@@ -664,8 +664,9 @@ Module mdlGeneral
 
         Try
             If strWebService = "Mark Entry Upload" Then
-                ' If the local folder does not exist, the upload is skipped without any message.
-                If FileIO.FileSystem.DirectoryExists("C:\LORRATRA\TOWEB\RALLEREL\markUpload") Then
+                ' If the local folder does not exist, the upload is skipped without any message. (Mono's
+                ' Exists checks take "\" as a separator only when it is turned into "/".)
+                If FileIO.FileSystem.DirectoryExists("C:\LORRATRA\TOWEB\RALLEREL\markUpload".Replace("\"c, IO.Path.DirectorySeparatorChar)) Then
                     strParam = pdfFileName
                     strPhpPage = "uploadmarkentry.php"
                     Dim result As String = System.Text.Encoding.ASCII.GetString(client.UploadFile("http://" & strWebsitehost & "/AdministrativeTools/" & strPhpPage & "?ORGID=" & strWebSiteId & uploadArgs, "POST", strParam))
@@ -699,7 +700,7 @@ Module mdlGeneral
                 End If
                 client.Dispose()
             ElseIf strWebService = "Assessment Mark Entry Upload" Then
-                If FileIO.FileSystem.DirectoryExists("C:\LORRATRA\TOWEB") Then
+                If FileIO.FileSystem.DirectoryExists("C:\LORRATRA\TOWEB".Replace("\"c, IO.Path.DirectorySeparatorChar)) Then
                     strParam = pdfFileName
                     strPhpPage = "uploadRALLERELAssessmentEntry.php"
                     Dim result As String = System.Text.Encoding.ASCII.GetString(client.UploadFile("http://" & strWebsitehost & "/AdministrativeTools/" & strPhpPage & "?ORGID=" & strWebSiteId, "POST", strParam))
