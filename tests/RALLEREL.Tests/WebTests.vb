@@ -62,17 +62,120 @@ End Class
 ''' starts behind the licence check with the patch; the web connectivity option is set by the test.
 ''' </summary>
 Public Class WebTests
-    Implements IClassFixture(Of WebServerFixture)
+    Implements IClassFixture(Of WebServerFixture), IDisposable
     Private ReadOnly web As WebServerFixture
+    Private WithEvents loginTimer As Timer
+    Private ReadOnly loginPasswords As New Queue(Of String)
+    Private loginBusy As Boolean
+    Const CourseId As Integer = 701, DivisionId As Integer = 701, CoursePartId As Integer = 701, SubjectId As Integer = 701
+    Const CourseSubjectId As Integer = 701, CourseSubjectAssessmentId As Integer = 701, AssessmentId As Integer = 701
+    Const TermId As Integer = 701, TrialId As Integer = 701, CourseSubjectTrialId As Integer = 701
 
     Public Sub New(ByVal fixture As WebServerFixture)
         web = fixture
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If loginTimer IsNot Nothing Then loginTimer.Dispose()
     End Sub
 
     Private Sub Start()
         StartPatched()
         gISWebConnectivity = True
         web.PointParams()
+    End Sub
+
+    ''' <summary>Types the next queued password into the portal sign-in (frmUserLogin) when it shows, and signs in.</summary>
+    Private Sub loginTimer_Tick(sender As Object, e As EventArgs) Handles loginTimer.Tick
+        If loginBusy OrElse loginPasswords.Count = 0 Then Return
+        Dim login As frmUserLogin = Application.OpenForms.OfType(Of frmUserLogin).FirstOrDefault(Function(f) f.Visible)
+        If login Is Nothing Then Return
+        loginBusy = True
+        login.txtPassword.Text = loginPasswords.Dequeue()
+        login.btnLogin.PerformClick()
+        loginBusy = False
+    End Sub
+
+    ''' <summary>
+    ''' One course in a section, division A, two students on eSS Online, one Part-1 subject with one
+    ''' assessment (maximum 25) and the marks 18 and 20.5 entered for it.
+    ''' </summary>
+    Private Shared Sub AddMarks()
+        Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (?,?,?)", 701, "High School", 1)
+        Exec("INSERT INTO Courses (CourseID, Description, CourseOrder, SectionID) VALUES (?,?,?,?)", CourseId, "Class X", 1, 701)
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (?,?,?,?)", DivisionId, CourseId, "A", 1)
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus, IsInsertedESSOnline) VALUES (?,?,?,?,?,?,?,?)", 7001, "7001", "Anu", 1, CourseId, DivisionId, False, True)
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus, IsInsertedESSOnline) VALUES (?,?,?,?,?,?,?,?)", 7002, "7002", "Biju", 2, CourseId, DivisionId, False, True)
+        Exec("INSERT INTO USAGradeTypeMaster (GradeTypeId, GradeTypeName) VALUES (?,?)", 701, "Scale")
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (?,?,?,?,?,?,?)", 7011, 1, "A", 701, 2, 75, 100)
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (?,?,?,?,?,?,?)", 7012, 2, "B", 701, 1, 0, 74.99)
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?,?,?,?,?)", CoursePartId, CourseId, CInt(gcnstPart1Id), 701, "M")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", SubjectId, "Maths", "MAT", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", CourseSubjectId, CoursePartId, SubjectId, 1, "Y")
+        Exec("INSERT INTO USAAssessmentMaster (AssessmentId, AssessmentName, AssessmentShort, AssessmentType) VALUES (?,?,?,?)", AssessmentId, "Periodic Test", "PT", "I")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, 100, 1, "Y")
+        Exec("INSERT INTO USATermMaster (TermId, TermName, TermOrder) VALUES (?,?,?)", TermId, "Term 1", 1)
+        Exec("INSERT INTO USATrialMaster (TrialId, TrialName, AssessmentId) VALUES (?,?,?)", TrialId, "PT 1", AssessmentId)
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, 1, 25)
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 701, CourseSubjectTrialId, CourseSubjectId, TermId)
+        Exec("INSERT INTO USATrialEntryBy (TrialEntryById, TrialEntryId, DivisionId, UserId, EntryDate, SubjectId) VALUES (?,?,?,?,?,?)", 701, 701, DivisionId, 1, Date.Today, SubjectId)
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 7001, 701, 7001, 18, 72, 7012, "P")
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 7002, 701, 7002, 20.5, 82, 7011, "P")
+    End Sub
+
+    Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
+        frm.ActiveControl = cbo
+        cbo.SelectedValue = value
+    End Sub
+
+    ''' <summary>Opens Upload to Web as mnuUploadToWeb does, views division A, ticks both students and picks the assessment.</summary>
+    Private Shared Function OpenUploadToWeb() As frmUploadToWeb
+        Dim menu = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        If Not menu.Visible Then menu.Show()
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmUploadToWeb
+        frm.MdiParent = menu
+        frm.Show()
+        Choose(frm, frm.cboSection, 701)
+        Choose(frm, frm.cboCourse, CourseId)
+        Choose(frm, frm.cboDivision, DivisionId)
+        frm.btnView.PerformClick()
+        frm.ActiveControl = frm.chkSelectAll
+        frm.chkSelectAll.Checked = True
+        frm.btnAssessment.PerformClick()
+        Choose(frm, frm.cboAssessment, AssessmentId)
+        Choose(frm, frm.cboTerm, TermId)
+        Choose(frm, frm.cboTrial, TrialId)
+        Return frm
+    End Function
+
+    <Fact(Skip:="Open: the Jet replacement names USACourseSubjectTrial.TrialId of generateJsonMrkSheet's nested join 'TrialId:1' (SQLite's name), Jet names it TrialId; passes with that fixed")>
+    Public Sub UploadToWeb_SignsInToThePortalAndUploadsTheMarkSheet()
+        Start()
+        AddMarks()
+        web.AddPortalAccount("1", "secret")
+        FileIO.FileSystem.CreateDirectory("C:\LORRATRA\TOWEB\ESSONLINE\UPLOADS\1")
+        Dim frm = OpenUploadToWeb()
+        loginPasswords.Enqueue("wrong")
+        loginPasswords.Enqueue("secret")
+        loginTimer = New Timer With {.Interval = 100}
+        loginTimer.Start()
+
+        frm.btnUpload.PerformClick()
+
+        Assert.Contains(Messages, Function(m) m.StartsWith("Sign in failed.") AndAlso m.Contains("Unauthorized"))
+        Dim done As String = Messages.Last()
+        Assert.StartsWith("Mark Sheet Uploaded Successfully, Batch Id ", done)
+        Dim batchId As String = done.Substring(done.LastIndexOf(" "c) + 1)
+        Dim sent As String = File.ReadAllText(Directory.GetFiles(Path.Combine(web.Store, "portal", "1"), batchId & "_*").Single())
+        Assert.Contains("""StudentOfflineId"":17001", sent)
+        Assert.Contains("""StudentOfflineId"":17002", sent)
+        Assert.Contains(batchId & vbTab & "1" & vbTab & "1" & vbTab & gAcademicYearDesc & vbTab & "MARKSHEET_UPLOAD" & vbTab, File.ReadAllText(Path.Combine(web.Store, "portal", "batches.txt")))
+        ' Signed in: the state the callers compare, the password for the uploads, the 10-hour timer.
+        Assert.Equal("z†‰‰|z‹", getParams("RALLEREL_ESS_ONLINE_ISAUTHENTICATEDUSER", conReg))
+        Assert.Equal("secret", isAuthenticatedUser)
+        Assert.True(Global.RALLEREL.My.MyProject.Forms.frmUserLogin.Timer1.Enabled)
+        Assert.Equal(36000000, Global.RALLEREL.My.MyProject.Forms.frmUserLogin.Timer1.Interval)
+        frm.Close()
     End Sub
 
     <Fact>
