@@ -4,6 +4,8 @@ set -uo pipefail
 cd "$(dirname "$0")"
 dotnet build RALLEREL.sln -nologo -v q || exit 1
 grep -q "www.google.com" /etc/hosts 2>/dev/null || echo "127.0.0.1 www.google.com" >> /etc/hosts 2>/dev/null
+# The SMS providers' fixed addresses reach the stub server the tests start (stubs/WebServer) the same way.
+for h in user.gjsms.net www.full2ads.com alerts.gjinfotech.net lm5.gjinfotech.net lm6.gjinfotech.net; do grep -q "[[:space:]]$h\$" /etc/hosts 2>/dev/null || echo "127.0.0.1 $h" >> /etc/hosts 2>/dev/null; done
 export MONO_IOMAP=all
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 out=$(mktemp)
