@@ -179,6 +179,26 @@ Public Class WebTests
     End Sub
 
     <Fact>
+    Public Sub PortalSignIn_RefusesAWrongPasswordAndKeepsTheSignInForTenHours()
+        Start()
+        web.AddPortalAccount("1", "secret")
+        loginPasswords.Enqueue("wrong")
+        loginPasswords.Enqueue("secret")
+        loginTimer = New Timer With {.Interval = 100}
+        loginTimer.Start()
+        Dim login = Global.RALLEREL.My.MyProject.Forms.frmUserLogin
+
+        login.ShowDialog()
+
+        Assert.Contains(Messages, Function(m) m.StartsWith("Sign in failed.") AndAlso m.Contains("Unauthorized"))
+        Assert.Equal("z†‰‰|z‹", getParams("RALLEREL_ESS_ONLINE_ISAUTHENTICATEDUSER", conReg))
+        Assert.Equal("secret", isAuthenticatedUser)
+        Assert.True(login.Timer1.Enabled)
+        Assert.Equal(36000000, login.Timer1.Interval)
+        stopTimer()
+    End Sub
+
+    <Fact>
     Public Sub ReportCardUpload_PutsTheCardsInTheBucketAndSendsTheList()
         Start()
         web.AddPortalAccount("1", "secret")
