@@ -58,6 +58,7 @@ Public Class SmsTests
         Assert.Contains("Invalid Password", Messages)
         Assert.Equal("school", login.txtUserName.Text)
         Assert.Equal(1, login.pwdValid)
+        login.Dispose()
     End Sub
 
     <Fact>

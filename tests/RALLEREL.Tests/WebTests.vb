@@ -175,6 +175,8 @@ Public Class WebTests
         Assert.Equal("secret", isAuthenticatedUser)
         Assert.True(Global.RALLEREL.My.MyProject.Forms.frmUserLogin.Timer1.Enabled)
         Assert.Equal(36000000, Global.RALLEREL.My.MyProject.Forms.frmUserLogin.Timer1.Interval)
+        stopTimer()
+        Global.RALLEREL.My.MyProject.Forms.frmUserLogin.Dispose()
         frm.Close()
     End Sub
 
@@ -196,6 +198,7 @@ Public Class WebTests
         Assert.True(login.Timer1.Enabled)
         Assert.Equal(36000000, login.Timer1.Interval)
         stopTimer()
+        login.Dispose()
     End Sub
 
     <Fact>
