@@ -369,6 +369,8 @@ Namespace Global.System.Data.OleDb
             For i = 0 To r.FieldCount - 1
                 ' An expression without an alias is named Expr1000, Expr1001, ... as Jet names it.
                 Dim name = r.GetName(i)
+                ' SQLite marks a name repeated inside a bracketed join "Name:1"; Jet keeps the column's name.
+                If System.Text.RegularExpressions.Regex.IsMatch(name, "^\w+:\d+$") Then name = name.Substring(0, name.IndexOf(":"c))
                 If name = "" OrElse Char.IsDigit(name(0)) OrElse name.IndexOfAny("()'+-*/|@<>=".ToCharArray()) >= 0 Then
                     name = "Expr" & expr
                     expr += 1
