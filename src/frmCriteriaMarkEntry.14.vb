@@ -8,7 +8,9 @@ Partial Public Class frmCriteriaMarkEntry
 
         With dgvCriteriaMarkEntry
             ht = New Hashtable
-            drg = dtCriterias.Select("CourseSubjectTrialToolId=" & courseSubjectToolIds)
+            ' In the order the rows were added, as .NET Framework's Select returns them (Mono's follows an index
+            ' an earlier Select built, which puts the total row -1 first).
+            drg = dtCriterias.Select("CourseSubjectTrialToolId=" & courseSubjectToolIds).OrderBy(Function(r) dtCriterias.Rows.IndexOf(r)).ToArray()
             ' Entries for part 1 store only a numeric mark, with GradeId left null.
             If cboPart.Tag = gcnstPart1Id Then
                 ' The loop stops at drg.Count - 2, so the last criteria row matched for this tool

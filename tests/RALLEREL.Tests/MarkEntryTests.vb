@@ -14,7 +14,7 @@ Public Class MarkEntryTests
     Const CourseSubjectId As Integer = 901, CourseSubjectAssessmentId As Integer = 901
     Const TermId As Integer = 901, TrialId As Integer = 901, CourseSubjectTrialId As Integer = 901
 
-    Private Shared Sub AddCourseSettings()
+    Friend Shared Sub AddCourseSettings()
         Exec("INSERT INTO Courses (CourseID, Description, CourseOrder) VALUES (?,?,?)", CourseId, "Test Course", 1)
         Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (?,?,?,?)", DivisionId, CourseId, "A", 1)
         Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (?,?,?,?,?,?,?)", 9001, "9001", "Anu", 1, CourseId, DivisionId, False)
@@ -35,7 +35,7 @@ Public Class MarkEntryTests
         Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, 1, 25)
     End Sub
 
-    Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
+    Friend Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
         frm.ActiveControl = cbo
         cbo.SelectedValue = value
     End Sub

@@ -1,0 +1,134 @@
+Imports System.Reflection
+Imports RALLEREL
+Imports Xunit
+
+''' <summary>
+''' Mark entry jobs beyond the trial mark entry (issue 13): tool and criteria marks, sub-subjects,
+''' remarks, attendance, merges and conversions, each screen opened as its MainMenu handler opens
+''' it and driven through its own buttons. Each test starts behind the licence check
+''' (TestData.StartPatched) on the course settings of MarkEntryTests.AddCourseSettings: one course and
+''' division with students 9001 and 9002, a Part-1 subject 901 with assessment 901 whose trial 901
+''' in term 901 has maximum mark 25.
+''' </summary>
+Public Class MarkEntry2Tests
+    Const Course As Integer = 901, Division As Integer = 901, CoursePart As Integer = 901
+    Const CourseSubject As Integer = 901, CourseSubjectAssessment As Integer = 901
+    Const Term As Integer = 901, Trial As Integer = 901, CourseSubjectTrial As Integer = 901
+
+    Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
+        MarkEntryTests.Choose(frm, cbo, value)
+    End Sub
+
+    ''' <summary>Two tools of trial 901: Oral (max 10) and Written (max 15).</summary>
+    Private Shared Sub AddTools()
+        Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 901, "Oral")
+        Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 902, "Written")
+        Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder) VALUES (?,?,?,?,?)", 901, CourseSubjectTrial, 901, 10, 1)
+        Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder) VALUES (?,?,?,?,?)", 902, CourseSubjectTrial, 902, 15, 2)
+    End Sub
+
+    ''' <summary>Types a value into a grid cell through its editing box and ends the edit.</summary>
+    Private Shared Sub Type(grid As DataGridView, row As Integer, col As Integer, text As String)
+        grid.CurrentCell = grid.Rows(row).Cells(col)
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = text
+        grid.EndEdit()
+    End Sub
+
+    Private Shared Function Saw(text As String) As Boolean
+        Return Messages.Any(Function(m) m IsNot Nothing AndAlso m.Contains(text))
+    End Function
+
+    Private Shared Function OpenToolMarkEntry() As frmToolMarkEntry
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmToolMarkEntry)
+        Choose(f, f.cboCourse, Course)
+        Choose(f, f.cboDivision, Division)
+        Choose(f, f.cboPart, CoursePart)
+        Choose(f, f.cboSubject, CourseSubject)
+        Choose(f, f.cboAssessment, CourseSubjectAssessment)
+        Choose(f, f.cboTerm, Term)
+        Choose(f, f.cboTrial, Trial)
+        f.btnView.PerformClick()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub ToolMarksAreSavedWithTheirTotalAndFoundOnReopen()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        AddTools()
+        Dim f = OpenToolMarkEntry()
+        Dim g = f.dgvToolMarkEntry
+        Assert.Equal(4, g.Rows.Count)
+        Type(g, 2, 5, "8") : Type(g, 2, 6, "12")
+        Type(g, 3, 5, "5") : Type(g, 3, 6, "10.5")
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(Saw("Saved Successfully"), String.Join("|", Messages))
+        Dim totals = getDataTable("SELECT D.AdmissionNo, D.Mark FROM USATrialMarkEntry M INNER JOIN USATrialMarkEntryDet D ON M.TrialEntryId=D.TrialEntryId WHERE M.CourseSubjectTrialId=901 ORDER BY D.AdmissionNo", conSchool)
+        Assert.Equal(20D, CDec(totals.Rows(0)("Mark")))
+        Assert.Equal(15.5D, CDec(totals.Rows(1)("Mark")))
+        Assert.Equal(4, CInt(Exec("SELECT COUNT(*) FROM USAToolMarkEntryDet")))
+
+        f = OpenToolMarkEntry()
+        Assert.Equal("12", CStr(f.dgvToolMarkEntry.Rows(2).Cells(6).Value))
+        f.Close()
+    End Sub
+
+    Friend Shared Sub Dump(g As DataGridView, Optional tag As String = "")
+        Dim sb As New Text.StringBuilder("== " & tag & vbLf)
+        For c = 0 To g.Columns.Count - 1 : sb.Append(c & ":" & g.Columns(c).HeaderText & "|") : Next
+        sb.Append(vbLf)
+        For r = 0 To g.Rows.Count - 1
+            For c = 0 To g.Columns.Count - 1 : sb.Append(CStr(If(g.Rows(r).Cells(c).Value, "")) & If(g.Rows(r).Cells(c).ReadOnly, "®", "") & "|") : Next
+            sb.Append(vbLf)
+        Next
+        IO.File.AppendAllText("/tmp/me2dump.txt", sb.ToString())
+    End Sub
+
+    ''' <summary>Criteria of tool Oral (901): Fluency (max 6) and Content (max 4).</summary>
+    Private Shared Sub AddCriteria()
+        Exec("INSERT INTO USACriteriaMaster (CriteriaId, CriteriaName) VALUES (?,?)", 901, "Fluency")
+        Exec("INSERT INTO USACriteriaMaster (CriteriaId, CriteriaName) VALUES (?,?)", 902, "Content")
+        Exec("INSERT INTO USACourseSubjectToolCriteria (CourseSubjectToolCriteriaId, CourseSubjectTrialToolId, CriteriaId, MaxMark, CriteriaOrder) VALUES (?,?,?,?,?)", 901, 901, 901, 6, 1)
+        Exec("INSERT INTO USACourseSubjectToolCriteria (CourseSubjectToolCriteriaId, CourseSubjectTrialToolId, CriteriaId, MaxMark, CriteriaOrder) VALUES (?,?,?,?,?)", 902, 901, 902, 4, 2)
+    End Sub
+
+    Private Shared Function OpenCriteriaMarkEntry() As frmCriteriaMarkEntry
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmCriteriaMarkEntry)
+        Choose(f, f.cboCourse, Course)
+        Choose(f, f.cboDivision, Division)
+        Choose(f, f.cboPart, CoursePart)
+        Choose(f, f.cboSubject, CourseSubject)
+        Choose(f, f.cboAssessment, CourseSubjectAssessment)
+        Choose(f, f.cboTerm, Term)
+        Choose(f, f.cboTrial, Trial)
+        Choose(f, f.cboTool, 901)
+        f.btnView.PerformClick()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub CriteriaMarksAreSavedWithToolAndTrialTotals()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        AddTools()
+        AddCriteria()
+        Dim f = OpenCriteriaMarkEntry()
+        Dim g = f.dgvCriteriaMarkEntry
+        Type(g, 3, 4, "5") : Type(g, 3, 5, "3") : Type(g, 3, 7, "12")
+        Type(g, 4, 4, "4") : Type(g, 4, 5, "2.5") : Type(g, 4, 7, "10")
+        Assert.Equal(8D, CDec(g.Rows(3).Cells(6).Value))
+        f.btnSave.PerformClick()
+        Dump(g, "criteria")
+        f.Close()
+        Assert.True(Saw("Saved Successfully"), String.Join("|", Messages))
+        Assert.Equal(4, CInt(Exec("SELECT COUNT(*) FROM USACriteriaMarkEntryDet")))
+        Assert.Equal(6.5D, CDec(Exec("SELECT T.Mark FROM USAToolMarkEntryDet T INNER JOIN USATrialMarkEntryDet D ON T.TrialEntryDetId=D.TrialEntryDetId WHERE D.AdmissionNo=9002 AND T.CourseSubjectTrialToolId=901")))
+        Assert.Equal(16.5D, CDec(Exec("SELECT Mark FROM USATrialMarkEntryDet WHERE AdmissionNo=9002")))
+        f = OpenCriteriaMarkEntry()
+        Dump(f.dgvCriteriaMarkEntry, "reopen")
+        Assert.Equal(3D, CDec(f.dgvCriteriaMarkEntry.Rows(3).Cells(5).Value))
+        f.Close()
+    End Sub
+End Class
