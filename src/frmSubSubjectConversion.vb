@@ -981,7 +981,7 @@ Public Class frmSubSubjectConversion
         ' is the one behind the given CourseSubjectAssessmentId.
         strQry = "SELECT USACoursePeriodicAssessment.PeriodicAssessmentId From USACoursePeriodicAssessment INNER Join USACoursePeriodicAssessmentDet On USACoursePeriodicAssessment.CoursePeriodicId = USACoursePeriodicAssessmentDet.CoursePeriodicId
                             Where (((USACoursePeriodicAssessment.CourseId) =" & cboCourse.SelectedValue & ") And ((USACoursePeriodicAssessment.AssessmentId) =  
-                            (SELECT USACourseSubjectAssessment.AssessmentId FROM USACourseSubjectAssessment WHERE (((USACourseSubjectAssessment.CourseSubjectAssessmentId)=" & CourseSubjectAssessmentId & ")))) )
+                            (SELECT USACourseSubjectAssessment.AssessmentId FROM USACourseSubjectAssessment WHERE (((USACourseSubjectAssessment.CourseSubjectAssessmentId)=" & CourseSubjectAssessmentId & "))))
                             And ((USACoursePeriodicAssessment.TermId) =" & cboTerm.SelectedValue & ") And ((USACoursePeriodicAssessmentDet.TrialId) =" & cboTrial.SelectedValue & ")) "
         dtPassCheck = getDataTable(strQry, conSchool, tranObj)
         If dtPassCheck.Rows.Count > 0 Then

@@ -131,4 +131,80 @@ Public Class MarkEntry2Tests
         Assert.Equal(3D, CDec(f.dgvCriteriaMarkEntry.Rows(3).Cells(5).Value))
         f.Close()
     End Sub
+
+    ''' <summary>Sub-subjects of trial 901: Grammar (902, max 10) and Poetry (903, max 15).</summary>
+    Private Shared Sub AddSubSubjects()
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 902, "Grammar", "GRM", "S")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 903, "Poetry", "POE", "S")
+        Exec("INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore, SubSubjectOrder) VALUES (?,?,?,?,?,?)", 901, CourseSubjectTrial, CourseSubject, 902, 10, 1)
+        Exec("INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore, SubSubjectOrder) VALUES (?,?,?,?,?,?)", 902, CourseSubjectTrial, CourseSubject, 903, 15, 2)
+    End Sub
+
+    Private Shared Function OpenSubSubjectMarkEntry(subSubject As Integer) As frmSubSubjectMarkEntry
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmSubSubjectMarkEntry)
+        Choose(f, f.cboCourse, Course)
+        Choose(f, f.cboDivision, Division)
+        Choose(f, f.cboPart, CoursePart)
+        Choose(f, f.cboSubject, CourseSubject)
+        Choose(f, f.cboSubSubject, subSubject)
+        Choose(f, f.cboAssessment, CourseSubjectAssessment)
+        Choose(f, f.cboTerm, Term)
+        Choose(f, f.cboTrial, Trial)
+        f.btnView.PerformClick()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub SubSubjectMarksAreSavedAndFoundOnReopen()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        AddSubSubjects()
+        Dim f = OpenSubSubjectMarkEntry(902)
+        Dim g = f.dgvTrialMarkEntry
+        Type(g, 0, 5, "8") : Type(g, 1, 5, "9.5")
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(Saw("Saved Successfully"), String.Join("|", Messages))
+        Dim marks = getDataTable("SELECT D.AdmissionNo, D.Mark FROM USASubSubjectTrialMarkEntry M INNER JOIN USASubSubjectTrialMarkEntryDet D ON M.SubSubjectTrialEntryId=D.SubSubjectTrialEntryId WHERE M.CourseSubSubjectTrialId=901 ORDER BY D.AdmissionNo", conSchool)
+        Assert.Equal(2, marks.Rows.Count)
+        Assert.Equal(9.5D, CDec(marks.Rows(1)("Mark")))
+        f = OpenSubSubjectMarkEntry(902)
+        Dump(f.dgvTrialMarkEntry, "reopen")
+        Assert.Equal(8D, CDec(f.dgvTrialMarkEntry.Rows(0).Cells(5).Value))
+        f.Close()
+    End Sub
+
+    ''' <summary>Saved sub-subject marks: Anu 8 + 12, Biju absent in Grammar and 10 in Poetry.</summary>
+    Private Shared Sub AddSubSubjectMarks()
+        For Each cst In {901, 902}
+            Exec("INSERT INTO USASubSubjectTrialMarkEntry (SubSubjectTrialEntryId, CourseSubSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", cst, cst, CourseSubject, Term)
+            Exec("INSERT INTO USASubSubjectTrialEntryBy (SubSubjectTrialEntryById, SubSubjectTrialEntryId, DivisionId, UserId, EntryDate) VALUES (?,?,?,?,?)", cst, cst, Division, 1, Date.Today)
+        Next
+        Exec("INSERT INTO USASubSubjectTrialMarkEntryDet (SubSubjectTrialEntryDetId, SubSubjectTrialEntryId, AdmissionNo, Mark, Attendance) VALUES (?,?,?,?,?)", 1, 901, 9001, 8, "P")
+        Exec("INSERT INTO USASubSubjectTrialMarkEntryDet (SubSubjectTrialEntryDetId, SubSubjectTrialEntryId, AdmissionNo, Mark, Attendance) VALUES (?,?,?,?,?)", 2, 901, 9002, DBNull.Value, "A")
+        Exec("INSERT INTO USASubSubjectTrialMarkEntryDet (SubSubjectTrialEntryDetId, SubSubjectTrialEntryId, AdmissionNo, Mark, Attendance) VALUES (?,?,?,?,?)", 3, 902, 9001, 12, "P")
+        Exec("INSERT INTO USASubSubjectTrialMarkEntryDet (SubSubjectTrialEntryDetId, SubSubjectTrialEntryId, AdmissionNo, Mark, Attendance) VALUES (?,?,?,?,?)", 4, 902, 9002, 10, "P")
+    End Sub
+
+    <Fact>
+    Public Sub SubSubjectConversionWritesTheSumAsTheSubjectMark()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        AddSubSubjects()
+        AddSubSubjectMarks()
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmSubSubjectConversion)
+        Choose(f, f.cboCourse, Course)
+        Choose(f, f.cboDivision, Division)
+        Choose(f, f.cboSubject, CourseSubject)
+        Choose(f, f.cboAssessmentType, 901)
+        Choose(f, f.cboTerm, Term)
+        Choose(f, f.cboTrial, Trial)
+        f.btnGenerate.PerformClick()
+        f.Close()
+        Assert.True(Saw("Generated successfully"), String.Join("|", Messages))
+        Dim marks = getDataTable("SELECT D.AdmissionNo, D.Mark, D.Attendance FROM USATrialMarkEntry M INNER JOIN USATrialMarkEntryDet D ON M.TrialEntryId=D.TrialEntryId WHERE M.CourseSubjectTrialId=901 ORDER BY D.AdmissionNo", conSchool)
+        Assert.Equal(2, marks.Rows.Count)
+        Assert.Equal(20D, CDec(marks.Rows(0)("Mark")))
+        Assert.Equal(10D, CDec(marks.Rows(1)("Mark")))
+    End Sub
 End Class
