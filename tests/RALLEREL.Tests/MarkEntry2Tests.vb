@@ -207,4 +207,91 @@ Public Class MarkEntry2Tests
         Assert.Equal(20D, CDec(marks.Rows(0)("Mark")))
         Assert.Equal(10D, CDec(marks.Rows(1)("Mark")))
     End Sub
+
+    Private Shared Function OpenAttendance() As frmAttendance
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmAttendance)
+        Choose(f, f.cboCourse, Course)
+        Choose(f, f.cboDivision, Division)
+        Choose(f, f.cboTerm, Term)
+        Choose(f, f.cboAssessment, 901)
+        Choose(f, f.cboTrial, Trial)
+        f.btnView.PerformClick()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub AttendanceIsSavedWithItsPercentageAndExported()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        Dim f = OpenAttendance()
+        f.txtMaxMark.Text = "50"
+        Dim g = f.dgvAttendance
+        Type(g, 0, 4, "45") : Type(g, 1, 4, "40.5")
+        f.btnSave.PerformClick()
+        Dump(g, "attendance")
+        f.Close()
+        Assert.True(Saw("Saved Successfully"), String.Join("|", Messages))
+        Dim rows = getDataTable("SELECT M.MaxDays, M.TrialId, D.AdmissionNo, D.NoofDays, D.AttPercentage FROM USAAttendanceMaster M INNER JOIN USAAttendanceDet D ON M.AttendanceId=D.AttendanceId ORDER BY D.AdmissionNo", conSchool)
+        Assert.Equal(2, rows.Rows.Count)
+        Assert.Equal(50D, CDec(rows.Rows(0)("MaxDays")))
+        Assert.Equal(90D, CDec(rows.Rows(0)("AttPercentage")))
+        Assert.Equal(40.5D, CDec(rows.Rows(1)("NoofDays")))
+        Assert.Equal(81D, CDec(rows.Rows(1)("AttPercentage")))
+
+        ' Export: the sheet goes to prnDir's Temp.xlsx; the dialog asking where else to save it is cancelled.
+        ' (Mono's File.Exists takes no "\", so the stand-in is given the path with "/".)
+        f = OpenAttendance()
+        Using New DialogCanceller()
+            f.btnExport.PerformClick()
+        End Using
+        f.Close()
+        Dim book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Open((prnDir & "Temp.xlsx").Replace("\"c, "/"c))
+        Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = book.Worksheets(1)
+        Assert.Equal("Anu", CStr(sheet.Range("B12").Value))
+        Assert.Equal(90D, CDec(sheet.Range("D12").Value))
+        Assert.Equal(40.5D, CDec(sheet.Range("C13").Value))
+    End Sub
+
+    <Fact>
+    Public Sub StudentAttendanceIsImportedFromTheDailyRegister()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        ' Four school days; Anu is absent on the first forenoon, Biju on no session.
+        For d = 1 To 4
+            Exec("INSERT INTO StudentAttendanceMaster (AttendanceId, DivisionId, AttDate) VALUES (?,?,?)", d, Division, New Date(2019, 7, d))
+        Next
+        Exec("INSERT INTO StudentAttendanceDetails (AttendanceId, AdmissionNo, ForNoon, AfterNoon) VALUES (?,?,?,?)", 1, 9001, "A", "P")
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmImportStudentAttendance)
+        Choose(f, f.cboCourse, Course)
+        Choose(f, f.cboDivision, Division)
+        Choose(f, f.cboTerm, Term)
+        Choose(f, f.cboAssessment, 901)
+        Choose(f, f.cboTrial, Trial)
+        f.dtpStart.Value = New Date(2019, 6, 30)
+        f.dtpEnd.Value = New Date(2019, 7, 31)
+        f.btnImport.PerformClick()
+        f.Close()
+        Assert.True(Saw("Imported Successfully"), String.Join("|", Messages))
+        Dim rows = getDataTable("SELECT M.MaxDays, D.AdmissionNo, D.NoofDays, D.AttPercentage FROM USAAttendanceMaster M INNER JOIN USAAttendanceDet D ON M.AttendanceId=D.AttendanceId WHERE M.TrialId=901 ORDER BY D.AdmissionNo", conSchool)
+        Assert.Equal(2, rows.Rows.Count)
+        Assert.Equal(4D, CDec(rows.Rows(0)("MaxDays")))
+        Assert.Equal(3.5D, CDec(rows.Rows(0)("NoofDays")))
+        Assert.Equal(88D, CDec(rows.Rows(0)("AttPercentage")))
+        Assert.Equal(100D, CDec(rows.Rows(1)("AttPercentage")))
+    End Sub
+
+    ''' <summary>Cancels the file dialogs (save/open) a screen shows while it lives.</summary>
+    Private Class DialogCanceller
+        Implements IDisposable
+        Private WithEvents tmr As New Timer With {.Interval = 100, .Enabled = True}
+        Public FileToOpen As String
+        Private Sub tmr_Tick(sender As Object, e As EventArgs) Handles tmr.Tick
+            For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                If frm.GetType().Assembly Is GetType(Form).Assembly AndAlso frm.GetType().Name <> "MessageBoxForm" Then frm.DialogResult = DialogResult.Cancel
+            Next
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            tmr.Dispose()
+        End Sub
+    End Class
 End Class
