@@ -294,4 +294,59 @@ Public Class MarkEntry2Tests
             tmr.Dispose()
         End Sub
     End Class
+
+    ''' <summary>
+    ''' A second assessment of subject 901 that does not count for promotion (902, "PT") with trials
+    ''' PT1 (902) and PT2 (903) of maximum 50 in term 901.
+    ''' </summary>
+    Private Shared Sub AddPeriodicTests()
+        Exec("INSERT INTO USAAssessmentMaster (AssessmentId, AssessmentName, AssessmentShort, AssessmentType) VALUES (?,?,?,?)", 902, "Periodic Test", "PT", "I")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 902, CourseSubject, 902, 100, 2, "N")
+        For Each t In {902, 903}
+            Exec("INSERT INTO USATrialMaster (TrialId, TrialName, AssessmentId) VALUES (?,?,?)", t, "PT" & (t - 901), 902)
+            Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", t, 902, Term, t, t - 901, 50)
+        Next
+    End Sub
+
+    ''' <summary>Saved trial marks of one course subject trial for students 9001 and 9002, in division 901.</summary>
+    Private Shared Sub AddTrialMarks(courseSubjectTrialId As Integer, mark9001 As Object, mark9002 As Object)
+        Dim entry = courseSubjectTrialId
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", entry, courseSubjectTrialId, CourseSubject, Term)
+        Exec("INSERT INTO USATrialEntryBy (TrialEntryById, TrialEntryId, DivisionId, UserId, EntryDate) VALUES (?,?,?,?,?)", entry, entry, Division, 1, Date.Today)
+        Dim i = 0
+        For Each m In {mark9001, mark9002}
+            Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, Attendance) VALUES (?,?,?,?,?)", entry * 10 + i, entry, 9001 + i, m, If(IsDBNull(m), "A", "P"))
+            i += 1
+        Next
+    End Sub
+
+    Private Shared Function TrialMarks(courseSubjectTrialId As Integer) As DataTable
+        Return getDataTable("SELECT D.AdmissionNo, D.Mark, D.Attendance FROM USATrialMarkEntry M INNER JOIN USATrialMarkEntryDet D ON M.TrialEntryId=D.TrialEntryId WHERE M.CourseSubjectTrialId=" & courseSubjectTrialId & " ORDER BY D.AdmissionNo", conSchool)
+    End Function
+
+    <Fact>
+    Public Sub TrialMergeWritesTheBestOfTheTrialsScaledToTheTarget()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        AddPeriodicTests()
+        AddTrialMarks(902, 40, 20)
+        AddTrialMarks(903, 30, 50)
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmAssessmentTrialMerge)
+        Choose(f, f.cboCourse, Course)
+        Choose(f, f.cboDivison, Division)
+        Choose(f, f.cboTerm, Term)
+        Choose(f, f.cboSubject, CourseSubject)
+        Choose(f, f.cboAssessment, 902)
+        For i = 0 To f.chklbTrial.Items.Count - 1 : f.chklbTrial.SetItemChecked(i, True) : Next
+        Choose(f, f.cboAssessPromo, 901)
+        Choose(f, f.cboTrial, Trial)
+        f.rbBest.Checked = True
+        f.btnGenerate.PerformClick()
+        f.Close()
+        Assert.True(Saw("Saved Successfully"), String.Join("|", Messages))
+        Dim marks = TrialMarks(CourseSubjectTrial)
+        Assert.Equal(2, marks.Rows.Count)
+        Assert.Equal(20D, CDec(marks.Rows(0)("Mark")))
+        Assert.Equal(25D, CDec(marks.Rows(1)("Mark")))
+    End Sub
 End Class
