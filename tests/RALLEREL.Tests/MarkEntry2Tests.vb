@@ -349,4 +349,39 @@ Public Class MarkEntry2Tests
         Assert.Equal(20D, CDec(marks.Rows(0)("Mark")))
         Assert.Equal(25D, CDec(marks.Rows(1)("Mark")))
     End Sub
+
+    <Fact>
+    Public Sub ToolMergeWritesTheBestToolMarkToTheTargetTool()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        AddTools()
+        AddPeriodicTests()
+        ' Oral (tool 901, max 10) in both periodic tests: Anu 8 and 6, Biju 4 and 10.
+        Dim toolMarks = {New Integer() {8, 4}, New Integer() {6, 10}}
+        For Each t In {902, 903}
+            Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder) VALUES (?,?,?,?,?)", t + 1, t, 901, 10, 1)
+            AddTrialMarks(t, toolMarks(t - 902)(0), toolMarks(t - 902)(1))
+            For i = 0 To 1
+                Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark) VALUES (?,?,?,?)", t * 10 + i, t * 10 + i, t + 1, toolMarks(t - 902)(i))
+            Next
+        Next
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmAssessmentToolMerge)
+        Choose(f, f.cboCourse, Course)
+        Choose(f, f.cboDivison, Division)
+        Choose(f, f.cboTerm, Term)
+        Choose(f, f.cboSubject, CourseSubject)
+        Choose(f, f.cboAssessment, 902)
+        Choose(f, f.cboTool, 901)
+        For i = 0 To f.chklbTrial.Items.Count - 1 : f.chklbTrial.SetItemChecked(i, True) : Next
+        Choose(f, f.cboAssessPromo, 901)
+        Choose(f, f.cboTrial, Trial)
+        f.rbBest.Checked = True
+        f.btnGenerate.PerformClick()
+        f.Close()
+        Assert.True(Saw("Saved Successfully"), String.Join("|", Messages))
+        Dim marks = getDataTable("SELECT D.AdmissionNo, T.Mark FROM USATrialMarkEntryDet D INNER JOIN USAToolMarkEntryDet T ON D.TrialEntryDetId=T.TrialEntryDetId WHERE T.CourseSubjectTrialToolId=901 ORDER BY D.AdmissionNo", conSchool)
+        Assert.Equal(2, marks.Rows.Count)
+        Assert.Equal(8D, CDec(marks.Rows(0)("Mark")))
+        Assert.Equal(10D, CDec(marks.Rows(1)("Mark")))
+    End Sub
 End Class
