@@ -122,4 +122,26 @@ Public Class MarkEntryTests
         Assert.True(String.IsNullOrEmpty(CStr(frm.dgvTrialMarkEntry.Rows(0).Cells(5).Value)))
         frm.Close()
     End Sub
+
+    <Fact>
+    Public Sub FinalisedMarksRefuseEntryToAUserWithoutFullPower()
+        StartPatched()
+        AddCourseSettings()
+        ' A teacher (not power 1) allotted the subject, whose marks for the trial are finalised.
+        gLoginUserPowerId = 2
+        Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId) VALUES (?,?,?,?)", 901, gLoginUserId, CourseSubjectId, DivisionId)
+        Exec("INSERT INTO USAUserPowerFinal (FinalId, CourseSubjectId, DivisionId, CourseSubjectTrialId, Finalised) VALUES (?,?,?,?,?)", 901, CourseSubjectId, DivisionId, CourseSubjectTrialId, "Y")
+        Dim frm = OpenAndView()
+        Assert.Contains(Messages, Function(m) m.Contains("User has no power to view this data"))
+        Assert.Equal(0, frm.dgvTrialMarkEntry.Rows.Cast(Of DataGridViewRow).Count(Function(r) r.Cells(2).Value IsNot Nothing))
+        frm.Close()
+
+        ' Once the marks are no longer finalised the same teacher sees the students.
+        Messages.Clear()
+        Exec("UPDATE USAUserPowerFinal SET Finalised='N' WHERE FinalId=901")
+        frm = OpenAndView()
+        Assert.DoesNotContain(Messages, Function(m) m.Contains("no power"))
+        Assert.Equal(9001, CInt(frm.dgvTrialMarkEntry.Rows(0).Cells(2).Value))
+        frm.Close()
+    End Sub
 End Class
