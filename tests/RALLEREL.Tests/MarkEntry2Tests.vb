@@ -75,16 +75,6 @@ Public Class MarkEntry2Tests
         f.Close()
     End Sub
 
-    Friend Shared Sub Dump(g As DataGridView, Optional tag As String = "")
-        Dim sb As New Text.StringBuilder("== " & tag & vbLf)
-        For c = 0 To g.Columns.Count - 1 : sb.Append(c & ":" & g.Columns(c).HeaderText & "|") : Next
-        sb.Append(vbLf)
-        For r = 0 To g.Rows.Count - 1
-            For c = 0 To g.Columns.Count - 1 : sb.Append(CStr(If(g.Rows(r).Cells(c).Value, "")) & If(g.Rows(r).Cells(c).ReadOnly, "®", "") & "|") : Next
-            sb.Append(vbLf)
-        Next
-        IO.File.AppendAllText("/tmp/me2dump.txt", sb.ToString())
-    End Sub
 
     ''' <summary>Criteria of tool Oral (901): Fluency (max 6) and Content (max 4).</summary>
     Private Shared Sub AddCriteria()
@@ -120,14 +110,12 @@ Public Class MarkEntry2Tests
         Type(g, 4, 4, "4") : Type(g, 4, 5, "2.5") : Type(g, 4, 7, "10")
         Assert.Equal(8D, CDec(g.Rows(3).Cells(6).Value))
         f.btnSave.PerformClick()
-        Dump(g, "criteria")
         f.Close()
         Assert.True(Saw("Saved Successfully"), String.Join("|", Messages))
         Assert.Equal(4, CInt(Exec("SELECT COUNT(*) FROM USACriteriaMarkEntryDet")))
         Assert.Equal(6.5D, CDec(Exec("SELECT T.Mark FROM USAToolMarkEntryDet T INNER JOIN USATrialMarkEntryDet D ON T.TrialEntryDetId=D.TrialEntryDetId WHERE D.AdmissionNo=9002 AND T.CourseSubjectTrialToolId=901")))
         Assert.Equal(16.5D, CDec(Exec("SELECT Mark FROM USATrialMarkEntryDet WHERE AdmissionNo=9002")))
         f = OpenCriteriaMarkEntry()
-        Dump(f.dgvCriteriaMarkEntry, "reopen")
         Assert.Equal(3D, CDec(f.dgvCriteriaMarkEntry.Rows(3).Cells(5).Value))
         f.Close()
     End Sub
@@ -169,7 +157,6 @@ Public Class MarkEntry2Tests
         Assert.Equal(2, marks.Rows.Count)
         Assert.Equal(9.5D, CDec(marks.Rows(1)("Mark")))
         f = OpenSubSubjectMarkEntry(902)
-        Dump(f.dgvTrialMarkEntry, "reopen")
         Assert.Equal(8D, CDec(f.dgvTrialMarkEntry.Rows(0).Cells(5).Value))
         f.Close()
     End Sub
@@ -228,7 +215,6 @@ Public Class MarkEntry2Tests
         Dim g = f.dgvAttendance
         Type(g, 0, 4, "45") : Type(g, 1, 4, "40.5")
         f.btnSave.PerformClick()
-        Dump(g, "attendance")
         f.Close()
         Assert.True(Saw("Saved Successfully"), String.Join("|", Messages))
         Dim rows = getDataTable("SELECT M.MaxDays, M.TrialId, D.AdmissionNo, D.NoofDays, D.AttPercentage FROM USAAttendanceMaster M INNER JOIN USAAttendanceDet D ON M.AttendanceId=D.AttendanceId ORDER BY D.AdmissionNo", conSchool)
@@ -284,7 +270,6 @@ Public Class MarkEntry2Tests
     Private Class DialogCanceller
         Implements IDisposable
         Private WithEvents tmr As New Timer With {.Interval = 100, .Enabled = True}
-        Public FileToOpen As String
         Private Sub tmr_Tick(sender As Object, e As EventArgs) Handles tmr.Tick
             For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
                 If frm.GetType().Assembly Is GetType(Form).Assembly AndAlso frm.GetType().Name <> "MessageBoxForm" Then frm.DialogResult = DialogResult.Cancel
@@ -382,6 +367,37 @@ Public Class MarkEntry2Tests
         Dim marks = getDataTable("SELECT D.AdmissionNo, T.Mark FROM USATrialMarkEntryDet D INNER JOIN USAToolMarkEntryDet T ON D.TrialEntryDetId=T.TrialEntryDetId WHERE T.CourseSubjectTrialToolId=901 ORDER BY D.AdmissionNo", conSchool)
         Assert.Equal(2, marks.Rows.Count)
         Assert.Equal(8D, CDec(marks.Rows(0)("Mark")))
+        Assert.Equal(10D, CDec(marks.Rows(1)("Mark")))
+    End Sub
+
+    <Fact>
+    Public Sub PeriodicConversionWritesTheBestTestConvertedToItsScore()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        AddPeriodicTests()
+        AddTrialMarks(902, 40, 20)
+        AddTrialMarks(903, 30, 50)
+        Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (?,?,?)", 901, "High School", 1)
+        Exec("UPDATE Courses SET SectionID=? WHERE CourseID=?", 901, Course)
+        ' Periodic assessment 1 of term 901: the best of PT1 and PT2, converted to a score of 10.
+        Exec("INSERT INTO USAPeriodicAssessment (PeriodicAssessmentId, PeriodicAssessment, PromotionBased) VALUES (?,?,?)", 901, "Periodic 1", "N")
+        Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (?,?,?,?,?,?)", 901, Course, Term, 901, 1, 902)
+        For Each t In {902, 903}
+            Exec("INSERT INTO USACoursePeriodicAssessmentDet (CoursePeriodicDetId, CoursePeriodicId, TrialId, ConvertScore, ConvertFunction) VALUES (?,?,?,?,?)", t, 901, t, 10, "B")
+        Next
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentConversion)
+        Choose(f, f.cboSection, 901)
+        Choose(f, f.CboCourse, Course)
+        Choose(f, f.cboTerm, Term)
+        Choose(f, f.cboPeriodicaAssessment, 901)
+        Choose(f, f.cboSubject, CourseSubject)
+        f.btnGenerate.PerformClick()
+        f.Close()
+        Assert.True(Saw("Generated Successfully"), String.Join("|", Messages))
+        Dim marks = getDataTable("SELECT M.AdmissionNo, D.Mark, D.MaxMark, D.MarkInPer FROM (USAPeriodicAssessmentFinal F INNER JOIN USAPeriodicAssessmentFinalMark M ON F.PAFinalId=M.PAFinalId) INNER JOIN USAPeriodicAssessmentFinalMarkDet D ON M.PAFinalMarkId=D.PAFinalMarkId WHERE F.PeriodicAssessmentId=901 AND D.AssessmentId=902 ORDER BY M.AdmissionNo", conSchool)
+        Assert.Equal(2, marks.Rows.Count)
+        Assert.Equal(8D, CDec(marks.Rows(0)("Mark")))
+        Assert.Equal(80D, CDec(marks.Rows(0)("MarkInPer")))
         Assert.Equal(10D, CDec(marks.Rows(1)("Mark")))
     End Sub
 End Class
