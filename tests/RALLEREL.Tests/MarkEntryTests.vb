@@ -14,7 +14,7 @@ Public Class MarkEntryTests
     Const CourseSubjectId As Integer = 901, CourseSubjectAssessmentId As Integer = 901
     Const TermId As Integer = 901, TrialId As Integer = 901, CourseSubjectTrialId As Integer = 901
 
-    Private Shared Sub AddCourseSettings()
+    Friend Shared Sub AddCourseSettings()
         Exec("INSERT INTO Courses (CourseID, Description, CourseOrder) VALUES (?,?,?)", CourseId, "Test Course", 1)
         Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (?,?,?,?)", DivisionId, CourseId, "A", 1)
         Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (?,?,?,?,?,?,?)", 9001, "9001", "Anu", 1, CourseId, DivisionId, False)
@@ -35,7 +35,7 @@ Public Class MarkEntryTests
         Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, 1, 25)
     End Sub
 
-    Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
+    Friend Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
         frm.ActiveControl = cbo
         cbo.SelectedValue = value
     End Sub
@@ -120,6 +120,28 @@ Public Class MarkEntryTests
         frm.dgvTrialMarkEntry.EndEdit()
         Assert.Contains(messages, Function(m) m.Contains("Check Mark"))
         Assert.True(String.IsNullOrEmpty(CStr(frm.dgvTrialMarkEntry.Rows(0).Cells(5).Value)))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub FinalisedMarksRefuseEntryToAUserWithoutFullPower()
+        StartPatched()
+        AddCourseSettings()
+        ' A teacher (not power 1) allotted the subject, whose marks for the trial are finalised.
+        gLoginUserPowerId = 2
+        Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId) VALUES (?,?,?,?)", 901, gLoginUserId, CourseSubjectId, DivisionId)
+        Exec("INSERT INTO USAUserPowerFinal (FinalId, CourseSubjectId, DivisionId, CourseSubjectTrialId, Finalised) VALUES (?,?,?,?,?)", 901, CourseSubjectId, DivisionId, CourseSubjectTrialId, "Y")
+        Dim frm = OpenAndView()
+        Assert.Contains(Messages, Function(m) m.Contains("User has no power to view this data"))
+        Assert.Equal(0, frm.dgvTrialMarkEntry.Rows.Cast(Of DataGridViewRow).Count(Function(r) r.Cells(2).Value IsNot Nothing))
+        frm.Close()
+
+        ' Once the marks are no longer finalised the same teacher sees the students.
+        Messages.Clear()
+        Exec("UPDATE USAUserPowerFinal SET Finalised='N' WHERE FinalId=901")
+        frm = OpenAndView()
+        Assert.DoesNotContain(Messages, Function(m) m.Contains("no power"))
+        Assert.Equal(9001, CInt(frm.dgvTrialMarkEntry.Rows(0).Cells(2).Value))
         frm.Close()
     End Sub
 End Class
