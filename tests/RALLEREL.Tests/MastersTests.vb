@@ -8,6 +8,35 @@ Imports Xunit
 ''' TestData.Messages (texts of the message boxes it closed).
 ''' </summary>
 Public Class MastersTests
+    Implements IDisposable
+
+    Private WithEvents pickerTimer As Timer
+    Private pickText As String
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If pickerTimer IsNot Nothing Then pickerTimer.Dispose()
+    End Sub
+
+    ''' <summary>Answers the next frmSelect with a double-click on the row showing text.</summary>
+    Friend Sub AnswerPicker(ByVal text As String)
+        pickText = text
+        If pickerTimer Is Nothing Then pickerTimer = New Timer With {.Interval = 100}
+        pickerTimer.Start()
+    End Sub
+
+    Private Sub pickerTimer_Tick(sender As Object, e As EventArgs) Handles pickerTimer.Tick
+        Dim p = Application.OpenForms.OfType(Of frmSelect)().FirstOrDefault(Function(f) f.Visible)
+        If p Is Nothing Then Exit Sub
+        For Each row As DataGridViewRow In p.dgdSelect.Rows
+            For Each cell As DataGridViewCell In row.Cells
+                If If(cell.Value, "").ToString() = pickText Then
+                    GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                        Invoke(p.dgdSelect, {New DataGridViewCellEventArgs(cell.ColumnIndex, row.Index)})
+                    Exit Sub
+                End If
+            Next
+        Next
+    End Sub
 
     Friend Shared Function Count(ByVal sql As String) As Integer
         Return CInt(Exec(sql))
@@ -143,5 +172,117 @@ Public Class MastersTests
         f.btnSave.PerformClick()
         f.Close()
         Assert.Equal(1, Count("SELECT COUNT(*) FROM USAPeriodicAssessment WHERE PeriodicAssessment='Monthly' AND PromotionBased='Y'"))
+    End Sub
+
+    <Fact>
+    Public Sub AssessmentTool_EditsAndDeletesARecordFoundThroughThePicker()
+        TestData.StartPatched()
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmAssessmentTool)
+        f.txtToolName.Text = "Quiz"
+        f.btnSave.PerformClick()
+        AnswerPicker("Quiz")
+        f.btnEdit.PerformClick()
+        f.txtToolName.Text = "Group Quiz"
+        f.btnSave.PerformClick()
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USAToolMaster WHERE ToolName='Group Quiz'"))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USAToolMaster WHERE ToolName='Quiz'"))
+        AnswerPicker("Group Quiz")
+        f.btnEdit.PerformClick()
+        f.btnDelete.PerformClick()
+        f.Close()
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USAToolMaster WHERE ToolName='Group Quiz'"))
+    End Sub
+
+    <Fact>
+    Public Sub SystemSettings_SavesTheSettings()
+        TestData.StartPatched()
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSystemSettings)
+        f.TabSettings.SelectedTab = f.USATab
+        Application.DoEvents()
+        f.txtAbsentLetter.Text = "AB" : f.txtminperInternal.Text = "40" : f.txtminperExternal.Text = "35"
+        f.chkShowReamrksColum.Checked = False
+        f.btnUSASave.PerformClick()
+        f.TabSettings.SelectedTab = f.SchoolTab
+        Application.DoEvents()
+        f.txtAddress1.Text = "Main Road"
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.Equal("40", getParams("USA_INTERNAL_PROMOTION_MINPER", conReg, Nothing))
+        Assert.Equal("AB", getParams("USA_ABSENT_CHARACTER", conReg, Nothing))
+        Assert.Equal("False", getParams("SHOW_REMARKS", conReg, Nothing))
+        Assert.Equal("Main Road", getParams("USA_ADDRESS1", conReg, Nothing))
+    End Sub
+
+    ''' <summary>Runs MainMenu's hideMenu (its Load runs it) for the logged-in power on a new MainMenu.</summary>
+    Private Shared Function MenuAfterHideMenu() As MainMenu
+        Dim m As New MainMenu
+        GetType(MainMenu).GetMethod("hideMenu", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m, Nothing)
+        Return m
+    End Function
+
+    Private Shared Function Node(ByVal tv As TreeView, ByVal caption As String) As TreeNode
+        Dim all As New List(Of TreeNode)
+        Dim walk As Action(Of TreeNodeCollection) = Nothing
+        walk = Sub(nodes)
+                   For Each n As TreeNode In nodes
+                       all.Add(n) : walk(n.Nodes)
+                   Next
+               End Sub
+        walk(tv.Nodes)
+        Return all.First(Function(n) n.Text = caption)
+    End Function
+
+    Private Shared Sub PickLevel(ByVal f As frmUserPower, ByVal level As Integer)
+        PickFirst(f.cboUserGroup)
+        f.cboLevel.Select()
+        f.cboLevel.SelectedIndex = level
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Grants the group (Teacher, power 2) the Assessment Mark Entry menu through frmUserPower.</summary>
+    Private Shared Function GrantMenu() As frmUserPower
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmUserPower)
+        PickLevel(f, eUserLevel.uMenu)
+        Node(f.tvAvoidStructure, "Assessment Mark Entry").Checked = True
+        f.btnSave.PerformClick()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub UserPower_GrantedMenuAndActionReachHideMenuAndIsActionAvailable()
+        TestData.StartPatched()
+        Dim f = GrantMenu()
+        PickLevel(f, eUserLevel.uPage)
+        f.cboActions.SelectedValue = CInt(gEnumAction.SaveAction)
+        f.chklistAvoided.SetItemChecked(f.chklistAvoided.FindStringExact("Assessment Mark Entry"), True)
+        f.btnSave.PerformClick()
+        f.Close()
+
+        gLoginUserPowerId = 2
+        Dim m = MenuAfterHideMenu()
+        Dim shown = m.mnuTrialMarkEntry.Available, otherShown = m.mnuToolMarkEntry.Available
+        Dim canSave = isActionAvailable("Assessment Mark Entry", gEnumAction.SaveAction)
+        Dim canDelete = isActionAvailable("Assessment Mark Entry", gEnumAction.DeleteAction)
+        m.Dispose()
+        gLoginUserPowerId = 1
+        Assert.True(shown) : Assert.False(otherShown) : Assert.True(canSave) : Assert.False(canDelete)
+    End Sub
+
+    <Fact>
+    Public Sub UserPower_RevokedMenuIsHiddenByHideMenu()
+        TestData.StartPatched()
+        Dim f = GrantMenu()
+        PickLevel(f, eUserLevel.uMenu)
+        Node(f.tvAllowStructure, "Assessment Mark Entry").Checked = True
+        f.btnDelete.PerformClick()
+        f.Close()
+
+        gLoginUserPowerId = 2
+        Dim m = MenuAfterHideMenu()
+        Dim shown = m.mnuTrialMarkEntry.Available
+        m.Dispose()
+        gLoginUserPowerId = 1
+        Assert.False(shown)
+        Assert.Equal(0, CInt(getDataTable("SELECT COUNT(*) FROM UserOption WHERE UserPowerID=2", conReg, Nothing).Rows(0)(0)))
     End Sub
 End Class
