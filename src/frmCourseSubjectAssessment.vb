@@ -201,14 +201,14 @@ Public Class frmCourseSubjectAssessment
     ' -99999 and enabled, and isValidSave reports that no part is set.
     If cboPart.Items.Count > 1 Then
       If cboPart.FindString(gcnstPart1) Then
-        cboPart.SelectedValue = gcnstPart1Id
+        cboPart.SelectedValue = CInt(gcnstPart1Id)
         uEnableControls(False, cboPart)
       Else
-        cboPart.SelectedValue = -99999L
+        cboPart.SelectedValue = -99999
         uEnableControls(False, cboPart)
       End If
     Else
-      cboPart.SelectedValue = -99999L
+      cboPart.SelectedValue = -99999
       uEnableControls(True, cboPart)
     End If
   End Sub

@@ -1116,12 +1116,12 @@ Public Class frmCourseSubjectTrial
             ' Part 1 is found by text, with FindString (prefix match). If it is not listed, the
             ' part combo goes back to -99999.
             If cboPart.FindString(gcnstPart1) <> -1 Then
-                cboPart.SelectedValue = gcnstPart1Id
+                cboPart.SelectedValue = CInt(gcnstPart1Id)
             Else
-                cboPart.SelectedValue = -99999L
+                cboPart.SelectedValue = -99999
             End If
         Else
-            cboPart.SelectedValue = -99999L
+            cboPart.SelectedValue = -99999
             uEnableControls(True, cboPart)
         End If
     End Sub

@@ -160,7 +160,7 @@ Public Class frmSetAssessmentTypeOrder
         End If
         If cboPart.Items.Count > 1 Then
             If cboPart.FindString(gcnstPart1) Then
-                cboPart.SelectedValue = gcnstPart1Id
+                cboPart.SelectedValue = CInt(gcnstPart1Id)
                 uEnableControls(False, cboPart)
             Else
                 cboPart.SelectedValue = -99999

@@ -8,12 +8,12 @@ Imports Xunit
 ''' </summary>
 Public Class CourseSettingsTests
 
-    Private Shared Sub AddCourse()
+    Friend Shared Sub AddCourse()
         Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (1, 'Primary', 1)")
         Exec("INSERT INTO Courses (CourseID, Description, ConfirmCourse, CourseOrder, SectionID) VALUES (1, 'I', 'I', 1, 1)")
     End Sub
 
-    Private Shared Sub PickValue(ByVal cbo As ComboBox, ByVal id As Long)
+    Friend Shared Sub PickValue(ByVal cbo As ComboBox, ByVal id As Long)
         cbo.Select()
         For i As Integer = 0 To cbo.Items.Count - 1
             If TypeOf cbo.Items(i) Is DataRowView AndAlso CLng(CType(cbo.Items(i), DataRowView)(0)) = id Then
@@ -39,5 +39,87 @@ Public Class CourseSettingsTests
         f.Close()
         Assert.Equal(1, MastersTests.Count("SELECT COUNT(*) FROM USACoursePart WHERE CourseId=1 AND PartId=" & gcnstPart2Id & " AND EntryMethod='M'"))
         Assert.Contains(TestData.Messages, Function(m) m IsNot Nothing AndAlso m.Contains("Course Part already exists"))
+    End Sub
+
+    ' Ids of the course settings chain the tests add with SQL (above 100: ids up to 100 are predefined).
+    Friend Const CoursePartId As Integer = 801, SubjectId As Integer = 801, CourseSubjectId As Integer = 801
+    Friend Const AssessmentId As Integer = 801, CsaId As Integer = 801, TermId As Integer = 801, TrialId As Integer = 801, CstId As Integer = 801
+
+    ''' <summary>
+    ''' Course I of section Primary with its settings down to the given level: 1 part (Part-1, a
+    ''' grading scale), 2 a subject on it, 3 an assessment type on the subject, 4 an assessment of
+    ''' a term (max. mark 25). Subject, assessment type, term and assessment masters always exist.
+    ''' </summary>
+    Friend Shared Sub AddSettings(ByVal level As Integer)
+        AddCourse()
+        Exec("INSERT INTO USAGradeTypeMaster (GradeTypeId, GradeTypeName) VALUES (801, 'Test Scale')")
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (8011, 1, 'A', 801, 2, 0, 100)")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?, 'Test Subject', 'TST', 'N')", SubjectId)
+        Exec("INSERT INTO USAAssessmentMaster (AssessmentId, AssessmentName, AssessmentShort, AssessmentType) VALUES (?, 'Test Assessment', 'TA', 'I')", AssessmentId)
+        Exec("INSERT INTO USATermMaster (TermId, TermName, TermOrder) VALUES (?, 'Test Term', 9)", TermId)
+        Exec("INSERT INTO USATrialMaster (TrialId, TrialName, AssessmentId) VALUES (?, 'Unit Test 1', ?)", TrialId, AssessmentId)
+        If level >= 1 Then Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?, 1, ?, 801, 'M')", CoursePartId, CInt(gcnstPart1Id))
+        If level >= 2 Then Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?, ?, ?, 1, 'Y')", CourseSubjectId, CoursePartId, SubjectId)
+        If level >= 3 Then Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?, ?, ?, 100, 1, 'Y')", CsaId, CourseSubjectId, AssessmentId)
+        If level >= 4 Then Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?, ?, ?, ?, 1, 25)", CstId, CsaId, TermId, TrialId)
+    End Sub
+
+    Private Shared Function Saw(ByVal text As String) As Boolean
+        Return TestData.Messages.Any(Function(m) m IsNot Nothing AndAlso m.Contains(text))
+    End Function
+
+    Private Shared Function NoErrors() As String
+        Return String.Join(" | ", TestData.Messages)
+    End Function
+
+    <Fact>
+    Public Sub CourseSubject_LinksASubjectToTheCoursePartAndRefusesItTwice()
+        TestData.StartPatched()
+        AddSettings(1)
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubject)
+        For attempt As Integer = 1 To 2
+            PickValue(f.cboSection, 1)
+            PickValue(f.cboCourse, 1)
+            PickValue(f.cboPart, gcnstPart1Id)
+            PickValue(f.cboSubject, SubjectId)
+            f.btnSave.PerformClick()
+        Next
+        f.Close()
+        Assert.Equal(1, MastersTests.Count("SELECT COUNT(*) FROM USACourseSubject WHERE CoursePartId=801 AND SubjectId=801 AND ReportCardSubject='Y'"))
+        Assert.True(Saw("Subject already added to the Course"), NoErrors())
+    End Sub
+
+    <Fact>
+    Public Sub CourseSubjectAssessment_SetsAnAssessmentTypeWithItsWeightage()
+        TestData.StartPatched()
+        AddSettings(2)
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectAssessment)
+        PickValue(f.cboSection, 1)
+        PickValue(f.cboCourse, 1)
+        PickValue(f.cboPart, gcnstPart1Id)
+        PickValue(f.cboSubject, SubjectId)
+        PickValue(f.cboAssessment, AssessmentId)
+        f.txtWeightage.Text = "40" : f.txtOrder.Text = "2"
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = MastersTests.Count("SELECT COUNT(*) FROM USACourseSubjectAssessment WHERE CourseSubjectId=801 AND AssessmentId=801 AND Weightage=40"), NoErrors())
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement names a column of a nested join as SQLite does ('CourseSubjectId:1'); Jet names it CourseSubjectId (stubs/OleDb, see the masters2 report)")>
+    Public Sub CourseSubjectTrial_AddsAnAssessmentOfATermWithItsMaxMark()
+        TestData.StartPatched()
+        AddSettings(3)
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectTrial)
+        PickValue(f.cboSection, 1)
+        PickValue(f.cboCourse, 1)
+        PickValue(f.cboPart, gcnstPart1Id)
+        PickValue(f.cboSubject, SubjectId)
+        PickValue(f.cboAssessment, AssessmentId)
+        PickValue(f.cboTerm, TermId)
+        PickValue(f.cboTrial, TrialId)
+        f.txtMaxMark.Text = "25"
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = MastersTests.Count("SELECT COUNT(*) FROM USACourseSubjectTrial WHERE CourseSubjectAssessmentId=801 AND TermId=801 AND TrialId=801 AND MaxMark=25"), NoErrors())
     End Sub
 End Class
