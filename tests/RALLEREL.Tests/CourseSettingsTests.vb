@@ -122,4 +122,18 @@ Public Class CourseSettingsTests
         f.Close()
         Assert.True(1 = MastersTests.Count("SELECT COUNT(*) FROM USACourseSubjectTrial WHERE CourseSubjectAssessmentId=801 AND TermId=801 AND TrialId=801 AND MaxMark=25"), NoErrors())
     End Sub
+
+    <Fact>
+    Public Sub SetAssessmentTypeOrder_SavesTheOrderForTheCourse()
+        TestData.StartPatched()
+        AddSettings(3)
+        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmSetAssessmentTypeOrder)
+        PickValue(f.cboSection, 1)
+        PickValue(f.cboCourse, 1)
+        PickValue(f.cboAssessment, AssessmentId)
+        f.txtWeightage.Text = "60" : f.txtOrder.Text = "3"
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = MastersTests.Count("SELECT COUNT(*) FROM USACourseSubjectAssessment WHERE CourseSubjectAssessmentId=801 AND AssessmentOrder=3 AND Weightage=60"), NoErrors())
+    End Sub
 End Class
