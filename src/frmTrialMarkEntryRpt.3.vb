@@ -844,7 +844,7 @@ Partial Public Class frmTrialMarkEntryRpt
                         .Columns(i).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
                         .Columns(i).SortMode = DataGridViewColumnSortMode.NotSortable
                         .Columns(i).ReadOnly = True
-                        .Columns(i).Width = arrWidth(i)
+                        .Columns(i).Width = Math.Max(arrWidth(i), .Columns(i).MinimumWidth)
                     Next
                     dgvTrialMarkEntryRpt.Columns(1).ReadOnly = True
                     dgvTrialMarkEntryRpt.Columns(2).ReadOnly = True
@@ -868,7 +868,7 @@ Partial Public Class frmTrialMarkEntryRpt
                     ' The mode is set to DisableResizing before the height is assigned, because
                     ' auto-sized headers would override an assigned height.
                     dgvTrialMarkEntryRpt.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-                    dgvTrialMarkEntryRpt.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToFirstHeader)
+                    If dgvTrialMarkEntryRpt.Rows.Count > 0 Then dgvTrialMarkEntryRpt.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToFirstHeader)
                     dgvTrialMarkEntryRpt.ColumnHeadersHeight = 80
                     dgvTrialMarkEntryRpt.ColumnHeadersDefaultCellStyle.Alignment = DataGridViewContentAlignment.BottomCenter
 

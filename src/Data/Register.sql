@@ -2,56 +2,56 @@
 -- no part of the program creates. SQLite DDL with Jet type names as declared types.
 CREATE TABLE AcademicYear (
   AcademicYearID LONG NOT NULL PRIMARY KEY,
-  Description TEXT(50) NOT NULL,
+  Description TEXT(50) COLLATE NOCASE NOT NULL,
   StartDate DATETIME,
   EndDate DATETIME
 );
 CREATE TABLE School (
-  FirstName TEXT(255),
-  SecondName TEXT(255),
-  Place TEXT(255)
+  FirstName TEXT(255) COLLATE NOCASE,
+  SecondName TEXT(255) COLLATE NOCASE,
+  Place TEXT(255) COLLATE NOCASE
 );
 CREATE TABLE UserPower (
   UserPowerID LONG NOT NULL PRIMARY KEY,
-  Description TEXT(50) NOT NULL
+  Description TEXT(50) COLLATE NOCASE NOT NULL
 );
 CREATE TABLE Users (
   UserID LONG NOT NULL PRIMARY KEY,
-  Name TEXT(50) NOT NULL,
-  UPassword TEXT(50),
+  Name TEXT(50) COLLATE NOCASE NOT NULL,
+  UPassword TEXT(50) COLLATE NOCASE,
   UserPowerID LONG NOT NULL REFERENCES UserPower(UserPowerID),
   StDefault YESNO DEFAULT 0
 );
 CREATE TABLE Settings (
-  Menu TEXT(255) NOT NULL,
-  MenuValue TEXT(255)
+  Menu TEXT(255) COLLATE NOCASE NOT NULL,
+  MenuValue TEXT(255) COLLATE NOCASE
 );
 CREATE TABLE Params (
-  SKey TEXT(100) NOT NULL PRIMARY KEY,
-  SValue MEMO,
-  Description TEXT(255),
-  SAccess TEXT(1),
-  ForWhat TEXT(50)
+  SKey TEXT(100) COLLATE NOCASE NOT NULL PRIMARY KEY,
+  SValue MEMO TEXT COLLATE NOCASE,
+  Description TEXT(255) COLLATE NOCASE,
+  SAccess TEXT(1) COLLATE NOCASE,
+  ForWhat TEXT(50) COLLATE NOCASE
 );
 CREATE TABLE SystemSettings (
-  APPName TEXT(50) NOT NULL,
-  FormName TEXT(100) NOT NULL,
-  Settings TEXT(100) NOT NULL,
-  SValue MEMO,
+  APPName TEXT(50) COLLATE NOCASE NOT NULL,
+  FormName TEXT(100) COLLATE NOCASE NOT NULL,
+  Settings TEXT(100) COLLATE NOCASE NOT NULL,
+  SValue MEMO TEXT COLLATE NOCASE,
   PRIMARY KEY (APPName, FormName, Settings)
 );
 CREATE TABLE AppObjects (
   ObjectId LONG NOT NULL PRIMARY KEY,
-  ObjectCaption TEXT(255),
-  ObjectName TEXT(100),
+  ObjectCaption TEXT(255) COLLATE NOCASE,
+  ObjectName TEXT(100) COLLATE NOCASE,
   ObjectType SHORT NOT NULL,
-  AppName TEXT(50) NOT NULL,
+  AppName TEXT(50) COLLATE NOCASE NOT NULL,
   ParentId LONG,
   SortOrder LONG
 );
 CREATE TABLE UserAction (
   ActionId LONG NOT NULL PRIMARY KEY,
-  ActionName TEXT(50) NOT NULL
+  ActionName TEXT(50) COLLATE NOCASE NOT NULL
 );
 CREATE TABLE UserOption (
   UserPowerID LONG NOT NULL,
@@ -60,38 +60,38 @@ CREATE TABLE UserOption (
 );
 CREATE TABLE CustomSMSFormat (
   FormatId LONG NOT NULL PRIMARY KEY,
-  RptName TEXT(100),
-  FormatName TEXT(255)
+  RptName TEXT(100) COLLATE NOCASE,
+  FormatName TEXT(255) COLLATE NOCASE
 );
 CREATE TABLE CustomSMSFormatDet (
   FormatId LONG NOT NULL,
   ContentsId LONG NOT NULL,
-  Contents MEMO,
+  Contents MEMO TEXT COLLATE NOCASE,
   slOrder LONG,
-  UserAccess TEXT(1) DEFAULT 'N',
+  UserAccess TEXT(1) COLLATE NOCASE DEFAULT 'N',
   PRIMARY KEY (FormatId, ContentsId)
 );
 CREATE TABLE Registry (
-  VariableName TEXT(100) NOT NULL PRIMARY KEY,
-  Value MEMO,
-  Description TEXT(255),
-  UserType TEXT(1)
+  VariableName TEXT(100) COLLATE NOCASE NOT NULL PRIMARY KEY,
+  Value MEMO TEXT COLLATE NOCASE,
+  Description TEXT(255) COLLATE NOCASE,
+  UserType TEXT(1) COLLATE NOCASE
 );
 CREATE TABLE StudentRegister (
   AdmissionNo LONG NOT NULL PRIMARY KEY,
-  MotherName TEXT(100),
-  FatherName TEXT(100),
-  Caste TEXT(50),
-  Reservation TEXT(50),
+  MotherName TEXT(100) COLLATE NOCASE,
+  FatherName TEXT(100) COLLATE NOCASE,
+  Caste TEXT(50) COLLATE NOCASE,
+  Reservation TEXT(50) COLLATE NOCASE,
   DOB DATETIME,
   AdmissionDate DATETIME,
-  UID TEXT(50)
+  UID TEXT(50) COLLATE NOCASE
 );
 CREATE TABLE SMSPackUserDetails (
   SMSProviderId LONG NOT NULL PRIMARY KEY,
-  SMSLoginUserName TEXT(100),
-  SMSLoginPassword TEXT(100),
-  SenderID TEXT(50),
+  SMSLoginUserName TEXT(100) COLLATE NOCASE,
+  SMSLoginPassword TEXT(100) COLLATE NOCASE,
+  SenderID TEXT(50) COLLATE NOCASE,
   IsActive YESNO DEFAULT 0
 );
 -- The one-row table the combo fillers (mdlCombo) select their --SELECT--/All/Custom entries from.

@@ -3,48 +3,48 @@
 -- itself). SQLite DDL with Jet type names as declared types.
 CREATE TABLE Sections (
   SectionID LONG NOT NULL PRIMARY KEY,
-  Description TEXT(50) NOT NULL,
+  Description TEXT(50) COLLATE NOCASE NOT NULL,
   SlOrder LONG
 );
 CREATE TABLE Courses (
   CourseID LONG NOT NULL PRIMARY KEY,
-  Description TEXT(50) NOT NULL,
-  ConfirmCourse TEXT(50),
+  Description TEXT(50) COLLATE NOCASE NOT NULL,
+  ConfirmCourse TEXT(50) COLLATE NOCASE,
   CourseOrder LONG,
   SectionID LONG REFERENCES Sections(SectionID)
 );
 CREATE TABLE Divisions (
   DivisionID LONG NOT NULL PRIMARY KEY,
   CourseID LONG NOT NULL REFERENCES Courses(CourseID),
-  Description TEXT(50) NOT NULL,
+  Description TEXT(50) COLLATE NOCASE NOT NULL,
   SlOrder LONG,
-  ClassTeacher TEXT(100)
+  ClassTeacher TEXT(100) COLLATE NOCASE
 );
 CREATE TABLE Relations (
   RelationID LONG NOT NULL PRIMARY KEY,
-  Description TEXT(50) NOT NULL
+  Description TEXT(50) COLLATE NOCASE NOT NULL
 );
 CREATE TABLE Students (
   AdmissionNo LONG NOT NULL PRIMARY KEY,
-  AdmissionNoActual TEXT(50),
-  Name TEXT(100) NOT NULL,
+  AdmissionNoActual TEXT(50) COLLATE NOCASE,
+  Name TEXT(100) COLLATE NOCASE NOT NULL,
   ClassNo LONG,
   CourseID LONG REFERENCES Courses(CourseID),
   DivisionID LONG REFERENCES Divisions(DivisionID),
-  Gender TEXT(1),
-  GName TEXT(100),
+  Gender TEXT(1) COLLATE NOCASE,
+  GName TEXT(100) COLLATE NOCASE,
   GRelationID LONG REFERENCES Relations(RelationID),
-  GMobileno TEXT(50),
-  GEmail TEXT(100),
+  GMobileno TEXT(50) COLLATE NOCASE,
+  GEmail TEXT(100) COLLATE NOCASE,
   GAnnualIncome CURRENCY,
-  RegNo TEXT(50),
-  CBSERegNo TEXT(50),
+  RegNo TEXT(50) COLLATE NOCASE,
+  CBSERegNo TEXT(50) COLLATE NOCASE,
   TerminationStatus YESNO DEFAULT 0,
   IsInsertedESSOnline YESNO DEFAULT 0
 );
 CREATE TABLE Staffs (
   StaffID LONG NOT NULL PRIMARY KEY,
-  Name TEXT(100) NOT NULL,
+  Name TEXT(100) COLLATE NOCASE NOT NULL,
   TeachingStaff YESNO DEFAULT -1
 );
 CREATE TABLE StudentParentDetails (
@@ -64,19 +64,19 @@ CREATE TABLE StudentAttendanceDetails (
   AfterNoon YESNO DEFAULT 0
 );
 CREATE TABLE DosPrintSettings (
-  ComputerName TEXT(100) NOT NULL,
-  PrinterConnectedComputerName TEXT(100),
-  PrinterShareName TEXT(100)
+  ComputerName TEXT(100) COLLATE NOCASE NOT NULL,
+  PrinterConnectedComputerName TEXT(100) COLLATE NOCASE,
+  PrinterShareName TEXT(100) COLLATE NOCASE
 );
 CREATE TABLE SMSKeys (
   KeyID LONG NOT NULL PRIMARY KEY,
-  KeyName TEXT(100)
+  KeyName TEXT(100) COLLATE NOCASE
 );
 CREATE TABLE ProviderSMSUrlKeys (
   ProviderID LONG NOT NULL,
   KeyID LONG NOT NULL REFERENCES SMSKeys(KeyID),
-  KeyValue TEXT(255),
-  isActive TEXT(1)
+  KeyValue TEXT(255) COLLATE NOCASE,
+  isActive TEXT(1) COLLATE NOCASE
 );
 CREATE TABLE USAUploadMarkEntryeSSOnline (
   Id LONG NOT NULL PRIMARY KEY,
@@ -86,8 +86,8 @@ CREATE TABLE USAUploadMarkEntryeSSOnline (
   TrialId LONG,
   DivisionId LONG REFERENCES Divisions(DivisionID),
   StaffId LONG REFERENCES Staffs(StaffID),
-  UploadStatus TEXT(20),
-  DownloadStatus TEXT(1)
+  UploadStatus TEXT(20) COLLATE NOCASE,
+  DownloadStatus TEXT(1) COLLATE NOCASE
 );
 CREATE TABLE USAUploadReportCardeSSOnline (
   Id LONG NOT NULL PRIMARY KEY,
@@ -99,10 +99,10 @@ CREATE TABLE USAUploadReportCardeSSOnline (
 );
 CREATE TABLE SMSPackUserDetails (
   SMSProviderId LONG NOT NULL PRIMARY KEY,
-  SMSLoginUserName TEXT(100),
-  SMSLoginPassword TEXT(100),
-  SenderID TEXT(50),
-  IsActive TEXT(1)
+  SMSLoginUserName TEXT(100) COLLATE NOCASE,
+  SMSLoginPassword TEXT(100) COLLATE NOCASE,
+  SenderID TEXT(50) COLLATE NOCASE,
+  IsActive TEXT(1) COLLATE NOCASE
 );
 -- The one-row table the combo fillers (mdlCombo) select their --SELECT--/All/Custom entries from.
 CREATE TABLE Alls (

@@ -117,11 +117,14 @@ Namespace Global.System.Data.OleDb
         End Function
     End Class
 
+    ' With a text on either side, Jet's IIf gives text: IIf(IsNull(Mark), "", Mark) reads "18".
     <SqliteFunction(Name:="JIIF", Arguments:=3, FuncType:=FunctionType.Scalar)>
     Friend Class JetIIf
         Inherits SqliteFunction
         Public Overrides Function Invoke(args() As Object) As Object
-            Return If(JetFunctions.Truth(args(0)), args(1), args(2))
+            Dim v = If(JetFunctions.Truth(args(0)), args(1), args(2))
+            If Not JetFunctions.IsNull(v) AndAlso (TypeOf args(1) Is String OrElse TypeOf args(2) Is String) Then Return JetFunctions.Text(v)
+            Return v
         End Function
     End Class
 

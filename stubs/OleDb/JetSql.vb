@@ -11,6 +11,8 @@ Namespace Global.System.Data.OleDb
         Friend Sql As String
         Friend ParameterCount As Integer
         Friend Trims As New List(Of Boolean)
+        ' Result columns that Jet returns as Decimal (SUM/AVG/MIN/MAX of a CURRENCY or DECIMAL column).
+        Friend Decimals As New HashSet(Of Integer)
 
         Friend Function TrimParameter(n As Integer) As Boolean
             Return n < Trims.Count AndAlso Trims(n)
@@ -86,10 +88,18 @@ Namespace Global.System.Data.OleDb
                 result.Add(Render(toks))
                 Return result
             End If
+            OtherFiles(toks, cn)
             Expressions(toks)
             If toks(0).Is_("DELETE") Then toks = Delete(toks)
             If toks(0).Is_("UPDATE") Then toks = Update(toks)
+            Dim decimals As New HashSet(Of Integer)
+            If toks(0).Is_("SELECT") OrElse toks(0).Kind = K.LP Then
+                For p = toks.Count - 1 To 0 Step -1
+                    If toks(p).Is_("SELECT") Then NameColumns(toks, p, cn, If(p = 0, decimals, Nothing))
+                Next
+            End If
             result.Add(Render(toks, values))
+            result(0).Decimals = decimals
             Return result
         End Function
 
@@ -429,6 +439,266 @@ Namespace Global.System.Data.OleDb
             Return r
         End Function
 
+        ' ---- other files, result names ----
+
+        ' [<path>.mdb;pwd=...].Table reads a table of another file: the file is attached to the
+        ' connection (once) and the reference names it there. The password is not needed.
+        Private Shared Sub OtherFiles(toks As List(Of Tok), cn As SqliteConnection)
+            For i = 0 To toks.Count - 2
+                If toks(i).Kind <> K.Name OrElse toks(i + 1).Text <> "." Then Continue For
+                Dim source = Unquote(toks(i).Text).Split(";"c)(0).Trim()
+                If Not (source.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase) OrElse source.EndsWith(".accdb", StringComparison.OrdinalIgnoreCase)) Then Continue For
+                Dim file = OleDbConnection.MapPath(source)
+                If file Is Nothing Then Throw New OleDbException("Could not find file '" & source & "'.")
+                file = IO.Path.GetFullPath(file)
+                Dim attached As String = Nothing
+                Dim count = 0
+                Using c = cn.CreateCommand()
+                    c.CommandText = "PRAGMA database_list"
+                    Using r = c.ExecuteReader()
+                        While r.Read()
+                            count += 1
+                            If String.Equals(Convert.ToString(r("file")), file, StringComparison.Ordinal) Then attached = CStr(r("name"))
+                        End While
+                    End Using
+                End Using
+                If attached Is Nothing Then
+                    attached = "jetfile" & count
+                    Using c = cn.CreateCommand()
+                        c.CommandText = "ATTACH DATABASE @f AS " & attached
+                        c.Parameters.Add(New SqliteParameter("@f", file))
+                        c.ExecuteNonQuery()
+                    End Using
+                End If
+                toks(i) = New Tok(K.Name, "[" & attached & "]")
+            Next
+        End Sub
+
+        Private Shared ReadOnly NotAlias As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
+            "ON", "INNER", "LEFT", "RIGHT", "OUTER", "JOIN", "CROSS", "FULL", "WHERE", "GROUP", "ORDER", "HAVING", "UNION", "LIMIT"}
+
+        ' The end of a SELECT's FROM clause at its own level.
+        Private Shared Function ClauseEnd(t As Tok) As Boolean
+            Return t.Kind = K.Word AndAlso (t.Is_("WHERE") OrElse t.Is_("GROUP") OrElse t.Is_("ORDER") OrElse t.Is_("HAVING") OrElse t.Is_("UNION") OrElse t.Text.StartsWith("LIMIT ", StringComparison.OrdinalIgnoreCase))
+        End Function
+
+        ' The names (tables or aliases) of the row sources in the FROM clause toks(f+1 .. e-1).
+        Private Shared Function Sources(toks As List(Of Tok), f As Integer, e As Integer) As List(Of Tok)
+            Dim list As New List(Of Tok)
+            Dim expect = True
+            Dim i = f + 1
+            While i < e
+                Dim t = toks(i)
+                If t.Kind = K.LP AndAlso (Not expect OrElse (i + 1 < e AndAlso toks(i + 1).Is_("SELECT"))) Then
+                    ' a condition in parentheses, or a subquery and its alias
+                    i = Match(toks, i, 1) + 1
+                    If expect Then
+                        If i < e AndAlso toks(i).Is_("AS") Then i += 1
+                        If i < e AndAlso (toks(i).Kind = K.Name OrElse toks(i).Kind = K.Word AndAlso Not NotAlias.Contains(toks(i).Text)) Then list.Add(toks(i)) : i += 1
+                        expect = False
+                    End If
+                    Continue While
+                End If
+                If expect AndAlso (t.Kind = K.Word OrElse t.Kind = K.Name) Then
+                    Dim name = t
+                    i += 1
+                    While i + 1 < e AndAlso toks(i).Text = "."
+                        name = toks(i + 1)
+                        i += 2
+                    End While
+                    If i < e AndAlso toks(i).Is_("AS") Then i += 1
+                    If i < e AndAlso (toks(i).Kind = K.Name OrElse toks(i).Kind = K.Word AndAlso Not NotAlias.Contains(toks(i).Text)) Then
+                        name = toks(i)
+                        i += 1
+                    End If
+                    list.Add(name)
+                    expect = False
+                    Continue While
+                End If
+                If t.Is_("JOIN") OrElse t.Kind = K.Comma Then expect = True
+                i += 1
+            End While
+            Return list
+        End Function
+
+        ' The result of "SELECT <what> FROM <toks f+1 .. e-1>" without its rows: its column names
+        ' and declared types; Nothing where SQLite refuses it.
+        Private Shared Function Probe(toks As List(Of Tok), what As List(Of Tok), f As Integer, e As Integer, cn As SqliteConnection) As List(Of String())
+            Dim q = Words("SELECT")
+            q.AddRange(what)
+            q.AddRange(toks.GetRange(f, e - f))
+            q.Add(New Tok(K.Word, "LIMIT 0"))
+            Dim st = Render(q)
+            Try
+                Using c = cn.CreateCommand()
+                    c.CommandText = st.Sql
+                    For n = 1 To st.ParameterCount
+                        c.Parameters.Add(New SqliteParameter("@p" & n, DBNull.Value))
+                    Next
+                    Using r = c.ExecuteReader()
+                        Dim list As New List(Of String())
+                        For n = 0 To r.FieldCount - 1
+                            Dim dt = ""
+                            Try
+                                dt = r.GetDataTypeName(n)
+                            Catch
+                            End Try
+                            list.Add(New String() {r.GetName(n), dt})
+                        Next
+                        Return list
+                    End Using
+                End Using
+            Catch ex As SqliteException
+                Return Nothing
+            End Try
+        End Function
+
+        ' Jet names two result columns of the same name "<source>.<column>" (Q1.TrialId and
+        ' Q2.TrialId) where SQLite repeats the name (or, in a subquery, makes it "TrialId:1"); an
+        ' alias given with AS stays. The SELECT at p gets those names as aliases, its "*" items
+        ' spelled out where needed. With decimals, the top SELECT's aggregates of a CURRENCY or
+        ' DECIMAL column are noted, as Jet returns them as Decimal.
+        Private Shared Sub NameColumns(toks As List(Of Tok), p As Integer, cn As SqliteConnection, decimals As HashSet(Of Integer))
+            Dim f = -1, e = toks.Count, depth = 0
+            For i = p + 1 To toks.Count - 1
+                If toks(i).Kind = K.LP Then depth += 1
+                If toks(i).Kind = K.RP Then depth -= 1
+                If depth < 0 OrElse (depth = 0 AndAlso (f >= 0 OrElse toks(i).Is_("UNION")) AndAlso ClauseEnd(toks(i))) Then
+                    e = i
+                    Exit For
+                End If
+                If depth = 0 AndAlso f < 0 AndAlso toks(i).Is_("FROM") Then f = i
+            Next
+            If f < 0 Then Return
+            ' the items of the select list
+            Dim starts As New List(Of Integer), ends As New List(Of Integer)
+            Dim s = p + 1
+            While s < f AndAlso (toks(s).Is_("DISTINCT") OrElse toks(s).Is_("ALL"))
+                s += 1
+            End While
+            depth = 0
+            starts.Add(s)
+            For i = s To f - 1
+                If toks(i).Kind = K.LP Then depth += 1
+                If toks(i).Kind = K.RP Then depth -= 1
+                If depth = 0 AndAlso toks(i).Kind = K.Comma Then
+                    ends.Add(i - 1)
+                    starts.Add(i + 1)
+                End If
+            Next
+            ends.Add(f - 1)
+            Dim n = starts.Count
+            Dim kinds(n - 1) As Integer   ' 0 expression, 1 alias, 2 source.column, 3 source.*, 4 *, 5 column
+            Dim names(n - 1) As String
+            Dim srcs(n - 1) As Tok
+            Dim stars = False
+            For m = 0 To n - 1
+                Dim a = starts(m), b = ends(m), c = b - a + 1
+                If c >= 2 AndAlso toks(b - 1).Is_("AS") Then
+                    kinds(m) = 1 : names(m) = Unquote(toks(b).Text)
+                ElseIf c = 1 AndAlso toks(a).Text = "*" Then
+                    kinds(m) = 4 : stars = True
+                ElseIf c = 3 AndAlso toks(a + 1).Text = "." AndAlso toks(b).Text = "*" Then
+                    kinds(m) = 3 : srcs(m) = toks(a) : stars = True
+                ElseIf c = 3 AndAlso toks(a + 1).Text = "." AndAlso (toks(b).Kind = K.Word OrElse toks(b).Kind = K.Name) Then
+                    kinds(m) = 2 : srcs(m) = toks(a) : names(m) = Unquote(toks(b).Text)
+                ElseIf c = 1 AndAlso (toks(a).Kind = K.Word OrElse toks(a).Kind = K.Name) Then
+                    kinds(m) = 5 : names(m) = Unquote(toks(a).Text)
+                End If
+            Next
+            Dim sourceList As List(Of Tok) = Nothing
+            If Array.IndexOf(kinds, 4) >= 0 Then sourceList = Sources(toks, f, e)
+            ' Each item's result columns: (source or Nothing, name, renamed name or Nothing).
+            Dim cols(n - 1) As List(Of Object())
+            Dim counts As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
+            Dim known = True
+            Dim probeStars = stars AndAlso (n > 1 OrElse (kinds(0) = 4 AndAlso sourceList.Count > 1))
+            For m = 0 To n - 1
+                cols(m) = New List(Of Object())
+                Dim from As List(Of Tok) = Nothing
+                If kinds(m) = 3 Then
+                    from = New List(Of Tok) From {srcs(m)}
+                ElseIf kinds(m) = 4 Then
+                    from = sourceList
+                End If
+                If from IsNot Nothing Then
+                    If Not probeStars Then
+                        known = False
+                        Continue For
+                    End If
+                    For Each src In from
+                        Dim found = Probe(toks, New List(Of Tok) From {New Tok(src.Kind, src.Text), New Tok(K.Op, "."), New Tok(K.Op, "*")}, f, e, cn)
+                        If found Is Nothing Then Return
+                        For Each col In found
+                            Dim plain = Regex.Replace(col(0), ":\d+$", "")
+                            cols(m).Add(New Object() {src, plain, If(plain = col(0), Nothing, plain)})
+                        Next
+                    Next
+                ElseIf names(m) IsNot Nothing Then
+                    cols(m).Add(New Object() {If(kinds(m) = 2, srcs(m), Nothing), names(m), Nothing})
+                Else
+                    cols(m).Add(New Object() {Nothing, Nothing, Nothing})
+                End If
+                For Each col In cols(m)
+                    If col(1) Is Nothing Then Continue For
+                    Dim name = CStr(col(1))
+                    counts(name) = If(counts.ContainsKey(name), counts(name), 0) + 1
+                Next
+            Next
+            ' SQLite names a column read through a join in parentheses after the inner result
+            ' ("AssessmentId:1" where two of its tables have AssessmentId); Jet names it "AssessmentId".
+            Dim grouped = False
+            For i = f + 1 To e - 2
+                If toks(i).Kind = K.LP AndAlso (toks(i - 1).Is_("FROM") OrElse toks(i - 1).Is_("JOIN") OrElse toks(i - 1).Kind = K.LP) AndAlso Not toks(i + 1).Is_("SELECT") Then grouped = True
+            Next
+            Dim renamed = False
+            For m = 0 To n - 1
+                If kinds(m) < 2 Then Continue For
+                For Each col In cols(m)
+                    If kinds(m) < 5 AndAlso counts(CStr(col(1))) > 1 Then
+                        col(2) = Unquote(CType(col(0), Tok).Text) & "." & CStr(col(1))
+                    ElseIf grouped AndAlso (kinds(m) = 2 OrElse kinds(m) = 5) Then
+                        col(2) = col(1)
+                    End If
+                    If col(2) IsNot Nothing Then renamed = True
+                Next
+            Next
+            If decimals IsNot Nothing AndAlso known Then
+                Dim index = 0
+                For m = 0 To n - 1
+                    Dim a = starts(m)
+                    If kinds(m) <= 1 AndAlso ends(m) - a >= 3 AndAlso toks(a).Kind = K.Word AndAlso toks(a + 1).Kind = K.LP AndAlso Match(toks, a + 1, 1) = If(kinds(m) = 1, ends(m) - 2, ends(m)) AndAlso
+                       (toks(a).Is_("SUM") OrElse toks(a).Is_("AVG") OrElse toks(a).Is_("MIN") OrElse toks(a).Is_("MAX")) Then
+                        Dim arg = toks.GetRange(a + 2, Match(toks, a + 1, 1) - a - 2)
+                        If arg.TrueForAll(Function(t) t.Kind = K.Word OrElse t.Kind = K.Name OrElse t.Text = ".") Then
+                            Dim found = Probe(toks, arg, f, e, cn)
+                            If found IsNot Nothing AndAlso TypeOfDeclared(found(0)(1)) Is GetType(Decimal) Then decimals.Add(index)
+                        End If
+                    End If
+                    index += cols(m).Count
+                Next
+            End If
+            If Not renamed Then Return
+            For m = n - 1 To 0 Step -1
+                If kinds(m) < 2 OrElse Not cols(m).Exists(Function(col) col(2) IsNot Nothing) Then Continue For
+                If kinds(m) = 2 OrElse kinds(m) = 5 Then
+                    toks.InsertRange(ends(m) + 1, {New Tok(K.Word, "AS"), New Tok(K.Name, "[" & CStr(cols(m)(0)(2)) & "]")})
+                    Continue For
+                End If
+                Dim list As New List(Of Tok)
+                For Each col In cols(m)
+                    If list.Count > 0 Then list.Add(New Tok(K.Comma, ","))
+                    Dim src = CType(col(0), Tok)
+                    list.Add(New Tok(src.Kind, src.Text))
+                    list.Add(New Tok(K.Op, "."))
+                    list.Add(New Tok(K.Name, "[" & CStr(col(1)) & "]"))
+                    If col(2) IsNot Nothing Then list.AddRange({New Tok(K.Word, "AS"), New Tok(K.Name, "[" & CStr(col(2)) & "]")})
+                Next
+                toks.RemoveRange(starts(m), ends(m) - starts(m) + 1)
+                toks.InsertRange(starts(m), list)
+            Next
+        End Sub
+
         ' ---- DDL ----
 
         Private Shared Function CreateTable(toks As List(Of Tok)) As List(Of Tok)
@@ -476,6 +746,9 @@ Namespace Global.System.Data.OleDb
                 Return i
             End If
             r.Add(t)
+            ' MEMO keeps its text as written ("0123"): SQLite reads a type name without TEXT, CHAR
+            ' or CLOB as a number's.
+            If TypeOfDeclared(name) Is GetType(String) AndAlso Not (name.Contains("TEXT") OrElse name.Contains("CHAR") OrElse name.Contains("CLOB")) Then r.Add(New Tok(K.Word, "TEXT"))
             i += 1
             If i < toks.Count AndAlso toks(i).Kind = K.LP Then
                 Dim e = Match(toks, i, 1)
@@ -591,6 +864,7 @@ Namespace Global.System.Data.OleDb
                             defs.Add(q & " " & Render(def).Sql)
                         Else
                             Dim d = q & " " & CStr(r("type"))
+                            If TypeOfDeclared(CStr(r("type"))) Is GetType(String) Then d &= " COLLATE NOCASE"
                             If Convert.ToInt64(r("notnull")) <> 0 Then d &= " NOT NULL"
                             If Not TypeOf r("dflt_value") Is DBNull Then d &= " DEFAULT " & CStr(r("dflt_value"))
                             defs.Add(d)

@@ -15,6 +15,7 @@ Namespace Global.System.Data.OleDb
         Private _transaction As OleDbTransaction
         Private ReadOnly _parameters As New OleDbParameterCollection
         Private _commandText As String = ""
+        Private _statement As JetStatement
 
         Public Sub New()
         End Sub
@@ -138,11 +139,11 @@ Namespace Global.System.Data.OleDb
             Dim reader As OleDbDataReader = Nothing
             Run(Function(c)
                     Using r = c.ExecuteReader()
-                        reader = New OleDbDataReader(r)
+                        reader = New OleDbDataReader(r, _statement)
                     End Using
                     Return Nothing
                 End Function)
-            If reader Is Nothing Then reader = New OleDbDataReader(Nothing)
+            If reader Is Nothing Then reader = New OleDbDataReader(Nothing, Nothing)
             If (behavior And CommandBehavior.CloseConnection) <> 0 Then reader.CloseConnection = _connection
             Return reader
         End Function
@@ -174,6 +175,7 @@ Namespace Global.System.Data.OleDb
                             c.Parameters.Add(New SqliteParameter("@p" & (n + 1), JetSql.ToStorage(v, statements(i).TrimParameter(n))))
                         Next
                         If i = statements.Count - 1 Then
+                            _statement = statements(i)
                             work(c)
                         Else
                             c.ExecuteNonQuery()
@@ -360,7 +362,7 @@ Namespace Global.System.Data.OleDb
         Private ReadOnly _affected As Integer = -1
         Friend CloseConnection As OleDbConnection
 
-        Friend Sub New(r As SqliteDataReader)
+        Friend Sub New(r As SqliteDataReader, st As JetStatement)
             If r Is Nothing Then Return
             _affected = r.RecordsAffected
             If r.FieldCount = 0 Then Return
@@ -391,6 +393,7 @@ Namespace Global.System.Data.OleDb
             End While
             For i = 0 To _names.Count - 1
                 Dim t = JetSql.TypeOfDeclared(declared(i))
+                If t Is Nothing AndAlso st IsNot Nothing AndAlso st.Decimals.Contains(i) Then t = GetType(Decimal)
                 If t Is Nothing Then t = JetSql.InferType(raw, i)
                 _types.Add(t)
             Next

@@ -51,7 +51,7 @@ Public Class ReportsTests
         Return CType(rv.LocalReport.DataSources(index).Value, DataTable)
     End Function
 
-    <Fact(Skip:="Open: the Jet replacement does not yet name duplicate columns of a join Table.Column as Jet does")>
+    <Fact>
     Public Sub AssessmentMarkEntryReport_ShowsTheEnteredMarks()
         StartWithMarks()
         Dim frm = Open(New frmTrialMarkEntryRpt)
@@ -66,7 +66,7 @@ Public Class ReportsTests
         frm.btnView.PerformClick()
         Dim names = frm.dgvTrialMarkEntryRpt.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(4).Value)).ToList()
         Assert.Equal({"Anu", "Biju"}, names.Take(2))
-        Assert.Contains(frm.dgvTrialMarkEntryRpt.Rows(1).Cells.Cast(Of DataGridViewCell), Function(c) CStr(c.Value) = "20.5")
+        Assert.Contains(frm.dgvTrialMarkEntryRpt.Rows(1).Cells.Cast(Of DataGridViewCell), Function(c) Convert.ToString(c.Value) = "20.5")
         frm.Close()
     End Sub
 
