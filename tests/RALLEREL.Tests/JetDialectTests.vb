@@ -119,4 +119,49 @@ Public Class JetDialectTests
         Dim ex = Assert.ThrowsAny(Of Exception)(Sub() getDataTable("SELECT 1 FROM NoSuchTable WHERE 1=2", conSchool))
         Assert.Equal("System.Data.OleDb.OleDbException", ex.GetType().FullName)
     End Sub
+
+    <Fact>
+    Public Sub PatchRunsAgainOverItsOwnTablesAndIndexes()
+        ' StartPatched ran the patch once; mnuPatch's second run meets every table, column and index it makes.
+        StartPatched()
+        Dim menu = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        menu.Show()
+        menu.mnuPatch.PerformClick()
+        Dim patch = Application.OpenForms.OfType(Of frmPatch).Single()
+        patch.btnPatch.PerformClick()
+        Assert.Equal({"Patch execution completed Successfully"}, Messages)
+        Assert.Equal(3, getDataTable("SELECT PartId FROM USAPartMaster", conSchool, Nothing).Rows.Count)
+        menu.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ReportCardReadsStudentRegisterOfRegisterMdb()
+        ' frmTermReportCard reads StudentRegister of Register.mdb from the year's database as Jet
+        ' does: [<path>Register.mdb;pwd=...].studentRegister.
+        Exec("INSERT INTO Courses (CourseID, Description) VALUES (?,?)", 1, "X")
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description) VALUES (?,?,?)", 1, 1, "A")
+        Exec("INSERT INTO Relations (RelationID, Description) VALUES (?,?)", 1, "Father")
+        Exec("INSERT INTO Students (AdmissionNo, Name, CourseID, DivisionID, GRelationID) VALUES (?,?,?,?,?)", 5, "Ann", 1, 1, 1)
+        saveRecords("StudentRegister", New Hashtable From {{"AdmissionNo", 5}, {"MotherName", "'Mary'"}, {"FatherName", "'Joe'"}, {"DOB", sqlDate(New Date(2010, 3, 5))}}, "", conReg)
+        Dim f As New frmTermReportCard
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(frmTermReportCard).GetField("dbStudentstr", flags).SetValue(f, "[" & gDataPath & "Register.mdb;pwd=x].studentRegister")
+        GetType(frmTermReportCard).GetField("strSelCont", flags).SetValue(f, "5")
+        GetType(frmTermReportCard).GetMethod("getStudentDetails", flags).Invoke(f, Nothing)
+        Dim row = CType(GetType(frmTermReportCard).GetField("dtStudentPersonalDetails", flags).GetValue(f), DataTable).Rows(0)
+        Assert.Equal({"Ann", "Mary", "Joe"}, {row("Name"), row("MotherName"), row("FatherName")})
+        Assert.Equal(New Date(2010, 3, 5), row("DOB"))
+    End Sub
+
+    <Fact>
+    Public Sub TextWithoutCaseMemoAsWrittenCurrencySumsAsDecimal()
+        AddStudent(1, "anu", "X", "False")
+        AddStudent(2, "Anu", "x", "False")
+        Assert.Equal(1, getDataTable("SELECT Name FROM Students GROUP BY Name", conSchool).Rows.Count)
+        Assert.Equal(4, getDataTable("SELECT S.Name FROM Students S INNER JOIN Students T ON S.Name = T.Name WHERE T.Name IN ('ANU') AND S.GName LIKE 'x'", conSchool).Rows.Count)
+        parameterNewEntry("JETMEMO", "0123", "dialect test", "U", "RALLEREL", conReg)
+        Assert.Equal("0123", getParams("JETMEMO", conReg))
+        Exec("INSERT INTO StudentParentDetails (AdmissionNo, FatherIncome) VALUES (?,?)", 1, 1000.25D)
+        Assert.Equal(1000.25D, getDataTable("SELECT SUM(FatherIncome) AS Total FROM StudentParentDetails", conSchool).Rows(0)("Total"))
+    End Sub
 End Class
