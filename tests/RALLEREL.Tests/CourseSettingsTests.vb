@@ -105,7 +105,7 @@ Public Class CourseSettingsTests
         Assert.True(1 = MastersTests.Count("SELECT COUNT(*) FROM USACourseSubjectAssessment WHERE CourseSubjectId=801 AND AssessmentId=801 AND Weightage=40"), NoErrors())
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement names a column of a nested join as SQLite does ('CourseSubjectId:1'); Jet names it CourseSubjectId (stubs/OleDb, see the masters2 report)")>
+    <Fact>
     Public Sub CourseSubjectTrial_AddsAnAssessmentOfATermWithItsMaxMark()
         TestData.StartPatched()
         AddSettings(3)

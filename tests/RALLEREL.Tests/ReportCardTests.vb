@@ -62,7 +62,7 @@ Public Class ReportCardTests
         f.Close()
     End Sub
 
-    <Fact(Skip:="Open: needs the Jet replacement to read the cross-database reference [<path>Register.mdb;pwd=...].studentRegister (being added to stubs/OleDb) and to name a column of a parenthesized join as Jet does (SubjectId, not SQLite's SubjectId:1)")>
+    <Fact>
     Public Sub Advanced_Export_SavesEachStudentsCardWithMarksTotalsAndGrade()
         Dim f = OpenWithClass(True)
         CardClass.Choose(f, f.cboAttendanceTerm, gcnstTerm1Id)
@@ -86,7 +86,7 @@ Public Class ReportCardTests
         Assert.Equal(2, card.Where(Function(c) c = "Result :    Needs Improvement").Count)
     End Sub
 
-    <Fact(Skip:="Open: needs the Jet replacement to read the cross-database reference [<path>Register.mdb;pwd=...].studentRegister (being added to stubs/OleDb); the student details are read before the marks")>
+    <Fact>
     Public Sub Advanced_ClassWithoutConvertedMarks_SaysMarkEntryNotGenerated()
         Dim f = OpenWithClass(False)
         f.btnSelStudents.PerformClick()

@@ -66,7 +66,7 @@ Public Class ReportCards3Tests
         ExportWithoutCourseSaysSelectCourse(f, f.btnExport)
     End Sub
 
-    <Fact(Skip:="Open: needs the Jet replacement to read the cross-database reference [<path>Register.mdb;pwd=...].studentRegister (being added to stubs/OleDb)")>
+    <Fact>
     Public Sub FinalReportCard_Export_SavesEachStudentsCardWithTheConvertedMarks()
         StartPatched()
         CardClass.Make(True)
@@ -78,7 +78,7 @@ Public Class ReportCards3Tests
         Assert.Contains("Attendance : 45/50  (90%)", card)
     End Sub
 
-    <Fact(Skip:="Open: needs the Jet replacement to read the cross-database reference [<path>Register.mdb;pwd=...].studentRegister (being added to stubs/OleDb)")>
+    <Fact>
     Public Sub FinalReportCardWelbetra_Export_SavesEachStudentsCardWithTheConvertedMarks()
         StartPatched()
         CardClass.Make(True)
@@ -89,7 +89,7 @@ Public Class ReportCards3Tests
         Assert.Equal({"Test Subject", "60", "60", "75", "A", "Maths", "36", "36", "45", "B"}, card.SkipWhile(Function(c) c <> "Test Subject").Take(10).ToArray())
     End Sub
 
-    <Fact(Skip:="Open: needs the Jet replacement to read the cross-database reference [<path>Register.mdb;pwd=...].studentRegister (being added to stubs/OleDb)")>
+    <Fact>
     Public Sub CBSEExactReportCard_Export_SavesEachStudentsCardWithTheConvertedMarks()
         StartPatched()
         CardClass.Make(True)

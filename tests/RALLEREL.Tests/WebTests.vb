@@ -148,7 +148,7 @@ Public Class WebTests
         Return frm
     End Function
 
-    <Fact(Skip:="Open: the Jet replacement names USACourseSubjectTrial.TrialId of generateJsonMrkSheet's nested join 'TrialId:1' (SQLite's name), Jet names it TrialId; passes with that fixed")>
+    <Fact>
     Public Sub UploadToWeb_SignsInToThePortalAndUploadsTheMarkSheet()
         Start()
         AddMarks()
