@@ -1,0 +1,162 @@
+Imports System.IO
+Imports RALLEREL
+Imports Xunit
+
+''' <summary>
+''' Input and answers the report card tests share (ReportCardsATests, ReportCards1Tests): course VI,
+''' division VI A, two students, Term-1 trial PT1, marks as mark entry saves them; the pickers
+''' (frmSelectPanel1) answered by ticking every row and the save dialog with a file of the run folder.
+''' </summary>
+Friend Class CardDialogs
+    Implements IDisposable
+
+    Private WithEvents dialogTimer As New Timer With {.Interval = 100}
+    ''' <summary>The file the save dialog answers with.</summary>
+    Public SaveAs As String
+
+    Public Sub New()
+        dialogTimer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        dialogTimer.Dispose()
+    End Sub
+
+    Private Sub dialogTimer_Tick(sender As Object, e As EventArgs) Handles dialogTimer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            Dim p = TryCast(f, frmSelectPanel1)
+            If p IsNot Nothing AndAlso p.Visible Then
+                p.chkSelectAll.Checked = True
+                p.btnOK.PerformClick()
+            ElseIf f.GetType().Name = "DialogForm" AndAlso f.Visible Then
+                ' The save dialog: the file name typed into its name box, then its Save button.
+                f.Controls.OfType(Of ComboBox)().First(Function(c) c.TabIndex = 1).Text = SaveAs
+                CType(f.AcceptButton, Button).PerformClick()
+            End If
+        Next
+    End Sub
+End Class
+
+Friend Module ReportCardsA
+    ''' <summary>
+    ''' Course VI (course settings from the patch's predefined rows) with division VI A, two
+    ''' students with their register rows, overall promotion, and Term-1 trial PT1 (max 50) set for
+    ''' English and Mathematics.
+    ''' </summary>
+    Friend Function MakeClass() As CardDialogs
+        TestData.StartBehindLicenceCheck()
+        Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (1, 'Middle', 1)")
+        Exec("INSERT INTO Courses (CourseID, Description, ConfirmCourse, CourseOrder, SectionID) VALUES (6, 'VI', ?, 6, 1)", gcnstCourseSix)
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder, ClassTeacher) VALUES (61, 6, 'VI A', 1, 'Asha')")
+        Exec("INSERT INTO Relations (RelationID, Description) VALUES (1, 'Father')")
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, Gender, GName, GRelationID) VALUES (1001, 'A1001', 'Anu', 1, 6, 61, 'F', 'Babu', 1)")
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, Gender, GName, GRelationID) VALUES (1002, 'A1002', 'Binu', 2, 6, 61, 'M', 'Chacko', 1)")
+        For Each admNo In {1001, 1002}
+            Dim cmd = conReg.CreateCommand()
+            cmd.CommandText = "INSERT INTO StudentRegister (AdmissionNo, MotherName, FatherName, DOB) VALUES (" & admNo & ", 'Mary', 'Babu', '2008-06-01 00:00:00')"
+            cmd.ExecuteNonQuery()
+        Next
+        Global.RALLEREL.My.MyProject.Forms.frmPatch.runPatch()
+        ' The cards join the students' register rows as Jet's [file;pwd=...].studentRegister; until the
+        ' Jet replacement attaches such a file itself, the test attaches Register.mdb under that name.
+        For Each pwd In {"YOUR_DB_PASSWORD", "<db-password>"}
+            Exec("ATTACH DATABASE ? AS [" & gDataPath & "Register.mdb;pwd=" & pwd & "]", Path.Combine(TestData.RunFolder, "RALLEREL", "DATA", "Register.mdb"))
+        Next
+        Exec("INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (1, 6, ?)", CInt(genumPromotionMethod.proMtOverAll))
+        ' PT1 (trial 105 of the Periodical Test) in Term-1 for English (course subject 101) and Mathematics (104).
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (901, 101, 1, 105, 1, 50)")
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (902, 116, 1, 105, 1, 50)")
+        Messages.Clear()
+        Return New CardDialogs
+    End Function
+
+    ''' <summary>Marks of one trial of one subject for division VI A, as mark entry saves them (mark, per cent, grade of the 8-point scale).</summary>
+    Friend Sub EnterMarks(ByVal entryId As Integer, ByVal courseSubjectTrialId As Integer, ByVal courseSubjectId As Integer, ByVal ParamArray marks() As Decimal)
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?, ?, ?, 1)", entryId, courseSubjectTrialId, courseSubjectId)
+        Exec("INSERT INTO USATrialEntryBy (TrialEntryById, TrialEntryId, DivisionId, UserId, EntryDate) VALUES (?, ?, 61, 1, '2019-09-01 00:00:00')", entryId, entryId)
+        For i As Integer = 0 To marks.Length - 1
+            Dim per As Decimal = marks(i) * 2
+            Dim gradeId = Exec("SELECT GradeId FROM USAGradeMaster WHERE GradeTypeId=3 AND MinPercentage<=? AND MaxPercentage>=?", per, per)
+            Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?, ?, ?, ?, ?, ?, 'P')",
+                 entryId * 10 + i, entryId, 1001 + i, marks(i), per, gradeId)
+        Next
+    End Sub
+
+    ''' <summary>Opens a form as its MainMenu handler does.</summary>
+    Friend Function Open(Of T As Form)(ByVal f As T) As T
+        Dim menu = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        If Not menu.Visible Then menu.Show()
+        f.MdiParent = menu
+        f.Show()
+        f.BringToFront()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    ''' <summary>Chooses the list entry of the given id as the user does (the box active, so its handler runs).</summary>
+    Friend Sub PickValue(ByVal cbo As ComboBox, ByVal id As Long)
+        cbo.Select()
+        For i As Integer = 0 To cbo.Items.Count - 1
+            If TypeOf cbo.Items(i) Is DataRowView AndAlso CLng(CType(cbo.Items(i), DataRowView)(0)) = id Then
+                cbo.SelectedIndex = i
+                Exit Sub
+            End If
+        Next
+        Throw New Xunit.Sdk.XunitException(cbo.Name & " lists no " & id)
+    End Sub
+
+    ''' <summary>The text of every filled cell of the saved workbook's sheets, one "address=value" each.</summary>
+    Friend Function SavedCells(ByVal file As String) As List(Of String)
+        Dim cells As New List(Of String)
+        Dim app As New Microsoft.Office.Interop.Excel.Application
+        Dim wb = app.Workbooks.Open(file)
+        For Each sh As Microsoft.Office.Interop.Excel.Worksheet In wb.Worksheets
+            Dim used = sh.UsedRange
+            For r As Integer = 1 To used.Rows.Count
+                For c As Integer = 1 To used.Columns.Count
+                    Dim v = sh.Cells(r, c).Value
+                    If v IsNot Nothing AndAlso CStr(v) <> "" Then cells.Add(CStr(v))
+                Next
+            Next
+        Next
+        wb.Close()
+        Return cells
+    End Function
+
+End Module
+
+''' <summary>
+''' Report cards A (issues 18 and 19): the trial, periodical assessment, co-scholastic and term
+''' report cards built from entered marks and saved through the Excel stand-in, read back with its
+''' Workbooks.Open.
+''' </summary>
+Public Class ReportCardsATests
+    Implements IDisposable
+
+    Private dialogs As CardDialogs
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If dialogs IsNot Nothing Then dialogs.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub TrialReportCard_Export_SavesEachStudentsMarksAndTotal()
+        dialogs = MakeClass()
+        EnterMarks(1, 901, 101, 40, 30)
+        EnterMarks(2, 902, 104, 45, 35)
+        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "trial.xlsx")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmTrialReportCard)
+        PickValue(f.cboCourse, 6)
+        PickValue(f.cboDivision, 61)
+        PickValue(f.cboTerm, 1)
+        f.btnSelAssessment.PerformClick()
+        f.btnSelStudents.PerformClick()
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Dim cells As String = String.Join("|", SavedCells(dialogs.SaveAs))
+        Assert.Contains("Anu|Adm.No.|:|A1001", cells)
+        Assert.Contains("English|50|40|Mathematics|50|45|TOTAL|100|85|Anu", cells)
+        Assert.Contains("English|50|30|Mathematics|50|35|TOTAL|100|65|Binu", cells)
+    End Sub
+End Class
