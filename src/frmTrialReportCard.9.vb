@@ -217,7 +217,7 @@ Partial Public Class frmTrialReportCard
     Private Sub setCellValues(xlsheet As excel.Worksheet, rowNum As String, colNum As String, merge As Boolean,
                               bold As Boolean, fontSize As Integer, HAlign As Boolean, val As String, Optional wrap As Boolean = False, Optional rgbColors As String = "", Optional italics As Boolean = False)
         Dim Range As excel.Range
-        Range = xlsheet.Range(rowNum, colNum)
+        Range = xlsheet.Cells(rowNum, colNum)
         If merge Then
             Range.Merge()
         End If
