@@ -253,4 +253,23 @@ Public Class ReportCardsATests
         Assert.Contains("English|8|8|8|80|Mathematics|9|9|9|90", cells)
         Assert.Contains("English|6|6|6|60|Mathematics|7|7|7|70", cells)
     End Sub
+    <Fact>
+    Public Sub PeriodicalAssessmentReportCard_PromotionRule_RefusesCourseWithoutSettingOrGroupLackingInternals()
+        dialogs = MakeClass()
+        ' Periodic Assessment 1 holds only the Periodical Test (no note book submission or subject enrichment).
+        Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (1, 6, 1, 101, 1, 1)")
+        Exec("DELETE FROM USACoursePromotionSetting")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentReportCard)
+        PickValue(f.cboCourse, 6)
+        PickValue(f.cboDivision, 61)
+        PickValue(f.cboTerm, 1)
+        PickValue(f.cboPeriodicalAssessment, 101)
+        f.btnSelStudents.PerformClick()
+        f.btnExport.PerformClick()
+        ' Promotion by internal or terminal needs PT, NB and SE in the group.
+        Exec("INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (1, 6, ?)", CInt(genumPromotionMethod.proMtInternalorTerminal))
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Equal({"Course Promotion Settings not done", "Can't show Report Card; Incorrect Periodic Assessment Settings"}, Messages.ToArray())
+    End Sub
 End Class
