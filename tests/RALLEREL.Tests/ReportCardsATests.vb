@@ -160,6 +160,7 @@ Public Class ReportCardsATests
         Assert.Contains("English|50|40|80|B1|Mathematics|50|45|90|A2|TOTAL|100|85|85|A2|Anu", cells)
         Assert.Contains("English|50|30|60|C1|Mathematics|50|35|70|B2|TOTAL|100|65|65|B2|Binu", cells)
     End Sub
+
     <Fact(Skip:="Open: the Jet replacement hands on SQLite's column name AssessmentId:1 for a column of a nested join; see the cardsA report")>
     Public Sub PeriodicalAssessmentReportCard_Export_SavesEachStudentsMarksAndTotal()
         dialogs = MakeClass()
@@ -195,8 +196,9 @@ Public Class ReportCardsATests
         Assert.Contains("English|8|8|80|Language 2|Language 3|Mathematics|9|9|90|Science|Social Science|Total|17|28", cells)
         Assert.Contains("English|6|6|60|Language 2|Language 3|Mathematics|7|7|70|Science|Social Science|Total|13|22", cells)
     End Sub
+
     <Fact>
-    Public Sub CoScholasticReportCard_Export_SavesEachStudentsGrades()
+    Public Sub CoScholasticReportCard_ExportAndPrint_SaveEachStudentsGrades()
         dialogs = MakeClass()
         ' Term-1 grades (3-point scale of Part-2, A=1, B=2) of Work Education (course subject 129,
         ' trial 101), entered for Anu (A) and Binu (B).
@@ -212,12 +214,19 @@ Public Class ReportCardsATests
         PickValue(f.cbocoScholasticTerm, 1)
         f.btnSelStudents.PerformClick()
         f.btnExport.PerformClick()
+        ' Printing previews the same card and keeps it as prnDir's Temp.xlsx (C:\SCPRN\, under
+        ' Mono's MONO_IOMAP a folder "C:" in the current folder).
+        Dim printed As String = Path.Combine(TestData.RunFolder, "C:", "SCPRN", "Temp.xlsx")
+        File.Delete(printed)
+        f.btnPrint.PerformClick()
         f.Close()
         Assert.Empty(Messages)
         Dim cells As String = String.Join("|", SavedCells(dialogs.SaveAs))
         Assert.Contains("Anu|Roll No.", cells)
         Assert.Matches("Anu\|.*\|Work Education\|A\|.*Binu\|.*\|Work Education\|B\|", cells)
+        Assert.Equal(cells, String.Join("|", SavedCells(printed)))
     End Sub
+
     <Fact(Skip:="Open: the Excel stand-in takes Cells(""C5"", ""O5"") (two addresses, as setCellValues passes them) as row and column numbers and throws; see the cardsA report")>
     Public Sub TermReportCard_Export_SavesEachStudentsMarksAndTotal()
         dialogs = MakeClass()
@@ -253,6 +262,7 @@ Public Class ReportCardsATests
         Assert.Contains("English|8|8|8|80|Mathematics|9|9|9|90", cells)
         Assert.Contains("English|6|6|6|60|Mathematics|7|7|7|70", cells)
     End Sub
+
     <Fact>
     Public Sub PeriodicalAssessmentReportCard_PromotionRule_RefusesCourseWithoutSettingOrGroupLackingInternals()
         dialogs = MakeClass()
