@@ -233,6 +233,8 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         Private Function ItemRange(ByVal RowIndex As Object, ByVal ColumnIndex As Object) As Range
+            ' Cells("C5", "O5"): two cell addresses name the block between them, as Range does.
+            If TypeOf RowIndex Is String AndAlso TypeOf ColumnIndex Is String AndAlso Not IsNumeric(RowIndex) Then Return _sheet.Range(RowIndex, ColumnIndex)
             If WorkbookFile.Given(ColumnIndex) Then
                 Dim col As Integer = If(TypeOf ColumnIndex Is String, PartOf(CStr(ColumnIndex))(1), CInt(ColumnIndex))
                 Dim r As Integer = R1 + CInt(RowIndex) - 1, c As Integer = C1 + col - 1

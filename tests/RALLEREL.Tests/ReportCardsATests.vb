@@ -57,11 +57,6 @@ Friend Module ReportCardsA
             cmd.ExecuteNonQuery()
         Next
         Global.RALLEREL.My.MyProject.Forms.frmPatch.runPatch()
-        ' The cards join the students' register rows as Jet's [file;pwd=...].studentRegister; until the
-        ' Jet replacement attaches such a file itself, the test attaches Register.mdb under that name.
-        For Each pwd In {"YOUR_DB_PASSWORD", "<db-password>"}
-            Exec("ATTACH DATABASE ? AS [" & gDataPath & "Register.mdb;pwd=" & pwd & "]", Path.Combine(TestData.RunFolder, "RALLEREL", "DATA", "Register.mdb"))
-        Next
         Exec("INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (1, 6, ?)", CInt(genumPromotionMethod.proMtOverAll))
         ' PT1 (trial 105 of the Periodical Test) in Term-1 for English (course subject 101) and Mathematics (104).
         Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (901, 101, 1, 105, 1, 50)")
@@ -139,7 +134,7 @@ Public Class ReportCardsATests
         If dialogs IsNot Nothing Then dialogs.Dispose()
     End Sub
 
-    <Fact(Skip:="Open: the Excel stand-in takes Cells(""C5"", ""O5"") (two addresses, as setCellValues passes them) as row and column numbers and throws; see the cardsA report")>
+    <Fact>
     Public Sub TrialReportCard_Export_SavesEachStudentsMarksAndTotal()
         dialogs = MakeClass()
         EnterMarks(1, 901, 101, 40, 30)
@@ -161,7 +156,7 @@ Public Class ReportCardsATests
         Assert.Contains("English|50|30|60|C1|Mathematics|50|35|70|B2|TOTAL|100|65|65|B2|Binu", cells)
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement hands on SQLite's column name AssessmentId:1 for a column of a nested join; see the cardsA report")>
+    <Fact>
     Public Sub PeriodicalAssessmentReportCard_Export_SavesEachStudentsMarksAndTotal()
         dialogs = MakeClass()
         ' Periodic Assessment 1 of Term-1 made of the Periodical Test (PT1 converted to 10), and the
@@ -227,7 +222,7 @@ Public Class ReportCardsATests
         Assert.Equal(cells, String.Join("|", SavedCells(printed)))
     End Sub
 
-    <Fact(Skip:="Open: the Excel stand-in takes Cells(""C5"", ""O5"") (two addresses, as setCellValues passes them) as row and column numbers and throws; see the cardsA report")>
+    <Fact>
     Public Sub TermReportCard_Export_SavesEachStudentsMarksAndTotal()
         dialogs = MakeClass()
         ' Term-1 figures the final tabulation worked out from PT1 (internal, of 10) for English
