@@ -40,7 +40,7 @@ Public Class MarkEntry2Tests
     End Function
 
     Private Shared Function OpenToolMarkEntry() As frmToolMarkEntry
-        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmToolMarkEntry)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmToolMarkEntry)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivision, Division)
         Choose(f, f.cboPart, CoursePart)
@@ -85,7 +85,7 @@ Public Class MarkEntry2Tests
     End Sub
 
     Private Shared Function OpenCriteriaMarkEntry() As frmCriteriaMarkEntry
-        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmCriteriaMarkEntry)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCriteriaMarkEntry)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivision, Division)
         Choose(f, f.cboPart, CoursePart)
@@ -129,7 +129,7 @@ Public Class MarkEntry2Tests
     End Sub
 
     Private Shared Function OpenSubSubjectMarkEntry(subSubject As Integer) As frmSubSubjectMarkEntry
-        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmSubSubjectMarkEntry)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSubSubjectMarkEntry)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivision, Division)
         Choose(f, f.cboPart, CoursePart)
@@ -179,7 +179,7 @@ Public Class MarkEntry2Tests
         MarkEntryTests.AddCourseSettings()
         AddSubSubjects()
         AddSubSubjectMarks()
-        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmSubSubjectConversion)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSubSubjectConversion)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivision, Division)
         Choose(f, f.cboSubject, CourseSubject)
@@ -196,7 +196,7 @@ Public Class MarkEntry2Tests
     End Sub
 
     Private Shared Function OpenAttendance() As frmAttendance
-        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmAttendance)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmAttendance)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivision, Division)
         Choose(f, f.cboTerm, Term)
@@ -247,7 +247,7 @@ Public Class MarkEntry2Tests
             Exec("INSERT INTO StudentAttendanceMaster (AttendanceId, DivisionId, AttDate) VALUES (?,?,?)", d, Division, New Date(2019, 7, d))
         Next
         Exec("INSERT INTO StudentAttendanceDetails (AttendanceId, AdmissionNo, ForNoon, AfterNoon) VALUES (?,?,?,?)", 1, 9001, "A", "P")
-        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmImportStudentAttendance)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmImportStudentAttendance)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivision, Division)
         Choose(f, f.cboTerm, Term)
@@ -316,7 +316,7 @@ Public Class MarkEntry2Tests
         AddPeriodicTests()
         AddTrialMarks(902, 40, 20)
         AddTrialMarks(903, 30, 50)
-        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmAssessmentTrialMerge)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmAssessmentTrialMerge)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivison, Division)
         Choose(f, f.cboTerm, Term)
@@ -350,7 +350,7 @@ Public Class MarkEntry2Tests
                 Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark) VALUES (?,?,?,?)", t * 10 + i, t * 10 + i, t + 1, toolMarks(t - 902)(i))
             Next
         Next
-        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmAssessmentToolMerge)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmAssessmentToolMerge)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivison, Division)
         Choose(f, f.cboTerm, Term)
@@ -385,7 +385,7 @@ Public Class MarkEntry2Tests
         For Each t In {902, 903}
             Exec("INSERT INTO USACoursePeriodicAssessmentDet (CoursePeriodicDetId, CoursePeriodicId, TrialId, ConvertScore, ConvertFunction) VALUES (?,?,?,?,?)", t, 901, t, 10, "B")
         Next
-        Dim f = MastersTests.Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentConversion)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentConversion)
         Choose(f, f.cboSection, 901)
         Choose(f, f.CboCourse, Course)
         Choose(f, f.cboTerm, Term)

@@ -42,16 +42,6 @@ Public Class MastersTests
         Return CInt(Exec(sql))
     End Function
 
-    ''' <summary>Opens a form the way its MainMenu handler does.</summary>
-    Friend Shared Function Open(Of T As Form)(ByVal f As T) As T
-        If Not Global.RALLEREL.My.MyProject.Forms.MainMenu.Visible Then Global.RALLEREL.My.MyProject.Forms.MainMenu.Show()
-        f.MdiParent = Global.RALLEREL.My.MyProject.Forms.MainMenu
-        f.Show()
-        f.BringToFront()
-        Application.DoEvents()
-        Return f
-    End Function
-
     ''' <summary>Selects the first real item (set items such as --SELECT-- carry negative ids).</summary>
     Friend Shared Sub PickFirst(ByVal cbo As ComboBox)
         cbo.Select()

@@ -52,15 +52,6 @@ Public Module CardClass
         Exec("INSERT INTO USAAttendanceDet (AttendanceDetId, AttendanceId, AdmissionNo, NoofDays, AttPercentage) VALUES (?,?,?,?,?)", 902, 901, 1002, 45, 90)
     End Sub
 
-    ''' <summary>Opens a form the way its MainMenu handler does: inside the shown MainMenu.</summary>
-    Public Function Open(Of T As Form)(ByVal f As T) As T
-        If Not Global.RALLEREL.My.MyProject.Forms.MainMenu.Visible Then Global.RALLEREL.My.MyProject.Forms.MainMenu.Show()
-        f.MdiParent = Global.RALLEREL.My.MyProject.Forms.MainMenu
-        f.Show()
-        f.BringToFront()
-        Return f
-    End Function
-
     ''' <summary>Picks the item of id as the user does (the list's ids are whatever type the fill query gives).</summary>
     Public Sub Choose(ByVal f As Form, ByVal cbo As ComboBox, ByVal id As Long)
         f.ActiveControl = cbo

@@ -43,7 +43,7 @@ Public Class ReportCardTests
         CardClass.Make(withMarks)
         answerTimer = New Timer With {.Interval = 100}
         answerTimer.Start()
-        Dim f As frmTermReportCardAdvanced = CardClass.Open(Global.RALLEREL.My.MyProject.Forms.frmTermReportCardAdvanced)
+        Dim f As frmTermReportCardAdvanced = Open(Global.RALLEREL.My.MyProject.Forms.frmTermReportCardAdvanced)
         CardClass.Choose(f, f.cboCourse, CardClass.CourseId)
         CardClass.Choose(f, f.cboDivision, CardClass.DivisionId)
         CardClass.Choose(f, f.cboTerm, gcnstTerm1Id)

@@ -70,7 +70,7 @@ Public Class ReportCards3Tests
     Public Sub FinalReportCard_Export_SavesEachStudentsCardWithTheConvertedMarks()
         StartPatched()
         CardClass.Make(True)
-        Dim f = CardClass.Open(Global.RALLEREL.My.MyProject.Forms.frmFinalReportCard)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmFinalReportCard)
         Dim card = ExportCard(f, f.cboCourse, f.cboDivision, f.btnSelStudents, f.btnExport)
         ' One card per student: the Term-1 mark and term total out of 80 of each subject, and its grade.
         Assert.Equal({"Anu", "Binu"}, card.Where(Function(c) c = "Anu" Or c = "Binu").ToArray())
@@ -82,7 +82,7 @@ Public Class ReportCards3Tests
     Public Sub FinalReportCardWelbetra_Export_SavesEachStudentsCardWithTheConvertedMarks()
         StartPatched()
         CardClass.Make(True)
-        Dim f = CardClass.Open(New frmFinalReportCardWelbetra)
+        Dim f = Open(New frmFinalReportCardWelbetra)
         Dim card = ExportCard(f, f.cboCourse, f.cboDivision, f.btnSelStudents, f.btnExport, f.cboTerm)
         ' The chosen term's mark and overall out of 80, its percentage and grade, for each student.
         Assert.Equal({"Anu", "Binu"}, card.Where(Function(c) c = "Anu" Or c = "Binu").ToArray())
@@ -93,7 +93,7 @@ Public Class ReportCards3Tests
     Public Sub CBSEExactReportCard_Export_SavesEachStudentsCardWithTheConvertedMarks()
         StartPatched()
         CardClass.Make(True)
-        Dim f = CardClass.Open(Global.RALLEREL.My.MyProject.Forms.frmCBSEExactReportCard)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCBSEExactReportCard)
         Dim card = ExportCard(f, f.cboCourse, f.cboDivision, f.btnSelStudents, f.btnExport)
         Assert.Equal({"Anu", "Binu"}, card.Where(Function(c) c = "Anu" Or c = "Binu").ToArray())
         Assert.Equal({"Test Subject", "60", "60", "A", "Maths", "36", "36", "B"}, card.SkipWhile(Function(c) c <> "Test Subject").Take(8).ToArray())

@@ -77,17 +77,6 @@ Friend Module ReportCardsA
         Next
     End Sub
 
-    ''' <summary>Opens a form as its MainMenu handler does.</summary>
-    Friend Function Open(Of T As Form)(ByVal f As T) As T
-        Dim menu = Global.RALLEREL.My.MyProject.Forms.MainMenu
-        If Not menu.Visible Then menu.Show()
-        f.MdiParent = menu
-        f.Show()
-        f.BringToFront()
-        Application.DoEvents()
-        Return f
-    End Function
-
     ''' <summary>Chooses the list entry of the given id as the user does (the box active, so its handler runs).</summary>
     Friend Sub PickValue(ByVal cbo As ComboBox, ByVal id As Long)
         cbo.Select()

@@ -74,6 +74,17 @@ Public Module TestData
         Messages.Clear()
     End Sub
 
+    ''' <summary>Opens a screen as its MainMenu handler does: inside the shown MainMenu.</summary>
+    Public Function Open(Of T As Form)(ByVal f As T) As T
+        Dim menu As Form = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        If Not menu.Visible Then menu.Show()
+        f.MdiParent = menu
+        f.Show()
+        f.BringToFront()
+        Application.DoEvents()
+        Return f
+    End Function
+
     ''' <summary>
     ''' Runs one statement of a test's own input on the year's database, values bound to its ? marks
     ''' in order, and returns its first value (ExecuteScalar).
