@@ -175,7 +175,7 @@ Public Class frmCourseSubjectToolReport
     Private Sub ViewReport()
         Dim dt As DataTable
         Dim strSubId As String = ""
-        If cboSubject.SelectedValue <> -9999 Then
+        If cboSubject.SelectedValue <> -9999 And cboSubject.SelectedValue <> -99999 Then
             ' Maps the chosen CourseSubjectId back to its SubjectId. If no row matches, Rows(0)
             ' throws and the Catch in btnView_Click reports it.
             strSubId = getDataTable("SELECT USACourseSubject.SubjectId FROM USACourseSubject WHERE (((USACourseSubject.CourseSubjectId)=" & cboSubject.SelectedValue & "));", conSchool).Rows(0)("SubjectId")

@@ -32,6 +32,7 @@ Public Class AnalysisTests
         Exec("INSERT INTO USATrialMaster (TrialId, TrialName, AssessmentId) VALUES (?,?,?)", TrialId, "Unit Test 1", AssessmentId)
         Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, 1, 25)
         Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 901, CourseSubjectTrialId, CourseSubjectId, TermId)
+        Exec("INSERT INTO USATrialEntryBy (TrialEntryById, TrialEntryId, DivisionId, UserId, EntryDate) VALUES (?,?,?,?,?)", 901, 901, DivisionId, 1, Date.Today)
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, Attendance) VALUES (?,?,?,?,?,?)", 9011, 901, 9001, 20, 80, "P")
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, Attendance) VALUES (?,?,?,?,?,?)", 9012, 901, 9002, 10, 40, "P")
     End Sub
@@ -85,5 +86,28 @@ Public Class AnalysisTests
         Assert.Equal(1, dt.Rows.Count)
         ' (20 + 10) / (25 * 2 students) * 100
         Assert.Equal(60.0, CDbl(dt.Rows(0)("MarkPer")))
+    End Sub
+    ''' <summary>Picks each (combo, value) pair in turn as the user does, then clicks the View button.</summary>
+    Private Shared Sub ChooseAndView(frm As Form, btnView As Button, ParamArray picks() As Object)
+        For i As Integer = 0 To picks.Length - 1 Step 2
+            Choose(frm, CType(picks(i), ComboBox), picks(i + 1))
+        Next
+        btnView.PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub AbsenteesReport_ListsTheAbsentStudentAndSubject()
+        Start()
+        Exec("UPDATE USATrialMarkEntryDet SET Attendance='A', Mark=NULL, MarkInPer=NULL WHERE AdmissionNo=?", 9002)
+        Dim f = Open(New frmAbsenteesReport)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.cboDivision, DivisionId, f.cboAssessment, AssessmentId, f.cboTerm, TermId, f.cboTrial, TrialId)
+        Dim dt = ReportRows(f.rvAbsenteesReport)
+        f.Close()
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal("Biju", dt.Rows(0)("Name"))
+        Assert.Contains("TST", CStr(dt.Rows(0)("Subject")) & " " & "")
     End Sub
 End Class

@@ -30,6 +30,7 @@ Public Class ReportsTests
         Exec("INSERT INTO USATrialMaster (TrialId, TrialName, AssessmentId) VALUES (?,?,?)", TrialId, "PT 1", AssessmentId)
         Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, 1, 25)
         Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 801, CourseSubjectTrialId, CourseSubjectId, TermId)
+        Exec("INSERT INTO USATrialEntryBy (TrialEntryById, TrialEntryId, DivisionId, UserId, EntryDate) VALUES (?,?,?,?,?)", 801, 801, DivisionId, 1, Date.Today)
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 8001, 801, 8001, 18, 72, 8012, "P")
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 8002, 801, 8002, 20.5, 82, 8011, "P")
     End Sub
@@ -48,6 +49,7 @@ Public Class ReportsTests
     End Sub
 
     Private Shared Function ReportRows(rv As ReportViewer, Optional index As Integer = 0) As DataTable
+        Assert.True(rv.LocalReport.DataSources.Count > index, "no report; messages: " & String.Join(" | ", Messages))
         Return CType(rv.LocalReport.DataSources(index).Value, DataTable)
     End Function
 
@@ -107,6 +109,72 @@ Public Class ReportsTests
         frm.btnView.PerformClick()
         Assert.Contains(" Select Part", Messages)
         Assert.False(frm.ReportViewer1.Visible)
+        frm.Close()
+    End Sub
+    ''' <summary>Picks each (combo, value) pair in turn as the user does, then clicks the form's View button.</summary>
+    Private Shared Sub ChooseAndView(frm As Form, btnView As Button, ParamArray picks() As Object)
+        For i As Integer = 0 To picks.Length - 1 Step 2
+            Choose(frm, CType(picks(i), ComboBox), picks(i + 1))
+            Application.DoEvents()
+        Next
+        btnView.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub StudentOptionsReport_ListsEachStudentsOption()
+        StartWithMarks()
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 802, "Second Language", "SL", "O")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 803, "Hindi", "HIN", "N")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 804, "French", "FRE", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 802, CoursePartId, 802, 2, "Y")
+        Exec("INSERT INTO USAStudentOptions (OptionId, AdmissionNo, CourseSubjectId, SubjectId) VALUES (?,?,?,?)", 801, 8001, 802, 803)
+        Exec("INSERT INTO USAStudentOptions (OptionId, AdmissionNo, CourseSubjectId, SubjectId) VALUES (?,?,?,?)", 802, 8002, 802, 804)
+        Dim frm = Open(New frmStudentOptionsRpt)
+        frm.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId)
+        Dim rows = ReportRows(frm.rvStudentOptions)
+        Assert.Equal({"Anu:Hindi", "Biju:French"}, rows.Rows.Cast(Of DataRow).Select(Function(r) r("Name") & ":" & r("OptionSubject")))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub FinalAssessmentSettingsReport_ListsTheTermsAssessments()
+        StartWithMarks()
+        Exec("INSERT INTO USACourseFinalSetting (FinalSettingId, CourseSubjectAssessmentId, TermId, AvgBestSum, AvgBestCount) VALUES (?,?,?,?,?)", 801, CourseSubjectAssessmentId, TermId, "B", 1)
+        Exec("INSERT INTO USACourseFinalSettingDet (FinalSettingDetId, FinalSettingId, TrialId) VALUES (?,?,?)", 801, 801, TrialId)
+        Dim frm = Open(New frmFinalAssessmentRpt)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.cboTerm, TermId)
+        Dim rows = ReportRows(frm.rptviewerFinalAssessmentRpt)
+        Assert.Equal(1, rows.Rows.Count)
+        Assert.Equal("Maths PT 1 Best", rows.Rows(0)("SubjectName") & " " & rows.Rows(0)("TrialName") & " " & rows.Rows(0)("AvgBestSum"))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AllotmentReport_ListsTheUsersSubjects()
+        StartWithMarks()
+        Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId) VALUES (?,?,?,?)", 801, 1, CourseSubjectId, DivisionId)
+        Dim frm = Open(New frmAllotmentReport)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId)
+        Dim rows = ReportRows(frm.rvAllotment)
+        Assert.Equal(1, rows.Rows.Count)
+        Assert.Contains(rows.Rows(0).ItemArray, Function(v) CStr(If(IsDBNull(v), "", v)) = "Maths")
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CourseSubjectToolReport_ListsTheTools()
+        StartWithMarks()
+        Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 801, "Oral")
+        Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder, ShowToolInReportCard) VALUES (?,?,?,?,?,?)", 801, CourseSubjectTrialId, 801, 10, 1, "Y")
+        Dim frm = Open(New frmCourseSubjectToolReport)
+        frm.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.cboPart, CInt(gcnstPart1Id))
+        Dim rows = ReportRows(frm.rvCourseSubjectAssesmentTool)
+        Assert.Equal(1, rows.Rows.Count)
+        Assert.Equal("Maths PT 1 Oral", rows.Rows(0)("SubjectName") & " " & rows.Rows(0)("TrialName") & " " & rows.Rows(0)("ToolName"))
         frm.Close()
     End Sub
 End Class
