@@ -177,4 +177,86 @@ Public Class ReportsTests
         Assert.Equal("Maths PT 1 Oral", rows.Rows(0)("SubjectName") & " " & rows.Rows(0)("TrialName") & " " & rows.Rows(0)("ToolName"))
         frm.Close()
     End Sub
+    ''' <summary>Sub-subject Algebra (maximum 25) of Maths in PT 1 with a tool Oral (maximum 10), allotted to the administrator, with the marks 20 and 15 (tool 8 and 6).</summary>
+    Private Shared Sub AddSubSubjectMarks()
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 805, "Algebra", "ALG", "S")
+        Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 801, "Oral")
+        Exec("INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore, SubSubjectOrder) VALUES (?,?,?,?,?,?)", 801, CourseSubjectTrialId, CourseSubjectId, 805, 25, 1)
+        Exec("INSERT INTO USACourseSubSubjectTrialTool (CourseSubSubjectTrialToolId, CourseSubSubjectTrialId, ToolId, MaxMark, ToolOrder, ShowToolInReportCard) VALUES (?,?,?,?,?,?)", 801, 801, 801, 10, 1, "Y")
+        Exec("INSERT INTO USAUserPowerSubSubject (UserPowerSubSubjectId, UserId, CourseSubjectId, DivisionId, SubjectId) VALUES (?,?,?,?,?)", 801, 1, CourseSubjectId, DivisionId, 805)
+        Exec("INSERT INTO USASubSubjectTrialMarkEntry (SubSubjectTrialEntryId, CourseSubSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 801, 801, CourseSubjectId, TermId)
+        Exec("INSERT INTO USASubSubjectTrialEntryBy (SubSubjectTrialEntryById, SubSubjectTrialEntryId, DivisionId, UserId, EntryDate) VALUES (?,?,?,?,?)", 801, 801, DivisionId, 1, Date.Today)
+        Exec("INSERT INTO USASubSubjectTrialMarkEntryDet (SubSubjectTrialEntryDetId, SubSubjectTrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 801, 801, 8001, 20, 80, 8011, "P")
+        Exec("INSERT INTO USASubSubjectTrialMarkEntryDet (SubSubjectTrialEntryDetId, SubSubjectTrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 802, 801, 8002, 15, 60, 8012, "P")
+        Exec("INSERT INTO USASubSubjectToolMarkEntryDet (SubSubjectToolEntryDetId, SubSubjectTrialEntryDetId, CourseSubSubjectTrialToolId, Mark, MarkInPer) VALUES (?,?,?,?,?)", 801, 801, 801, 8, 80)
+        Exec("INSERT INTO USASubSubjectToolMarkEntryDet (SubSubjectToolEntryDetId, SubSubjectTrialEntryDetId, CourseSubSubjectTrialToolId, Mark, MarkInPer) VALUES (?,?,?,?,?)", 802, 802, 801, 6, 60)
+    End Sub
+
+    <Fact>
+    Public Sub CourseSubSubjectReport_ListsTheSubSubjects()
+        StartWithMarks()
+        AddSubSubjectMarks()
+        Dim frm = Open(New frmCourseSubSubjectReport)
+        frm.btnView.PerformClick()
+        Assert.Contains(" Select Course", Messages)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.cboSubject, CourseSubjectId)
+        Dim rows = ReportRows(frm.rvCourseSubSubjectReport)
+        Assert.Equal("Algebra PT 1 25", rows.Rows(0)("SubjectName") & " " & rows.Rows(0)("TrialName") & " " & rows.Rows(0)("MaxScore"))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CourseSubSubjectToolReport_ListsTheSubSubjectsTools()
+        StartWithMarks()
+        AddSubSubjectMarks()
+        Dim frm = Open(New frmCourseSubSubjectToolReport)
+        frm.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.cboTerm, TermId, frm.cboSubject, CourseSubjectId)
+        Dim rows = ReportRows(frm.rvCourseSubSubjectToolReport)
+        Assert.Equal("Algebra PT 1 Oral", rows.Rows(0)("SubjectName") & " " & rows.Rows(0)("TrialName") & " " & rows.Rows(0)("ToolName"))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub UserwiseSubSubjectAllotmentReport_ListsTheAllotment()
+        StartWithMarks()
+        AddSubSubjectMarks()
+        Dim frm = Open(New frmUserwiseSubSubjectAllotmentReport)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId)
+        Dim rows = ReportRows(frm.rvSubSubjectAllotment)
+        Assert.Equal("Maths Algebra A", rows.Rows(0)("SubjectName") & " " & rows.Rows(0)("SubSubjectName") & " " & rows.Rows(0)("Division"))
+        frm.Close()
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement: a WHERE after an unnamed derived table does not find its column USACourseSubSubjectTrial.CourseSubjectId (Jet does)")>
+    Public Sub SubSubjectMarkEntryReport_ShowsTheEnteredMarks()
+        StartWithMarks()
+        AddSubSubjectMarks()
+        Dim frm = Open(New frmSubSubjectMarkEntryReport)
+        frm.btnView.PerformClick()
+        Assert.Contains(" Select Course", Messages)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.cboSubject, CourseSubjectId, frm.cboTerm, TermId)
+        Dim rows = ReportRows(frm.rvSubSubjectMarkEntryReport)
+        Dim marks = rows.Rows.Cast(Of DataRow).Where(Function(r) Not IsDBNull(r("TrialMark"))).Select(Function(r) r("Name") & ":" & r("TrialMark")).ToList()
+        Assert.Contains("Anu:20", marks)
+        Assert.Contains("Biju:15", marks)
+        frm.Close()
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement names a column read through a bracketed join SubjectId:2 (SQLite's subquery naming); Jet names it SubjectId")>
+    Public Sub SubSubjectToolMarkEntryReport_ShowsTheToolMarks()
+        StartWithMarks()
+        AddSubSubjectMarks()
+        Dim frm = Open(New frmSubSubjectToolMarkEntryReport)
+        frm.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.cboDivision, DivisionId, frm.cboSubject, CourseSubjectId,
+                      frm.cboAssessment, AssessmentId, frm.cboTerm, TermId, frm.cboTrial, TrialId)
+        Dim rows = ReportRows(frm.rvSubSubjectToolMarkEnrtyrpt)
+        Dim text = String.Join("|", rows.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray)))
+        Assert.Contains("Anu", text)
+        Assert.Equal(2, rows.Rows.Count)
+        frm.Close()
+    End Sub
 End Class
