@@ -735,7 +735,7 @@ Public Class frmPeriodicalAssessmentRpt
     ''' </summary>
     Private Sub newTabulationUsedCourses()
         Dim StrSql As String
-        StrSql = "SELECT 1 FROM USATabulationMethod WHERE TabulationYear=" & strSQL(gls2019AcademicYr) & " And CourseId=" & cboCourse.SelectedValue
+        StrSql = "SELECT 1 FROM USATabulationMethod WHERE TabulationYear=" & mdlGeneral.strSQL(gls2019AcademicYr) & " And CourseId=" & cboCourse.SelectedValue
         ' ExecuteScalar needs conSchool to be open already; no connection is opened here.
         If New OleDb.OleDbCommand(StrSql, conSchool).ExecuteScalar() IsNot Nothing Then
             newTabulation = True

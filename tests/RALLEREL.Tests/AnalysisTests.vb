@@ -110,4 +110,146 @@ Public Class AnalysisTests
         Assert.Equal("Biju", dt.Rows(0)("Name"))
         Assert.Contains("TST", CStr(dt.Rows(0)("Subject")) & " " & "")
     End Sub
+
+    ''' <summary>The course in a section, as the section-first screens list it.</summary>
+    Private Shared Sub AddSection()
+        Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (?,?,?)", 901, "High", 1)
+        Exec("UPDATE Courses SET SectionID=? WHERE CourseID=?", 901, CourseId)
+    End Sub
+
+    ''' <summary>
+    ''' The term's figures as Termly Conversion stores them for the marks 20 and 10 out of 25 (80% A
+    ''' and 40% B), and the course's promotion method.
+    ''' </summary>
+    Private Shared Sub AddTermFigures(promotionMethod As genumPromotionMethod)
+        Exec("INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (?,?,?)", 901, CourseId, CInt(promotionMethod))
+        For Each s In {New With {.Adm = 9001, .Mark = 20, .Per = 80, .Grade = 9011}, New With {.Adm = 9002, .Mark = 10, .Per = 40, .Grade = 9012}}
+            Exec("INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", s.Adm, CourseSubjectId, s.Adm)
+            Exec("INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, InternalMark, InternalMaxMark, InternalMarkInPer, InternalGradeId, TermMark, TermMaxMark, TermMarkInPer, TermGradeId, PromotionGradeId) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)",
+                 s.Adm, s.Adm, TermId, s.Mark, 25, s.Per, s.Grade, s.Mark, 25, s.Per, s.Grade, s.Grade)
+            Exec("INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, Attendance, Mark, MaxMark, AssessmentGradeId) VALUES (?,?,?,?,?,?,?)", s.Adm, s.Adm, AssessmentId, "P", s.Mark, 25, s.Grade)
+        Next
+    End Sub
+
+    ''' <summary>Each grid row's cell texts joined by commas.</summary>
+    Private Shared Function GridRows(dgv As DataGridView) As List(Of String)
+        Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(If(c.Value, ""))))).ToList()
+    End Function
+
+    <Fact(Skip:="Open: the Jet replacement does not find G.SlOrder (a column of a table inside the derived table YYY) in the outer ORDER BY, as Jet does")>
+    Public Sub TermPromotionReport_ShowsTheTermFiguresAndPrints()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Dim f = Open(New frmTermPromotionRpt)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId)
+        Dim rows = GridRows(f.dgvTrialMarkEntryRpt)
+        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains("20 (A)"))
+        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains("10 (B)"))
+        f.btnPrint.PerformClick()
+        Application.DoEvents()
+        Dim rpt = Application.OpenForms.OfType(Of rptTermPromotion).Single()
+        Dim dt = ReportRows(rpt.rvTermPromotion)
+        rpt.Close()
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Biju")
+    End Sub
+
+    <Fact>
+    Public Sub TermPromotionReport_GradesByTheCoursesPromotionMethod()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Dim f = Open(New frmTermPromotionRpt)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId)
+        Assert.Equal("T", f.StrGrade)
+        For Each m In {genumPromotionMethod.proMtInternalandTerminal, genumPromotionMethod.proMtInternalorTerminal}
+            Exec("UPDATE USACoursePromotionSetting SET PromotionMethod=? WHERE CourseId=?", CInt(m), CourseId)
+            f.btnView.PerformClick()
+            Assert.Equal("B", f.StrGrade)
+        Next
+        f.Close()
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement does not find Students.AdmissionNo (a column of a table inside a derived table) outside it, as Jet does")>
+    Public Sub GeneralTabulation_ShowsTheAssessmentPercentages()
+        Start()
+        AddSection()
+        Dim f = Open(New frmGeneralTabulationRpt)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Section", Messages)
+        f.rbnAssess.Checked = True
+        ChooseAndView(f, f.btnView, f.cboSection, 901, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId, f.CboAssessType, TrialId)
+        Dim rows = GridRows(f.dgvTrialMarkEntryRpt)
+        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains("80"))
+        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains("40"))
+        f.Close()
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement does not find USATRAIL_STUDENT.Students.AdmissionNo (a derived table column named Table.Column), as Jet does")>
+    Public Sub GradeCountReport_CountsTheGradesOfTheAssessment()
+        Start()
+        AddSection()
+        Exec("UPDATE USATrialMarkEntryDet SET GradeId=? WHERE AdmissionNo=?", 9011, 9001)
+        Exec("UPDATE USATrialMarkEntryDet SET GradeId=? WHERE AdmissionNo=?", 9012, 9002)
+        Dim f = Open(New FrmGradeCountRpt)
+        f.btnView.PerformClick()
+        Assert.NotEmpty(Messages)
+        f.rbnAssess.Checked = True
+        ChooseAndView(f, f.btnView, f.cboSection, 901, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId, f.CboAssessType, TrialId)
+        Dim dt = ReportRows(f.rvGradeCountRpt)
+        f.Close()
+        Assert.NotEmpty(dt.Rows)
+    End Sub
+
+    <Fact>
+    Public Sub OverAllReport_ShowsTheTermFigures()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Dim f = Open(New frmOverAllReport)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.cboDivision, DivisionId, f.cboTerm, TermId)
+        Dim dt = ReportRows(f.rvOverAll)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Anu")
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement names Students.AdmissionNo read through a bracketed join AdmissionNo:1 (SQLite subquery naming); Jet names it AdmissionNo")>
+    Public Sub YearlyOverAllReport_ShowsTheYearsFigures()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Dim f = Open(New frmYearlyOverAllReport)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.cboDivision, DivisionId)
+        Dim dt = ReportRows(f.rvYearlyOverAll)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Biju")
+    End Sub
+
+    <Fact>
+    Public Sub NewTabulation_FromTheYear2019_2020AndForTheCoursesSetToIt()
+        StartPatched("2018-2019")
+        Dim menu = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        menu.Show()
+        Application.DoEvents()
+        Assert.False(menu.mnuNewTabulationMethod.Available, "2018-2019")
+        Start()
+        menu = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        menu.Show()
+        Application.DoEvents()
+        Assert.True(menu.mnuNewTabulationMethod.Available, "2019-2020")
+        Dim f = Open(New frmPeriodicalAssessmentRpt)
+        Choose(f, f.cboCourse, CourseId)
+        Assert.True(f.rbPTor.Visible, "old rules")
+        Assert.False(f.rbPPTor.Visible)
+        Exec("INSERT INTO USATabulationMethod (MethodId, CourseId, TabulationYear) VALUES (?,?,?)", 901, CourseId, gls2019AcademicYr)
+        f.Close()
+        f = Open(New frmPeriodicalAssessmentRpt)
+        Choose(f, f.cboCourse, CourseId)
+        Assert.True(f.rbPPTor.Visible, String.Join(" | ", Messages))
+        Assert.False(f.rbPTor.Visible)
+        f.Close()
+    End Sub
 End Class
