@@ -53,7 +53,7 @@ Partial Public Class frmStudentPerformanceGraph
                        False, False, False, "2", "Asc", "CourseOrder", Nothing)
         ' Starts on the entry valued -9999, which the term list and the student picker treat as no
         ' course chosen.
-        cboCourse.SelectedValue = -9999L
+        cboCourse.SelectedValue = -9999
     End Sub
 
     Private Sub fillDivision()
@@ -76,7 +76,7 @@ Partial Public Class frmStudentPerformanceGraph
             ucboFillBySort("distinct USATermMaster.TermId", "USATermMaster.TermName", "USATermMaster INNER JOIN USACourseSubjectTrial ON USATermMaster.TermId = USACourseSubjectTrial.TermId", _
                             cboTerm, conSchool, False, False, True, False, False, "2", "Asc", "", Nothing)
             ' Starts on -99999, which the checks before viewing treat as no term chosen.
-            cboTerm.SelectedValue = -99999L
+            cboTerm.SelectedValue = -99999
         Else
 
             ' Lists only terms that have a trial for an assessment of a subject in one of the

@@ -252,4 +252,46 @@ Public Class AnalysisTests
         Assert.False(f.rbPTor.Visible)
         f.Close()
     End Sub
+
+    <Fact>
+    Public Sub StudentAnalysisGraph_ShowsEachStudentsPercentInTheAssessment()
+        Start()
+        Dim f = Open(New frmStudentAnalysisGraph)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        f.rbnAssess.Checked = True
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivision, DivisionId, f.cboTerm, TermId, f.cboSubject, CourseSubjectId, f.CboAssessType, TrialId)
+        Dim dt = ReportRows(f.rvSudWisePerGrph)
+        f.Close()
+        Assert.Equal({80.0, 40.0}, dt.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("MarkInPer"))))
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement does not let a select list reuse its own alias (CalcMark in ROUND(CalcMark/...)), which Jet allows")>
+    Public Sub StaffPerformanceGraph_ShowsTheTeachersAverageMark()
+        Start()
+        Exec("INSERT INTO Staffs (StaffID, Name, TeachingStaff) VALUES (?,?,?)", 901, "Mini", True)
+        Exec("UPDATE USATrialEntryBy SET StaffId=? WHERE TrialEntryId=?", 901, 901)
+        Dim f = Open(New frmStaffPerformanceGraph)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Term", Messages)
+        f.rbnAssess.Checked = True
+        f.rbnAvgMark.Checked = True
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivision, DivisionId, f.cboTerm, TermId, f.cboTeacher, 901, f.cboAssessment, AssessmentId, f.CboAssessType, TrialId)
+        Dim dt = ReportRows(f.rvStaffPerformanceGraph)
+        f.Close()
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Contains(dt.Rows(0).ItemArray, Function(v) Not IsDBNull(v) AndAlso IsNumeric(v) AndAlso CDbl(v) = 60.0)
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement names USACoursePart.CourseId read through a bracketed join CourseId:1 (SQLite subquery naming); Jet names it CourseId")>
+    Public Sub StudentPerformanceGraph_ShowsTheStudentsMarks()
+        Start()
+        Dim f = Open(New frmStudentPerformanceGraph)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Term", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivision, DivisionId, f.cboTerm, TermId, f.cboStudent, 9001, f.cboAssessment, AssessmentId)
+        Dim dt = ReportRows(f.rvStudPerGraph)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Any(Function(v) Not IsDBNull(v) AndAlso IsNumeric(v) AndAlso CDbl(v) = 80.0))
+    End Sub
 End Class
