@@ -259,4 +259,53 @@ Public Class ReportsTests
         Assert.Equal(2, rows.Rows.Count)
         frm.Close()
     End Sub
+
+    ''' <summary>Opens the format screen as frmGeneralTabulationRpt does before its ShowDialog: the report's contents, the chosen format, the report name.</summary>
+    Private Shared Function OpenFormats(formatId As Integer) As FrmCustomFormat
+        Dim frm As New FrmCustomFormat
+        frm.getContents(New ArrayList({CByte(9), CByte(10), CByte(30)}), New ArrayList({"Guardian Name", "Student Name", "Division"}))
+        frm.gSelCustomFormatID = formatId
+        frm.rptFormName = "frmGeneralTabulationRpt"
+        Return Open(frm)
+    End Function
+
+    <Fact>
+    Public Sub CustomFormat_ListsTheReportsFormatAndRefusesToChangeAReservedOne()
+        StartWithMarks()
+        Dim frm = OpenFormats(TabulationFormatId())
+        Assert.Equal("Tabulation Analysis", frm.cboFormat.Text)
+        Assert.NotEmpty(frm.chkSelectedContents.Items)
+        frm.Close()
+        Dim cmd = conReg.CreateCommand()
+        cmd.CommandText = "INSERT INTO CustomSMSFormat (FormatId, RptName, FormatName) VALUES (5, 'frmGeneralTabulationRpt', 'Old')"
+        cmd.ExecuteNonQuery()
+        cmd.CommandText = "INSERT INTO CustomSMSFormatDet (FormatId, ContentsId, Contents, slOrder, UserAccess) VALUES (5, 1, 'Dear', 1, 'Y')"
+        cmd.ExecuteNonQuery()
+        frm = OpenFormats(5)
+        frm.btnSavFormat.PerformClick()
+        Assert.Contains("Modification is not possible for predefined format", Messages)
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CustomFormat_SavesTheChosenContents()
+        StartWithMarks()
+        Dim formatId = TabulationFormatId()
+        Dim frm = OpenFormats(formatId)
+        frm.chkContents.SetItemChecked(frm.chkContents.Items.IndexOf("Student Name"), True)
+        frm.btnAddContents.PerformClick()
+        frm.btnSavFormat.PerformClick()
+        Assert.Contains("Saved Sucessfully", Messages)
+        frm.Close()
+        Dim saved = getDataTable("SELECT ContentsId FROM CustomSMSFormatDet WHERE FormatId=" & formatId & " ORDER BY slOrder", conReg, Nothing)
+        Assert.Contains(10, saved.Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))))
+        frm = OpenFormats(formatId)
+        Assert.Contains("Student Name", frm.chkSelectedContents.Items.Cast(Of Object).Select(Function(o) CStr(o)))
+        frm.Close()
+    End Sub
+
+    ''' <summary>The format the patch makes for the tabulation report.</summary>
+    Private Shared Function TabulationFormatId() As Integer
+        Return CInt(getDataTable("SELECT FormatId FROM CustomSMSFormat WHERE RptName='frmGeneralTabulationRpt'", conReg, Nothing).Rows(0)(0))
+    End Function
 End Class
