@@ -140,7 +140,7 @@ Public Class AnalysisTests
     Public Sub TermPromotionReport_ShowsTheTermFiguresAndPrints()
         Start()
         AddTermFigures(genumPromotionMethod.proMtOverAll)
-        Dim f = Open(New frmTermPromotionRpt)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmTermPromotionRpt)
         f.btnView.PerformClick()
         Assert.Contains("Select Course", Messages)
         ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId)

@@ -308,4 +308,67 @@ Public Class ReportsTests
     Private Shared Function TabulationFormatId() As Integer
         Return CInt(getDataTable("SELECT FormatId FROM CustomSMSFormat WHERE RptName='frmGeneralTabulationRpt'", conReg, Nothing).Rows(0)(0))
     End Function
+
+    ''' <summary>Tool Oral (maximum 10) of Maths in PT 1 with the tool marks 8 and 6, and criterion Fluency (maximum 5) with 4 and 3.</summary>
+    Private Shared Sub AddToolMarks()
+        Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 801, "Oral")
+        Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder, ShowToolInReportCard) VALUES (?,?,?,?,?,?)", 801, CourseSubjectTrialId, 801, 10, 1, "Y")
+        Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark, MarkInPer, GradeId) VALUES (?,?,?,?,?,?)", 801, 8001, 801, 8, 80, 8011)
+        Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark, MarkInPer, GradeId) VALUES (?,?,?,?,?,?)", 802, 8002, 801, 6, 60, 8012)
+        Exec("INSERT INTO USACriteriaMaster (CriteriaId, CriteriaName) VALUES (?,?)", 801, "Fluency")
+        Exec("INSERT INTO USACourseSubjectToolCriteria (CourseSubjectToolCriteriaId, CourseSubjectTrialToolId, CriteriaId, MaxMark, CriteriaOrder) VALUES (?,?,?,?,?)", 801, 801, 801, 5, 1)
+        Exec("INSERT INTO USACriteriaMarkEntryDet (CriteriaEntryDetId, ToolEntryDetId, CourseSubjectToolCriteriaId, Mark, MarkInPer, GradeId) VALUES (?,?,?,?,?,?)", 801, 801, 801, 4, 80, 8011)
+        Exec("INSERT INTO USACriteriaMarkEntryDet (CriteriaEntryDetId, ToolEntryDetId, CourseSubjectToolCriteriaId, Mark, MarkInPer, GradeId) VALUES (?,?,?,?,?,?)", 802, 802, 801, 3, 60, 8012)
+    End Sub
+
+    ''' <summary>Each grid row's cell texts joined by commas.</summary>
+    Private Shared Function GridRows(dgv As DataGridView) As List(Of String)
+        Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(If(c.Value, ""))))).ToList()
+    End Function
+
+    <Fact(Skip:="Open: the Jet replacement names MaxMark read through a bracketed join MaxMark:1 (SQLite subquery naming); Jet names it MaxMark")>
+    Public Sub ToolMarkEntryReport_ShowsTheToolMarksAndPrints()
+        StartWithMarks()
+        AddToolMarks()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmToolRpt)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.CboDivison, DivisionId, frm.cboPart, CInt(gcnstPart1Id), frm.cboSubject, CourseSubjectId,
+                      frm.cboAssessment, AssessmentId, frm.cboTerm, TermId, frm.cboTrial, TrialId)
+        Dim rows = GridRows(frm.dgvToolMarkEntryRpt)
+        Assert.True(rows.Any(Function(r) r.Contains("Anu") AndAlso r.Contains("8")), String.Join(" / ", rows) & " messages: " & String.Join(" | ", Messages))
+        frm.btnPrint.PerformClick()
+        Application.DoEvents()
+        Dim rpt = Global.RALLEREL.My.MyProject.Forms.rptToolMarkEntry
+        Dim dt = ReportRows(rpt.rvToolRpt)
+        rpt.Close()
+        frm.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Contains("Biju"))
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement does not find strAllStudTrialTool.strAllstudCrt.CourseSubjectId (a derived table column named Table.Column), as Jet does")>
+    Public Sub CriteriaReport_ShowsTheCriteriaMarks()
+        StartWithMarks()
+        AddToolMarks()
+        Dim frm = Open(New frmCriteriaReport)
+        frm.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.CboDivison, DivisionId, frm.cboPart, CInt(gcnstPart1Id), frm.cboSubject, CourseSubjectId,
+                      frm.cboAssessment, AssessmentId, frm.cboTerm, TermId, frm.cboTrial, TrialId, frm.cboAssessmentToolc, 801)
+        Dim rows = ReportRows(frm.rvCriteriaRpt)
+        frm.Close()
+        Assert.Contains(rows.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Contains("Anu") AndAlso r.ItemArray.Any(Function(v) CStr(If(IsDBNull(v), "", v)) = "4"))
+    End Sub
+
+    <Fact(Skip:="Open: each choice in the lists ends in a NullReferenceException under Mono (cause not yet found)")>
+    Public Sub MarkEntryMissingReport_ListsTheStudentWithoutAMark()
+        StartWithMarks()
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (?,?,?,?,?,?,?)", 8003, "8003", "Chinnu", 3, CourseId, DivisionId, False)
+        Dim frm = Open(New frmMarkEntryMissingRpt)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.cboDivision, DivisionId, frm.cboPart, CInt(gcnstPart1Id), frm.cboSubject, CourseSubjectId,
+                      frm.cboAssessment, AssessmentId, frm.cboTerm, TermId, frm.cboTrial, TrialId)
+        Assert.True(frm.ReportViewer1.LocalReport.DataSources.Count > 0, "no report; messages: " & String.Join(" | ", Messages))
+        Dim all = Enumerable.Range(0, frm.ReportViewer1.LocalReport.DataSources.Count).SelectMany(Function(i) ReportRows(frm.ReportViewer1, i).Rows.Cast(Of DataRow)).ToList()
+        frm.Close()
+        Assert.Contains(all, Function(r) r.ItemArray.Contains("Chinnu"))
+        Assert.DoesNotContain(all, Function(r) r.ItemArray.Contains("Anu"))
+    End Sub
 End Class
