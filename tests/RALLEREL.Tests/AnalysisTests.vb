@@ -294,4 +294,17 @@ Public Class AnalysisTests
         f.Close()
         Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Any(Function(v) Not IsDBNull(v) AndAlso IsNumeric(v) AndAlso CDbl(v) = 80.0))
     End Sub
+
+    <Fact>
+    Public Sub TermReportCustom_ShowsTheStudentsTermMarks()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Dim f = Open(New FrmTermReportCustom)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId, f.cboSubject, CourseSubjectId, f.CboAssessType, AssessmentId)
+        Dim dt = ReportRows(f.rvTermReportCustom)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Contains("Anu"))
+    End Sub
 End Class
