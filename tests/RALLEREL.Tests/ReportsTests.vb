@@ -371,4 +371,16 @@ Public Class ReportsTests
         Assert.Contains(all, Function(r) r.ItemArray.Contains("Chinnu"))
         Assert.DoesNotContain(all, Function(r) r.ItemArray.Contains("Anu"))
     End Sub
+
+    <Fact(Skip:="Open: the Jet replacement names ToolId read through a bracketed join ToolId:1 (SQLite subquery naming); Jet names it ToolId")>
+    Public Sub OnlineMarkEntryUploadReport_ListsTheUploadedAssessment()
+        StartWithMarks()
+        Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId) VALUES (?,?,?,?)", 801, 1, CourseSubjectId, DivisionId)
+        Exec("INSERT INTO USAUploadMark (UploadId, DivisionId, CourseSubjectId, TermId, TrialId, UploadStatus, UserId) VALUES (?,?,?,?,?,?,?)", 801, DivisionId, CourseSubjectId, TermId, TrialId, "Y", 1)
+        Dim frm = Open(New frmOnlineMarkEntryUploadRpt)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId)
+        Dim rows = ReportRows(frm.rvUploadRpt)
+        frm.Close()
+        Assert.Contains(rows.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Contains("Maths") AndAlso r.ItemArray.Contains("PT 1"))
+    End Sub
 End Class
