@@ -32,6 +32,7 @@ Public Class AnalysisTests
         Exec("INSERT INTO USATrialMaster (TrialId, TrialName, AssessmentId) VALUES (?,?,?)", TrialId, "Unit Test 1", AssessmentId)
         Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, 1, 25)
         Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 901, CourseSubjectTrialId, CourseSubjectId, TermId)
+        Exec("INSERT INTO USATrialEntryBy (TrialEntryById, TrialEntryId, DivisionId, UserId, EntryDate) VALUES (?,?,?,?,?)", 901, 901, DivisionId, 1, Date.Today)
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, Attendance) VALUES (?,?,?,?,?,?)", 9011, 901, 9001, 20, 80, "P")
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, Attendance) VALUES (?,?,?,?,?,?)", 9012, 901, 9002, 10, 40, "P")
     End Sub
@@ -85,5 +86,225 @@ Public Class AnalysisTests
         Assert.Equal(1, dt.Rows.Count)
         ' (20 + 10) / (25 * 2 students) * 100
         Assert.Equal(60.0, CDbl(dt.Rows(0)("MarkPer")))
+    End Sub
+    ''' <summary>Picks each (combo, value) pair in turn as the user does, then clicks the View button.</summary>
+    Private Shared Sub ChooseAndView(frm As Form, btnView As Button, ParamArray picks() As Object)
+        For i As Integer = 0 To picks.Length - 1 Step 2
+            Choose(frm, CType(picks(i), ComboBox), picks(i + 1))
+        Next
+        btnView.PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub AbsenteesReport_ListsTheAbsentStudentAndSubject()
+        Start()
+        Exec("UPDATE USATrialMarkEntryDet SET Attendance='A', Mark=NULL, MarkInPer=NULL WHERE AdmissionNo=?", 9002)
+        Dim f = Open(New frmAbsenteesReport)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.cboDivision, DivisionId, f.cboAssessment, AssessmentId, f.cboTerm, TermId, f.cboTrial, TrialId)
+        Dim dt = ReportRows(f.rvAbsenteesReport)
+        f.Close()
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal("Biju", dt.Rows(0)("Name"))
+        Assert.Contains("TST", CStr(dt.Rows(0)("Subject")) & " " & "")
+    End Sub
+
+    ''' <summary>The course in a section, as the section-first screens list it.</summary>
+    Private Shared Sub AddSection()
+        Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (?,?,?)", 901, "High", 1)
+        Exec("UPDATE Courses SET SectionID=? WHERE CourseID=?", 901, CourseId)
+    End Sub
+
+    ''' <summary>
+    ''' The term's figures as Termly Conversion stores them for the marks 20 and 10 out of 25 (80% A
+    ''' and 40% B), and the course's promotion method.
+    ''' </summary>
+    Private Shared Sub AddTermFigures(promotionMethod As genumPromotionMethod)
+        Exec("INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (?,?,?)", 901, CourseId, CInt(promotionMethod))
+        For Each s In {New With {.Adm = 9001, .Mark = 20, .Per = 80, .Grade = 9011}, New With {.Adm = 9002, .Mark = 10, .Per = 40, .Grade = 9012}}
+            Exec("INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", s.Adm, CourseSubjectId, s.Adm)
+            Exec("INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, InternalMark, InternalMaxMark, InternalMarkInPer, InternalGradeId, TermMark, TermMaxMark, TermMarkInPer, TermGradeId, PromotionGradeId) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)",
+                 s.Adm, s.Adm, TermId, s.Mark, 25, s.Per, s.Grade, s.Mark, 25, s.Per, s.Grade, s.Grade)
+            Exec("INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, Attendance, Mark, MaxMark, AssessmentGradeId) VALUES (?,?,?,?,?,?,?)", s.Adm, s.Adm, AssessmentId, "P", s.Mark, 25, s.Grade)
+        Next
+    End Sub
+
+    ''' <summary>Each grid row's cell texts joined by commas.</summary>
+    Private Shared Function GridRows(dgv As DataGridView) As List(Of String)
+        Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(If(c.Value, ""))))).ToList()
+    End Function
+
+    <Fact(Skip:="Open: the Jet replacement does not find G.SlOrder (a column of a table inside the derived table YYY) in the outer ORDER BY, as Jet does")>
+    Public Sub TermPromotionReport_ShowsTheTermFiguresAndPrints()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmTermPromotionRpt)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId)
+        Dim rows = GridRows(f.dgvTrialMarkEntryRpt)
+        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains("20 (A)"))
+        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains("10 (B)"))
+        f.btnPrint.PerformClick()
+        Application.DoEvents()
+        Dim rpt = Application.OpenForms.OfType(Of rptTermPromotion).Single()
+        Dim dt = ReportRows(rpt.rvTermPromotion)
+        rpt.Close()
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Biju")
+    End Sub
+
+    <Fact>
+    Public Sub TermPromotionReport_GradesByTheCoursesPromotionMethod()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Dim f = Open(New frmTermPromotionRpt)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId)
+        Assert.Equal("T", f.StrGrade)
+        For Each m In {genumPromotionMethod.proMtInternalandTerminal, genumPromotionMethod.proMtInternalorTerminal}
+            Exec("UPDATE USACoursePromotionSetting SET PromotionMethod=? WHERE CourseId=?", CInt(m), CourseId)
+            f.btnView.PerformClick()
+            Assert.Equal("B", f.StrGrade)
+        Next
+        f.Close()
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement does not find Students.AdmissionNo (a column of a table inside a derived table) outside it, as Jet does")>
+    Public Sub GeneralTabulation_ShowsTheAssessmentPercentages()
+        Start()
+        AddSection()
+        Dim f = Open(New frmGeneralTabulationRpt)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Section", Messages)
+        f.rbnAssess.Checked = True
+        ChooseAndView(f, f.btnView, f.cboSection, 901, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId, f.CboAssessType, TrialId)
+        Dim rows = GridRows(f.dgvTrialMarkEntryRpt)
+        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains("80"))
+        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains("40"))
+        f.Close()
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement does not find USATRAIL_STUDENT.Students.AdmissionNo (a derived table column named Table.Column), as Jet does")>
+    Public Sub GradeCountReport_CountsTheGradesOfTheAssessment()
+        Start()
+        AddSection()
+        Exec("UPDATE USATrialMarkEntryDet SET GradeId=? WHERE AdmissionNo=?", 9011, 9001)
+        Exec("UPDATE USATrialMarkEntryDet SET GradeId=? WHERE AdmissionNo=?", 9012, 9002)
+        Dim f = Open(New FrmGradeCountRpt)
+        f.btnView.PerformClick()
+        Assert.NotEmpty(Messages)
+        f.rbnAssess.Checked = True
+        ChooseAndView(f, f.btnView, f.cboSection, 901, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId, f.CboAssessType, TrialId)
+        Dim dt = ReportRows(f.rvGradeCountRpt)
+        f.Close()
+        Assert.NotEmpty(dt.Rows)
+    End Sub
+
+    <Fact>
+    Public Sub OverAllReport_ShowsTheTermFigures()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Dim f = Open(New frmOverAllReport)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.cboDivision, DivisionId, f.cboTerm, TermId)
+        Dim dt = ReportRows(f.rvOverAll)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Anu")
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement names Students.AdmissionNo read through a bracketed join AdmissionNo:1 (SQLite subquery naming); Jet names it AdmissionNo")>
+    Public Sub YearlyOverAllReport_ShowsTheYearsFigures()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Dim f = Open(New frmYearlyOverAllReport)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.cboDivision, DivisionId)
+        Dim dt = ReportRows(f.rvYearlyOverAll)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Biju")
+    End Sub
+
+    <Fact>
+    Public Sub NewTabulation_FromTheYear2019_2020AndForTheCoursesSetToIt()
+        StartPatched("2018-2019")
+        Dim menu = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        menu.Show()
+        Application.DoEvents()
+        Assert.False(menu.mnuNewTabulationMethod.Available, "2018-2019")
+        Start()
+        menu = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        menu.Show()
+        Application.DoEvents()
+        Assert.True(menu.mnuNewTabulationMethod.Available, "2019-2020")
+        Dim f = Open(New frmPeriodicalAssessmentRpt)
+        Choose(f, f.cboCourse, CourseId)
+        Assert.True(f.rbPTor.Visible, "old rules")
+        Assert.False(f.rbPPTor.Visible)
+        Exec("INSERT INTO USATabulationMethod (MethodId, CourseId, TabulationYear) VALUES (?,?,?)", 901, CourseId, gls2019AcademicYr)
+        f.Close()
+        f = Open(New frmPeriodicalAssessmentRpt)
+        Choose(f, f.cboCourse, CourseId)
+        Assert.True(f.rbPPTor.Visible, String.Join(" | ", Messages))
+        Assert.False(f.rbPTor.Visible)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub StudentAnalysisGraph_ShowsEachStudentsPercentInTheAssessment()
+        Start()
+        Dim f = Open(New frmStudentAnalysisGraph)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        f.rbnAssess.Checked = True
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivision, DivisionId, f.cboTerm, TermId, f.cboSubject, CourseSubjectId, f.CboAssessType, TrialId)
+        Dim dt = ReportRows(f.rvSudWisePerGrph)
+        f.Close()
+        Assert.Equal({80.0, 40.0}, dt.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("MarkInPer"))))
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement does not let a select list reuse its own alias (CalcMark in ROUND(CalcMark/...)), which Jet allows")>
+    Public Sub StaffPerformanceGraph_ShowsTheTeachersAverageMark()
+        Start()
+        Exec("INSERT INTO Staffs (StaffID, Name, TeachingStaff) VALUES (?,?,?)", 901, "Mini", True)
+        Exec("UPDATE USATrialEntryBy SET StaffId=? WHERE TrialEntryId=?", 901, 901)
+        Dim f = Open(New frmStaffPerformanceGraph)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Term", Messages)
+        f.rbnAssess.Checked = True
+        f.rbnAvgMark.Checked = True
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivision, DivisionId, f.cboTerm, TermId, f.cboTeacher, 901, f.cboAssessment, AssessmentId, f.CboAssessType, TrialId)
+        Dim dt = ReportRows(f.rvStaffPerformanceGraph)
+        f.Close()
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Contains(dt.Rows(0).ItemArray, Function(v) Not IsDBNull(v) AndAlso IsNumeric(v) AndAlso CDbl(v) = 60.0)
+    End Sub
+
+    <Fact(Skip:="Open: the Jet replacement names USACoursePart.CourseId read through a bracketed join CourseId:1 (SQLite subquery naming); Jet names it CourseId")>
+    Public Sub StudentPerformanceGraph_ShowsTheStudentsMarks()
+        Start()
+        Dim f = Open(New frmStudentPerformanceGraph)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Term", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivision, DivisionId, f.cboTerm, TermId, f.cboStudent, 9001, f.cboAssessment, AssessmentId)
+        Dim dt = ReportRows(f.rvStudPerGraph)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Any(Function(v) Not IsDBNull(v) AndAlso IsNumeric(v) AndAlso CDbl(v) = 80.0))
+    End Sub
+
+    <Fact>
+    Public Sub TermReportCustom_ShowsTheStudentsTermMarks()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Dim f = Open(New FrmTermReportCustom)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId, f.cboSubject, CourseSubjectId, f.CboAssessType, AssessmentId)
+        Dim dt = ReportRows(f.rvTermReportCustom)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Contains("Anu"))
     End Sub
 End Class
