@@ -215,7 +215,7 @@ Public Class AnalysisTests
         Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Anu")
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement names Students.AdmissionNo read through a bracketed join AdmissionNo:1 (SQLite subquery naming); Jet names it AdmissionNo")>
+    <Fact>
     Public Sub YearlyOverAllReport_ShowsTheYearsFigures()
         Start()
         AddTermFigures(genumPromotionMethod.proMtOverAll)
@@ -283,7 +283,7 @@ Public Class AnalysisTests
         Assert.Contains(dt.Rows(0).ItemArray, Function(v) Not IsDBNull(v) AndAlso IsNumeric(v) AndAlso CDbl(v) = 60.0)
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement names USACoursePart.CourseId read through a bracketed join CourseId:1 (SQLite subquery naming); Jet names it CourseId")>
+    <Fact>
     Public Sub StudentPerformanceGraph_ShowsTheStudentsMarks()
         Start()
         Dim f = Open(New frmStudentPerformanceGraph)

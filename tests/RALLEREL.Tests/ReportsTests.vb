@@ -244,7 +244,7 @@ Public Class ReportsTests
         frm.Close()
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement names a column read through a bracketed join SubjectId:2 (SQLite's subquery naming); Jet names it SubjectId")>
+    <Fact>
     Public Sub SubSubjectToolMarkEntryReport_ShowsTheToolMarks()
         StartWithMarks()
         AddSubSubjectMarks()
@@ -326,7 +326,7 @@ Public Class ReportsTests
         Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(If(c.Value, ""))))).ToList()
     End Function
 
-    <Fact(Skip:="Open: the Jet replacement names MaxMark read through a bracketed join MaxMark:1 (SQLite subquery naming); Jet names it MaxMark")>
+    <Fact>
     Public Sub ToolMarkEntryReport_ShowsTheToolMarksAndPrints()
         StartWithMarks()
         AddToolMarks()
@@ -372,7 +372,7 @@ Public Class ReportsTests
         Assert.DoesNotContain(all, Function(r) r.ItemArray.Contains("Anu"))
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement names ToolId read through a bracketed join ToolId:1 (SQLite subquery naming); Jet names it ToolId")>
+    <Fact>
     Public Sub OnlineMarkEntryUploadReport_ListsTheUploadedAssessment()
         StartWithMarks()
         Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId) VALUES (?,?,?,?)", 801, 1, CourseSubjectId, DivisionId)
