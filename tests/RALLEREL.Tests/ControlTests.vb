@@ -107,4 +107,52 @@ Public Class ControlTests
         Assert.Equal(2.0, CDbl(dt.Rows(0)("Points")))
         Assert.Equal(1.0, CDbl(dt.Rows(1)("Points")))
     End Sub
+    Private Shared Function Locks() As Integer
+        Return Count("SELECT COUNT(*) FROM USAUserPowerFinal WHERE CourseSubjectTrialId=" & CourseSubjectTrialId & " AND DivisionId=" & DivisionId & " AND Finalised='Y'")
+    End Function
+
+    <Fact>
+    Public Sub MarkEntryLocking_LocksAndUnlocksTheSubjectOfTheDivision()
+        Start()
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmMarkEntryLocking
+        frm.Show()
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboAssessment, 801)
+        Pick(frm, frm.cboTerm, TermId)
+        Pick(frm, frm.cboTrial, TrialId)
+        Pick(frm, frm.cboDivision, DivisionId)
+        Pick(frm, frm.cboSubject, CourseSubjectId)
+        frm.btnLock.PerformClick()
+        Assert.Equal(1, Locks())
+        Assert.Equal("Locked", CStr(frm.dgvMarkEntryLocking.Rows(0).Cells(4).Value))
+        frm.btnUnlock.PerformClick()
+        frm.Close()
+        Assert.Equal(0, Locks())
+        Assert.Empty(Messages.Where(Function(m) Not m.StartsWith("Are you sure")))
+    End Sub
+
+    <Fact>
+    Public Sub MultipleCourseLocking_LocksFromADateAndUnlocks()
+        Start()
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmMultipleCourseLocking
+        frm.FrmName("frmDatewiseLocking")
+        frm.Show()
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboAssessment, 801)
+        Pick(frm, frm.cboTerm, TermId)
+        Pick(frm, frm.cboTrial, TrialId)
+        frm.dtpDate.Value = Date.Today.AddDays(3)
+        frm.btnLock.PerformClick()
+        Assert.Contains("Locked successfully", Messages)
+        Assert.Equal(1, Locks())
+        Assert.Equal(Date.Today.AddDays(3), CDate(getDataTable("SELECT LockDate FROM USAUserPowerFinal", conSchool).Rows(0)(0)).Date)
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboAssessment, 801)
+        Pick(frm, frm.cboTerm, TermId)
+        Pick(frm, frm.cboTrial, TrialId)
+        frm.btnUnlock.PerformClick()
+        frm.Close()
+        Assert.Contains("Unlocked successfully", Messages)
+        Assert.Equal(0, Locks())
+    End Sub
 End Class
