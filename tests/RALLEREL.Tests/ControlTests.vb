@@ -155,4 +155,25 @@ Public Class ControlTests
         Assert.Contains("Unlocked successfully", Messages)
         Assert.Equal(0, Locks())
     End Sub
+    <Fact>
+    Public Sub DatewiseLocking_LocksTheTickedSubjectFromTheDateAndUnlocks()
+        Start()
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDatewiseLocking
+        frm.Show()
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboDivision, DivisionId)
+        Pick(frm, frm.cboAssessment, 801)
+        Pick(frm, frm.cboTerm, TermId)
+        Pick(frm, frm.cboTrial, TrialId)
+        frm.tvAvoidStructure.Nodes(0).Checked = True
+        frm.dtpDate.Value = Date.Today.AddDays(2)
+        frm.btnLock.PerformClick()
+        Assert.Equal(1, Locks())
+        Assert.Equal(Date.Today.AddDays(2), CDate(getDataTable("SELECT LockDate FROM USAUserPowerFinal", conSchool).Rows(0)(0)).Date)
+        frm.tvAvoidStructure.Nodes(0).Checked = True
+        frm.btnUnlock.PerformClick()
+        frm.Close()
+        Assert.Equal(0, Locks())
+        Assert.Empty(Messages.Where(Function(m) Not m.StartsWith("Are you sure")))
+    End Sub
 End Class
