@@ -7,6 +7,7 @@ Imports Xunit
 ''' adds its own course, division, two students, a teacher and one subject with an assessment.
 ''' </summary>
 Public Class ControlTests
+    Implements IDisposable
     Const CourseId As Integer = 801, DivisionId As Integer = 801, CoursePartId As Integer = 801
     Const CourseSubjectId As Integer = 801, TermId As Integer = 801, TrialId As Integer = 801
     Const CourseSubjectTrialId As Integer = 801, TeacherId As Integer = 802, SubSubjectId As Integer = 802
@@ -19,6 +20,42 @@ Public Class ControlTests
             cmd.Parameters.AddWithValue("p" & cmd.Parameters.Count, v)
         Next
         cmd.ExecuteNonQuery()
+    End Sub
+
+    Private WithEvents pickerTimer As Timer
+    Private pickId As Long
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If pickerTimer IsNot Nothing Then pickerTimer.Dispose()
+    End Sub
+
+    ''' <summary>Answers the student picker (frmSelect) by double-clicking the row of pickId.</summary>
+    Private Sub pickerTimer_Tick(sender As Object, e As EventArgs) Handles pickerTimer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            Dim p = TryCast(f, frmSelect)
+            If p IsNot Nothing AndAlso p.Visible Then
+                For Each r As DataGridViewRow In p.dgdSelect.Rows
+                    If Val(r.Cells(0).Value) = pickId Then
+                        p.GetType().GetMethod("dgdSelect_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(p, {p.dgdSelect, New DataGridViewCellEventArgs(0, r.Index)})
+                        Exit For
+                    End If
+                Next
+            End If
+        Next
+    End Sub
+
+    Private Sub AnswerPickerWith(ByVal id As Long)
+        pickId = id
+        pickerTimer = New Timer With {.Interval = 100}
+        pickerTimer.Start()
+    End Sub
+
+    ''' <summary>A trial mark of 18 for each student, entered by the teacher.</summary>
+    Private Shared Sub AddTrialMarks()
+        Exec(conSchool, "INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 1, CourseSubjectTrialId, CourseSubjectId, TermId)
+        Exec(conSchool, "INSERT INTO USATrialEntryBy (TrialEntryById, TrialEntryId, DivisionId, UserId, EntryDate) VALUES (?,?,?,?,?)", 1, 1, DivisionId, TeacherId, Date.Today)
+        Exec(conSchool, "INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, Attendance) VALUES (?,?,?,?,?)", 1, 1, 8001, 18, "P")
+        Exec(conSchool, "INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, Attendance) VALUES (?,?,?,?,?)", 2, 1, 8002, 18, "P")
     End Sub
 
     Private Shared Function Count(ByVal sql As String) As Integer
@@ -175,5 +212,24 @@ Public Class ControlTests
         frm.Close()
         Assert.Equal(0, Locks())
         Assert.Empty(Messages.Where(Function(m) Not m.StartsWith("Are you sure")))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteStudent_RemovesThePickedStudentsMarksOnly()
+        Start()
+        AddTrialMarks()
+        Exec(conSchool, "INSERT INTO USAStudentOptions (OptionId, AdmissionNo, CourseSubjectId, SubjectId) VALUES (?,?,?,?)", 1, 8001, CourseSubjectId, SubSubjectId)
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDeleteStudentFromRALLEREL
+        frm.Show()
+        AnswerPickerWith(8001)
+        frm.btnPopupStudent.PerformClick()
+        Assert.Equal("Anu", frm.txtStudName.Text)
+        frm.btnDelete.PerformClick()
+        frm.Close()
+        Assert.Contains("Deleted Successfully", Messages)
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet WHERE AdmissionNo=8001"))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USAStudentOptions"))
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet WHERE AdmissionNo=8002"))
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USATrialMarkEntry"))
     End Sub
 End Class
