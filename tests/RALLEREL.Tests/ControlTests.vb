@@ -232,4 +232,59 @@ Public Class ControlTests
         Assert.Equal(1, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet WHERE AdmissionNo=8002"))
         Assert.Equal(1, Count("SELECT COUNT(*) FROM USATrialMarkEntry"))
     End Sub
+
+    <Fact>
+    Public Sub DeleteMarkEntry_RemovesTheSubjectsTrialMarks()
+        Start()
+        AddTrialMarks()
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDeleteMarkEntry
+        frm.Show()
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboPart, CInt(gcnstPart1Id))
+        Pick(frm, frm.cboSubject, 801)
+        frm.btnDelete.PerformClick()
+        frm.Close()
+        Assert.Contains("Deleted Successfully", Messages)
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet"))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialMarkEntry"))
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USACourseSubjectTrial WHERE CourseSubjectTrialId=" & CourseSubjectTrialId))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteSettings_AsksForTheMarkEntryTickThenRemovesSettingsAndMarks()
+        Start()
+        AddTrialMarks()
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDeleteSettings
+        frm.Show()
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboPart, CInt(gcnstPart1Id))
+        Pick(frm, frm.cboSubject, 801)
+        frm.btnDelete.PerformClick()
+        Assert.Contains("Select 'Delete Mark entry details'", Messages)
+        Assert.Equal(2, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet"))
+        frm.chkbxMarkEntryDelete.Checked = True
+        frm.btnDelete.PerformClick()
+        frm.Close()
+        Assert.Contains("Deleted Successfully", Messages)
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet"))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USACourseSubjectAssessment WHERE CourseSubjectId=" & CourseSubjectId))
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USACourseSubject WHERE CourseSubjectId=" & CourseSubjectId))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteSubjects_RemovesTheCourseSubjectWithItsMarks()
+        Start()
+        AddTrialMarks()
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDeleteSubjects
+        frm.Show()
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboPart, CInt(gcnstPart1Id))
+        Pick(frm, frm.cboSubject, CourseSubjectId)
+        frm.btnDelete.PerformClick()
+        frm.Close()
+        Assert.Contains("Deleted Successfully", Messages)
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet"))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USACourseSubject WHERE CourseSubjectId=" & CourseSubjectId))
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USASubjectMaster WHERE SubjectId=801"))
+    End Sub
 End Class
