@@ -287,4 +287,20 @@ Public Class ControlTests
         Assert.Equal(0, Count("SELECT COUNT(*) FROM USACourseSubject WHERE CourseSubjectId=" & CourseSubjectId))
         Assert.Equal(1, Count("SELECT COUNT(*) FROM USASubjectMaster WHERE SubjectId=801"))
     End Sub
+
+    <Fact>
+    Public Sub DeleteTransaction_RemovesTheCoursesMarksAndSettings()
+        Start()
+        AddTrialMarks()
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDeleteTransaction
+        frm.Show()
+        Pick(frm, frm.cboCourse, CourseId)
+        frm.btnDelete.PerformClick()
+        frm.Close()
+        Assert.Contains("Deleted Successfully", Messages)
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet"))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USACoursePart WHERE CourseId=" & CourseId))
+        Assert.Equal(2, Count("SELECT COUNT(*) FROM Students WHERE CourseID=" & CourseId))
+        Assert.True(Count("SELECT COUNT(*) FROM USACoursePart") > 0)
+    End Sub
 End Class
