@@ -303,4 +303,32 @@ Public Class ControlTests
         Assert.Equal(2, Count("SELECT COUNT(*) FROM Students WHERE CourseID=" & CourseId))
         Assert.True(Count("SELECT COUNT(*) FROM USACoursePart") > 0)
     End Sub
+
+    <Fact>
+    Public Sub RankGeneration_RanksTheStudentsByTheirAssessmentMarks()
+        Start()
+        AddTrialMarks()
+        Exec(conSchool, "UPDATE USATrialMarkEntryDet SET Mark=?, MarkInPer=? WHERE AdmissionNo=?", 15, 60, 8001)
+        Exec(conSchool, "UPDATE USATrialMarkEntryDet SET Mark=?, MarkInPer=? WHERE AdmissionNo=?", 20, 80, 8002)
+        Exec(conSchool, "INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (?,?,?)", 801, CourseId, 1)
+        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmRankGeneration
+        frm.Show()
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboTerm, TermId)
+        Pick(frm, frm.CboAssessType, TrialId)
+        frm.btnGenerate.PerformClick()
+        Assert.Equal({"Successfully generated"}, Messages.ToArray())
+        Dim dt = getDataTable("SELECT AdmissionNo, DivisionRank, CourseRank FROM USATrialRankList WHERE TrialId=" & TrialId & " ORDER BY AdmissionNo", conSchool)
+        Assert.Equal(2, dt.Rows.Count)
+        Assert.Equal(2, CInt(dt.Rows(0)("CourseRank")))
+        Assert.Equal(1, CInt(dt.Rows(1)("CourseRank")))
+        Assert.Equal(1, CInt(dt.Rows(1)("DivisionRank")))
+        Assert.Equal(2, Count("SELECT COUNT(*) FROM USATrialRankListDet"))
+        Pick(frm, frm.cboTerm, TermId)
+        Pick(frm, frm.CboAssessType, TrialId)
+        frm.btnDelete.PerformClick()
+        frm.Close()
+        Assert.Contains("Deleted Successfully", Messages)
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialRankList"))
+    End Sub
 End Class
