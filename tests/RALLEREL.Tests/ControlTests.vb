@@ -32,6 +32,8 @@ Public Class ControlTests
     ''' <summary>Answers the student picker (frmSelect) by double-clicking the row of pickId.</summary>
     Private Sub pickerTimer_Tick(sender As Object, e As EventArgs) Handles pickerTimer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            ' The save dialog after an export is cancelled: the sheet is then read from its temporary copy.
+            If f.Visible AndAlso f.GetType().FullName.Contains("CommonDialog") Then f.DialogResult = DialogResult.Cancel
             Dim p = TryCast(f, frmSelect)
             If p IsNot Nothing AndAlso p.Visible Then
                 For Each r As DataGridViewRow In p.dgdSelect.Rows
@@ -43,6 +45,20 @@ Public Class ControlTests
             End If
         Next
     End Sub
+
+    ''' <summary>Opens a screen as its MainMenu handler does.</summary>
+    Private Shared Function Open(Of T As Form)(ByVal frm As T) As T
+        If Not Global.RALLEREL.My.MyProject.Forms.MainMenu.Visible Then Global.RALLEREL.My.MyProject.Forms.MainMenu.Show()
+        frm.MdiParent = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        Open(frm)
+        Return frm
+    End Function
+
+    ''' <summary>Reads back, through the Excel stand-in, a workbook the program saved in the run folder (where its C:\ paths go).</summary>
+    Private Shared Function ReadSheet(ByVal fileName As String) As Microsoft.Office.Interop.Excel.Worksheet
+        Dim app As New Microsoft.Office.Interop.Excel.Application
+        Return app.Workbooks.Open(IO.Directory.GetFiles(RunFolder, fileName, IO.SearchOption.AllDirectories).Single()).Worksheets(1)
+    End Function
 
     Private Sub AnswerPickerWith(ByVal id As Long)
         pickId = id
@@ -94,8 +110,7 @@ Public Class ControlTests
     <Fact>
     Public Sub UserwiseAllotment_AllotsTheTickedSubjectToTheUser()
         Start()
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmUserwiseMarkEntryControlSystem
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmUserwiseMarkEntryControlSystem)
         Pick(frm, frm.cboUser, TeacherId)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboDivision, DivisionId)
@@ -110,8 +125,7 @@ Public Class ControlTests
     Public Sub DatewiseSubSubjectLocking_LocksAndUnlocksFromTheDate()
         Start()
         Exec(conSchool, "INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore) VALUES (?,?,?,?,?)", 801, CourseSubjectTrialId, CourseSubjectId, SubSubjectId, 10)
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDatewiseSubSubjectLocking
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmDatewiseSubSubjectLocking)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboDivision, DivisionId)
         frm.dtpDate.Value = New Date(2020, 1, 15)
@@ -132,8 +146,7 @@ Public Class ControlTests
         Exec(conSchool, "INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", 2, CourseSubjectId, 8002)
         Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermMark, TermMaxMark, TermGradeId) VALUES (?,?,?,?,?,?)", 1, 1, TermId, 20, 25, 8011)
         Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermMark, TermMaxMark, TermGradeId) VALUES (?,?,?,?,?,?)", 2, 2, TermId, 10, 25, 8012)
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmGenaratePoints
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmGenaratePoints)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboTerm, TermId)
         frm.btnGenerate.PerformClick()
@@ -151,8 +164,7 @@ Public Class ControlTests
     <Fact>
     Public Sub MarkEntryLocking_LocksAndUnlocksTheSubjectOfTheDivision()
         Start()
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmMarkEntryLocking
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmMarkEntryLocking)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboAssessment, 801)
         Pick(frm, frm.cboTerm, TermId)
@@ -173,7 +185,7 @@ Public Class ControlTests
         Start()
         Dim frm = Global.RALLEREL.My.MyProject.Forms.frmMultipleCourseLocking
         frm.FrmName("frmDatewiseLocking")
-        frm.Show()
+        Open(frm)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboAssessment, 801)
         Pick(frm, frm.cboTerm, TermId)
@@ -195,8 +207,7 @@ Public Class ControlTests
     <Fact>
     Public Sub DatewiseLocking_LocksTheTickedSubjectFromTheDateAndUnlocks()
         Start()
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDatewiseLocking
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmDatewiseLocking)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboDivision, DivisionId)
         Pick(frm, frm.cboAssessment, 801)
@@ -219,8 +230,7 @@ Public Class ControlTests
         Start()
         AddTrialMarks()
         Exec(conSchool, "INSERT INTO USAStudentOptions (OptionId, AdmissionNo, CourseSubjectId, SubjectId) VALUES (?,?,?,?)", 1, 8001, CourseSubjectId, SubSubjectId)
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDeleteStudentFromRALLEREL
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmDeleteStudentFromRALLEREL)
         AnswerPickerWith(8001)
         frm.btnPopupStudent.PerformClick()
         Assert.Equal("Anu", frm.txtStudName.Text)
@@ -237,8 +247,7 @@ Public Class ControlTests
     Public Sub DeleteMarkEntry_RemovesTheSubjectsTrialMarks()
         Start()
         AddTrialMarks()
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDeleteMarkEntry
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmDeleteMarkEntry)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboPart, CInt(gcnstPart1Id))
         Pick(frm, frm.cboSubject, 801)
@@ -254,8 +263,7 @@ Public Class ControlTests
     Public Sub DeleteSettings_AsksForTheMarkEntryTickThenRemovesSettingsAndMarks()
         Start()
         AddTrialMarks()
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDeleteSettings
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmDeleteSettings)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboPart, CInt(gcnstPart1Id))
         Pick(frm, frm.cboSubject, 801)
@@ -275,8 +283,7 @@ Public Class ControlTests
     Public Sub DeleteSubjects_RemovesTheCourseSubjectWithItsMarks()
         Start()
         AddTrialMarks()
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDeleteSubjects
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmDeleteSubjects)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboPart, CInt(gcnstPart1Id))
         Pick(frm, frm.cboSubject, CourseSubjectId)
@@ -292,8 +299,7 @@ Public Class ControlTests
     Public Sub DeleteTransaction_RemovesTheCoursesMarksAndSettings()
         Start()
         AddTrialMarks()
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmDeleteTransaction
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmDeleteTransaction)
         Pick(frm, frm.cboCourse, CourseId)
         frm.btnDelete.PerformClick()
         frm.Close()
@@ -311,8 +317,7 @@ Public Class ControlTests
         Exec(conSchool, "UPDATE USATrialMarkEntryDet SET Mark=?, MarkInPer=? WHERE AdmissionNo=?", 15, 60, 8001)
         Exec(conSchool, "UPDATE USATrialMarkEntryDet SET Mark=?, MarkInPer=? WHERE AdmissionNo=?", 20, 80, 8002)
         Exec(conSchool, "INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (?,?,?)", 801, CourseId, 1)
-        Dim frm = Global.RALLEREL.My.MyProject.Forms.frmRankGeneration
-        frm.Show()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmRankGeneration)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboTerm, TermId)
         Pick(frm, frm.CboAssessType, TrialId)
@@ -330,5 +335,29 @@ Public Class ControlTests
         frm.Close()
         Assert.Contains("Deleted Successfully", Messages)
         Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialRankList"))
+    End Sub
+
+    <Fact>
+    Public Sub GenerateStudentDetails_WritesTheClassNineSheet()
+        Start()
+        Exec(conSchool, "UPDATE Courses SET ConfirmCourse=? WHERE CourseID=?", gcnstCourseNine, CourseId)
+        Exec(conSchool, "UPDATE USASubjectMaster SET SubjectCode=? WHERE SubjectId=?", "184", 801)
+        Exec(conSchool, "UPDATE Students SET Gender=?", "F")
+        Exec(conReg, "INSERT INTO StudentRegister (AdmissionNo, MotherName, FatherName, DOB, AdmissionDate) VALUES (?,?,?,?,?)", 8001, "Mini", "Mohan", New Date(2005, 3, 4), New Date(2010, 6, 1))
+        AnswerPickerWith(0)
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmGenerateStudentDetailsls)
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.CboDivision, DivisionId)
+        frm.btnGenerate.PerformClick()
+        frm.Close()
+        Assert.Empty(Messages)
+        Dim ws = ReadSheet("Temp.xlsx")
+        Assert.Equal("CLASSIX", ws.Name)
+        Assert.Equal("CNAME", CStr(ws.Range("E1").Value))
+        Assert.Equal("Anu", CStr(ws.Range("E2").Value))
+        Assert.Equal("Mini", CStr(ws.Range("F2").Value))
+        Assert.Equal("04032005", CStr(ws.Range("X2").Value))
+        Assert.Equal("184", CStr(ws.Range("K2").Value))
+        Assert.Equal("Biju", CStr(ws.Range("E3").Value))
     End Sub
 End Class
