@@ -369,6 +369,7 @@ Namespace Global.System.Data.OleDb
             For i = 0 To r.FieldCount - 1
                 ' An expression without an alias is named Expr1000, Expr1001, ... as Jet names it.
                 Dim name = r.GetName(i)
+                If Text.RegularExpressions.Regex.IsMatch(name, "^\w+:\d+$") Then name = name.Substring(0, name.IndexOf(":"c))
                 If name = "" OrElse Char.IsDigit(name(0)) OrElse name.IndexOfAny("()'+-*/|@<>=".ToCharArray()) >= 0 Then
                     name = "Expr" & expr
                     expr += 1

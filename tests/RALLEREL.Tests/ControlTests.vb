@@ -50,7 +50,7 @@ Public Class ControlTests
     Private Shared Function Open(Of T As Form)(ByVal frm As T) As T
         If Not Global.RALLEREL.My.MyProject.Forms.MainMenu.Visible Then Global.RALLEREL.My.MyProject.Forms.MainMenu.Show()
         frm.MdiParent = Global.RALLEREL.My.MyProject.Forms.MainMenu
-        Open(frm)
+        frm.Show()
         Return frm
     End Function
 
