@@ -360,4 +360,31 @@ Public Class ControlTests
         Assert.Equal("184", CStr(ws.Range("K2").Value))
         Assert.Equal("Biju", CStr(ws.Range("E3").Value))
     End Sub
+
+    <Fact>
+    Public Sub CbseUploadSheet_WritesEachStudentsInternalMarkUnderTheSubjectCode()
+        Start()
+        Exec(conSchool, "UPDATE Courses SET ConfirmCourse=? WHERE CourseID=?", gcnstCourseTen, CourseId)
+        Exec(conSchool, "UPDATE USASubjectMaster SET SubjectCode=? WHERE SubjectId=?", "184", 801)
+        Exec(conSchool, "UPDATE Students SET CBSERegNo=? WHERE AdmissionNo=?", "R1", 8001)
+        Exec(conSchool, "UPDATE Students SET CBSERegNo=? WHERE AdmissionNo=?", "R2", 8002)
+        Exec(conSchool, "INSERT INTO USACourseFinalSetting (FinalSettingId, CourseSubjectAssessmentId, TermId) VALUES (?,?,?)", 1, 801, TermId)
+        Exec(conSchool, "INSERT INTO USACourseFinalSettingDet (FinalSettingDetId, FinalSettingId, TrialId) VALUES (?,?,?)", 1, 1, TrialId)
+        Exec(conSchool, "INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", 1, CourseSubjectId, 8001)
+        Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, InternalMark) VALUES (?,?,?,?)", 1, 1, TermId, 17.5)
+        Exec(conSchool, "INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, MaxMark) VALUES (?,?,?,?)", 1, 1, 801, 20)
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmCbse_RALLERELExcelSheetForUploading)
+        Assert.Equal(CourseId, CInt(frm.cboCourse.SelectedValue))
+        Assert.Equal(TermId, CInt(frm.cboTerm.SelectedValue))
+        frm.txtBrowse.Text = RunFolder
+        ' The Generate button asks frmSystemAdminLogin, the vendor's gate, first: the generation is reached directly.
+        frm.GetType().GetMethod("GenerateConvertedMarks", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, Nothing)
+        frm.Close()
+        Assert.Equal({"Generated Successfully"}, Messages.ToArray())
+        Dim ws = ReadSheet("L*_X_1920_IA*")
+        Assert.Equal("X_1920_IA", ws.Name)
+        Assert.Equal({"CANDID", "CNAME", "SUB1", "SUB1_IA"}, {"B1", "C1", "D1", "E1"}.Select(Function(c) CStr(ws.Range(c).Value)))
+        Assert.Equal({"R1", "Anu", "184", "17.5"}, {"B2", "C2", "D2", "E2"}.Select(Function(c) CStr(ws.Range(c).Value)))
+        Assert.Equal({"R2", "Biju", "184", "0.0"}, {"B3", "C3", "D3", "E3"}.Select(Function(c) CStr(ws.Range(c).Value)))
+    End Sub
 End Class
