@@ -94,7 +94,8 @@ Namespace Microsoft.Office.Interop.Excel
         ''' <summary>Reads an OpenXML workbook (whatever its extension) into the book: sheets, values, merges, sizes.
         ''' A file that is not a zip package is read as comma- or tab-separated text into one sheet.</summary>
         Friend Shared Sub Read(ByVal book As Workbook, ByVal path As String)
-            If Not IO.File.Exists(path) Then Throw New IO.FileNotFoundException("'" & path & "' could not be found.", path)
+            ' Mono's File.Exists takes "\" as part of a name, though its file streams (with MONO_IOMAP) read it as a separator.
+            If Not IO.File.Exists(path) AndAlso Not IO.File.Exists(path.Replace("\"c, IO.Path.DirectorySeparatorChar)) Then Throw New IO.FileNotFoundException("'" & path & "' could not be found.", path)
             Dim head(1) As Byte
             Using fs As IO.FileStream = IO.File.OpenRead(path)
                 fs.Read(head, 0, 2)
