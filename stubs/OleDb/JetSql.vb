@@ -92,10 +92,15 @@ Namespace Global.System.Data.OleDb
             Expressions(toks)
             If toks(0).Is_("DELETE") Then toks = Delete(toks)
             If toks(0).Is_("UPDATE") Then toks = Update(toks)
+            GroupConstants(toks)
             Dim decimals As New HashSet(Of Integer)
             If toks(0).Is_("SELECT") OrElse toks(0).Kind = K.LP Then
                 For p = toks.Count - 1 To 0 Step -1
-                    If toks(p).Is_("SELECT") Then NameColumns(toks, p, cn, If(p = 0, decimals, Nothing))
+                    If toks(p).Is_("SELECT") Then
+                        Qualified(toks, p)
+                        ReusedAliases(toks, p, cn)
+                        NameColumns(toks, p, cn, If(p = 0, decimals, Nothing))
+                    End If
                 Next
             End If
             result.Add(Render(toks, values))
@@ -269,6 +274,23 @@ Namespace Global.System.Data.OleDb
             If limits.ContainsKey(0) Then toks.Add(New Tok(K.Word, "LIMIT " & limits(0)))
             Chains(toks, "&", "JCAT", False)
             Chains(toks, "+", "JPLUS", True)
+        End Sub
+
+        ' Jet groups by a number written in GROUP BY as by its value; SQLite reads it as a column's position.
+        Private Shared Sub GroupConstants(toks As List(Of Tok))
+            For g = 0 To toks.Count - 2
+                If Not (toks(g).Is_("GROUP") AndAlso toks(g + 1).Is_("BY")) Then Continue For
+                Dim i = g + 2, depth = 0
+                While i < toks.Count AndAlso depth >= 0 AndAlso Not (depth = 0 AndAlso (ClauseEnd(toks(i)) OrElse toks(i).Is_("HAVING")))
+                    If toks(i).Kind = K.LP Then depth += 1
+                    If toks(i).Kind = K.RP Then depth -= 1
+                    If depth = 0 AndAlso toks(i).Kind = K.Num AndAlso (toks(i - 1).Kind = K.Comma OrElse toks(i - 1).Is_("BY")) AndAlso
+                       (i + 1 = toks.Count OrElse toks(i + 1).Kind = K.Comma OrElse toks(i + 1).Kind = K.RP OrElse toks(i + 1).Kind = K.Word) Then
+                        toks(i) = New Tok(K.Word, "CAST(" & toks(i).Text & " AS NUMERIC)")
+                    End If
+                    i += 1
+                End While
+            Next
         End Sub
 
         Private Shared Function IsBound(t As Tok) As Boolean
@@ -553,6 +575,135 @@ Namespace Global.System.Data.OleDb
             End Try
         End Function
 
+        ' The FROM (f) and the end of its clause (e) of the SELECT at p, and the end of that SELECT (the
+        ' return value): its closing parenthesis, UNION or the end of the text.
+        Private Shared Function Bounds_(toks As List(Of Tok), p As Integer, ByRef f As Integer, ByRef e As Integer) As Integer
+            f = -1 : e = -1
+            Dim depth = 0
+            For i = p + 1 To toks.Count - 1
+                If toks(i).Kind = K.LP Then depth += 1
+                If toks(i).Kind = K.RP Then depth -= 1
+                If depth < 0 OrElse (depth = 0 AndAlso toks(i).Is_("UNION")) Then
+                    If e < 0 Then e = i
+                    Return i
+                End If
+                If depth = 0 AndAlso f >= 0 AndAlso e < 0 AndAlso ClauseEnd(toks(i)) Then e = i
+                If depth = 0 AndAlso f < 0 AndAlso toks(i).Is_("FROM") Then f = i
+            Next
+            If e < 0 Then e = toks.Count
+            Return toks.Count
+        End Function
+
+        ' The name of the result column of the SELECT at sp whose item is x.y (with or without its
+        ' alias), or Nothing.
+        Private Shared Function ItemName(toks As List(Of Tok), sp As Integer, x As String, y As String) As String
+            Dim f = 0, e = 0
+            Bounds_(toks, sp, f, e)
+            If f < 0 Then Return Nothing
+            Dim a = sp + 1, depth = 0
+            For i = sp + 1 To f
+                If toks(i).Kind = K.LP Then depth += 1
+                If toks(i).Kind = K.RP Then depth -= 1
+                If depth = 0 AndAlso (toks(i).Kind = K.Comma OrElse i = f) Then
+                    Dim c = i - a
+                    If (c = 3 OrElse (c = 5 AndAlso toks(a + 3).Is_("AS"))) AndAlso toks(a + 1).Text = "." AndAlso
+                       String.Equals(Unquote(toks(a).Text), x, StringComparison.OrdinalIgnoreCase) AndAlso String.Equals(Unquote(toks(a + 2).Text), y, StringComparison.OrdinalIgnoreCase) Then
+                        Return Unquote(toks(i - 1).Text)
+                    End If
+                    a = i + 1
+                End If
+            Next
+            Return Nothing
+        End Function
+
+        ' Jet finds a column of a derived table by the name it had inside it: X.Y where X is a table
+        ' inside the derived table D (D.Y), and D.X.Y (the column of D named "X.Y", or D's item X.Y).
+        Private Shared Sub Qualified(toks As List(Of Tok), p As Integer)
+            Dim f = 0, e = 0
+            Dim last = Bounds_(toks, p, f, e)
+            If f < 0 Then Return
+            Dim names As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            For Each t In Sources(toks, f, e)
+                names.Add(Unquote(t.Text))
+            Next
+            ' the derived tables of the FROM clause: (alias or Nothing, position of their SELECT)
+            Dim derived As New List(Of KeyValuePair(Of String, Integer))
+            Dim i = f + 1
+            While i < e
+                If toks(i).Kind = K.LP AndAlso i + 1 < e AndAlso toks(i + 1).Is_("SELECT") Then
+                    Dim j = Match(toks, i, 1) + 1
+                    If j < e AndAlso toks(j).Is_("AS") Then j += 1
+                    Dim name As String = Nothing
+                    If j < e AndAlso (toks(j).Kind = K.Name OrElse toks(j).Kind = K.Word AndAlso Not NotAlias.Contains(toks(j).Text)) Then name = Unquote(toks(j).Text)
+                    derived.Add(New KeyValuePair(Of String, Integer)(name, i + 1))
+                    i = j
+                    Continue While
+                End If
+                i += 1
+            End While
+            If derived.Count = 0 Then Return
+            i = last - 1
+            While i > p
+                If toks(i).Kind = K.RP AndAlso Match(toks, i, -1) > p AndAlso toks(Match(toks, i, -1) + 1).Is_("SELECT") Then
+                    i = Match(toks, i, -1) - 1
+                    Continue While
+                End If
+                If i + 2 < last AndAlso (toks(i).Kind = K.Word OrElse toks(i).Kind = K.Name) AndAlso toks(i + 1).Text = "." AndAlso (toks(i + 2).Kind = K.Word OrElse toks(i + 2).Kind = K.Name) AndAlso toks(i - 1).Text <> "." Then
+                    Dim x = Unquote(toks(i).Text), y = Unquote(toks(i + 2).Text)
+                    If i + 4 < last AndAlso toks(i + 3).Text = "." AndAlso (toks(i + 4).Kind = K.Word OrElse toks(i + 4).Kind = K.Name) AndAlso Not x.StartsWith("jetfile") Then
+                        Dim z = Unquote(toks(i + 4).Text), col = y & "." & z
+                        For Each d In derived
+                            If String.Equals(d.Key, x, StringComparison.OrdinalIgnoreCase) Then col = If(ItemName(toks, d.Value, y, z), col)
+                        Next
+                        toks.RemoveRange(i + 2, 3)
+                        toks.Insert(i + 2, New Tok(K.Name, "[" & col & "]"))
+                    ElseIf Not names.Contains(x) Then
+                        For Each d In derived
+                            Dim col = ItemName(toks, d.Value, x, y)
+                            If col Is Nothing Then Continue For
+                            toks.RemoveRange(i, 3)
+                            toks.Insert(i, New Tok(K.Name, "[" & col & "]"))
+                            If d.Key IsNot Nothing Then toks.InsertRange(i, {New Tok(K.Name, "[" & d.Key & "]"), New Tok(K.Op, ".")})
+                            Exit For
+                        Next
+                    End If
+                End If
+                i -= 1
+            End While
+        End Sub
+
+        ' Jet lets an expression of a select list use an alias given earlier in it (CalcMark in
+        ' "Sum(x) AS CalcMark, Round(CalcMark/y, 2)"); SQLite gets the aliased expression there.
+        Private Shared Sub ReusedAliases(toks As List(Of Tok), p As Integer, cn As SqliteConnection)
+            Dim f = 0, e = 0
+            Bounds_(toks, p, f, e)
+            If f < 0 Then Return
+            Dim exprs As New Dictionary(Of String, List(Of Tok))(StringComparer.OrdinalIgnoreCase)
+            Dim a = p + 1, depth = 0
+            Dim i = p + 1
+            While i <= f
+                If toks(i).Kind = K.LP Then depth += 1
+                If toks(i).Kind = K.RP Then depth -= 1
+                If depth = 0 AndAlso (toks(i).Kind = K.Comma OrElse i = f) Then
+                    If i - a >= 3 AndAlso toks(i - 2).Is_("AS") Then exprs(Unquote(toks(i - 1).Text)) = toks.GetRange(a, i - 2 - a)
+                    a = i + 1
+                ElseIf exprs.Count > 0 AndAlso (toks(i).Kind = K.Word OrElse toks(i).Kind = K.Name) AndAlso exprs.ContainsKey(Unquote(toks(i).Text)) AndAlso
+                       toks(i - 1).Text <> "." AndAlso toks(i + 1).Text <> "." AndAlso toks(i + 1).Kind <> K.LP AndAlso Not toks(i - 1).Is_("AS") AndAlso
+                       Probe(toks, New List(Of Tok) From {toks(i)}, f, e, cn) Is Nothing Then
+                    Dim expr = exprs(Unquote(toks(i).Text))
+                    toks.RemoveAt(i)
+                    toks.Insert(i, New Tok(K.RP, ")"))
+                    toks.InsertRange(i, expr.Select(Function(t) New Tok(t.Kind, t.Text)))
+                    toks.Insert(i, New Tok(K.LP, "("))
+                    i += expr.Count + 2
+                    f += expr.Count + 1
+                    e += expr.Count + 1
+                    Continue While
+                End If
+                i += 1
+            End While
+        End Sub
+
         ' Jet names two result columns of the same name "<source>.<column>" (Q1.TrialId and
         ' Q2.TrialId) where SQLite repeats the name (or, in a subquery, makes it "TrialId:1"); an
         ' alias given with AS stays. The SELECT at p gets those names as aliases, its "*" items
@@ -611,6 +762,7 @@ Namespace Global.System.Data.OleDb
             ' Each item's result columns: (source or Nothing, name, renamed name or Nothing).
             Dim cols(n - 1) As List(Of Object())
             Dim counts As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
+            Dim seen As New HashSet(Of String)
             Dim known = True
             Dim probeStars = stars AndAlso (n > 1 OrElse (kinds(0) = 4 AndAlso sourceList.Count > 1))
             For m = 0 To n - 1
@@ -641,6 +793,8 @@ Namespace Global.System.Data.OleDb
                 End If
                 For Each col In cols(m)
                     If col(1) Is Nothing Then Continue For
+                    ' the same column of the same source twice is one name
+                    If col(0) IsNot Nothing AndAlso Not seen.Add(Unquote(CType(col(0), Tok).Text).ToUpperInvariant() & "." & CStr(col(1)).ToUpperInvariant()) Then Continue For
                     Dim name = CStr(col(1))
                     counts(name) = If(counts.ContainsKey(name), counts(name), 0) + 1
                 Next

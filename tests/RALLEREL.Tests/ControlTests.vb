@@ -388,7 +388,7 @@ Public Class ControlTests
         Assert.Equal({"R2", "Biju", "184", "0.0"}, {"B3", "C3", "D3", "E3"}.Select(Function(c) CStr(ws.Range(c).Value)))
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement passes viewReport's GROUP BY constants (0,'','',0) to SQLite, which reads 0 as a column number (""GROUP BY term out of range"")")>
+    <Fact>
     Public Sub PromotionList_ShowsWhoPassedOnTheTermGrade()
         Start()
         For Each s In {New Object() {1, 8001, 8012}, New Object() {2, 8002, 8011}}

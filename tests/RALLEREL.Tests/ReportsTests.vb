@@ -229,7 +229,7 @@ Public Class ReportsTests
         frm.Close()
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement: a WHERE after an unnamed derived table does not find its column USACourseSubSubjectTrial.CourseSubjectId (Jet does)")>
+    <Fact>
     Public Sub SubSubjectMarkEntryReport_ShowsTheEnteredMarks()
         StartWithMarks()
         AddSubSubjectMarks()
@@ -344,7 +344,7 @@ Public Class ReportsTests
         Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Contains("Biju"))
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement does not find strAllStudTrialTool.strAllstudCrt.CourseSubjectId (a derived table column named Table.Column), as Jet does")>
+    <Fact>
     Public Sub CriteriaReport_ShowsTheCriteriaMarks()
         StartWithMarks()
         AddToolMarks()
