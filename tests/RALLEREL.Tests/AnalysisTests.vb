@@ -136,7 +136,7 @@ Public Class AnalysisTests
         Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(If(c.Value, ""))))).ToList()
     End Function
 
-    <Fact(Skip:="Open: the Jet replacement does not find G.SlOrder (a column of a table inside the derived table YYY) in the outer ORDER BY, as Jet does")>
+    <Fact(Skip:="Open: its queries now run in the Jet replacement and return the rows, but the grid stays empty (cause in the screen's grid fill, not yet found)")>
     Public Sub TermPromotionReport_ShowsTheTermFiguresAndPrints()
         Start()
         AddTermFigures(genumPromotionMethod.proMtOverAll)
@@ -171,7 +171,7 @@ Public Class AnalysisTests
         f.Close()
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement does not find Students.AdmissionNo (a column of a table inside a derived table) outside it, as Jet does")>
+    <Fact(Skip:="Open: its queries now run in the Jet replacement and return the rows, but the grid stays empty (cause in the screen's grid fill, not yet found)")>
     Public Sub GeneralTabulation_ShowsTheAssessmentPercentages()
         Start()
         AddSection()
@@ -186,7 +186,7 @@ Public Class AnalysisTests
         f.Close()
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement does not find USATRAIL_STUDENT.Students.AdmissionNo (a derived table column named Table.Column), as Jet does")>
+    <Fact>
     Public Sub GradeCountReport_CountsTheGradesOfTheAssessment()
         Start()
         AddSection()
@@ -266,7 +266,7 @@ Public Class AnalysisTests
         Assert.Equal({80.0, 40.0}, dt.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("MarkInPer"))))
     End Sub
 
-    <Fact(Skip:="Open: the Jet replacement does not let a select list reuse its own alias (CalcMark in ROUND(CalcMark/...)), which Jet allows")>
+    <Fact>
     Public Sub StaffPerformanceGraph_ShowsTheTeachersAverageMark()
         Start()
         Exec("INSERT INTO Staffs (StaffID, Name, TeachingStaff) VALUES (?,?,?)", 901, "Mini", True)
