@@ -8,6 +8,14 @@ Imports Xunit
 ''' settings are those of MarkEntryTests.AddCourseSettings (course 901, trial 901 of term 901).
 ''' </summary>
 Public Class MarkEntry3Tests
+    Implements IDisposable
+
+    ''' <summary>Answers the student picker (frmSelectPanel1) by ticking every student.</summary>
+    Private dialogs As CardDialogs
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If dialogs IsNot Nothing Then dialogs.Dispose()
+    End Sub
     Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
         MarkEntryTests.Choose(frm, cbo, value)
     End Sub
@@ -19,12 +27,11 @@ Public Class MarkEntry3Tests
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, Attendance) VALUES (9012, 901, 9002, ?, 'P')", mark2)
     End Sub
 
-    <Fact>
-    Public Sub TermlyConversion_GenerateWritesTheTermFigures()
-        StartPatched()
+    ''' <summary>Course 901 in section 901, a termly conversion setting of trial 901 and its trial marks, then Generate.</summary>
+    Private Shared Sub GenerateTermlyConversion()
         Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (901, 'Primary', 1)")
         MarkEntryTests.AddCourseSettings()
-        Exec("UPDATE Courses SET SectionID=901 WHERE CourseID=901")
+        Exec("UPDATE Courses SET SectionID=901, ConfirmCourse='I' WHERE CourseID=901")
         Exec("INSERT INTO USACourseFinalSetting (FinalSettingId, CourseSubjectAssessmentId, TermId, AvgBestSum, IsDirectSum) VALUES (901, 901, 901, 'A', 'N')")
         Exec("INSERT INTO USACourseFinalSettingDet (FinalSettingDetId, FinalSettingId, TrialId) VALUES (901, 901, 901)")
         AddTrialMarks(20, 10)
@@ -35,9 +42,58 @@ Public Class MarkEntry3Tests
         Choose(f, f.cboSubject, 901)
         f.btnGenerate.PerformClick()
         f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub TermlyConversion_GenerateWritesTheTermFigures()
+        StartPatched()
+        GenerateTermlyConversion()
         Assert.True(Messages.Any(Function(m) m IsNot Nothing AndAlso m.Contains("Generated Successfully")), String.Join(" | ", Messages))
         Dim dt = getDataTable("SELECT USACourseFinalOverAll.AdmissionNo, USACourseFinalTerm.TermMark, USACourseFinalTerm.TermMaxMark, USACourseFinalAssessment.Mark FROM (USACourseFinalOverAll INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) INNER JOIN USACourseFinalAssessment ON USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId WHERE USACourseFinalTerm.TermId=901 ORDER BY USACourseFinalOverAll.AdmissionNo", conSchool)
         Assert.Equal(2, dt.Rows.Count)
         Assert.True(CDec(dt.Rows(0)("Mark")) > CDec(dt.Rows(1)("Mark")))
+    End Sub
+
+    ''' <summary>Term remarks (category 3) for the one student of division 901, from the remark list.</summary>
+    Private Shared Function OpenRemarks() As frmRemarksEntry
+        Dim f = Open(New frmRemarksEntry)
+        Choose(f, f.cboCategory, CInt(genumRemarksCategory.RmCatTerm))
+        Choose(f, f.cboCourse, 901)
+        Choose(f, f.cboDivision, 901)
+        Choose(f, f.cboTerm, 901)
+        f.btnSelStudents.PerformClick()
+        f.btnView.PerformClick()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub RemarksEntry_RemarksAreSavedAndFoundAgainWithTheMarkDetails()
+        StartPatched()
+        GenerateTermlyConversion()
+        Messages.Clear()
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (902, 901, 'B', 2)")
+        Exec("UPDATE Students SET DivisionID=902 WHERE AdmissionNo=9002")
+        Exec("INSERT INTO USARemarks (RemarksId, Remarks, CategoryId) VALUES (901, 'Good work', ?)", CInt(genumRemarksCategory.RmCatTerm))
+        dialogs = New CardDialogs()
+        Dim f = OpenRemarks()
+        Assert.Equal("Anu", f.txtStudent.Text)
+        ' The remark is picked from the list under the grid's first remark cell.
+        f.dgvCoursePeriodicAssessment.CurrentCell = f.dgvCoursePeriodicAssessment.Rows(0).Cells(4)
+        f.dgvRemarks.Visible = True
+        f.dgvRemarks.CurrentCell = f.dgvRemarks.Rows(0).Cells(1)
+        GetType(frmRemarksEntry).GetMethod("dgvRemarks_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.dgvRemarks, New DataGridViewCellEventArgs(1, 0)})
+        f.txtRemarks.Text = "Good work."
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = CInt(Exec("SELECT COUNT(*) FROM USATrialRemarksEntry INNER JOIN USATrialRemarksEntryDet ON USATrialRemarksEntry.RemarksEntryId = USATrialRemarksEntryDet.RemarksEntryId WHERE AdmissionNo=9001 AND TermId=901 AND RemarksId=901")), String.Join(" | ", Messages))
+
+        f = OpenRemarks()
+        Assert.Equal("Good work", CStr(f.dgvCoursePeriodicAssessment.Rows(0).Cells(4).Value))
+        Assert.Contains("Good work", f.txtRemarks.Text)
+        ' The link opens the student's marks of the term.
+        Assert.True(f.linklblShowMarks.Visible)
+        GetType(frmRemarksEntry).GetMethod("linklblShowMarks_LinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.linklblShowMarks, New LinkLabelLinkClickedEventArgs(Nothing)})
+        Assert.True(Global.RALLEREL.My.MyProject.Forms.frmRemarksEntryMarkDetails.Visible, String.Join(" | ", Messages))
+        f.Close()
     End Sub
 End Class
