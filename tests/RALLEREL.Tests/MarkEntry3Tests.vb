@@ -96,4 +96,48 @@ Public Class MarkEntry3Tests
         Assert.True(Global.RALLEREL.My.MyProject.Forms.frmRemarksEntryMarkDetails.Visible, String.Join(" | ", Messages))
         f.Close()
     End Sub
+
+    Private WithEvents descTimer As Timer
+
+    ''' <summary>Answers the mark description dialog with a remark and OK.</summary>
+    Private Sub descTimer_Tick(sender As Object, e As EventArgs) Handles descTimer.Tick
+        For Each d In Application.OpenForms.OfType(Of frmTrialMarkEntryDescription)().ToList()
+            If d.Visible Then
+                d.txtDescription.Text = "Needs practice"
+                d.btnOK.PerformClick()
+            End If
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MarkDescription_IsSavedWithTheTrialMark()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        ' Part-1 marks carry no description; the subject is moved to Part-2 (grade points up to 2).
+        Exec("UPDATE USACoursePart SET PartId=? WHERE CoursePartId=901", CInt(gcnstPart2Id))
+        Dim frm As New frmTrialMarkEntry
+        frm.Show()
+        Choose(frm, frm.cboCourse, 901)
+        Choose(frm, frm.cboDivision, 901)
+        Choose(frm, frm.cboPart, 901)
+        Choose(frm, frm.cboSubject, 901)
+        Choose(frm, frm.cboAssessment, 901)
+        Choose(frm, frm.cboTerm, 901)
+        Choose(frm, frm.cboTrial, 901)
+        frm.btnView.PerformClick()
+        With frm.dgvTrialMarkEntry
+            .CurrentCell = .Rows(0).Cells(5)
+            .BeginEdit(True)
+            CType(.EditingControl, TextBox).Text = "2"
+            .EndEdit()
+        End With
+        descTimer = New Timer With {.Interval = 100}
+        descTimer.Start()
+        GetType(frmTrialMarkEntry).GetMethod("dgvTrialMarkEntry_CellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm.dgvTrialMarkEntry, New DataGridViewCellEventArgs(9, 0)})
+        descTimer.Dispose()
+        frm.btnSave.PerformClick()
+        frm.Close()
+        Dim saved = Exec("SELECT Description FROM USATrialMarkEntryDet WHERE AdmissionNo=9001")
+        Assert.True("Needs practice" = CStr(saved), String.Join(" | ", Messages) & " / " & CStr(saved))
+    End Sub
 End Class
