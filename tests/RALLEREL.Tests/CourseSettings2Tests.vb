@@ -1,0 +1,44 @@
+Imports RALLEREL
+Imports Xunit
+
+''' <summary>
+''' Course settings, second part: tools, criteria, sub-subjects, promotion and termly conversion
+''' settings, optional subjects and orders, through each form's own buttons behind the licence
+''' check. The course chain is CourseSettingsTests.AddSettings (course 1, subject 801, assessment
+''' type 801, term 801, assessment 801 of max. mark 25).
+''' </summary>
+Public Class CourseSettings2Tests
+    Private Shared Sub Pick(ByVal cbo As ComboBox, ByVal id As Long)
+        CourseSettingsTests.PickValue(cbo, id)
+    End Sub
+
+    Private Shared Function All() As String
+        Return String.Join(" | ", Messages)
+    End Function
+
+    Private Shared Function Count(ByVal sql As String) As Integer
+        Return MastersTests.Count(sql)
+    End Function
+
+    <Fact>
+    Public Sub CourseSubjectTool_SavesTheToolsOfAnAssessment()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectTool)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        ' The lists carry the course's own ids: course part, course subject, course subject assessment.
+        Pick(f.cboPart, CourseSettingsTests.CoursePartId)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        f.btnView.PerformClick()
+        With f.dgvCourseSubjectTool.Rows(0)
+            .Cells(2).Value = 101 : .Cells(3).Value = "Class Response" : .Cells(4).Value = 25 : .Cells(5).Value = 1
+        End With
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubjectTrialTool WHERE CourseSubjectTrialId=801 AND ToolId=101 AND MaxMark=25"), All())
+    End Sub
+End Class
