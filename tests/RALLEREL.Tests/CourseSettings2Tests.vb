@@ -41,4 +41,50 @@ Public Class CourseSettings2Tests
         f.Close()
         Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubjectTrialTool WHERE CourseSubjectTrialId=801 AND ToolId=101 AND MaxMark=25"), All())
     End Sub
+
+    ''' <summary>The criteria screen on tool 101 (Class Response, max. 25) of assessment 801, shown.</summary>
+    Private Shared Function ShowCriteria() As frmCourseSubjectCriteria
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectCriteria)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboPart, CourseSettingsTests.CoursePartId)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        Pick(f.cboTool, 101)
+        f.btnShow.PerformClick()
+        Return f
+    End Function
+
+    Private Shared Sub AddTool()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder) VALUES (801, 801, 101, 25, 1)")
+    End Sub
+
+    <Fact>
+    Public Sub CourseSubjectCriteria_SavesTheCriteriaOfATool()
+        StartPatched()
+        AddTool()
+        Dim f = ShowCriteria()
+        With f.dgvCourseSubjectCriteria.Rows(0)
+            .Cells(2).Value = 101 : .Cells(4).Value = "Listening comprehension" : .Cells(5).Value = 25 : .Cells(6).Value = 1
+        End With
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubjectToolCriteria WHERE CourseSubjectTrialToolId=801 AND CriteriaId=101 AND MaxMark=25"), All())
+    End Sub
+
+    <Fact>
+    Public Sub CourseSubjectCriteria_RefusesToDeleteCriteriaWithMarks()
+        StartPatched()
+        AddTool()
+        Exec("INSERT INTO USACourseSubjectToolCriteria (CourseSubjectToolCriteriaId, CourseSubjectTrialToolId, CriteriaId, MaxMark, CriteriaOrder) VALUES (801, 801, 101, 25, 1)")
+        Exec("INSERT INTO USACriteriaMarkEntryDet (CriteriaEntryDetId, ToolEntryDetId, CourseSubjectToolCriteriaId, Mark) VALUES (801, 801, 801, 20)")
+        Dim f = ShowCriteria()
+        f.btnDelete.PerformClick()
+        f.Close()
+        Assert.True(Messages.Any(Function(m) m IsNot Nothing AndAlso m.Contains("Can't Delete; Criteria Mark Entry already done.")), All())
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USACourseSubjectToolCriteria WHERE CourseSubjectToolCriteriaId=801"))
+    End Sub
 End Class
