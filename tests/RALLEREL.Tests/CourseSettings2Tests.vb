@@ -87,4 +87,31 @@ Public Class CourseSettings2Tests
         Assert.True(Messages.Any(Function(m) m IsNot Nothing AndAlso m.Contains("Can't Delete; Criteria Mark Entry already done.")), All())
         Assert.Equal(1, Count("SELECT COUNT(*) FROM USACourseSubjectToolCriteria WHERE CourseSubjectToolCriteriaId=801"))
     End Sub
+
+    ''' <summary>Assessment 801 with a sub-subject (subject master 802, Reading) of max. score 25, as the sub-subject screen saves it.</summary>
+    Private Shared Function SaveSubSubject() As frmCourseSubSubject
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (802, 'Reading', 'RD', 'N')")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubSubject)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        f.btnView.PerformClick()
+        With f.dgvCourseSubSubject.Rows(0)
+            .Cells(2).Value = 802 : .Cells(3).Value = "Reading" : .Cells(4).Value = 25 : .Cells(5).Value = 1
+        End With
+        f.btnSave.PerformClick()
+        f.Close()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub CourseSubSubject_SavesASubSubjectOfAnAssessment()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        SaveSubSubject()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubSubjectTrial WHERE CourseSubjectTrialId=801 AND CourseSubjectId=801 AND SubjectId=802 AND MaxScore=25"), All())
+    End Sub
 End Class
