@@ -114,4 +114,27 @@ Public Class CourseSettings2Tests
         SaveSubSubject()
         Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubSubjectTrial WHERE CourseSubjectTrialId=801 AND CourseSubjectId=801 AND SubjectId=802 AND MaxScore=25"), All())
     End Sub
+
+    <Fact>
+    Public Sub CourseSubSubjectTool_SavesTheToolsOfASubSubject()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (802, 'Reading', 'RD', 'N')")
+        Exec("INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore, SubSubjectOrder) VALUES (801, 801, 801, 802, 25, 1)")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubSubjectTool)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboSubSubject, 802)
+        Pick(f.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        f.btnView.PerformClick()
+        With f.dgvCourseSubjectTool.Rows(0)
+            .Cells(2).Value = 101 : .Cells(3).Value = "Class Response" : .Cells(4).Value = 25 : .Cells(5).Value = 1
+        End With
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubSubjectTrialTool WHERE CourseSubSubjectTrialId=801 AND ToolId=101 AND MaxMark=25"), All())
+    End Sub
 End Class
