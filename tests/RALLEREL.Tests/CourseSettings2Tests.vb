@@ -137,4 +137,16 @@ Public Class CourseSettings2Tests
         f.Close()
         Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubSubjectTrialTool WHERE CourseSubSubjectTrialId=801 AND ToolId=101 AND MaxMark=25"), All())
     End Sub
+
+    <Fact>
+    Public Sub CoursePromotionSettings_SavesTheCoursePromotionMethod()
+        StartPatched()
+        CourseSettingsTests.AddCourse()
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCoursePromotionSettings)
+        Pick(f.cboCourse, 1)
+        f.rdbInternalAndTerminal.Checked = True
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACoursePromotionSetting WHERE CourseId=1 AND PromotionMethod=" & CInt(genumPromotionMethod.proMtInternalandTerminal)), All())
+    End Sub
 End Class
