@@ -149,4 +149,21 @@ Public Class CourseSettings2Tests
         f.Close()
         Assert.True(1 = Count("SELECT COUNT(*) FROM USACoursePromotionSetting WHERE CourseId=1 AND PromotionMethod=" & CInt(genumPromotionMethod.proMtInternalandTerminal)), All())
     End Sub
+
+    <Fact>
+    Public Sub FinalAssessmentSettings_SavesTheTermlyConversionOfAnAssessmentType()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmFinalAssessmentSettings)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboAssessmentType, CourseSettingsTests.AssessmentId)
+        Assert.True(f.chklistAssessments.Items.Count = 1, All())
+        f.chklistAssessments.SetItemChecked(0, True)
+        f.rbtAvg.Checked = True
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseFinalSetting INNER JOIN USACourseFinalSettingDet ON USACourseFinalSetting.FinalSettingId = USACourseFinalSettingDet.FinalSettingId WHERE CourseSubjectAssessmentId=801 AND TermId=801 AND AvgBestSum='A' AND TrialId=801"), All())
+    End Sub
 End Class
