@@ -318,7 +318,7 @@ Public Class frmStudentOptionalSubject
                         ' selected, so the lists show every division.
                         If cboCourse.SelectedValue <> -99999L Then
                             ucboFillBySort("DivisionID", "Description", "Divisions WHERE CourseID=" & cboCourse.SelectedValue, cboDivision, conSchool, True, False, False, False, False, "2", "Asc", "SlOrder", Nothing)
-                            cboDivision.SelectedValue = -9999L
+                            cboDivision.SelectedValue = -9999
                         Else
                             ucboFillBySort("DivisionID", "Description", "Divisions WHERE 1=2", cboDivision, conSchool, False, False, True, False, False, "2", "Asc", "SlOrder", Nothing)
                             cboDivision.SelectedValue = -99999L

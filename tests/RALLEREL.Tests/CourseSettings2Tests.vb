@@ -166,4 +166,23 @@ Public Class CourseSettings2Tests
         f.Close()
         Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseFinalSetting INNER JOIN USACourseFinalSettingDet ON USACourseFinalSetting.FinalSettingId = USACourseFinalSettingDet.FinalSettingId WHERE CourseSubjectAssessmentId=801 AND TermId=801 AND AvgBestSum='A' AND TrialId=801"), All())
     End Sub
+
+    <Fact>
+    Public Sub StudentOptionalSubject_SaveAllSetsTheOptionForTheClass()
+        StartPatched()
+        CourseSettingsTests.AddSettings(2)
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (801, 1, 'A', 1)")
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (8001, '8001', 'Anu', 1, 1, 801, False)")
+        ' Subject 801 becomes an optional subject whose options are the 'T' subjects.
+        Exec("UPDATE USASubjectMaster SET SubjectStatus='O' WHERE SubjectId=801")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (803, 'Hindi', 'HIN', 'T')")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmStudentOptionalSubject)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboOptSub, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboOption, 803)
+        Assert.True(1 = f.lvStudNotSetOption.Items.Count, All())
+        f.btnSaveAll.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USAStudentOptions WHERE AdmissionNo=8001 AND CourseSubjectId=801 AND SubjectId=803"), All())
+    End Sub
 End Class
