@@ -185,4 +185,21 @@ Public Class CourseSettings2Tests
         f.Close()
         Assert.True(1 = Count("SELECT COUNT(*) FROM USAStudentOptions WHERE AdmissionNo=8001 AND CourseSubjectId=801 AND SubjectId=803"), All())
     End Sub
+
+    <Fact>
+    Public Sub SetAssessmentOrder_SavesTheOrderOfTheAssessment()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSetAssessmentOrder)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboPart, gcnstPart1Id)
+        Pick(f.cboAssessment, CourseSettingsTests.AssessmentId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        f.txtOrder.Text = "5"
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubjectTrial WHERE CourseSubjectTrialId=801 AND TrialOrder=5"), All())
+    End Sub
 End Class
