@@ -202,4 +202,22 @@ Public Class CourseSettings2Tests
         f.Close()
         Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubjectTrial WHERE CourseSubjectTrialId=801 AND TrialOrder=5"), All())
     End Sub
+
+    <Fact>
+    Public Sub SetSubSubjectOrder_SavesTheOrderOfTheSubSubject()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (802, 'Reading', 'RD', 'N')")
+        Exec("INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore, SubSubjectOrder) VALUES (801, 801, 801, 802, 25, 1)")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSetSubSubjectOrder)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        f.btnView.PerformClick()
+        Assert.True(802 = CInt(f.DgvSetSubSubjectOrder.Rows(0).Cells(2).Value), All())
+        f.DgvSetSubSubjectOrder.Rows(0).Cells(4).Value = 3
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubSubjectTrial WHERE CourseSubSubjectTrialId=801 AND SubSubjectOrder=3"), All())
+    End Sub
 End Class
