@@ -220,4 +220,24 @@ Public Class CourseSettings2Tests
         f.Close()
         Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubSubjectTrial WHERE CourseSubSubjectTrialId=801 AND SubSubjectOrder=3"), All())
     End Sub
+
+    <Fact(Skip:="Open: Save stops at 'Cannot find column [AssessmentId]': getSavedTrials selects USACoursePeriodicAssessment.AssessmentId twice and the Jet replacement does not name the result column as Jet does (the Jet column-naming fix in progress)")>
+    Public Sub CoursewisePeriodicalAssessment_SavesTheGroupWithItsAssessment()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USAPeriodicAssessment (PeriodicAssessmentId, PeriodicAssessment, PromotionBased) VALUES (801, 'PA 1', 'Y')")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCoursewisePeriodicalAssessment)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboPeriodicaAssessmentGroup, 801)
+        f.txtGroupOrder.Text = "1"
+        Pick(f.cboAssessmentType, CourseSettingsTests.AssessmentId)
+        Assert.True(f.chklistAssessment.Items.Count = 1, All())
+        f.chklistAssessment.SetItemChecked(0, True)
+        f.txtToMax.Text = "10"
+        f.btnAdd.PerformClick()
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACoursePeriodicAssessment INNER JOIN USACoursePeriodicAssessmentDet ON USACoursePeriodicAssessment.CoursePeriodicId = USACoursePeriodicAssessmentDet.CoursePeriodicId WHERE CourseId=1 AND TermId=801 AND PeriodicAssessmentId=801 AND AssessmentId=801 AND TrialId=801 AND ConvertScore=10"), All())
+    End Sub
 End Class
