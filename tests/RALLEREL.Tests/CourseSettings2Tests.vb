@@ -1,0 +1,243 @@
+Imports RALLEREL
+Imports Xunit
+
+''' <summary>
+''' Course settings, second part: tools, criteria, sub-subjects, promotion and termly conversion
+''' settings, optional subjects and orders, through each form's own buttons behind the licence
+''' check. The course chain is CourseSettingsTests.AddSettings (course 1, subject 801, assessment
+''' type 801, term 801, assessment 801 of max. mark 25).
+''' </summary>
+Public Class CourseSettings2Tests
+    Private Shared Sub Pick(ByVal cbo As ComboBox, ByVal id As Long)
+        CourseSettingsTests.PickValue(cbo, id)
+    End Sub
+
+    Private Shared Function All() As String
+        Return String.Join(" | ", Messages)
+    End Function
+
+    Private Shared Function Count(ByVal sql As String) As Integer
+        Return MastersTests.Count(sql)
+    End Function
+
+    <Fact>
+    Public Sub CourseSubjectTool_SavesTheToolsOfAnAssessment()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectTool)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        ' The lists carry the course's own ids: course part, course subject, course subject assessment.
+        Pick(f.cboPart, CourseSettingsTests.CoursePartId)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        f.btnView.PerformClick()
+        With f.dgvCourseSubjectTool.Rows(0)
+            .Cells(2).Value = 101 : .Cells(3).Value = "Class Response" : .Cells(4).Value = 25 : .Cells(5).Value = 1
+        End With
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubjectTrialTool WHERE CourseSubjectTrialId=801 AND ToolId=101 AND MaxMark=25"), All())
+    End Sub
+
+    ''' <summary>The criteria screen on tool 101 (Class Response, max. 25) of assessment 801, shown.</summary>
+    Private Shared Function ShowCriteria() As frmCourseSubjectCriteria
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectCriteria)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboPart, CourseSettingsTests.CoursePartId)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        Pick(f.cboTool, 101)
+        f.btnShow.PerformClick()
+        Return f
+    End Function
+
+    Private Shared Sub AddTool()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder) VALUES (801, 801, 101, 25, 1)")
+    End Sub
+
+    <Fact>
+    Public Sub CourseSubjectCriteria_SavesTheCriteriaOfATool()
+        StartPatched()
+        AddTool()
+        Dim f = ShowCriteria()
+        With f.dgvCourseSubjectCriteria.Rows(0)
+            .Cells(2).Value = 101 : .Cells(4).Value = "Listening comprehension" : .Cells(5).Value = 25 : .Cells(6).Value = 1
+        End With
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubjectToolCriteria WHERE CourseSubjectTrialToolId=801 AND CriteriaId=101 AND MaxMark=25"), All())
+    End Sub
+
+    <Fact>
+    Public Sub CourseSubjectCriteria_RefusesToDeleteCriteriaWithMarks()
+        StartPatched()
+        AddTool()
+        Exec("INSERT INTO USACourseSubjectToolCriteria (CourseSubjectToolCriteriaId, CourseSubjectTrialToolId, CriteriaId, MaxMark, CriteriaOrder) VALUES (801, 801, 101, 25, 1)")
+        Exec("INSERT INTO USACriteriaMarkEntryDet (CriteriaEntryDetId, ToolEntryDetId, CourseSubjectToolCriteriaId, Mark) VALUES (801, 801, 801, 20)")
+        Dim f = ShowCriteria()
+        f.btnDelete.PerformClick()
+        f.Close()
+        Assert.True(Messages.Any(Function(m) m IsNot Nothing AndAlso m.Contains("Can't Delete; Criteria Mark Entry already done.")), All())
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USACourseSubjectToolCriteria WHERE CourseSubjectToolCriteriaId=801"))
+    End Sub
+
+    ''' <summary>Assessment 801 with a sub-subject (subject master 802, Reading) of max. score 25, as the sub-subject screen saves it.</summary>
+    Private Shared Function SaveSubSubject() As frmCourseSubSubject
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (802, 'Reading', 'RD', 'N')")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubSubject)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        f.btnView.PerformClick()
+        With f.dgvCourseSubSubject.Rows(0)
+            .Cells(2).Value = 802 : .Cells(3).Value = "Reading" : .Cells(4).Value = 25 : .Cells(5).Value = 1
+        End With
+        f.btnSave.PerformClick()
+        f.Close()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub CourseSubSubject_SavesASubSubjectOfAnAssessment()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        SaveSubSubject()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubSubjectTrial WHERE CourseSubjectTrialId=801 AND CourseSubjectId=801 AND SubjectId=802 AND MaxScore=25"), All())
+    End Sub
+
+    <Fact>
+    Public Sub CourseSubSubjectTool_SavesTheToolsOfASubSubject()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (802, 'Reading', 'RD', 'N')")
+        Exec("INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore, SubSubjectOrder) VALUES (801, 801, 801, 802, 25, 1)")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubSubjectTool)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboSubSubject, 802)
+        Pick(f.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        f.btnView.PerformClick()
+        With f.dgvCourseSubjectTool.Rows(0)
+            .Cells(2).Value = 101 : .Cells(3).Value = "Class Response" : .Cells(4).Value = 25 : .Cells(5).Value = 1
+        End With
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubSubjectTrialTool WHERE CourseSubSubjectTrialId=801 AND ToolId=101 AND MaxMark=25"), All())
+    End Sub
+
+    <Fact>
+    Public Sub CoursePromotionSettings_SavesTheCoursePromotionMethod()
+        StartPatched()
+        CourseSettingsTests.AddCourse()
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCoursePromotionSettings)
+        Pick(f.cboCourse, 1)
+        f.rdbInternalAndTerminal.Checked = True
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACoursePromotionSetting WHERE CourseId=1 AND PromotionMethod=" & CInt(genumPromotionMethod.proMtInternalandTerminal)), All())
+    End Sub
+
+    <Fact>
+    Public Sub FinalAssessmentSettings_SavesTheTermlyConversionOfAnAssessmentType()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmFinalAssessmentSettings)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboAssessmentType, CourseSettingsTests.AssessmentId)
+        Assert.True(f.chklistAssessments.Items.Count = 1, All())
+        f.chklistAssessments.SetItemChecked(0, True)
+        f.rbtAvg.Checked = True
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseFinalSetting INNER JOIN USACourseFinalSettingDet ON USACourseFinalSetting.FinalSettingId = USACourseFinalSettingDet.FinalSettingId WHERE CourseSubjectAssessmentId=801 AND TermId=801 AND AvgBestSum='A' AND TrialId=801"), All())
+    End Sub
+
+    <Fact>
+    Public Sub StudentOptionalSubject_SaveAllSetsTheOptionForTheClass()
+        StartPatched()
+        CourseSettingsTests.AddSettings(2)
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (801, 1, 'A', 1)")
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (8001, '8001', 'Anu', 1, 1, 801, False)")
+        ' Subject 801 becomes an optional subject whose options are the 'T' subjects.
+        Exec("UPDATE USASubjectMaster SET SubjectStatus='O' WHERE SubjectId=801")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (803, 'Hindi', 'HIN', 'T')")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmStudentOptionalSubject)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboOptSub, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboOption, 803)
+        Assert.True(1 = f.lvStudNotSetOption.Items.Count, All())
+        f.btnSaveAll.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USAStudentOptions WHERE AdmissionNo=8001 AND CourseSubjectId=801 AND SubjectId=803"), All())
+    End Sub
+
+    <Fact>
+    Public Sub SetAssessmentOrder_SavesTheOrderOfTheAssessment()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSetAssessmentOrder)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboPart, gcnstPart1Id)
+        Pick(f.cboAssessment, CourseSettingsTests.AssessmentId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        f.txtOrder.Text = "5"
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubjectTrial WHERE CourseSubjectTrialId=801 AND TrialOrder=5"), All())
+    End Sub
+
+    <Fact>
+    Public Sub SetSubSubjectOrder_SavesTheOrderOfTheSubSubject()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (802, 'Reading', 'RD', 'N')")
+        Exec("INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore, SubSubjectOrder) VALUES (801, 801, 801, 802, 25, 1)")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSetSubSubjectOrder)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        f.btnView.PerformClick()
+        Assert.True(802 = CInt(f.DgvSetSubSubjectOrder.Rows(0).Cells(2).Value), All())
+        f.DgvSetSubSubjectOrder.Rows(0).Cells(4).Value = 3
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubSubjectTrial WHERE CourseSubSubjectTrialId=801 AND SubSubjectOrder=3"), All())
+    End Sub
+
+    <Fact(Skip:="Open: Save stops at 'Cannot find column [AssessmentId]': getSavedTrials selects USACoursePeriodicAssessment.AssessmentId twice and the Jet replacement does not name the result column as Jet does (the Jet column-naming fix in progress)")>
+    Public Sub CoursewisePeriodicalAssessment_SavesTheGroupWithItsAssessment()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USAPeriodicAssessment (PeriodicAssessmentId, PeriodicAssessment, PromotionBased) VALUES (801, 'PA 1', 'Y')")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCoursewisePeriodicalAssessment)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboPeriodicaAssessmentGroup, 801)
+        f.txtGroupOrder.Text = "1"
+        Pick(f.cboAssessmentType, CourseSettingsTests.AssessmentId)
+        Assert.True(f.chklistAssessment.Items.Count = 1, All())
+        f.chklistAssessment.SetItemChecked(0, True)
+        f.txtToMax.Text = "10"
+        f.btnAdd.PerformClick()
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USACoursePeriodicAssessment INNER JOIN USACoursePeriodicAssessmentDet ON USACoursePeriodicAssessment.CoursePeriodicId = USACoursePeriodicAssessmentDet.CoursePeriodicId WHERE CourseId=1 AND TermId=801 AND PeriodicAssessmentId=801 AND AssessmentId=801 AND TrialId=801 AND ConvertScore=10"), All())
+    End Sub
+End Class
