@@ -240,4 +240,33 @@ Public Class CourseSettings2Tests
         f.Close()
         Assert.True(1 = Count("SELECT COUNT(*) FROM USACoursePeriodicAssessment INNER JOIN USACoursePeriodicAssessmentDet ON USACoursePeriodicAssessment.CoursePeriodicId = USACoursePeriodicAssessmentDet.CoursePeriodicId WHERE CourseId=1 AND TermId=801 AND PeriodicAssessmentId=801 AND AssessmentId=801 AND TrialId=801 AND ConvertScore=10"), All())
     End Sub
+
+    <Fact>
+    Public Sub NewTabulationMethod_MovesTheCheckedCourseToTheNewMethod()
+        StartPatched()
+        CourseSettingsTests.AddCourse()
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmNewTabulationMethod)
+        Pick(f.cboSection, 1)
+        Assert.True(1 = f.lvOldTabulation.Items.Count, All())
+        f.lvOldTabulation.Items(0).Checked = True
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(Messages.Contains("Updated Successfully"), All())
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USATabulationMethod WHERE CourseId=1"))
+    End Sub
+
+    <Fact>
+    Public Sub NewTabulationMethod_RefusesACourseWithMarkEntries()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (801, 801, 801, 801)")
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, Attendance) VALUES (801, 801, 8001, 20, 'P')")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmNewTabulationMethod)
+        Pick(f.cboSection, 1)
+        f.lvOldTabulation.Items(0).Checked = True
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(Messages.Any(Function(m) m IsNot Nothing AndAlso m.StartsWith("Cannot change to RALLEREL 2019-20 Model, Mark Entry already done.")), All())
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATabulationMethod WHERE CourseId=1"))
+    End Sub
 End Class
