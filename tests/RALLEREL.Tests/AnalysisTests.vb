@@ -37,14 +37,6 @@ Public Class AnalysisTests
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, Attendance) VALUES (?,?,?,?,?,?)", 9012, 901, 9002, 10, 40, "P")
     End Sub
 
-    ''' <summary>Opens a form the way its MainMenu handler does (Show, BringToFront).</summary>
-    Private Shared Function Open(Of T As Form)(ByVal f As T) As T
-        f.Show()
-        f.BringToFront()
-        Application.DoEvents()
-        Return f
-    End Function
-
     ''' <summary>Picks a value as the user does (the combo has the focus, so its handlers go on).</summary>
     Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
         frm.ActiveControl = cbo

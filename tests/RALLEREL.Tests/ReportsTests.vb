@@ -35,13 +35,6 @@ Public Class ReportsTests
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 8002, 801, 8002, 20.5, 82, 8011, "P")
     End Sub
 
-    ''' <summary>Opens a report as MainMenu's handlers do (the form's default instance, shown).</summary>
-    Private Shared Function Open(Of T As Form)(frm As T) As T
-        frm.Show()
-        Application.DoEvents()
-        Return frm
-    End Function
-
     ''' <summary>Picks a value as the user does: the list is the active control while it changes.</summary>
     Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
         frm.ActiveControl = cbo
