@@ -13,6 +13,7 @@ Public Class SmsTests
     Private WithEvents loginTimer As Timer
     Private ReadOnly loginPasswords As New Queue(Of String)
     Private loginBusy As Boolean
+    Private ReadOnly balancesShown As New List(Of String)
 
     Public Sub New(ByVal fixture As WebServerFixture)
         web = fixture
@@ -30,6 +31,11 @@ Public Class SmsTests
 
     ''' <summary>Types the next queued password into the SMS sign-in (frmSMSUserLogin) when it shows, and presses OK.</summary>
     Private Sub loginTimer_Tick(sender As Object, e As EventArgs) Handles loginTimer.Tick
+        Dim shown As frmShowSMSBalance = Application.OpenForms.OfType(Of frmShowSMSBalance).FirstOrDefault(Function(f) f.Visible)
+        If shown IsNot Nothing Then
+            balancesShown.Add(shown.lblBalance.Text)
+            shown.btnClose.PerformClick()
+        End If
         If loginBusy OrElse loginPasswords.Count = 0 Then Return
         Dim login As frmSMSUserLogin = Application.OpenForms.OfType(Of frmSMSUserLogin).FirstOrDefault(Function(f) f.Visible)
         If login Is Nothing Then Return
@@ -59,6 +65,71 @@ Public Class SmsTests
         Assert.Equal("school", login.txtUserName.Text)
         Assert.Equal(1, login.pwdValid)
         login.Dispose()
+    End Sub
+
+    ''' <summary>Presses the report's SMS balance link (a LinkLabel: its handler is invoked) and returns the balance the dialog showed.</summary>
+    Private Function BalanceLink(frm As Form) As Integer
+        frm.GetType().GetMethod("lnkSMSBal_LinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, Nothing})
+        Return CInt(balancesShown.Last())
+    End Function
+
+    <Fact>
+    Public Sub ToolReport_SmsButtonSendsEachChosenStudentsMarksRefusesAWrongNumberAndTheBalanceDrops()
+        Start()
+        Exec("INSERT INTO Courses (CourseID, Description, CourseOrder) VALUES (?,?,?)", 901, "Class X", 1)
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (?,?,?,?)", 901, 901, "A", 1)
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus, GName, GMobileno) VALUES (?,?,?,?,?,?,?,?,?)", 9001, "9001", "Anu", 1, 901, 901, False, "Ravi", "9876543210")
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus, GName, GMobileno) VALUES (?,?,?,?,?,?,?,?,?)", 9002, "9002", "Biju", 2, 901, 901, False, "Mini", "09876543211")
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus, GName, GMobileno) VALUES (?,?,?,?,?,?,?,?,?)", 9003, "9003", "Chinnu", 3, 901, 901, False, "Raji", "98765")
+        Exec("INSERT INTO USAGradeTypeMaster (GradeTypeId, GradeTypeName) VALUES (?,?)", 901, "Scale")
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (?,?,?,?,?,?,?)", 9011, 1, "A", 901, 2, 75, 100)
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?,?,?,?,?)", 901, 901, CInt(gcnstPart1Id), 901, "M")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 901, "Maths", "MAT", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 901, 901, 901, 1, "Y")
+        Exec("INSERT INTO USAAssessmentMaster (AssessmentId, AssessmentName, AssessmentShort, AssessmentType) VALUES (?,?,?,?)", 901, "Periodic Test", "PT", "I")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 901, 901, 901, 100, 1, "Y")
+        Exec("INSERT INTO USATermMaster (TermId, TermName, TermOrder) VALUES (?,?,?)", 901, "Term 1", 1)
+        Exec("INSERT INTO USATrialMaster (TrialId, TrialName, AssessmentId) VALUES (?,?,?)", 901, "PT 1", 901)
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", 901, 901, 901, 901, 1, 25)
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 901, 901, 901, 901)
+        Exec("INSERT INTO USATrialEntryBy (TrialEntryById, TrialEntryId, DivisionId, UserId, EntryDate) VALUES (?,?,?,?,?)", 901, 901, 901, 1, Date.Today)
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 9001, 901, 9001, 18, 72, 9011, "P")
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 9002, 901, 9002, 20, 80, 9011, "P")
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 9003, 901, 9003, 15, 60, 9011, "P")
+        Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 901, "Oral")
+        Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder, ShowToolInReportCard) VALUES (?,?,?,?,?,?)", 901, 901, 901, 10, 1, "Y")
+        Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark, MarkInPer, GradeId) VALUES (?,?,?,?,?,?)", 9001, 9001, 901, 8, 80, 9011)
+        Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark, MarkInPer, GradeId) VALUES (?,?,?,?,?,?)", 9002, 9002, 901, 6, 60, 9011)
+        Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark, MarkInPer, GradeId) VALUES (?,?,?,?,?,?)", 9003, 9003, 901, 5, 50, 9011)
+        loginPasswords.Enqueue("2468")
+        loginTimer = New Timer With {.Interval = 100}
+        loginTimer.Start()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmToolRpt)
+        For Each pick In {Tuple.Create(frm.cboCourse, 901), Tuple.Create(frm.CboDivison, 901), Tuple.Create(frm.cboPart, CInt(gcnstPart1Id)), Tuple.Create(frm.cboSubject, 901),
+                          Tuple.Create(frm.cboAssessment, 901), Tuple.Create(frm.cboTerm, 901), Tuple.Create(frm.cboTrial, 901)}
+            frm.ActiveControl = pick.Item1
+            pick.Item1.SelectedValue = pick.Item2
+            Application.DoEvents()
+        Next
+        frm.btnView.PerformClick()
+        frm.ActiveControl = frm.chkSelectAll
+        frm.chkSelectAll.Checked = True
+        Dim before As Integer = BalanceLink(frm)
+
+        frm.btnSMS.PerformClick()
+        Assert.True(frm.tbSendSms.Visible, String.Join(" | ", Messages))
+        frm.ActiveControl = frm.cmbFormat
+        frm.cmbFormat.SelectedValue = getDataTable("SELECT FormatId FROM CustomSMSFormat WHERE RptName='frmToolRpt'", conReg, Nothing).Rows(0)(0)
+        frm.btnSend.PerformClick()
+
+        ' Chinnu's number (98765) is refused before sending: no message, no credit spent.
+        Assert.Contains("Message has been sent to 2 out of 3 number(s).", Messages)
+        Dim lines = File.ReadAllLines(Path.Combine(web.Store, "sms", "messages.txt"))
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Anu") AndAlso l.Contains("Oral: 8/10"))
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Biju") AndAlso l.Contains("Oral: 6/10"))
+        Assert.Equal(2, lines.Length)
+        Assert.Equal(before - 2, BalanceLink(frm))
+        frm.Close()
     End Sub
 
     <Fact>
