@@ -7,6 +7,8 @@ Partial Public Class frmTrialMarkEntryRpt
     Private Sub init()
         showTitleIcon(Me)
         customok()
+        dtSMSColAdd()
+        dsColAdd()
         refreshForm()
     End Sub
 

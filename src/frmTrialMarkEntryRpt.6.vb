@@ -380,6 +380,26 @@ Partial Public Class frmTrialMarkEntryRpt
 
 
 
+    ''' <summary>
+    ''' The columns btnSMS_Click, contentFill and sendMsg use (written from those callers, as in
+    ''' frmToolRpt). fillSMS reads the first six into the placeholders of ds in the same order.
+    ''' </summary>
+    Private Sub dtSMSColAdd()
+        For Each col As String In {"AdmissionNo", "Name", "GName", "ScoreSheet", "Assessment", "Division", "InValidMobNo", "MobNo", "Email", "SMS", "MobCount", "MsgLen", "MsgCount"}
+            dtSMS.Columns.Add(col)
+        Next
+    End Sub
+
+    ''' <summary>The placeholders fillSMS replaces (Code) with the student's values (Code1).</summary>
+    Private Sub dsColAdd()
+        ds.Tables.Add()
+        ds.Tables(0).Columns.Add("Code")
+        ds.Tables(0).Columns.Add("Code1")
+        For Each code As String In {"{AdmissionNo}", "{Name}", "{GName}", "{ScoreSheet}", "{Assessment}", "{Division}"}
+            ds.Tables(0).Rows.Add(code, "")
+        Next
+    End Sub
+
     Private Sub fillSMS(ByVal idx As Integer, ByVal dtmemb As DataTable)
 
         Dim i As Integer

@@ -73,8 +73,11 @@ Public Class SmsTests
         Return CInt(balancesShown.Last())
     End Function
 
-    <Fact>
-    Public Sub ToolReport_SmsButtonSendsEachChosenStudentsMarksRefusesAWrongNumberAndTheBalanceDrops()
+    ''' <summary>
+    ''' Class X, division A: Anu (parent's mobile 9876543210) 18/25, Biju (09876543211) 20/25 and Chinnu
+    ''' (a wrong number, 98765) 15/25 in Maths, Periodic Test PT 1 of Term 1 (Part 1).
+    ''' </summary>
+    Private Sub StartWithMarks()
         Start()
         Exec("INSERT INTO Courses (CourseID, Description, CourseOrder) VALUES (?,?,?)", 901, "Class X", 1)
         Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (?,?,?,?)", 901, 901, "A", 1)
@@ -96,6 +99,23 @@ Public Class SmsTests
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 9001, 901, 9001, 18, 72, 9011, "P")
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 9002, 901, 9002, 20, 80, 9011, "P")
         Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, MarkInPer, GradeId, Attendance) VALUES (?,?,?,?,?,?,?)", 9003, 901, 9003, 15, 60, 9011, "P")
+    End Sub
+
+    Private Shared Sub Choose(frm As Form, ParamArray picks() As Object)
+        For i As Integer = 0 To picks.Length - 1 Step 2
+            frm.ActiveControl = CType(picks(i), ComboBox)
+            CType(picks(i), ComboBox).SelectedValue = picks(i + 1)
+            Application.DoEvents()
+        Next
+    End Sub
+
+    Private Shared Function FormatId(rptName As String, formatName As String) As Object
+        Return getDataTable("SELECT FormatId FROM CustomSMSFormat WHERE RptName=" & strSQL(rptName) & " AND FormatName=" & strSQL(formatName), conReg, Nothing).Rows(0)(0)
+    End Function
+
+    <Fact>
+    Public Sub ToolReport_SmsButtonSendsEachChosenStudentsMarksRefusesAWrongNumberAndTheBalanceDrops()
+        StartWithMarks()
         Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 901, "Oral")
         Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder, ShowToolInReportCard) VALUES (?,?,?,?,?,?)", 901, 901, 901, 10, 1, "Y")
         Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark, MarkInPer, GradeId) VALUES (?,?,?,?,?,?)", 9001, 9001, 901, 8, 80, 9011)
@@ -105,12 +125,7 @@ Public Class SmsTests
         loginTimer = New Timer With {.Interval = 100}
         loginTimer.Start()
         Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmToolRpt)
-        For Each pick In {Tuple.Create(frm.cboCourse, 901), Tuple.Create(frm.CboDivison, 901), Tuple.Create(frm.cboPart, CInt(gcnstPart1Id)), Tuple.Create(frm.cboSubject, 901),
-                          Tuple.Create(frm.cboAssessment, 901), Tuple.Create(frm.cboTerm, 901), Tuple.Create(frm.cboTrial, 901)}
-            frm.ActiveControl = pick.Item1
-            pick.Item1.SelectedValue = pick.Item2
-            Application.DoEvents()
-        Next
+        Choose(frm, frm.cboCourse, 901, frm.CboDivison, 901, frm.cboPart, CInt(gcnstPart1Id), frm.cboSubject, 901, frm.cboAssessment, 901, frm.cboTerm, 901, frm.cboTrial, 901)
         frm.btnView.PerformClick()
         frm.ActiveControl = frm.chkSelectAll
         frm.chkSelectAll.Checked = True
@@ -119,7 +134,7 @@ Public Class SmsTests
         frm.btnSMS.PerformClick()
         Assert.True(frm.tbSendSms.Visible, String.Join(" | ", Messages))
         frm.ActiveControl = frm.cmbFormat
-        frm.cmbFormat.SelectedValue = getDataTable("SELECT FormatId FROM CustomSMSFormat WHERE RptName='frmToolRpt'", conReg, Nothing).Rows(0)(0)
+        frm.cmbFormat.SelectedValue = FormatId("frmToolRpt", "Tool Mark Entry Report")
         frm.btnSend.PerformClick()
 
         ' Chinnu's number (98765) is refused before sending: no message, no credit spent.
@@ -129,6 +144,32 @@ Public Class SmsTests
         Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Biju") AndAlso l.Contains("Oral: 6/10"))
         Assert.Equal(2, lines.Length)
         Assert.Equal(before - 2, BalanceLink(frm))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AssessmentReport_SmsButtonSendsEachChosenStudentsScoreSheet()
+        StartWithMarks()
+        loginPasswords.Enqueue("2468")
+        loginTimer = New Timer With {.Interval = 100}
+        loginTimer.Start()
+        Dim frm = Open(New frmTrialMarkEntryRpt)
+        Choose(frm, frm.cboCourse, 901, frm.CboDivison, 901, frm.cboSubject, 901, frm.cboAssessment, 901, frm.cboTerm, 901, frm.cboTrial, 901)
+        frm.btnView.PerformClick()
+        frm.ActiveControl = frm.chkSelectAll
+        frm.chkSelectAll.Checked = True
+
+        frm.btnSMS.PerformClick()
+        Assert.True(frm.tbSendSms.Visible, String.Join(" | ", Messages))
+        frm.chkScore.Checked = True
+        frm.ActiveControl = frm.cmbFormat
+        frm.cmbFormat.SelectedValue = FormatId("frmTrialMarkEntryRpt", "Assessment Mark Entry Report")
+        frm.btnSend.PerformClick()
+
+        Assert.Contains("Message has been sent to 2 out of 3 number(s).", Messages)
+        Dim lines = File.ReadAllLines(Path.Combine(web.Store, "sms", "messages.txt"))
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Anu") AndAlso l.Contains("MAT-18/25"))
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Biju") AndAlso l.Contains("MAT-20/25"))
         frm.Close()
     End Sub
 
