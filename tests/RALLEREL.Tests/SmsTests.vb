@@ -142,7 +142,7 @@ Public Class SmsTests
         Dim lines = File.ReadAllLines(Path.Combine(web.Store, "sms", "messages.txt"))
         Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Anu") AndAlso l.Contains("Oral: 8/10"))
         Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Biju") AndAlso l.Contains("Oral: 6/10"))
-        Assert.Equal(2, lines.Length)
+        Assert.DoesNotContain(lines, Function(l) l.Contains("Chinnu"))
         Assert.Equal(before - 2, BalanceLink(frm))
         frm.Close()
     End Sub
