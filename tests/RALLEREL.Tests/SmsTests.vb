@@ -5,7 +5,9 @@ Imports Xunit
 ''' SMS jobs (issue 10) against the stand-in SMS provider (stubs/WebServer on port 80 for the
 ''' provider names that test.sh maps to 127.0.0.1). Each test starts behind the licence check with
 ''' the patch and sets the SMS option itself; the seeded active SMS pack is provider MOB
-''' (user.gjsms.net) with the password 2468.
+''' (user.gjsms.net) with the password 2468. The report tests press the report's own SMS button, answer
+''' the SMS sign-in, choose the report's seeded format and press Send; the provider's store then holds
+''' what each parent received.
 ''' </summary>
 Public Class SmsTests
     Implements IClassFixture(Of WebServerFixture), IDisposable
