@@ -1177,7 +1177,7 @@ Partial Public Class frmGeneralTabulationRpt
                 End If
 
 
-                .Columns(i).Width = strWidth(i)
+                .Columns(i).Width = Math.Max(strWidth(i), .Columns(i).MinimumWidth) ' Mono refuses a width under the minimum; .NET takes the minimum
                 If i = 5 Then
                     .Columns(i).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
                 Else

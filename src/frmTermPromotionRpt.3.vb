@@ -408,7 +408,7 @@ Partial Public Class frmTermPromotionRpt
 
         For col As Integer = 0 To strCol - 1
             dgvTrialMarkEntryRpt.Columns(col).SortMode = DataGridViewColumnSortMode.NotSortable
-            dgvTrialMarkEntryRpt.Columns(col).Width = arrWidth(col)
+            dgvTrialMarkEntryRpt.Columns(col).Width = Math.Max(arrWidth(col), dgvTrialMarkEntryRpt.Columns(col).MinimumWidth) ' Mono refuses a width under the minimum; .NET takes the minimum
 
             dgvTrialMarkEntryRpt.Columns(col).ReadOnly = True
 

@@ -125,10 +125,10 @@ Public Class AnalysisTests
 
     ''' <summary>Each grid row's cell texts joined by commas.</summary>
     Private Shared Function GridRows(dgv As DataGridView) As List(Of String)
-        Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(If(c.Value, ""))))).ToList()
+        Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))).ToList()
     End Function
 
-    <Fact(Skip:="Open: its queries now run in the Jet replacement and return the rows, but the grid stays empty (cause in the screen's grid fill, not yet found)")>
+    <Fact(Skip:="Open: Jet replacement (stubs/OleDb ReusedAliases) replaces only aliases given earlier in a select list; the per-student query uses O_GradeName before its AS, so SQLite says no such column: O_GradeName")>
     Public Sub TermPromotionReport_ShowsTheTermFiguresAndPrints()
         Start()
         AddTermFigures(genumPromotionMethod.proMtOverAll)
@@ -137,8 +137,8 @@ Public Class AnalysisTests
         Assert.Contains("Select Course", Messages)
         ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId)
         Dim rows = GridRows(f.dgvTrialMarkEntryRpt)
-        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains("20 (A)"))
-        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains("10 (B)"))
+        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains(",20,80,A"))
+        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains(",10,40,B"))
         f.btnPrint.PerformClick()
         Application.DoEvents()
         Dim rpt = Application.OpenForms.OfType(Of rptTermPromotion).Single()
@@ -163,7 +163,7 @@ Public Class AnalysisTests
         f.Close()
     End Sub
 
-    <Fact(Skip:="Open: its queries now run in the Jet replacement and return the rows, but the grid stays empty (cause in the screen's grid fill, not yet found)")>
+    <Fact>
     Public Sub GeneralTabulation_ShowsTheAssessmentPercentages()
         Start()
         AddSection()
