@@ -299,4 +299,17 @@ Public Class AnalysisTests
         f.Close()
         Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Contains("Anu"))
     End Sub
+
+    ''' <summary>The eSS Connect upload log row is the test's input: no part of the program or the stand-in server writes that table.</summary>
+    <Fact(Skip:="Open: src/Data/School.sql's USAUploadMarkEntryeSSOnline lacks the columns the screen reads (UploadId, not Id; OptionSubjectId; ToolId): no such column: USAUploadMarkEntryeSSOnline.OptionSubjectId")>
+    Public Sub OnlineUploadReportESSConnect_ListsWhatTheTeacherUploaded()
+        Start()
+        Exec("INSERT INTO Staffs (StaffID, Name, TeachingStaff) VALUES (?,?,?)", 901, "Mini", True)
+        Exec("INSERT INTO USAUploadMarkEntryeSSOnline (UploadId, CourseSubjectId, TermId, TrialId, DivisionId, StaffId, UploadStatus, DownloadStatus) VALUES (?,?,?,?,?,?,?,?)", 901, CourseSubjectId, TermId, TrialId, DivisionId, 901, "COMPLETED", "N")
+        Dim f = Open(New frmOnlinemarkentryuploadessConnect)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId)
+        Dim dt = ReportRows(f.rvUploadRpt)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("UserName")) = "Mini" AndAlso CStr(r("SubjectName")) = "Test Subject" AndAlso CStr(r("TrialName")) = "Unit Test 1")
+    End Sub
 End Class
