@@ -164,18 +164,24 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
-    Public Sub GeneralTabulation_ShowsTheAssessmentPercentages()
+    Public Sub GeneralTabulation_ShowsTheAssessmentPercentagesAndPrints()
         Start()
         AddSection()
-        Dim f = Open(New frmGeneralTabulationRpt)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmGeneralTabulationRpt)
         f.btnView.PerformClick()
         Assert.Contains("Select Section", Messages)
         f.rbnAssess.Checked = True
         ChooseAndView(f, f.btnView, f.cboSection, 901, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId, f.CboAssessType, TrialId)
         Dim rows = GridRows(f.dgvTrialMarkEntryRpt)
-        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains("80"))
-        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains("40"))
+        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains(",80,80,"))
+        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains(",40,40,"))
+        f.btnPrint.PerformClick()
+        Application.DoEvents()
+        Dim rpt = Application.OpenForms.OfType(Of rptTermPromotion).Single()
+        Dim dt = ReportRows(rpt.rvTermPromotion)
+        rpt.Close()
         f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) Convert.ToString(r("Name")) = "Biju")
     End Sub
 
     <Fact>
