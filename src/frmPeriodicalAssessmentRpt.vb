@@ -461,7 +461,7 @@ Public Class frmPeriodicalAssessmentRpt
         ' still yields a row with an empty mark. A mark with attendance "A" shows the
         ' USA_ABSENT_CHARACTER parameter instead of the stored mark.
         strPeidicalAssessment = "SELECT A.*, " &
-                                "IIf(B.Attendance=""A""," & strSQL(charAbsent) & ",B.TrialMark)As TrialMark " &
+                                "IIf(B.Attendance=""A""," & mdlGeneral.strSQL(charAbsent) & ",B.TrialMark)As TrialMark " &
                                 "FROM (SELECT Students.AdmissionNo, Q1.CourseSubjectTrialId, Q1.SubjectName,Q1.TrialId, Q1.TrialName, " &
                                 "Q1.MaxMark, Q1.ConvertFunction, Q1.CourseSubjectId, Q1.AssessmentId,Q1.PeriodicAssessmentId
                         FROM (SELECT USACourseSubjectTrial.CourseSubjectTrialId, USACoursePeriodicAssessment.CourseId, " &

@@ -318,4 +318,27 @@ Public Class AnalysisTests
         f.Close()
         Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("UserName")) = "Mini" AndAlso CStr(r("SubjectName")) = "Test Subject" AndAlso CStr(r("TrialName")) = "Unit Test 1")
     End Sub
+
+    <Fact>
+    Public Sub PeriodicalAssessmentReport_ShowsTheGroupsMarks()
+        Start()
+        Exec("INSERT INTO USAPeriodicAssessment (PeriodicAssessmentId, PeriodicAssessment, PromotionBased) VALUES (?,?,?)", 901, "Test Group", "Y")
+        Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (?,?,?,?,?,?)", 901, CourseId, TermId, 901, 1, AssessmentId)
+        Exec("INSERT INTO USACoursePeriodicAssessmentDet (CoursePeriodicDetId, CoursePeriodicId, TrialId, ConvertScore, ConvertFunction) VALUES (?,?,?,?,?)", 901, 901, TrialId, 25, "A")
+        Exec("INSERT INTO USAPeriodicAssessmentFinal (PAFinalId, CourseSubjectId, TermId, PeriodicAssessmentId) VALUES (?,?,?,?)", 901, CourseSubjectId, TermId, 901)
+        For Each s In {New With {.Adm = 9001, .Mark = 20, .Per = 80, .Grade = 9011}, New With {.Adm = 9002, .Mark = 10, .Per = 40, .Grade = 9012}}
+            Exec("INSERT INTO USAPeriodicAssessmentFinalMark (PAFinalMarkId, PAFinalId, AdmissionNo, TotalMark, TotalMarkInPer, TotalMaxMark, TotalGradeId) VALUES (?,?,?,?,?,?,?)", s.Adm, 901, s.Adm, s.Mark, s.Per, 25, s.Grade)
+            Exec("INSERT INTO USAPeriodicAssessmentFinalMarkDet (PAFinalMarkDetId, PAFinalMarkId, AssessmentId, Mark, MarkInPer, MaxMark, GradeId) VALUES (?,?,?,?,?,?,?)", s.Adm, s.Adm, AssessmentId, s.Mark, s.Per, 25, s.Grade)
+        Next
+        Exec("UPDATE USATrialMarkEntryDet SET Attendance='A' WHERE AdmissionNo=?", 9002)
+        Dim f = Open(New frmPeriodicalAssessmentRpt)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.cboDivison, DivisionId, f.cboTerm, TermId, f.cboPeriodicalAssessment, 901, f.cboSubject, CourseSubjectId)
+        Dim dt = ReportRows(f.rptviewerPeridicalAssessment)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Anu" AndAlso CStr(r("TrialMark")) = "20" AndAlso CStr(r("TotalGrade")) = "A")
+        ' The absent student's trial mark shows the absent character.
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Biju" AndAlso CStr(r("TrialMark")) = getParams("USA_ABSENT_CHARACTER", conReg) AndAlso CStr(r("TotalGrade")) = "B")
+    End Sub
 End Class
