@@ -125,10 +125,10 @@ Public Class AnalysisTests
 
     ''' <summary>Each grid row's cell texts joined by commas.</summary>
     Private Shared Function GridRows(dgv As DataGridView) As List(Of String)
-        Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(If(c.Value, ""))))).ToList()
+        Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))).ToList()
     End Function
 
-    <Fact(Skip:="Open: its queries now run in the Jet replacement and return the rows, but the grid stays empty (cause in the screen's grid fill, not yet found)")>
+    <Fact(Skip:="Open: Jet replacement (stubs/OleDb ReusedAliases) replaces only aliases given earlier in a select list; the per-student query uses O_GradeName before its AS, so SQLite says no such column: O_GradeName")>
     Public Sub TermPromotionReport_ShowsTheTermFiguresAndPrints()
         Start()
         AddTermFigures(genumPromotionMethod.proMtOverAll)
@@ -137,8 +137,8 @@ Public Class AnalysisTests
         Assert.Contains("Select Course", Messages)
         ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId)
         Dim rows = GridRows(f.dgvTrialMarkEntryRpt)
-        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains("20 (A)"))
-        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains("10 (B)"))
+        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains(",20,80,A"))
+        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains(",10,40,B"))
         f.btnPrint.PerformClick()
         Application.DoEvents()
         Dim rpt = Application.OpenForms.OfType(Of rptTermPromotion).Single()
@@ -163,19 +163,25 @@ Public Class AnalysisTests
         f.Close()
     End Sub
 
-    <Fact(Skip:="Open: its queries now run in the Jet replacement and return the rows, but the grid stays empty (cause in the screen's grid fill, not yet found)")>
-    Public Sub GeneralTabulation_ShowsTheAssessmentPercentages()
+    <Fact>
+    Public Sub GeneralTabulation_ShowsTheAssessmentPercentagesAndPrints()
         Start()
         AddSection()
-        Dim f = Open(New frmGeneralTabulationRpt)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmGeneralTabulationRpt)
         f.btnView.PerformClick()
         Assert.Contains("Select Section", Messages)
         f.rbnAssess.Checked = True
         ChooseAndView(f, f.btnView, f.cboSection, 901, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId, f.CboAssessType, TrialId)
         Dim rows = GridRows(f.dgvTrialMarkEntryRpt)
-        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains("80"))
-        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains("40"))
+        Assert.Contains(rows, Function(r) r.Contains("Anu") AndAlso r.Contains(",80,80,"))
+        Assert.Contains(rows, Function(r) r.Contains("Biju") AndAlso r.Contains(",40,40,"))
+        f.btnPrint.PerformClick()
+        Application.DoEvents()
+        Dim rpt = Application.OpenForms.OfType(Of rptTermPromotion).Single()
+        Dim dt = ReportRows(rpt.rvTermPromotion)
+        rpt.Close()
         f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) Convert.ToString(r("Name")) = "Biju")
     End Sub
 
     <Fact>
@@ -298,5 +304,41 @@ Public Class AnalysisTests
         Dim dt = ReportRows(f.rvTermReportCustom)
         f.Close()
         Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Contains("Anu"))
+    End Sub
+
+    ''' <summary>The eSS Connect upload log row is the test's input: no part of the program or the stand-in server writes that table.</summary>
+    <Fact(Skip:="Open: src/Data/School.sql's USAUploadMarkEntryeSSOnline lacks the columns the screen reads (UploadId, not Id; OptionSubjectId; ToolId): no such column: USAUploadMarkEntryeSSOnline.OptionSubjectId")>
+    Public Sub OnlineUploadReportESSConnect_ListsWhatTheTeacherUploaded()
+        Start()
+        Exec("INSERT INTO Staffs (StaffID, Name, TeachingStaff) VALUES (?,?,?)", 901, "Mini", True)
+        Exec("INSERT INTO USAUploadMarkEntryeSSOnline (UploadId, CourseSubjectId, TermId, TrialId, DivisionId, StaffId, UploadStatus, DownloadStatus) VALUES (?,?,?,?,?,?,?,?)", 901, CourseSubjectId, TermId, TrialId, DivisionId, 901, "COMPLETED", "N")
+        Dim f = Open(New frmOnlinemarkentryuploadessConnect)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId)
+        Dim dt = ReportRows(f.rvUploadRpt)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("UserName")) = "Mini" AndAlso CStr(r("SubjectName")) = "Test Subject" AndAlso CStr(r("TrialName")) = "Unit Test 1")
+    End Sub
+
+    <Fact>
+    Public Sub PeriodicalAssessmentReport_ShowsTheGroupsMarks()
+        Start()
+        Exec("INSERT INTO USAPeriodicAssessment (PeriodicAssessmentId, PeriodicAssessment, PromotionBased) VALUES (?,?,?)", 901, "Test Group", "Y")
+        Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (?,?,?,?,?,?)", 901, CourseId, TermId, 901, 1, AssessmentId)
+        Exec("INSERT INTO USACoursePeriodicAssessmentDet (CoursePeriodicDetId, CoursePeriodicId, TrialId, ConvertScore, ConvertFunction) VALUES (?,?,?,?,?)", 901, 901, TrialId, 25, "A")
+        Exec("INSERT INTO USAPeriodicAssessmentFinal (PAFinalId, CourseSubjectId, TermId, PeriodicAssessmentId) VALUES (?,?,?,?)", 901, CourseSubjectId, TermId, 901)
+        For Each s In {New With {.Adm = 9001, .Mark = 20, .Per = 80, .Grade = 9011}, New With {.Adm = 9002, .Mark = 10, .Per = 40, .Grade = 9012}}
+            Exec("INSERT INTO USAPeriodicAssessmentFinalMark (PAFinalMarkId, PAFinalId, AdmissionNo, TotalMark, TotalMarkInPer, TotalMaxMark, TotalGradeId) VALUES (?,?,?,?,?,?,?)", s.Adm, 901, s.Adm, s.Mark, s.Per, 25, s.Grade)
+            Exec("INSERT INTO USAPeriodicAssessmentFinalMarkDet (PAFinalMarkDetId, PAFinalMarkId, AssessmentId, Mark, MarkInPer, MaxMark, GradeId) VALUES (?,?,?,?,?,?,?)", s.Adm, s.Adm, AssessmentId, s.Mark, s.Per, 25, s.Grade)
+        Next
+        Exec("UPDATE USATrialMarkEntryDet SET Attendance='A' WHERE AdmissionNo=?", 9002)
+        Dim f = Open(New frmPeriodicalAssessmentRpt)
+        f.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.cboDivison, DivisionId, f.cboTerm, TermId, f.cboPeriodicalAssessment, 901, f.cboSubject, CourseSubjectId)
+        Dim dt = ReportRows(f.rptviewerPeridicalAssessment)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Anu" AndAlso CStr(r("TrialMark")) = "20" AndAlso CStr(r("TotalGrade")) = "A")
+        ' The absent student's trial mark shows the absent character.
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Name")) = "Biju" AndAlso CStr(r("TrialMark")) = getParams("USA_ABSENT_CHARACTER", conReg) AndAlso CStr(r("TotalGrade")) = "B")
     End Sub
 End Class
