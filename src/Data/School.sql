@@ -79,9 +79,11 @@ CREATE TABLE ProviderSMSUrlKeys (
   isActive TEXT(1) COLLATE NOCASE
 );
 CREATE TABLE USAUploadMarkEntryeSSOnline (
-  Id LONG NOT NULL PRIMARY KEY,
+  UploadId LONG NOT NULL PRIMARY KEY,
   CourseSubjectId LONG,
+  OptionSubjectId LONG,
   SubSubjectId LONG,
+  ToolId LONG,
   TermId LONG,
   TrialId LONG,
   DivisionId LONG REFERENCES Divisions(DivisionID),

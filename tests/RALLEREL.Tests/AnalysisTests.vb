@@ -307,7 +307,7 @@ Public Class AnalysisTests
     End Sub
 
     ''' <summary>The eSS Connect upload log row is the test's input: no part of the program or the stand-in server writes that table.</summary>
-    <Fact(Skip:="Open: src/Data/School.sql's USAUploadMarkEntryeSSOnline lacks the columns the screen reads (UploadId, not Id; OptionSubjectId; ToolId): no such column: USAUploadMarkEntryeSSOnline.OptionSubjectId")>
+    <Fact>
     Public Sub OnlineUploadReportESSConnect_ListsWhatTheTeacherUploaded()
         Start()
         Exec("INSERT INTO Staffs (StaffID, Name, TeachingStaff) VALUES (?,?,?)", 901, "Mini", True)
