@@ -5,13 +5,13 @@ Partial Public Class frmMarkEntryMissingRpt
     ''' Form-level state shared between the fetch steps of one report run. getDetails resets the ids
     ''' and empties dtFinal and the count tables.
     ''' </summary>
-    Dim dtTrialCount, dtToolCount, dtCriteriaCount, dtFinal, dtGetId As DataTable
+    Dim dtTrialCount, dtToolCount, dtCriteriaCount, dtFinal, dtGetId As New DataTable
     Dim criteriaCourseSubTrid, criteriaCourseSubTrTlid, criteriaCourseSubTrTlCrid, divId, Value As Integer
     ''' <summary>
     ''' Set only by getSubTrId and read by getMrkEntryNtDnTrials.
     ''' </summary>
     Dim subjectTrId As String
-    Dim dtTrialMarkEntryNtDn, dtToolMarkEntryNtDn, dtCriteriaMarkEntryNtDn, dtUserFinal As DataTable
+    Dim dtTrialMarkEntryNtDn, dtToolMarkEntryNtDn, dtCriteriaMarkEntryNtDn, dtUserFinal As New DataTable
     Private Sub fillAssessment()
         ' Clearing the DataSource first is needed before Items.Clear, which is not allowed while a
         ' data source is bound.

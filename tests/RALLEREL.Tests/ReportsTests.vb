@@ -351,11 +351,12 @@ Public Class ReportsTests
         Assert.Contains(rows.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Contains("Anu") AndAlso r.ItemArray.Any(Function(v) CStr(If(IsDBNull(v), "", v)) = "4"))
     End Sub
 
-    <Fact(Skip:="Open: each choice in the lists ends in a NullReferenceException under Mono (cause not yet found)")>
+    <Fact>
     Public Sub MarkEntryMissingReport_ListsTheStudentWithoutAMark()
         StartWithMarks()
         Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (?,?,?,?,?,?,?)", 8003, "8003", "Chinnu", 3, CourseId, DivisionId, False)
         Dim frm = Open(New frmMarkEntryMissingRpt)
+        frm.chkbxStudWise.Checked = True
         ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.cboDivision, DivisionId, frm.cboPart, CInt(gcnstPart1Id), frm.cboSubject, CourseSubjectId,
                       frm.cboAssessment, AssessmentId, frm.cboTerm, TermId, frm.cboTrial, TrialId)
         Assert.True(frm.ReportViewer1.LocalReport.DataSources.Count > 0, "no report; messages: " & String.Join(" | ", Messages))
