@@ -367,6 +367,19 @@ Public Class ReportsTests
     End Sub
 
     <Fact>
+    Public Sub RemarksEntryReport_ShowsEachStudentsRemark()
+        StartWithMarks()
+        Exec("INSERT INTO USATrialRemarksEntry (RemarksEntryId, AdmissionNo, TrialId, TrialRemarks, CategoryId, TermId) VALUES (?,?,?,?,?,?)", 801, 8001, TrialId, "Good work.", CInt(genumRemarksCategory.RmCatTrial), TermId)
+        Dim frm = Open(New frmRemarksEntryReport)
+        frm.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.cboCategory, CInt(genumRemarksCategory.RmCatTrial), frm.cboTerm, TermId, frm.cboPeriodical, TrialId)
+        Dim rows = ReportRows(frm.rvRemarksEntryRpt)
+        frm.Close()
+        Assert.Equal({"Anu:Good work.", "Biju:"}, rows.Rows.Cast(Of DataRow).Select(Function(r) r("Name") & ":" & r("TrialRemarks")))
+    End Sub
+
+    <Fact>
     Public Sub OnlineMarkEntryUploadReport_ListsTheUploadedAssessment()
         StartWithMarks()
         Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId) VALUES (?,?,?,?)", 801, 1, CourseSubjectId, DivisionId)
