@@ -204,7 +204,7 @@ Partial Public Class frmco_scholasticAssessmentRpt
                 area.Height = dgvTrialMarkEntryRpt.ColumnHeadersHeight / 2
                 dgvTrialMarkEntryRpt.Invalidate(area)
                 dgvTrialMarkEntryRpt.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
-                dgvTrialMarkEntryRpt.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToFirstHeader)
+                If dgvTrialMarkEntryRpt.Rows.Count > 0 Then dgvTrialMarkEntryRpt.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToFirstHeader)
                 dgvTrialMarkEntryRpt.ColumnHeadersHeight = 35
                 dgvTrialMarkEntryRpt.ColumnHeadersDefaultCellStyle.Alignment = DataGridViewContentAlignment.BottomCenter
 

@@ -316,7 +316,7 @@ Public Class ReportsTests
 
     ''' <summary>Each grid row's cell texts joined by commas.</summary>
     Private Shared Function GridRows(dgv As DataGridView) As List(Of String)
-        Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(If(c.Value, ""))))).ToList()
+        Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))).ToList()
     End Function
 
     <Fact>
@@ -377,6 +377,33 @@ Public Class ReportsTests
         Dim rows = ReportRows(frm.rvRemarksEntryRpt)
         frm.Close()
         Assert.Equal({"Anu:Good work.", "Biju:"}, rows.Rows.Cast(Of DataRow).Select(Function(r) r("Name") & ":" & r("TrialRemarks")))
+    End Sub
+
+    <Fact>
+    Public Sub CoScholasticReport_ShowsTheEnteredGradesAndPrints()
+        StartWithMarks()
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?,?,?,?,?)", 802, CourseId, CInt(gcnstPart2Id), 801, "G")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 806, "Art", "ART", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 806, 802, 806, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 806, 806, AssessmentId, 100, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", 806, 806, TermId, TrialId, 1, 2)
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 806, 806, 806, TermId)
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, GradeId, Attendance) VALUES (?,?,?,?,?)", 8061, 806, 8001, 8011, "P")
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, GradeId, Attendance) VALUES (?,?,?,?,?)", 8062, 806, 8002, 8012, "P")
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmco_scholasticAssessmentRpt)
+        frm.btnView.PerformClick()
+        Assert.Contains("Select Course", Messages)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId, frm.CboDivison, DivisionId, frm.cboPart, CInt(gcnstPart2Id), frm.cboSubject, 806,
+                      frm.cboAssessment, AssessmentId, frm.cboTerm, TermId, frm.cboTrial, TrialId)
+        Dim rows = GridRows(frm.dgvTrialMarkEntryRpt)
+        Assert.True(rows.Any(Function(r) r.Contains("Anu") AndAlso r.EndsWith(",A")) AndAlso rows.Any(Function(r) r.Contains("Biju") AndAlso r.EndsWith(",B")), String.Join(" / ", rows) & " messages: " & String.Join(" | ", Messages))
+        frm.btnPrint.PerformClick()
+        Application.DoEvents()
+        Dim rpt = Global.RALLEREL.My.MyProject.Forms.rptTrialMarkEntry
+        Dim dt = ReportRows(rpt.rvTrialMarkEntry)
+        rpt.Close()
+        frm.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r("Name").Equals("Biju") AndAlso r("GradeName").Equals("B"))
     End Sub
 
     <Fact>
