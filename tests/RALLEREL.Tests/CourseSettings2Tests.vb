@@ -221,7 +221,7 @@ Public Class CourseSettings2Tests
         Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubSubjectTrial WHERE CourseSubSubjectTrialId=801 AND SubSubjectOrder=3"), All())
     End Sub
 
-    <Fact(Skip:="Open: Save stops at 'Cannot find column [AssessmentId]': getSavedTrials selects USACoursePeriodicAssessment.AssessmentId twice and the Jet replacement does not name the result column as Jet does (the Jet column-naming fix in progress)")>
+    <Fact>
     Public Sub CoursewisePeriodicalAssessment_SavesTheGroupWithItsAssessment()
         StartPatched()
         CourseSettingsTests.AddSettings(4)
