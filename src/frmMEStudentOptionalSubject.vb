@@ -454,7 +454,7 @@ Public Class frmMEStudentOptionalSubject
         ' local transaction unless that transaction is assigned to it. The list is filtered by
         ' optional subject only, not by division.
         ucboFillBySort("DISTINCT USAStudentOptions.SubjectId", "USASubjectMaster.SubjectName", " USASubjectMaster INNER JOIN (USAStudentOptions INNER JOIN USATrialMarkEntry ON USAStudentOptions.CourseSubjectId = USATrialMarkEntry.CourseSubjectId) ON USASubjectMaster.SubjectId = USAStudentOptions.SubjectId WHERE (((USAStudentOptions.CourseSubjectId)=" & Me.cboOptSub.SelectedValue & ")) ", Me.cboOption, conSchool, False, False, True, False, False, "2", "Asc", "", tranobj)
-        cboChangeOption.SelectedValue = gSelectNoId
+        cboChangeOption.SelectedValue = CInt(gSelectNoId)
     End Sub
 #End Region
 
@@ -506,7 +506,7 @@ Public Class frmMEStudentOptionalSubject
 
                         ' Dependent combos return to the placeholder entry, so the user must
                         ' choose them again.
-                        cboDivision.SelectedValue = gSelectNoId : cboOptSub.SelectedValue = gSelectNoId
+                        cboDivision.SelectedValue = CInt(gSelectNoId) : cboOptSub.SelectedValue = CInt(gSelectNoId)
                         ucboFillBySort("SubjectId", "SubjectName", "USASubjectMaster WHERE 1=2", cboOption, conSchool, False, False, True)
                         fillChangeToOptionCombo()
                         strSelCont = String.Empty : uTxtClear(txtStudent)

@@ -8,6 +8,15 @@ Imports Xunit
 ''' type 801, term 801, assessment 801 of max. mark 25).
 ''' </summary>
 Public Class CourseSettings2Tests
+    Implements IDisposable
+
+    ''' <summary>Answers the student picker (frmSelectPanel1) by ticking every student.</summary>
+    Private dialogs As CardDialogs
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If dialogs IsNot Nothing Then dialogs.Dispose()
+    End Sub
+
     Private Shared Sub Pick(ByVal cbo As ComboBox, ByVal id As Long)
         CourseSettingsTests.PickValue(cbo, id)
     End Sub
@@ -268,5 +277,77 @@ Public Class CourseSettings2Tests
         f.Close()
         Assert.True(Messages.Any(Function(m) m IsNot Nothing AndAlso m.StartsWith("Cannot change to RALLEREL 2019-20 Model, Mark Entry already done.")), All())
         Assert.Equal(0, Count("SELECT COUNT(*) FROM USATabulationMethod WHERE CourseId=1"))
+    End Sub
+
+    <Fact>
+    Public Sub ToolsAndPromotionMethod_RefuseChangesWhereMarksOrRanksExist()
+        StartPatched()
+        AddTool()
+        Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark) VALUES (801, 801, 801, 20)")
+        Exec("INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (801, 1, ?)", CInt(genumPromotionMethod.proMtOverAll))
+        Exec("INSERT INTO USATrialRankList (RankListId, CourseId, PromotionSettingId, AdmissionNo, TermId, TrialId) VALUES (801, 1, 801, 8001, 801, 801)")
+        ' Tools with tool marks: View locks the choices and the grid, Delete is refused.
+        Dim t = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectTool)
+        Pick(t.cboSection, 1)
+        Pick(t.cboCourse, 1)
+        Pick(t.cboPart, CourseSettingsTests.CoursePartId)
+        Pick(t.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(t.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(t.cboTerm, CourseSettingsTests.TermId)
+        Pick(t.cboTrial, CourseSettingsTests.TrialId)
+        t.btnView.PerformClick()
+        Dim locked = Not t.cboTrial.Enabled AndAlso t.dgvCourseSubjectTool.ReadOnly
+        t.btnDelete.PerformClick()
+        t.Close()
+        ' A promotion method of a ranked course: a new one is refused; the saved one loads locked and Delete is refused.
+        Dim p = Open(Global.RALLEREL.My.MyProject.Forms.frmCoursePromotionSettings)
+        Pick(p.cboCourse, 1)
+        p.rdbInternalAndTerminal.Checked = True
+        p.btnSave.PerformClick()
+        p.dgvCoursePromotion.CurrentCell = p.dgvCoursePromotion.Rows(0).Cells(3)
+        p.GetType().GetMethod("dgvCoursePromotion_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(p, {p.dgvCoursePromotion, New DataGridViewCellEventArgs(3, 0)})
+        Dim promotionLocked = Not p.rdbOverAll.Enabled
+        p.btnDelete.PerformClick()
+        p.Close()
+        Assert.True(locked AndAlso promotionLocked, All())
+        For Each refusal In {"Can't Delete; Tool Mark Entry already done.", "Can't Save, Rank Generation already done.", "Can't Delete, Rank Generation already done."}
+            Assert.True(Messages.Contains(refusal), refusal & ": " & All())
+        Next
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USACourseSubjectTrialTool WHERE CourseSubjectTrialToolId=801"))
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USACoursePromotionSetting WHERE CourseId=1 AND PromotionMethod=" & CInt(genumPromotionMethod.proMtOverAll)))
+    End Sub
+
+    <Fact>
+    Public Sub MEStudentOptionalSubject_ChangesAStudentsOptionAfterMarkEntry()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (801, 1, 'A', 1)")
+        Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (8001, '8001', 'Anu', 1, 1, 801, False)")
+        Exec("UPDATE USASubjectMaster SET SubjectStatus='O' WHERE SubjectId=801")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (803, 'Hindi', 'HIN', 'T')")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (804, 'Sanskrit', 'SKT', 'T')")
+        ' Anu takes Hindi, and Hindi marks are entered for her division.
+        Exec("INSERT INTO USAStudentOptions (OptionId, AdmissionNo, CourseSubjectId, SubjectId) VALUES (801, 8001, 801, 803)")
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (801, 801, 801, 801)")
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, Attendance) VALUES (801, 801, 8001, 20, 'P')")
+        Exec("INSERT INTO USATrialEntryBy (TrialEntryById, TrialEntryId, DivisionId, UserId, EntryDate, SubjectId) VALUES (801, 801, 801, 1, '2026-06-01 00:00:00', 803)")
+        dialogs = New CardDialogs()
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmMEStudentOptionalSubject)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboDivision, 801)
+        Pick(f.cboOptSub, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboOption, 803)
+        f.btnPopupStudent.PerformClick()
+        Pick(f.cboChangeOption, 804)
+        f.btnSave.PerformClick()
+        ' After the save the To choice is back at --SELECT--.
+        Dim toReset = f.cboChangeOption.SelectedValue IsNot Nothing AndAlso CLng(f.cboChangeOption.SelectedValue) = gSelectNoId
+        f.Close()
+        Assert.True(1 = Count("SELECT COUNT(*) FROM USAStudentOptions WHERE OptionId=801 AND SubjectId=804"), All())
+        Assert.Empty(Messages)
+        Assert.True(toReset)
+        ' The marks are now entered by Sanskrit for the division: its entry-by row replaces Hindi's.
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USATrialEntryBy WHERE TrialEntryId=801 AND DivisionId=801 AND SubjectId=804"))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialEntryBy WHERE SubjectId=803"))
     End Sub
 End Class
