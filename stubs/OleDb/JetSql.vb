@@ -672,7 +672,7 @@ Namespace Global.System.Data.OleDb
             End While
         End Sub
 
-        ' Jet lets an expression of a select list use an alias given earlier in it (CalcMark in
+        ' Jet lets an expression of a select list use an alias given in it (CalcMark in
         ' "Sum(x) AS CalcMark, Round(CalcMark/y, 2)"); SQLite gets the aliased expression there.
         Private Shared Sub ReusedAliases(toks As List(Of Tok), p As Integer, cn As SqliteConnection)
             Dim f = 0, e = 0
@@ -681,6 +681,16 @@ Namespace Global.System.Data.OleDb
             Dim exprs As New Dictionary(Of String, List(Of Tok))(StringComparer.OrdinalIgnoreCase)
             Dim a = p + 1, depth = 0
             Dim i = p + 1
+            ' an alias may be used before the item that gives it, too
+            For q = p + 1 To f
+                If toks(q).Kind = K.LP Then depth += 1
+                If toks(q).Kind = K.RP Then depth -= 1
+                If depth = 0 AndAlso (toks(q).Kind = K.Comma OrElse q = f) Then
+                    If q - a >= 3 AndAlso toks(q - 2).Is_("AS") Then exprs(Unquote(toks(q - 1).Text)) = toks.GetRange(a, q - 2 - a)
+                    a = q + 1
+                End If
+            Next
+            a = p + 1 : depth = 0
             While i <= f
                 If toks(i).Kind = K.LP Then depth += 1
                 If toks(i).Kind = K.RP Then depth -= 1

@@ -128,7 +128,7 @@ Public Class AnalysisTests
         Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(",", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))).ToList()
     End Function
 
-    <Fact(Skip:="Open: Jet replacement (stubs/OleDb ReusedAliases) replaces only aliases given earlier in a select list; the per-student query uses O_GradeName before its AS, so SQLite says no such column: O_GradeName")>
+    <Fact>
     Public Sub TermPromotionReport_ShowsTheTermFiguresAndPrints()
         Start()
         AddTermFigures(genumPromotionMethod.proMtOverAll)
