@@ -27,6 +27,7 @@ Public Class ControlTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If pickerTimer IsNot Nothing Then pickerTimer.Dispose()
+        If dialogTimer IsNot Nothing Then dialogTimer.Dispose()
     End Sub
 
     ''' <summary>Answers the student picker (frmSelect) by double-clicking the row of pickId.</summary>
@@ -119,6 +120,59 @@ Public Class ControlTests
         frm.Close()
         Assert.Equal(1, Count("SELECT COUNT(*) FROM USAUserPower WHERE UserId=" & TeacherId & " AND CourseSubjectId=" & CourseSubjectId & " AND DivisionId=" & DivisionId))
         Assert.Contains("Successfully Allotted", Messages)
+    End Sub
+
+    <Fact>
+    Public Sub UserwiseSubSubjectAllotment_AllotsTheTickedSubSubjectToTheUser()
+        Start()
+        Exec(conSchool, "INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore) VALUES (?,?,?,?,?)", 801, CourseSubjectTrialId, CourseSubjectId, SubSubjectId, 10)
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmUserwiseSubSubjectAllotment)
+        Pick(frm, frm.cboUser, TeacherId)
+        Pick(frm, frm.cboCourse, CourseId)
+        frm.tvAvoidStructure.Nodes(0).Nodes(0).Nodes(0).Checked = True
+        frm.btnAllot.PerformClick()
+        Dim shown As String = CStr(frm.dgvUserPower.Rows(0).Cells(6).Value)
+        frm.Close()
+        Assert.Equal({"Successfully Allotted"}, Messages.ToArray())
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USAUserPowerSubSubject WHERE UserId=" & TeacherId & " AND CourseSubjectId=" & CourseSubjectId & " AND DivisionId=" & DivisionId & " AND SubjectId=" & SubSubjectId))
+        Assert.Equal("Reading", shown)
+    End Sub
+
+    Private WithEvents dialogTimer As Timer
+    Private ReadOnly dialogsShown As New List(Of String)
+
+    ''' <summary>Records and closes each screen the control system opens as a dialog.</summary>
+    Private Sub dialogTimer_Tick(sender As Object, e As EventArgs) Handles dialogTimer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.Visible AndAlso f.Modal AndAlso f.Name.StartsWith("frm") Then
+                dialogsShown.Add(f.Name)
+                f.Close()
+            End If
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MarkEntryControlSystem_SavesItsSwitchesAndOpensTheLockingScreenTheyChoose()
+        Start()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmMarkEntryControlSystem)
+        Assert.False(frm.btnUserWiseAllotment.Enabled)
+        frm.chkUserwiseMrkEntryAlotment.Checked = True
+        frm.chkDatewiseLocking.Checked = True
+        Assert.Equal("1", getParams("USA_USER_POWER_SUBJECTS", conReg))
+        Assert.Equal("1", getParams("USA_Datewise_Locking", conReg))
+        Assert.True(frm.btnUserWiseAllotment.Enabled AndAlso frm.btnUserwiseSubSubjectAllotment.Enabled AndAlso frm.btnDatewiseSubSubjectLocking.Enabled)
+        dialogTimer = New Timer With {.Interval = 100}
+        dialogTimer.Start()
+        frm.btnMarkEntryLocking.PerformClick()
+        frm.btnDatewiseSubSubjectLocking.PerformClick()
+        frm.btnUserwiseSubSubjectAllotment.PerformClick()
+        frm.chkDatewiseLocking.Checked = False
+        frm.btnMarkEntryLocking.PerformClick()
+        frm.Close()
+        dialogTimer.Dispose()
+        Assert.Equal("0", getParams("USA_Datewise_Locking", conReg))
+        Assert.Equal({"frmDatewiseLocking", "frmDatewiseSubSubjectLocking", "frmUserwiseSubSubjectAllotment", "frmMarkEntryLocking"}, dialogsShown.ToArray())
+        Assert.Empty(Messages)
     End Sub
 
     <Fact>
