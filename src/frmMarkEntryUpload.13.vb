@@ -7,7 +7,7 @@ Partial Public Class frmMarkEntryUpload
     Inherits System.Windows.Forms.Form
 
     Dim dttool As DataTable
-    Dim subSubjectTool As String
+    Dim subSubjectTool As String = "SubSubjectTool"
     Dim Alphabet As String
     Private Sub SubSubjectToolView(Optional transObj As OleDb.OleDbTransaction = Nothing)
 

@@ -108,7 +108,8 @@ Partial Public Class frmMarkEntryUpload
     End Sub
 
     Private Function OpenLogFile() As StreamWriter
-        strpath = "C:\LORRATRA\LogRALLERELRemovedUploadedFiles"
+        ' Mono's folder calls take "\" as part of a name; its file streams (MONO_IOMAP) read it as a separator.
+        strpath = "C:\LORRATRA\LogRALLERELRemovedUploadedFiles".Replace("\"c, Path.DirectorySeparatorChar)
 
         If Not Directory.Exists(strpath) Then
             Directory.CreateDirectory(strpath)

@@ -11,7 +11,7 @@ Partial Public Class frmMarkEntryUpload
     ''' Holds the ToolIds that have a trial tool for the current row. It is cleared at the start of
     ''' each row.
     ''' </summary>
-    Private list As List(Of Integer)
+    Private list As New List(Of Integer)
     ''' <summary>
     ''' Methods here pass results through these fields. dtCrtCount and dttolCount are set by
     ''' checkCriteria and checkTool and read right after each call.

@@ -6,7 +6,7 @@ Partial Public Class frmMarkEntryUpload
     Inherits System.Windows.Forms.Form
 
 #Region "Module Wise Declarations"
-    Dim trial As String
+    Dim trial As String = "Assessment"
     Dim maxMark As Integer
     Dim gradeTypeId As Integer
     Dim entryMethod As String

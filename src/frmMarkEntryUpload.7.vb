@@ -5,7 +5,7 @@ Imports Microsoft.Office.Interop
 Partial Public Class frmMarkEntryUpload
     Inherits System.Windows.Forms.Form
 
-    Private subSubject As String
+    Private subSubject As String = "SubSubject"
     Private subSubjectName As String
 
     Private Sub SubSubjectView(Optional ByVal tranObj As OleDbTransaction = Nothing)

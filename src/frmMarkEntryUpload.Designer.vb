@@ -5,10 +5,10 @@ Partial Public Class frmMarkEntryUpload
     Friend WithEvents btnRefresh As System.Windows.Forms.Button
     Friend WithEvents btnClose As System.Windows.Forms.Button
 
-    'Members the pieces name that the first commit lacks: the file-name part and flags the
-    'frmMarkEntryImport pieces also keep, the column counter, the cancel flag toWeb sets.
-    Dim tool As Integer
-    Dim criteria As Integer
+    'Members the pieces name that the first commit lacks: the file-name parts (as the cancel and
+    'frmMarkEntryImport name the files), the column counter, the cancel flag toWeb sets.
+    Dim tool As String = "Tool"
+    Dim criteria As String = "Criteria"
     Dim xCol As Integer
     Public CancelStatus As Integer
 

@@ -112,7 +112,7 @@ Namespace Microsoft.Office.Interop.Excel
                 Next
                 Exit Sub
             End If
-            Using doc As SpreadsheetDocument = SpreadsheetDocument.Open(path, False)
+            Using doc As SpreadsheetDocument = SpreadsheetDocument.Open(If(IO.File.Exists(path), path, path.Replace("\"c, IO.Path.DirectorySeparatorChar)), False)
                 Dim wbp As WorkbookPart = doc.WorkbookPart
                 Dim sst As S.SharedStringTable = If(wbp.SharedStringTablePart Is Nothing, Nothing, wbp.SharedStringTablePart.SharedStringTable)
                 Dim strings As List(Of String) = If(sst Is Nothing, New List(Of String), sst.Elements(Of S.SharedStringItem)().Select(Function(e) e.InnerText).ToList())

@@ -251,4 +251,52 @@ Public Class WebTests
         Assert.False(File.Exists(stored))
         Assert.Empty(Messages)
     End Sub
+    ''' <summary>A teacher (user 702, password "t") allotted the subject in division A.</summary>
+    Private Shared Sub AllotToTeacher()
+        Dim cmd = conReg.CreateCommand()
+        cmd.CommandText = "INSERT INTO Users (UserID, Name, UPassword, UserPowerID, StDefault) VALUES (702, 'teacher', '" & Encrypt("t") & "', 2, 0)"
+        cmd.ExecuteNonQuery()
+        Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId) VALUES (?,?,?,?)", 701, 702, CourseSubjectId, DivisionId)
+    End Sub
+
+    ''' <summary>Opens Mark Entry Upload as its menu does and picks the teacher, course, part, assessment type, term and assessment.</summary>
+    Private Shared Function OpenMarkEntryUpload() As frmMarkEntryUpload
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmMarkEntryUpload)
+        Choose(frm, frm.cboUser, 702)
+        Choose(frm, frm.cboCourse, CourseId)
+        Choose(frm, frm.cboPart, CInt(gcnstPart1Id))
+        Choose(frm, frm.cboAssessment, AssessmentId)
+        Choose(frm, frm.cboTerm, TermId)
+        Choose(frm, frm.cboTrial, TrialId)
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub MarkEntryUpload_SendsTheTeachersSheetToTheWebsiteAndCancelTakesItBack()
+        Start()
+        AddMarks()
+        AllotToTeacher()
+        FileIO.FileSystem.CreateDirectory("C:\LORRATRA\TOWEB\RALLEREL\markUpload")
+        Dim frm = OpenMarkEntryUpload()
+
+        frm.btnUpload.PerformClick()
+
+        Dim folder As String = Path.Combine(web.Store, "website", "1", "1")
+        Dim sent As String = Directory.GetFiles(folder, "*.xlsx").Single()
+        Assert.Equal("A_Maths_Term 1_PT 1_Assessment.xlsx", Path.GetFileName(sent))
+        Dim book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Open(sent)
+        Dim admissions = CType(book.Worksheets(1), Microsoft.Office.Interop.Excel.Worksheet), entries = CType(book.Worksheets(2), Microsoft.Office.Interop.Excel.Worksheet)
+        Assert.Equal({"7001", "7002"}, {"A5", "A6"}.Select(Function(c) CStr(admissions.Range(c).Value)))
+        Assert.Equal({"1", "Anu", "P", "18", "2", "Biju", "P", "20.5"}, {"A5", "B5", "C5", "D5", "A6", "B6", "C6", "D6"}.Select(Function(c) CStr(entries.Range(c).Value)))
+        Assert.Contains("UserId=702", File.ReadAllText(Path.Combine(folder, "uploads.log")))
+        Assert.Equal(1, CInt(Exec("SELECT COUNT(*) FROM USAUploadMark WHERE UserId=702 AND CourseSubjectId=? AND DivisionId=? AND TrialId=? AND UploadStatus='Y'", CourseSubjectId, DivisionId, TrialId)))
+
+        frm = OpenMarkEntryUpload()
+        frm.btnCancel.PerformClick()
+        frm.Close()
+        Assert.Equal({"Uploaded successfully", "Uploaded details and Online Mark entries of specified Criteria will be deleted!" & vbCrLf & "Do you want to continue ?", "Uploaded details deleted successfully"}, Messages.ToArray())
+
+        Assert.Empty(Directory.GetFiles(folder, "*.xlsx"))
+        Assert.Equal(0, CInt(Exec("SELECT COUNT(*) FROM USAUploadMark WHERE UploadStatus='Y'")))
+    End Sub
 End Class
