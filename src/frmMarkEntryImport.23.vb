@@ -169,7 +169,8 @@ Partial Public Class frmMarkEntryImport
     ''' </summary>
     Private Function OpenLogFile() As StreamWriter
 
-        strpath = "C:\LORRATRA\LogRALLERELMark"
+        ' Mono's folder calls take "\" as part of a name; its file streams (MONO_IOMAP) read it as a separator.
+        strpath = "C:\LORRATRA\LogRALLERELMark".Replace("\"c, Path.DirectorySeparatorChar)
         If (Not System.IO.Directory.Exists(strpath)) Then
             System.IO.Directory.CreateDirectory(strpath)
         End If

@@ -299,4 +299,36 @@ Public Class WebTests
         Assert.Empty(Directory.GetFiles(folder, "*.xlsx"))
         Assert.Equal(0, CInt(Exec("SELECT COUNT(*) FROM USAUploadMark WHERE UploadStatus='Y'")))
     End Sub
+    <Fact>
+    Public Sub MarkEntryImport_BringsTheTeachersMarksBackFromTheWebsite()
+        Start()
+        AddMarks()
+        AllotToTeacher()
+        FileIO.FileSystem.CreateDirectory("C:\LORRATRA\TOWEB\RALLEREL\markUpload")
+        Dim upload = OpenMarkEntryUpload()
+        upload.btnUpload.PerformClick()
+        upload.Close()
+        ' The teacher enters 21 for Anu and marks Biju absent on the website's copy of the sheet.
+        Dim sheet As String = Path.Combine(web.Store, "website", "1", "1", "A_Maths_Term 1_PT 1_Assessment.xlsx")
+        Dim book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Open(sheet)
+        Dim entries = CType(book.Worksheets(2), Microsoft.Office.Interop.Excel.Worksheet)
+        entries.Range("D5").Value = "21"
+        entries.Range("C6").Value = "A"
+        book.SaveAs(sheet)
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmMarkEntryImport)
+        Choose(frm, frm.cboUser, 702)
+        Choose(frm, frm.cboCourse, CourseId)
+        Choose(frm, frm.cboPart, CInt(gcnstPart1Id))
+        Choose(frm, frm.cboAssessment, AssessmentId)
+        Choose(frm, frm.cboTerm, TermId)
+        Choose(frm, frm.cboTrial, TrialId)
+        frm.chkRplceMrkEntry.Checked = True
+
+        frm.btnImport.PerformClick()
+        frm.Close()
+
+        Assert.Equal({"Uploaded successfully", "Imported successfully"}, Messages.ToArray())
+        Dim dt = getDataTable("SELECT AdmissionNo, Mark, Attendance FROM USATrialMarkEntryDet ORDER BY AdmissionNo", conSchool)
+        Assert.Equal({"7001:21:P", "7002::A"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("AdmissionNo") & ":" & If(IsDBNull(r("Mark")), "", CStr(CDec(r("Mark")))) & ":" & r("Attendance")))
+    End Sub
 End Class
