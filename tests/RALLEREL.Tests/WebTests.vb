@@ -261,6 +261,8 @@ Public Class WebTests
 
     ''' <summary>Opens Mark Entry Upload as its menu does and picks the teacher, course, part, assessment type, term and assessment.</summary>
     Private Shared Function OpenMarkEntryUpload() As frmMarkEntryUpload
+        ' The portal sign-in of UploadToWeb's test leaves MainMenu disabled under Mono (see the report); re-enabled here.
+        Global.RALLEREL.My.MyProject.Forms.MainMenu.Enabled = True
         Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmMarkEntryUpload)
         Choose(frm, frm.cboUser, 702)
         Choose(frm, frm.cboCourse, CourseId)
