@@ -20,7 +20,7 @@ Public Class MarkEntry2Tests
     End Sub
 
     ''' <summary>Two tools of trial 901: Oral (max 10) and Written (max 15).</summary>
-    Private Shared Sub AddTools()
+    Friend Shared Sub AddTools()
         Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 901, "Oral")
         Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 902, "Written")
         Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder) VALUES (?,?,?,?,?)", 901, CourseSubjectTrial, 901, 10, 1)
@@ -28,7 +28,7 @@ Public Class MarkEntry2Tests
     End Sub
 
     ''' <summary>Types a value into a grid cell through its editing box and ends the edit.</summary>
-    Private Shared Sub Type(grid As DataGridView, row As Integer, col As Integer, text As String)
+    Friend Shared Sub Type(grid As DataGridView, row As Integer, col As Integer, text As String)
         grid.CurrentCell = grid.Rows(row).Cells(col)
         grid.BeginEdit(True)
         grid.EditingControl.Text = text
@@ -39,7 +39,7 @@ Public Class MarkEntry2Tests
         Return Messages.Any(Function(m) m IsNot Nothing AndAlso m.Contains(text))
     End Function
 
-    Private Shared Function OpenToolMarkEntry() As frmToolMarkEntry
+    Friend Shared Function OpenToolMarkEntry() As frmToolMarkEntry
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmToolMarkEntry)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivision, Division)
@@ -77,14 +77,14 @@ Public Class MarkEntry2Tests
 
 
     ''' <summary>Criteria of tool Oral (901): Fluency (max 6) and Content (max 4).</summary>
-    Private Shared Sub AddCriteria()
+    Friend Shared Sub AddCriteria()
         Exec("INSERT INTO USACriteriaMaster (CriteriaId, CriteriaName) VALUES (?,?)", 901, "Fluency")
         Exec("INSERT INTO USACriteriaMaster (CriteriaId, CriteriaName) VALUES (?,?)", 902, "Content")
         Exec("INSERT INTO USACourseSubjectToolCriteria (CourseSubjectToolCriteriaId, CourseSubjectTrialToolId, CriteriaId, MaxMark, CriteriaOrder) VALUES (?,?,?,?,?)", 901, 901, 901, 6, 1)
         Exec("INSERT INTO USACourseSubjectToolCriteria (CourseSubjectToolCriteriaId, CourseSubjectTrialToolId, CriteriaId, MaxMark, CriteriaOrder) VALUES (?,?,?,?,?)", 902, 901, 902, 4, 2)
     End Sub
 
-    Private Shared Function OpenCriteriaMarkEntry() As frmCriteriaMarkEntry
+    Friend Shared Function OpenCriteriaMarkEntry() As frmCriteriaMarkEntry
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCriteriaMarkEntry)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivision, Division)
@@ -121,14 +121,14 @@ Public Class MarkEntry2Tests
     End Sub
 
     ''' <summary>Sub-subjects of trial 901: Grammar (902, max 10) and Poetry (903, max 15).</summary>
-    Private Shared Sub AddSubSubjects()
+    Friend Shared Sub AddSubSubjects()
         Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 902, "Grammar", "GRM", "S")
         Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 903, "Poetry", "POE", "S")
         Exec("INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore, SubSubjectOrder) VALUES (?,?,?,?,?,?)", 901, CourseSubjectTrial, CourseSubject, 902, 10, 1)
         Exec("INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore, SubSubjectOrder) VALUES (?,?,?,?,?,?)", 902, CourseSubjectTrial, CourseSubject, 903, 15, 2)
     End Sub
 
-    Private Shared Function OpenSubSubjectMarkEntry(subSubject As Integer) As frmSubSubjectMarkEntry
+    Friend Shared Function OpenSubSubjectMarkEntry(subSubject As Integer) As frmSubSubjectMarkEntry
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSubSubjectMarkEntry)
         Choose(f, f.cboCourse, Course)
         Choose(f, f.cboDivision, Division)
