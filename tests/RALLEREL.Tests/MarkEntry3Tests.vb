@@ -51,7 +51,10 @@ Public Class MarkEntry3Tests
         Assert.True(Messages.Any(Function(m) m IsNot Nothing AndAlso m.Contains("Generated Successfully")), String.Join(" | ", Messages))
         Dim dt = getDataTable("SELECT USACourseFinalOverAll.AdmissionNo, USACourseFinalTerm.TermMark, USACourseFinalTerm.TermMaxMark, USACourseFinalAssessment.Mark FROM (USACourseFinalOverAll INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) INNER JOIN USACourseFinalAssessment ON USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId WHERE USACourseFinalTerm.TermId=901 ORDER BY USACourseFinalOverAll.AdmissionNo", conSchool)
         Assert.Equal(2, dt.Rows.Count)
-        Assert.True(CDec(dt.Rows(0)("Mark")) > CDec(dt.Rows(1)("Mark")))
+        ' 20 and 10 of 25, at weightage 100: 80 and 40 of 100.
+        Assert.Equal(80D, CDec(dt.Rows(0)("Mark")))
+        Assert.Equal(40D, CDec(dt.Rows(1)("Mark")))
+        Assert.Equal(100D, CDec(dt.Rows(0)("TermMaxMark")))
     End Sub
 
     ''' <summary>Term remarks (category 3) for the one student of division 901, from the remark list.</summary>

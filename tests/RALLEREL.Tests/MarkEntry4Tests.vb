@@ -80,7 +80,7 @@ Public Class MarkEntry4Tests
 
     ''' <summary>
     ''' Tool and criteria entry check a mark against its own tool's or criterion's maximum (each
-    ''' screen's findGrandMarks), and refuse a teacher the marks once every tool of the trial is
+    ''' screen's findGrandMarks), take the absent key (the tool screen's own handler), and refuse a teacher the marks once every tool of the trial is
     ''' finalised with its lock date passed (USAUserPowerFinalTool).
     ''' </summary>
     <Fact>
@@ -116,6 +116,16 @@ Public Class MarkEntry4Tests
         Assert.Equal(2, Refusals())
         Assert.False(ShowsStudents(criteria.dgvCriteriaMarkEntry))
         criteria.Close()
+
+        ' To the administrator the screen is open, and takes the absent key: Biju is saved absent.
+        gLoginUserPowerId = 1
+        tool = MarkEntry2Tests.OpenToolMarkEntry()
+        MarkEntry2Tests.Type(tool.dgvToolMarkEntry, 2, 5, "8") : MarkEntry2Tests.Type(tool.dgvToolMarkEntry, 2, 6, "12")
+        PressKey(tool.dgvToolMarkEntry, 3, 4, Keys.A)
+        tool.btnSave.PerformClick()
+        tool.Close()
+        Assert.Equal("A", CStr(Exec("SELECT Attendance FROM USATrialMarkEntryDet WHERE AdmissionNo=9002")))
+        Assert.True(IsDBNull(Exec("SELECT Mark FROM USATrialMarkEntryDet WHERE AdmissionNo=9002")))
     End Sub
 
     ''' <summary>
