@@ -27,6 +27,9 @@ Public Class SmsTests
 
     Private Sub Start()
         StartPatched()
+        ' MainMenu's load reads the option from the licence settings (setOptionals): set after it.
+        Dim menu As Form = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        If Not menu.Visible Then menu.Show()
         gISSMSOption = True
         web.PointParams()
     End Sub
@@ -172,6 +175,41 @@ Public Class SmsTests
         Dim lines = File.ReadAllLines(Path.Combine(web.Store, "sms", "messages.txt"))
         Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Anu") AndAlso l.Contains("MAT-18/25"))
         Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Biju") AndAlso l.Contains("MAT-20/25"))
+        frm.Close()
+    End Sub
+
+    ''' <summary>Presses the report's SMS button, chooses its seeded format and presses Send; returns what the provider received.</summary>
+    Private Function SendWithFormat(frm As Form, formatName As String, ParamArray ticks() As String) As String()
+        Dim c = Function(name As String) frm.Controls.Find(name, True).First()
+        loginPasswords.Enqueue("2468")
+        loginTimer = New Timer With {.Interval = 100}
+        loginTimer.Start()
+        frm.ActiveControl = c("chkSelectAll")
+        CType(c("chkSelectAll"), CheckBox).Checked = True
+        CType(c("btnSMS"), Button).PerformClick()
+        Assert.True(c("tbSendSms").Visible, String.Join(" | ", Messages))
+        For Each tick As String In ticks
+            CType(c(tick), CheckBox).Checked = True
+        Next
+        frm.ActiveControl = c("cmbFormat")
+        CType(c("cmbFormat"), ComboBox).SelectedValue = FormatId(frm.Name, formatName)
+        CType(c("btnSend"), Button).PerformClick()
+        Return File.ReadAllLines(Path.Combine(web.Store, "sms", "messages.txt"))
+    End Function
+
+    <Fact>
+    Public Sub GeneralTabulation_SmsButtonSendsEachChosenStudentsPercentages()
+        StartWithMarks()
+        Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (?,?,?)", 901, "High", 1)
+        Exec("UPDATE Courses SET SectionID=? WHERE CourseID=?", 901, 901)
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmGeneralTabulationRpt)
+        frm.rbnAssess.Checked = True
+        Choose(frm, frm.cboSection, 901, frm.cboCourse, 901, frm.CboDivison, 901, frm.cboTerm, 901, frm.CboAssessType, 901)
+        frm.btnView.PerformClick()
+
+        Dim lines = SendWithFormat(frm, "Tabulation Analysis", "chkScore", "ChkPerentage")
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Score sheet of your child Anu  for PT 1") AndAlso l.Contains("[Score, Perc.][72/100, 72]"))
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Score sheet of your child Biju  for PT 1") AndAlso l.Contains("[Score, Perc.][80/100, 80]"))
         frm.Close()
     End Sub
 
