@@ -214,6 +214,26 @@ Public Class SmsTests
     End Sub
 
     <Fact>
+    Public Sub TermPromotionReport_SmsButtonSendsEachChosenStudentsTermMarks()
+        StartWithMarks()
+        Exec("INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (?,?,?)", 901, 901, CInt(genumPromotionMethod.proMtOverAll))
+        For Each s In {New With {.Adm = 9001, .Mark = 18, .Per = 72}, New With {.Adm = 9002, .Mark = 20, .Per = 80}}
+            Exec("INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", s.Adm, 901, s.Adm)
+            Exec("INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, InternalMark, InternalMaxMark, InternalMarkInPer, InternalGradeId, TermMark, TermMaxMark, TermMarkInPer, TermGradeId, PromotionGradeId) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)",
+                 s.Adm, s.Adm, 901, s.Mark, 25, s.Per, 9011, s.Mark, 25, s.Per, 9011, 9011)
+            Exec("INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, Attendance, Mark, MaxMark, AssessmentGradeId) VALUES (?,?,?,?,?,?,?)", s.Adm, s.Adm, 901, "P", s.Mark, 25, 9011)
+        Next
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmTermPromotionRpt)
+        Choose(frm, frm.cboCourse, 901, frm.CboDivison, 901, frm.cboTerm, 901)
+        frm.btnView.PerformClick()
+
+        Dim lines = SendWithFormat(frm, "Term Report - Promotion Based", "chkScore", "ChkPerentage")
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Marks of Anu  as Follows:- (Sub.,Score,Perc.)(MAT, 18/25, 72)"))
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Marks of Biju  as Follows:- (Sub.,Score,Perc.)(MAT, 20/25, 80)"))
+        frm.Close()
+    End Sub
+
+    <Fact>
     Public Sub SmsBalance_ShowsWhatTheProviderHasLeft()
         Start()
         Dim balance = Global.RALLEREL.My.MyProject.Forms.frmShowSMSBalance
