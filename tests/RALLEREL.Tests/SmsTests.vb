@@ -6,7 +6,7 @@ Imports Xunit
 ''' provider names that test.sh maps to 127.0.0.1). Each test starts behind the licence check with
 ''' the patch and sets the SMS option itself; the seeded active SMS pack is provider MOB
 ''' (user.gjsms.net) with the password 2468. The report tests press the report's own SMS button, answer
-''' the SMS sign-in, choose the report's seeded format and press Send; the provider's store then holds
+''' the SMS sign-in, choose the report's seeded format and press Send (SendWithFormat); the provider's store then holds
 ''' what each parent received.
 ''' </summary>
 Public Class SmsTests
@@ -230,6 +230,28 @@ Public Class SmsTests
         Dim lines = SendWithFormat(frm, "Term Report - Promotion Based", "chkScore", "ChkPerentage")
         Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Marks of Anu  as Follows:- (Sub.,Score,Perc.)(MAT, 18/25, 72)"))
         Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Marks of Biju  as Follows:- (Sub.,Score,Perc.)(MAT, 20/25, 80)"))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CoScholasticReport_SmsButtonSendsEachChosenStudentsGrade()
+        StartWithMarks()
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (?,?,?,?,?,?,?)", 9012, 2, "B", 901, 1, 0, 74.99)
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?,?,?,?,?)", 902, 901, CInt(gcnstPart2Id), 901, "G")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 906, "Art", "ART", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 906, 902, 906, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 906, 906, 901, 100, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", 906, 906, 901, 901, 1, 2)
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 906, 906, 906, 901)
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, GradeId, Attendance) VALUES (?,?,?,?,?)", 9061, 906, 9001, 9011, "P")
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, GradeId, Attendance) VALUES (?,?,?,?,?)", 9062, 906, 9002, 9012, "P")
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmco_scholasticAssessmentRpt)
+        Choose(frm, frm.cboCourse, 901, frm.CboDivison, 901, frm.cboPart, CInt(gcnstPart2Id), frm.cboSubject, 906, frm.cboAssessment, 901, frm.cboTerm, 901, frm.cboTrial, 901)
+        frm.btnView.PerformClick()
+
+        Dim lines = SendWithFormat(frm, "Co-Scholastic Assessment Mark Entry Report")
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Marks of Anu  as Follows:- (Sub.,Gr.)(ART,A)"))
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Marks of Biju  as Follows:- (Sub.,Gr.)(ART,B)"))
         frm.Close()
     End Sub
 
