@@ -6,7 +6,7 @@ Imports Xunit
 ''' provider names that test.sh maps to 127.0.0.1). Each test starts behind the licence check with
 ''' the patch and sets the SMS option itself; the seeded active SMS pack is provider MOB
 ''' (user.gjsms.net) with the password 2468. The report tests press the report's own SMS button, answer
-''' the SMS sign-in, choose the report's seeded format and press Send; the provider's store then holds
+''' the SMS sign-in, choose the report's seeded format and press Send (SendWithFormat); the provider's store then holds
 ''' what each parent received.
 ''' </summary>
 Public Class SmsTests
@@ -27,6 +27,9 @@ Public Class SmsTests
 
     Private Sub Start()
         StartPatched()
+        ' MainMenu's load reads the option from the licence settings (setOptionals): set after it.
+        Dim menu As Form = Global.RALLEREL.My.MyProject.Forms.MainMenu
+        If Not menu.Visible Then menu.Show()
         gISSMSOption = True
         web.PointParams()
     End Sub
@@ -172,6 +175,83 @@ Public Class SmsTests
         Dim lines = File.ReadAllLines(Path.Combine(web.Store, "sms", "messages.txt"))
         Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Anu") AndAlso l.Contains("MAT-18/25"))
         Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Biju") AndAlso l.Contains("MAT-20/25"))
+        frm.Close()
+    End Sub
+
+    ''' <summary>Presses the report's SMS button, chooses its seeded format and presses Send; returns what the provider received.</summary>
+    Private Function SendWithFormat(frm As Form, formatName As String, ParamArray ticks() As String) As String()
+        Dim c = Function(name As String) frm.Controls.Find(name, True).First()
+        loginPasswords.Enqueue("2468")
+        loginTimer = New Timer With {.Interval = 100}
+        loginTimer.Start()
+        frm.ActiveControl = c("chkSelectAll")
+        CType(c("chkSelectAll"), CheckBox).Checked = True
+        CType(c("btnSMS"), Button).PerformClick()
+        Assert.True(c("tbSendSms").Visible, String.Join(" | ", Messages))
+        For Each tick As String In ticks
+            CType(c(tick), CheckBox).Checked = True
+        Next
+        frm.ActiveControl = c("cmbFormat")
+        CType(c("cmbFormat"), ComboBox).SelectedValue = FormatId(frm.Name, formatName)
+        CType(c("btnSend"), Button).PerformClick()
+        Return File.ReadAllLines(Path.Combine(web.Store, "sms", "messages.txt"))
+    End Function
+
+    <Fact>
+    Public Sub GeneralTabulation_SmsButtonSendsEachChosenStudentsPercentages()
+        StartWithMarks()
+        Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (?,?,?)", 901, "High", 1)
+        Exec("UPDATE Courses SET SectionID=? WHERE CourseID=?", 901, 901)
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmGeneralTabulationRpt)
+        frm.rbnAssess.Checked = True
+        Choose(frm, frm.cboSection, 901, frm.cboCourse, 901, frm.CboDivison, 901, frm.cboTerm, 901, frm.CboAssessType, 901)
+        frm.btnView.PerformClick()
+
+        Dim lines = SendWithFormat(frm, "Tabulation Analysis", "chkScore", "ChkPerentage")
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Score sheet of your child Anu  for PT 1") AndAlso l.Contains("[Score, Perc.][72/100, 72]"))
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Score sheet of your child Biju  for PT 1") AndAlso l.Contains("[Score, Perc.][80/100, 80]"))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub TermPromotionReport_SmsButtonSendsEachChosenStudentsTermMarks()
+        StartWithMarks()
+        Exec("INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (?,?,?)", 901, 901, CInt(genumPromotionMethod.proMtOverAll))
+        For Each s In {New With {.Adm = 9001, .Mark = 18, .Per = 72}, New With {.Adm = 9002, .Mark = 20, .Per = 80}}
+            Exec("INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", s.Adm, 901, s.Adm)
+            Exec("INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, InternalMark, InternalMaxMark, InternalMarkInPer, InternalGradeId, TermMark, TermMaxMark, TermMarkInPer, TermGradeId, PromotionGradeId) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)",
+                 s.Adm, s.Adm, 901, s.Mark, 25, s.Per, 9011, s.Mark, 25, s.Per, 9011, 9011)
+            Exec("INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, Attendance, Mark, MaxMark, AssessmentGradeId) VALUES (?,?,?,?,?,?,?)", s.Adm, s.Adm, 901, "P", s.Mark, 25, 9011)
+        Next
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmTermPromotionRpt)
+        Choose(frm, frm.cboCourse, 901, frm.CboDivison, 901, frm.cboTerm, 901)
+        frm.btnView.PerformClick()
+
+        Dim lines = SendWithFormat(frm, "Term Report - Promotion Based", "chkScore", "ChkPerentage")
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Marks of Anu  as Follows:- (Sub.,Score,Perc.)(MAT, 18/25, 72)"))
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Marks of Biju  as Follows:- (Sub.,Score,Perc.)(MAT, 20/25, 80)"))
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CoScholasticReport_SmsButtonSendsEachChosenStudentsGrade()
+        StartWithMarks()
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (?,?,?,?,?,?,?)", 9012, 2, "B", 901, 1, 0, 74.99)
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?,?,?,?,?)", 902, 901, CInt(gcnstPart2Id), 901, "G")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 906, "Art", "ART", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 906, 902, 906, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 906, 906, 901, 100, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", 906, 906, 901, 901, 1, 2)
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 906, 906, 906, 901)
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, GradeId, Attendance) VALUES (?,?,?,?,?)", 9061, 906, 9001, 9011, "P")
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, GradeId, Attendance) VALUES (?,?,?,?,?)", 9062, 906, 9002, 9012, "P")
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmco_scholasticAssessmentRpt)
+        Choose(frm, frm.cboCourse, 901, frm.CboDivison, 901, frm.cboPart, CInt(gcnstPart2Id), frm.cboSubject, 906, frm.cboAssessment, 901, frm.cboTerm, 901, frm.cboTrial, 901)
+        frm.btnView.PerformClick()
+
+        Dim lines = SendWithFormat(frm, "Co-Scholastic Assessment Mark Entry Report")
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543210" & vbTab) AndAlso l.Contains("Marks of Anu  as Follows:- (Sub.,Gr.)(ART,A)"))
+        Assert.Contains(lines, Function(l) l.Contains(vbTab & "919876543211" & vbTab) AndAlso l.Contains("Marks of Biju  as Follows:- (Sub.,Gr.)(ART,B)"))
         frm.Close()
     End Sub
 
