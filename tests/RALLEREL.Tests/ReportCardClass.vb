@@ -58,22 +58,6 @@ Public Module CardClass
         cbo.SelectedIndex = Enumerable.Range(0, cbo.Items.Count).First(Function(i) CLng(CType(cbo.Items(i), DataRowView)(0)) = id)
     End Sub
 
-    ''' <summary>Answers a Save As dialog (Mono's dialog form): types the file name and presses Save.</summary>
-    Public Sub AnswerSaveAs(ByVal dialog As Form, ByVal fileName As String)
-        Dim all = Descendants(dialog)
-        all.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox)).Text = fileName
-        all.OfType(Of Button).First(Function(b) b.Text.Contains("Save")).PerformClick()
-    End Sub
-
-    Private Function Descendants(ByVal c As Control) As List(Of Control)
-        Dim list As New List(Of Control)
-        For Each child As Control In c.Controls
-            list.Add(child)
-            list.AddRange(Descendants(child))
-        Next
-        Return list
-    End Function
-
     ''' <summary>The text of every filled cell of a saved workbook, read back with the Excel stand-in.</summary>
     Public Function ReadBack(ByVal fileName As String) As List(Of String)
         Dim texts As New List(Of String)

@@ -11,25 +11,11 @@ Imports Xunit
 Public Class ReportCardTests
     Implements IDisposable
 
-    Private WithEvents answerTimer As Timer
-    ''' <summary>The file name the Save As dialog is answered with.</summary>
-    Private saveAsName As String
+    ''' <summary>Answers the picker and the Save As dialog (ReportCardsATests).</summary>
+    Private dialogs As CardDialogs
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If answerTimer IsNot Nothing Then answerTimer.Dispose()
-    End Sub
-
-    ''' <summary>Ticks every student of the picker (frmSelectPanel1) and presses OK; types saveAsName into a Save As dialog and presses Save.</summary>
-    Private Sub answerTimer_Tick(sender As Object, e As EventArgs) Handles answerTimer.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            Dim p = TryCast(f, frmSelectPanel1)
-            If p IsNot Nothing AndAlso p.Visible Then
-                p.chkSelectAll.Checked = True
-                p.btnOK.PerformClick()
-            ElseIf f.GetType().Name = "DialogForm" AndAlso f.Visible Then
-                CardClass.AnswerSaveAs(f, saveAsName)
-            End If
-        Next
+        If dialogs IsNot Nothing Then dialogs.Dispose()
     End Sub
 
     Private Shared Function Run(ByVal f As Form, ByVal name As String, ParamArray args() As Object) As Object
@@ -41,8 +27,7 @@ Public Class ReportCardTests
     Private Function OpenWithClass(ByVal withMarks As Boolean) As frmTermReportCardAdvanced
         StartPatched()
         CardClass.Make(withMarks)
-        answerTimer = New Timer With {.Interval = 100}
-        answerTimer.Start()
+        dialogs = New CardDialogs
         Dim f As frmTermReportCardAdvanced = Open(Global.RALLEREL.My.MyProject.Forms.frmTermReportCardAdvanced)
         CardClass.Choose(f, f.cboCourse, CardClass.CourseId)
         CardClass.Choose(f, f.cboDivision, CardClass.DivisionId)
@@ -67,11 +52,11 @@ Public Class ReportCardTests
         Dim f = OpenWithClass(True)
         CardClass.Choose(f, f.cboAttendanceTerm, gcnstTerm1Id)
         f.btnSelStudents.PerformClick()
-        saveAsName = IO.Path.Combine(RunFolder, "TermCard.xlsx")
+        dialogs.SaveAs = IO.Path.Combine(RunFolder, "TermCard.xlsx")
         f.btnExport.PerformClick()
         f.Close()
         Assert.Empty(Messages)
-        Dim card As List(Of String) = CardClass.ReadBack(saveAsName)
+        Dim card As List(Of String) = CardClass.ReadBack(dialogs.SaveAs)
         Assert.Contains("Name : Anu", card)
         Assert.Contains("Name : Binu", card)
         ' Anu: Test Subject 60/80 (A), Maths 36/80 (B): 96/160, 60%, A.

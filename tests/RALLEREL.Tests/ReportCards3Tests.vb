@@ -10,39 +10,25 @@ Imports Xunit
 Public Class ReportCards3Tests
     Implements IDisposable
 
-    Private WithEvents answerTimer As Timer
-    Private saveAsName As String
+    ''' <summary>Answers the picker and the Save As dialog (ReportCardsATests).</summary>
+    Private dialogs As CardDialogs
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If answerTimer IsNot Nothing Then answerTimer.Dispose()
-    End Sub
-
-    ''' <summary>Ticks every student of the picker (frmSelectPanel1) and presses OK; answers a Save As dialog with saveAsName.</summary>
-    Private Sub answerTimer_Tick(sender As Object, e As EventArgs) Handles answerTimer.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            Dim p = TryCast(f, frmSelectPanel1)
-            If p IsNot Nothing AndAlso p.Visible Then
-                p.chkSelectAll.Checked = True
-                p.btnOK.PerformClick()
-            ElseIf f.GetType().Name = "DialogForm" AndAlso f.Visible Then
-                CardClass.AnswerSaveAs(f, saveAsName)
-            End If
-        Next
+        If dialogs IsNot Nothing Then dialogs.Dispose()
     End Sub
 
     ''' <summary>The class (CardClass) with its termly conversion; the card's course, division and students chosen as the user does; Export pressed; the saved card read back.</summary>
     Private Function ExportCard(ByVal f As Form, ByVal cboCourse As ComboBox, ByVal cboDivision As ComboBox, ByVal btnSelStudents As Button, ByVal btnExport As Button, Optional ByVal cboTerm As ComboBox = Nothing) As List(Of String)
-        answerTimer = New Timer With {.Interval = 100}
-        answerTimer.Start()
+        dialogs = New CardDialogs
         CardClass.Choose(f, cboCourse, CardClass.CourseId)
         CardClass.Choose(f, cboDivision, CardClass.DivisionId)
         If cboTerm IsNot Nothing Then CardClass.Choose(f, cboTerm, gcnstTerm1Id)
         btnSelStudents.PerformClick()
-        saveAsName = IO.Path.Combine(RunFolder, f.Name & ".xlsx")
+        dialogs.SaveAs = IO.Path.Combine(RunFolder, f.Name & ".xlsx")
         btnExport.PerformClick()
         f.Close()
         Assert.Empty(Messages)
-        Return CardClass.ReadBack(saveAsName)
+        Return CardClass.ReadBack(dialogs.SaveAs)
     End Function
 
     Private Shared Sub Start()
