@@ -406,12 +406,7 @@ Namespace Global.System.Data.OleDb
                 Return r
             End If
             r.Add(target)
-            r.AddRange(Words("WHERE", "rowid", "IN", "(", "SELECT"))
-            r.Add(target)
-            r.AddRange(Words(".", "rowid", "FROM"))
-            r.AddRange(source)
-            r.AddRange(cond)
-            r.Add(New Tok(K.RP, ")"))
+            r.AddRange(RowIds(target, source, cond))
             Return r
         End Function
 
@@ -452,9 +447,23 @@ Namespace Global.System.Data.OleDb
             r.Add(target)
             r.Add(New Tok(K.Word, "SET"))
             r.AddRange(sets)
-            r.AddRange(Words("WHERE", "rowid", "IN", "(", "SELECT"))
+            r.AddRange(RowIds(target, source, cond))
+            Return r
+        End Function
+
+        ' WHERE rowid IN (the rows of T the join selects). T's rowid does not reach out of a join in
+        ' parentheses (SQLite would take the outer row's), so the join reads T through a subquery
+        ' that names its rowid.
+        Private Shared Function RowIds(target As Tok, source As List(Of Tok), cond As List(Of Tok)) As List(Of Tok)
+            Dim r = Words("WHERE", "rowid", "IN", "(", "SELECT")
             r.Add(target)
-            r.AddRange(Words(".", "rowid", "FROM"))
+            r.AddRange(Words(".", "jet_rowid", "FROM"))
+            For i = 0 To source.Count - 1
+                If Unquote(source(i).Text).Equals(Unquote(target.Text), StringComparison.OrdinalIgnoreCase) AndAlso (i = 0 OrElse source(i - 1).Text <> ".") AndAlso (i + 1 = source.Count OrElse source(i + 1).Text <> ".") Then
+                    source(i) = New Tok(K.Word, "(SELECT rowid AS jet_rowid, * FROM " & source(i).Text & ") AS " & source(i).Text)
+                    Exit For
+                End If
+            Next
             r.AddRange(source)
             r.AddRange(cond)
             r.Add(New Tok(K.RP, ")"))

@@ -164,4 +164,17 @@ Public Class JetDialectTests
         Exec("INSERT INTO StudentParentDetails (AdmissionNo, FatherIncome) VALUES (?,?)", 1, 1000.25D)
         Assert.Equal(1000.25D, getDataTable("SELECT SUM(FatherIncome) AS Total FROM StudentParentDetails", conSchool).Rows(0)("Total"))
     End Sub
+
+    <Fact>
+    Public Sub UpdateThroughANestedJoinChangesOnlyItsRows()
+        ' The changed table sits inside a join in parentheses (frmDeleteMarkEntry's DELETEs are built the same way).
+        Exec("INSERT INTO Courses (CourseID, Description) VALUES (?,?)", 1, "X")
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description) VALUES (?,?,?)", 1, 1, "A")
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description) VALUES (?,?,?)", 2, 1, "B")
+        Exec("INSERT INTO Students (AdmissionNo, Name, CourseID, DivisionID) VALUES (?,?,?,?)", 1, "Ann", 1, 1)
+        Exec("INSERT INTO Students (AdmissionNo, Name, CourseID, DivisionID) VALUES (?,?,?,?)", 2, "Bob", 1, 2)
+        Const joins = "Courses INNER JOIN (Divisions INNER JOIN Students ON Divisions.DivisionID = Students.DivisionID) ON Courses.CourseID = Divisions.CourseID"
+        Exec("UPDATE " & joins & " SET Students.Name = 'Cid' WHERE Divisions.Description = 'A'")
+        Assert.Equal({"Cid", "Bob"}, getDataTable("SELECT Name FROM Students ORDER BY AdmissionNo", conSchool).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Name"))).ToArray())
+    End Sub
 End Class
