@@ -25,8 +25,8 @@ Public Class frmGenaratePoints
                 uMsgE("Select Term") : cboTerm.Focus() : Exit Sub
             End If
             Dim cmd As New OleDbCommand("SELECT Students.AdmissionNo, Students.Name, Sum(USAGradeMaster.GradePoint) AS Points
-                FROM (((Students INNER JOIN USACourseFinalOverAll ON Students.AdmissionNo = USACourseFinalOverAll.AdmissionNo) INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) INNER JOIN USAGradeMaster ON USACourseFinalTerm.TermGradeId = USAGradeMaster.GradeId) INNER JOIN USACourseSubjectAssessment ON USACourseFinalOverAll.CourseSubjectId = USACourseSubjectAssessment.CourseSubjectId
-                WHERE Students.CourseID=? AND USACourseFinalTerm.TermId=? AND USACourseSubjectAssessment.ConsiderPromotion='Y'
+                FROM ((Students INNER JOIN USACourseFinalOverAll ON Students.AdmissionNo = USACourseFinalOverAll.AdmissionNo) INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) INNER JOIN USAGradeMaster ON USACourseFinalTerm.TermGradeId = USAGradeMaster.GradeId
+                WHERE Students.CourseID=? AND USACourseFinalTerm.TermId=? AND USACourseFinalOverAll.CourseSubjectId In (SELECT CourseSubjectId FROM USACourseSubjectAssessment WHERE ConsiderPromotion='Y')
                 GROUP BY Students.AdmissionNo, Students.Name ORDER BY Sum(USAGradeMaster.GradePoint) DESC, Students.Name", conSchool)
             cmd.Parameters.AddWithValue("@CourseID", selId(cboCourse))
             cmd.Parameters.AddWithValue("@TermId", selId(cboTerm))

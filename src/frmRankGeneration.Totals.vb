@@ -23,15 +23,15 @@ Partial Public Class frmRankGeneration
     ''' </summary>
     Private Function getTotalMarksForTerm(ByVal tranObj As OleDbTransaction) As DataTable
         Return getTotals("SELECT USACourseFinalOverAll.AdmissionNo, Sum(USACourseFinalTerm.TermMark) AS TotalMark, Sum(USACourseFinalTerm.TermMaxMark) AS MaxMark
-                FROM (USACourseFinalOverAll INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) INNER JOIN USACourseSubjectAssessment ON USACourseFinalOverAll.CourseSubjectId = USACourseSubjectAssessment.CourseSubjectId
-                WHERE USACourseFinalTerm.TermId=? AND USACourseSubjectAssessment.ConsiderPromotion='Y' GROUP BY USACourseFinalOverAll.AdmissionNo", tranObj)
+                FROM USACourseFinalOverAll INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId
+                WHERE USACourseFinalTerm.TermId=? AND USACourseFinalOverAll.CourseSubjectId In (SELECT CourseSubjectId FROM USACourseSubjectAssessment WHERE ConsiderPromotion='Y') GROUP BY USACourseFinalOverAll.AdmissionNo", tranObj)
     End Function
 
     ''' <summary>The same for the periodic assessment totals (TotalMark) of the term.</summary>
     Private Function getTotalMarkForPeriodicAssessment(ByVal tranObj As OleDbTransaction) As DataTable
         Return getTotals("SELECT USAPeriodicAssessmentFinalMark.AdmissionNo, Sum(USAPeriodicAssessmentFinalMark.TotalMark) AS TotalMark, Sum(USAPeriodicAssessmentFinalMark.TotalMaxMark) AS MaxMark
-                FROM (USAPeriodicAssessmentFinal INNER JOIN USAPeriodicAssessmentFinalMark ON USAPeriodicAssessmentFinal.PAFinalId = USAPeriodicAssessmentFinalMark.PAFinalId) INNER JOIN USACourseSubjectAssessment ON USAPeriodicAssessmentFinal.CourseSubjectId = USACourseSubjectAssessment.CourseSubjectId
-                WHERE USAPeriodicAssessmentFinal.TermId=? AND USACourseSubjectAssessment.ConsiderPromotion='Y' GROUP BY USAPeriodicAssessmentFinalMark.AdmissionNo", tranObj)
+                FROM USAPeriodicAssessmentFinal INNER JOIN USAPeriodicAssessmentFinalMark ON USAPeriodicAssessmentFinal.PAFinalId = USAPeriodicAssessmentFinalMark.PAFinalId
+                WHERE USAPeriodicAssessmentFinal.TermId=? AND USAPeriodicAssessmentFinal.CourseSubjectId In (SELECT CourseSubjectId FROM USACourseSubjectAssessment WHERE ConsiderPromotion='Y') GROUP BY USAPeriodicAssessmentFinalMark.AdmissionNo", tranObj)
     End Function
 
     Private Function getTotals(ByVal markQry As String, ByVal tranObj As OleDbTransaction) As DataTable

@@ -75,6 +75,20 @@ Public Class ControlTests
         Exec(conSchool, "INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, Attendance) VALUES (?,?,?,?,?)", 2, 1, 8002, 18, "P")
     End Sub
 
+    ''' <summary>A third student, Cini, and a second subject, Maths (course subject 802), with its own promotion assessment and trial.</summary>
+    Private Shared Sub AddCiniAndMaths()
+        Exec(conSchool, "INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo, CourseID, DivisionID, TerminationStatus) VALUES (?,?,?,?,?,?,?)", 8003, "8003", "Cini", 3, CourseId, DivisionId, False)
+        Exec(conSchool, "INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 803, "Maths", "MAT", "N")
+        Exec(conSchool, "INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 802, CoursePartId, 803, 2, "Y")
+        Exec(conSchool, "INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 802, 802, 801, 100, 1, "Y")
+        Exec(conSchool, "INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", 802, 802, TermId, TrialId, 1, 25)
+    End Sub
+
+    ''' <summary>A second assessment of the fixture's subject that also counts for promotion.</summary>
+    Private Shared Sub AddSecondPromotionAssessment()
+        Exec(conSchool, "INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 803, CourseSubjectId, 801, 100, 2, "Y")
+    End Sub
+
     Private Shared Function Count(ByVal sql As String) As Integer
         Return getDataTable(sql, conSchool).Rows(0)(0)
     End Function
@@ -200,6 +214,7 @@ Public Class ControlTests
         Exec(conSchool, "INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", 2, CourseSubjectId, 8002)
         Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermMark, TermMaxMark, TermGradeId) VALUES (?,?,?,?,?,?)", 1, 1, TermId, 20, 25, 8011)
         Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermMark, TermMaxMark, TermGradeId) VALUES (?,?,?,?,?,?)", 2, 2, TermId, 10, 25, 8012)
+        AddSecondPromotionAssessment()
         Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmGenaratePoints)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboTerm, TermId)
@@ -298,9 +313,14 @@ Public Class ControlTests
     End Sub
 
     <Fact>
-    Public Sub DeleteMarkEntry_RemovesTheSubjectsTrialMarks()
+    Public Sub DeleteMarkEntry_RemovesTheSubjectsTrialMarksOnly()
         Start()
         AddTrialMarks()
+        AddCiniAndMaths()
+        Exec(conSchool, "INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (?,?,?,?)", 2, 802, 802, TermId)
+        For Each adm In {8001, 8002, 8003}
+            Exec(conSchool, "INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, Attendance) VALUES (?,?,?,?,?)", adm, 2, adm, 20, "P")
+        Next
         Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmDeleteMarkEntry)
         Pick(frm, frm.cboCourse, CourseId)
         Pick(frm, frm.cboPart, CInt(gcnstPart1Id))
@@ -308,9 +328,12 @@ Public Class ControlTests
         frm.btnDelete.PerformClick()
         frm.Close()
         Assert.Contains("Deleted Successfully", Messages)
-        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet"))
-        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialMarkEntry"))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet WHERE TrialEntryId=1"))
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialMarkEntry WHERE TrialEntryId=1"))
         Assert.Equal(1, Count("SELECT COUNT(*) FROM USACourseSubjectTrial WHERE CourseSubjectTrialId=" & CourseSubjectTrialId))
+        ' Maths keeps its header and its three marks.
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USATrialMarkEntry WHERE TrialEntryId=2"))
+        Assert.Equal(3, Count("SELECT COUNT(*) FROM USATrialMarkEntryDet WHERE TrialEntryId=2"))
     End Sub
 
     <Fact>
@@ -389,6 +412,31 @@ Public Class ControlTests
         frm.Close()
         Assert.Contains("Deleted Successfully", Messages)
         Assert.Equal(0, Count("SELECT COUNT(*) FROM USATrialRankList"))
+    End Sub
+
+    <Fact>
+    Public Sub RankGeneration_RanksTheTermByTheTermTotals()
+        Start()
+        AddCiniAndMaths()
+        AddSecondPromotionAssessment()
+        Exec(conSchool, "INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (?,?,?)", 801, CourseId, 1)
+        ' Term marks (the fixture's subject + Maths): Anu 30+40=70, Biju 40+25=65, Cini 20+48=68.
+        For Each m In {New Integer() {8001, 30, 40}, New Integer() {8002, 40, 25}, New Integer() {8003, 20, 48}}
+            For s = 0 To 1
+                Dim id = m(0) * 10 + s
+                Exec(conSchool, "INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", id, CourseSubjectId + s, m(0))
+                Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermMark, TermMaxMark, TermGradeId) VALUES (?,?,?,?,?,?)", id, id, TermId, m(s + 1), 50, 8011)
+            Next
+        Next
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmRankGeneration)
+        frm.rbnTerm.Checked = True
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboTerm, TermId)
+        frm.btnGenerate.PerformClick()
+        frm.Close()
+        Assert.Equal({"Successfully generated"}, Messages.ToArray())
+        Dim dt = getDataTable("SELECT AdmissionNo FROM USATermRankList WHERE TermId=" & TermId & " ORDER BY CourseRank", conSchool)
+        Assert.Equal({8001, 8003, 8002}, dt.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("AdmissionNo"))).ToArray())
     End Sub
 
     <Fact>
