@@ -176,16 +176,16 @@ Public Class frmSetAssessmentOrder
     Private Sub getEnablePart()
         If cboPart.Items.Count > 1 Then
             If cboPart.FindString(gcnstPart1) <> -1 Then
-                cboPart.SelectedValue = gcnstPart1Id
+                cboPart.SelectedValue = CInt(gcnstPart1Id)
                 uEnableControls(False, cboPart)
             Else
-                cboPart.SelectedValue = -99999L
+                cboPart.SelectedValue = -99999
                 uEnableControls(False, cboPart)
             End If
             Exit Sub
         End If
 
-        cboPart.SelectedValue = -99999L
+        cboPart.SelectedValue = -99999
         uEnableControls(True, cboPart)
     End Sub
 
@@ -294,7 +294,7 @@ Public Class frmSetAssessmentOrder
 
         ' Resets the assessment and order for the next entry. Section, course, part, type and term
         ' stay as chosen.
-        cboTrial.SelectedValue = -99999L
+        cboTrial.SelectedValue = -99999
 
         uTxtClear(txtOrder)
         cboTerm.Focus()
@@ -383,16 +383,16 @@ Public Class frmSetAssessmentOrder
             ' selected and the combo is locked.
             If cboPart.Items.Count > 1 Then
                 If cboPart.FindString(gcnstPart1) <> 0 Then
-                    cboPart.SelectedValue = gcnstPart1Id
+                    cboPart.SelectedValue = CInt(gcnstPart1Id)
                     uEnableControls(False, cboPart)
                 Else
-                    cboPart.SelectedValue = -99999L
+                    cboPart.SelectedValue = -99999
                     uEnableControls(False, cboPart)
                 End If
             Else
                 ' No Part1 row exists for the chosen courses, so the placeholder stays selected
                 ' and isValidSave rejects the save through validPartSave.
-                cboPart.SelectedValue = -99999L
+                cboPart.SelectedValue = -99999
                 uEnableControls(True, cboPart)
             End If
         End If
@@ -1368,7 +1368,7 @@ Public Class frmSetAssessmentOrder
 
                 End If
             Else
-                ctrl.SelectedValue = -9999L
+                ctrl.SelectedValue = -9999
                 If cmbString = clscustomarray.Course Then
                     contentDelete(clscustomarray.Course)
                     fillPart()
@@ -1413,7 +1413,7 @@ Public Class frmSetAssessmentOrder
                 End If
             Next
         Else
-            ctrl.SelectedValue = -9999L
+            ctrl.SelectedValue = -9999
         End If
         If isFound = 0 Then
             ctrl.Focus()
@@ -1424,7 +1424,7 @@ Public Class frmSetAssessmentOrder
                 End If
             End If
 
-            ctrl.SelectedValue = -9999L
+            ctrl.SelectedValue = -9999
         End If
         btnSave.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.SaveAction)
         chkCustomSelectAll.Checked = False

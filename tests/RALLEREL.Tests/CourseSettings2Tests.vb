@@ -196,20 +196,27 @@ Public Class CourseSettings2Tests
     End Sub
 
     <Fact>
-    Public Sub SetAssessmentOrder_SavesTheOrderOfTheAssessment()
+    Public Sub SetAssessmentOrder_SelectsPart1AndSavesTheOrderOfTwoAssessments()
         StartPatched()
         CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USATrialMaster (TrialId, TrialName, AssessmentId) VALUES (802, 'Unit Test 2', ?)", CourseSettingsTests.AssessmentId)
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (802, ?, ?, 802, 2, 25)", CourseSettingsTests.CsaId, CourseSettingsTests.TermId)
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSetAssessmentOrder)
         Pick(f.cboSection, 1)
         Pick(f.cboCourse, 1)
-        Pick(f.cboPart, gcnstPart1Id)
+        ' The course's only part is Part-1: the screen selects it, locks it and fills the assessment types.
+        Dim part = f.cboPart.SelectedValue
         Pick(f.cboAssessment, CourseSettingsTests.AssessmentId)
         Pick(f.cboTerm, CourseSettingsTests.TermId)
-        Pick(f.cboTrial, CourseSettingsTests.TrialId)
-        f.txtOrder.Text = "5"
-        f.btnSave.PerformClick()
+        For Each order In {New Integer() {CourseSettingsTests.TrialId, 2}, New Integer() {802, 1}}
+            Pick(f.cboTrial, order(0))
+            f.txtOrder.Text = CStr(order(1))
+            f.btnSave.PerformClick()
+        Next
         f.Close()
-        Assert.True(1 = Count("SELECT COUNT(*) FROM USACourseSubjectTrial WHERE CourseSubjectTrialId=801 AND TrialOrder=5"), All())
+        Assert.True(part IsNot Nothing AndAlso CInt(part) = gcnstPart1Id, All())
+        Assert.True(2 = Count("SELECT COUNT(*) FROM USACourseSubjectTrial WHERE (CourseSubjectTrialId=801 AND TrialOrder=2) OR (CourseSubjectTrialId=802 AND TrialOrder=1)"), All())
+        Assert.Empty(Messages)
     End Sub
 
     <Fact>
