@@ -45,7 +45,7 @@ Public Class frmGrade
 
         ' -99999 is the value isValidSave and cboType_SelectedIndexChanged treat as no scale
         ' chosen. They compare against exactly this value.
-        cboType.SelectedValue = -99999L
+        cboType.SelectedValue = -99999
         ' Permissions are read again on every refresh, so leaving edit mode restores the Save
         ' permission.
         btnSave.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.SaveAction)

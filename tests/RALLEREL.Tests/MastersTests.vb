@@ -120,17 +120,6 @@ Public Class MastersTests
     End Sub
 
     <Fact>
-    Public Sub Grade_AddsToAScale()
-        TestData.StartPatched()
-        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmGrade)
-        PickFirst(f.cboType)
-        f.txtGrade.Text = "Z9" : f.txtOrder.Text = "99" : f.txtPoint.Text = "1"
-        f.btnSave.PerformClick()
-        f.Close()
-        Assert.Equal(1, Count("SELECT COUNT(*) FROM USAGradeMaster WHERE GradeName='Z9' AND GradeSlNo=99"))
-    End Sub
-
-    <Fact>
     Public Sub GradingScale_AddsAndRefusesDuplicate()
         TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmGradingScale)
@@ -274,5 +263,27 @@ Public Class MastersTests
         gLoginUserPowerId = 1
         Assert.False(shown)
         Assert.Equal(0, CInt(getDataTable("SELECT COUNT(*) FROM UserOption WHERE UserPowerID=2", conReg, Nothing).Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub Grade_SavesTwoGradesAndAsksForTheScaleAfterRefresh()
+        TestData.StartPatched()
+        Exec("INSERT INTO USAGradeTypeMaster (GradeTypeId, GradeTypeName) VALUES (801, 'Test Scale')")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmGrade)
+        CourseSettingsTests.PickValue(f.cboType, 801)
+        f.txtGrade.Text = "A1" : f.txtOrder.Text = "1" : f.txtPoint.Text = "2"
+        f.btnSave.PerformClick()
+        ' Save and Refresh leave the focus on the scale list and put it back on --SELECT--.
+        f.btnRefresh.PerformClick()
+        Dim afterRefresh = f.cboType.SelectedValue
+        f.txtGrade.Text = "A2" : f.txtOrder.Text = "2" : f.txtPoint.Text = "1"
+        f.btnSave.PerformClick()
+        Dim refusal = String.Join(" | ", TestData.Messages)
+        CourseSettingsTests.PickValue(f.cboType, 801)
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(afterRefresh IsNot Nothing AndAlso CInt(afterRefresh) = -99999, refusal)
+        Assert.Equal("Select Grading Scale", refusal)
+        Assert.Equal(2, Count("SELECT COUNT(*) FROM USAGradeMaster WHERE GradeTypeId=801 AND GradeName IN ('A1', 'A2')"))
     End Sub
 End Class
