@@ -202,7 +202,7 @@ Public Class FrmCustomFormat
         ' -1 marks new mode, and isOK, isDeletable and ok all test for it.
         formtID = -1
         cboFormat.Text = ""
-        cboFormat.SelectedValue = -1L
+        cboFormat.SelectedValue = -1
         cboFormat.Select()
     End Sub
     ''' <summary>

@@ -547,7 +547,7 @@ Partial Public Class frmAssessmentToolMerge
                 End If
 
             Else
-                ctrl.SelectedValue = -9999L
+                ctrl.SelectedValue = -9999
                 contentDelete(clscustomarray.Subject)
                 fillAssessNotPromo()
                 fillAssessPromo()
@@ -569,7 +569,7 @@ Partial Public Class frmAssessmentToolMerge
             ' When select-all is checked, the combo is set to -9998 after the branch above, so
             ' this value replaces whatever that branch set.
             If chkCustomSelectAll.Checked = True Then
-                ctrl.SelectedValue = -9998L
+                ctrl.SelectedValue = -9998
                 fillAssessNotPromo()
                 fillAssessPromo()
                 fillTrialsInList()
@@ -615,7 +615,7 @@ Partial Public Class frmAssessmentToolMerge
             Next
         Else
             ' With no custom rows at all, the subject combo is set to -9999.
-            cboSubject.SelectedValue = -9999L
+            cboSubject.SelectedValue = -9999
         End If
         If k = 0 Then
             ctrl.Focus()

@@ -230,7 +230,7 @@ Public Class frmAssessmentTrial
             AssessmentId = Nothing
             If IsDBNull(gvAssessmentTrial.CurrentRow.Cells(cxAssessmentId).Value) Then
                 ' -99999 is the combo value that isValidSave treats as no type selected.
-                cboAssessment.SelectedValue = -99999L
+                cboAssessment.SelectedValue = -99999
             Else
                 AssessmentId = gvAssessmentTrial.CurrentRow.Cells(cxAssessmentId).Value
                 cboAssessment.SelectedValue = gvAssessmentTrial.CurrentRow.Cells(cxAssessmentId).Value

@@ -609,7 +609,7 @@ Partial Public Class frmAssessmentTrialMerge
 
                 End If
             Else
-                ctrl.SelectedValue = -9999L
+                ctrl.SelectedValue = -9999
                 contentDelete(clscustomarray.Subject)
                 fillAssessNotPromo()
                 fillAssessPromo()
@@ -635,7 +635,7 @@ Partial Public Class frmAssessmentTrialMerge
             ' Select-all puts the combo back on the -9998 entry, so it shows a custom set rather
             ' than one subject.
             If chkCustomSelectAll.Checked = True Then
-                ctrl.SelectedValue = -9998L
+                ctrl.SelectedValue = -9998
                 fillAssessNotPromo()
                 fillAssessPromo()
                 fillTrialsInList()

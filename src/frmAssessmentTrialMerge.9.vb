@@ -32,7 +32,7 @@ Partial Public Class frmAssessmentTrialMerge
             Next
         Else
             ' With no custom rows, the subject box is set to -9999.
-            Me.cboSubject.SelectedValue = -9999L
+            Me.cboSubject.SelectedValue = -9999
         End If
 
         ' When nothing matched, focus goes back to ctrl, and its content is deleted only if it is

@@ -111,13 +111,13 @@ Partial Public Class frmCoScholasticReportCard
             Else
                 ' With nothing checked, the combo is set to -9999 and the saved Term row is
                 ' dropped.
-                ctrl.SelectedValue = -9999L
+                ctrl.SelectedValue = -9999
                 contentDelete(clscustomarray.Term)                                                              '30.03.2017
                 chkCustomSelectAll.Checked = False
             End If
             If chkCustomSelectAll.Checked = True Then
                 ' If every item was checked, the combo shows -9998 again.
-                ctrl.SelectedValue = -9998L
+                ctrl.SelectedValue = -9998
             End If
             ctrl.Focus()
             uEnableControls(True, cboCourse, cboDivision, btnSelStudents, cbocoScholasticTerm, btnPrint, btnExport, chkShowTools)
@@ -140,7 +140,7 @@ Partial Public Class frmCoScholasticReportCard
             Next
         Else                                                                                                            '10.7.2017
             ' With no saved custom rows, the term combo is set back to -9999.
-            cbocoScholasticTerm.SelectedValue = -9999L
+            cbocoScholasticTerm.SelectedValue = -9999
         End If
         If bln = 0 Then                                                                                                 '10.7.2017
             ctrl.Focus()                                                                                                    '24.6.2017 Check SelectedIndex

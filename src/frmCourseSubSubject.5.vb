@@ -259,7 +259,7 @@ Partial Public Class frmCourseSubSubject
     Private Sub saverefresh()
         initGrid()
         ' This returns the trial selection to -9999, the all-trials set.
-        cboTrial.SelectedValue = -9999L
+        cboTrial.SelectedValue = -9999
         txtMaxMark.Text = ""
         txtSubSubjectMaxMark.Text = ""
         cboTrial.Focus()

@@ -332,7 +332,7 @@ Partial Public Class frmCourseSubSubject
             Next
         Else
             ' An empty table also sets cboTrial to the same -9999 value used below.
-            cboTrial.SelectedValue = -9999L
+            cboTrial.SelectedValue = -9999
         End If
 
         ' With no match, focus returns to ctrl, its content is deleted when nothing is selected,
@@ -348,7 +348,7 @@ Partial Public Class frmCourseSubSubject
                     contentDelete(clscustomarray.Trial)
                 End If
             End If
-            ctrl.SelectedValue = -9999L
+            ctrl.SelectedValue = -9999
         End If
         chkCustomSelectAll.Checked = False
     End Sub

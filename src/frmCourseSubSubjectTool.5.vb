@@ -347,7 +347,7 @@ Partial Public Class frmCourseSubSubjectTool
 
     Private Sub saverefresh()
         initGrid()
-        cboTrial.SelectedValue = -99999L
+        cboTrial.SelectedValue = -99999
         txtMaxMark.Text = ""
         txtToolMaxMark.Text = ""
         chkbxshowinReportCard.Checked = False

@@ -354,7 +354,7 @@ Public Class frmCourseSubject
         btnSave.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.SaveAction)
         btnDelete.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.DeleteAction)
         chkShowRptCard.Checked = True
-        cboSubject.SelectedValue = -99999L
+        cboSubject.SelectedValue = -99999
         ' The course value is saved before fillCourse rebuilds the list and restored afterwards,
         ' so the same course stays chosen for the next subject.
         Dim courseSubId As Integer = cboCourse.SelectedValue
@@ -973,14 +973,14 @@ Public Class frmCourseSubject
                     Call fillPart()
                 End If
             Else
-                ctrl.SelectedValue = -9999L
+                ctrl.SelectedValue = -9999
                 Call contentDelete(clscustomarray.Course)
                 Call fillPart()
             End If
             If chkCustomSelectAll.Checked Then
                 ' Focus is on the panel button here, so setting SelectedValue does not run the
                 ' course handler's logic; fillPart is called directly instead.
-                ctrl.SelectedValue = -9998L
+                ctrl.SelectedValue = -9998
                 Call fillPart()
             End If
             ctrl.Focus()
@@ -1007,7 +1007,7 @@ Public Class frmCourseSubject
                 End If
             Next
         Else
-            cboCourse.SelectedValue = -9999L
+            cboCourse.SelectedValue = -9999
         End If
         If deleteFlag = 0 Then
             ctrl.Focus()

@@ -103,7 +103,7 @@ Public Class frmCourseSubjectAssessment
       btnDelete.Enabled = isActionAvailable(cnstformCaption, gEnumAction.DeleteAction)
       uTxtClear(txtWeightage, txtOrder)
       chkbxPromotion.Checked = False
-      cboAssessment.SelectedValue = -99999L
+      cboAssessment.SelectedValue = -99999
       fillGrid()
       If Not (cboSubject.SelectedValue <> -9998L And cboSubject.SelectedValue <> -9999L) Then
         txtOrder.Text = ""
@@ -1399,7 +1399,7 @@ WHERE  (((USACoursePart.CourseId) IN(" & cboCourse.Tag & ")));", conSchool)
           getSubjectId()
         End If
       Else
-        ctrl.SelectedValue = -9999L
+        ctrl.SelectedValue = -9999
         If cmbString = customArray.Course Then
           contentDelete(customArray.Course)
           fillPart()
@@ -1410,7 +1410,7 @@ WHERE  (((USACoursePart.CourseId) IN(" & cboCourse.Tag & ")));", conSchool)
         End If
       End If
       If chkCustomSelectAll.Checked = True Then
-        ctrl.SelectedValue = -9998L
+        ctrl.SelectedValue = -9998
         If cmbString = customArray.Course Then
           fillPart()
           fillSubject()
@@ -1452,7 +1452,7 @@ WHERE  (((USACoursePart.CourseId) IN(" & cboCourse.Tag & ")));", conSchool)
         End If
       Next
     Else
-      cboCourse.SelectedValue = -9999L
+      cboCourse.SelectedValue = -9999
     End If
 
     If ch = 0 Then
@@ -1466,7 +1466,7 @@ WHERE  (((USACoursePart.CourseId) IN(" & cboCourse.Tag & ")));", conSchool)
           contentDelete(customArray.Subject)
         End If
       End If
-      ctrl.SelectedValue = -9999L
+      ctrl.SelectedValue = -9999
     End If
     chkCustomSelectAll.Checked = False
   End Sub

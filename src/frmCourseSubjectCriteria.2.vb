@@ -70,7 +70,7 @@ Partial Public Class frmCourseSubjectCriteria
         initGrid()
         txtCriteriaMaxmark.Text = ""
         ' Setting a value not in the list leaves no tool chosen.
-        cboTool.SelectedValue = -99999L
+        cboTool.SelectedValue = -99999
         cboTool.Select()
         PnlCustom.Visible = False
         uEnableControls(True, dgvCourseSubjectCriteria, cboSection, cboCourse, cboPart, cboSubject, cboAssessment, cboTerm, cboTrial, cboTool, txtMaxMark, txtCriteriaMaxmark, btnSave, btnShow, btnDelete)

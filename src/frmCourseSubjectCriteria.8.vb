@@ -16,14 +16,14 @@ Partial Public Class frmCourseSubjectCriteria
                 End If
             Else
                 ' With nothing chosen, the combo is set to -9999 and the trial content is deleted.
-                ctrl.SelectedValue = -9999L
+                ctrl.SelectedValue = -9999
                 contentDelete(clscustomarray.Trial)
                 fillTool()
             End If
 
             ' Runs after the branch above, so select-all overrides the value set there with -9998.
             If chkCustomSelectAll.Checked = True Then
-                ctrl.SelectedValue = -9998L
+                ctrl.SelectedValue = -9998
                 fillTool()
             End If
 
@@ -55,7 +55,7 @@ Partial Public Class frmCourseSubjectCriteria
                 End If
             Next
         Else
-            cboTrial.SelectedValue = -9999L
+            cboTrial.SelectedValue = -9999
         End If
         If count = 0 Then
             ctrl.Focus()

@@ -489,7 +489,7 @@ Partial Public Class frmCourseSubjectTool
 
     Private Sub saverefresh()
         initGrid()
-        cboTrial.SelectedValue = -99999L
+        cboTrial.SelectedValue = -99999
         txtMaxMark.Text = ""
         txtToolMaxMark.Text = ""
         chkbxshowinReportCard.Checked = False

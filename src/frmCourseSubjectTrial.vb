@@ -539,7 +539,7 @@ Public Class frmCourseSubjectTrial
     Private Sub saveRefresh()
         ' Only the trial is reset, so the next entry keeps section, course, part, subject and
         ' term.
-        cboTrial.SelectedValue = -99999L
+        cboTrial.SelectedValue = -99999
 
         uTxtClear(txtMaxMark, txtOrder)
         fillgrid()
@@ -813,7 +813,7 @@ Public Class frmCourseSubjectTrial
                     existEssConnect(CLng(dtLoad.Rows(0).Item("CourseSubjectId")))
                 End If
             Else
-                cboTrial.SelectedValue = -99999L
+                cboTrial.SelectedValue = -99999
             End If
         End If
     End Sub
@@ -1784,7 +1784,7 @@ Public Class frmCourseSubjectTrial
             Else
                 ' Confirming with nothing checked puts the combo back to -9999 and drops any
                 ' stored group.
-                ctrl.SelectedValue = -9999L
+                ctrl.SelectedValue = -9999
                 If cmbString = clscustomarray.Course Then
                     contentDelete(clscustomarray.Course)
                     fillPart()
@@ -1833,7 +1833,7 @@ Public Class frmCourseSubjectTrial
             Next
         Else
             ' With no groups stored at all, the combo always goes back to -9999.
-            ctrl.SelectedValue = -9999L
+            ctrl.SelectedValue = -9999
         End If
         If chk = 0 Then
             ctrl.Focus()
@@ -1846,7 +1846,7 @@ Public Class frmCourseSubjectTrial
                     contentDelete(clscustomarray.Subject)
                 End If
             End If
-            ctrl.SelectedValue = -9999L
+            ctrl.SelectedValue = -9999
         End If
         chkCustomSelectAll.Checked = False
         enableMaxMark()

@@ -304,7 +304,7 @@ Public Class frmCoursewisePeriodicalAssessment
     End Sub
 
     Private Sub addRefresh()
-        cboAssessmentType.SelectedValue = -99999L
+        cboAssessmentType.SelectedValue = -99999
         chklistAssessment.DataSource = Nothing
         uTxtClear(txtToMax)
         cboAssessmentType.Focus()
@@ -1239,7 +1239,7 @@ Public Class frmCoursewisePeriodicalAssessment
             Me.Cursor = Cursors.WaitCursor
             ' Setting SelectedValue from code does not run the assessment-type handler, because
             ' the button has focus, so the dependent fields are cleared here.
-            cboAssessmentType.SelectedValue = -99999L
+            cboAssessmentType.SelectedValue = -99999
             chklistAssessment.DataSource = Nothing
             txtToMax.Text = ""
             txtToMax.ReadOnly = False
@@ -1548,7 +1548,7 @@ Public Class frmCoursewisePeriodicalAssessment
                             dtgridTrials.Rows.Remove(drgridTrials(i))
                         Next i
 
-                        cboAssessmentType.SelectedValue = -99999L
+                        cboAssessmentType.SelectedValue = -99999
                         chklistAssessment.DataSource = Nothing
                         uTxtClear(txtToMax)
                         rbtAverage.Checked = False

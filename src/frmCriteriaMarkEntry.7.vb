@@ -23,8 +23,8 @@ Partial Public Class frmCriteriaMarkEntry
     Private Sub getStaffDetails(Optional transObj As OleDbTransaction = Nothing)
         ' -1 means there is no entry record, so both combos reset without querying.
         If trialEntryById = -1 Then
-            cboTeacher.SelectedValue = -99999L
-            cboCheckedBy.SelectedValue = -99999L
+            cboTeacher.SelectedValue = -99999
+            cboCheckedBy.SelectedValue = -99999
         Else
             Dim sSql As String = "SELECT USATrialEntryBy.StaffId, USATrialEntryBy.EntryDate,CheckStaffId From USATrialEntryBy " &
                                  "Where (((USATrialEntryBy.TrialEntryById) =" & trialEntryById & "))"
@@ -33,17 +33,17 @@ Partial Public Class frmCriteriaMarkEntry
                 If Not IsDBNull(dt.Rows(0)("StaffId")) Then
                     cboTeacher.SelectedValue = dt.Rows(0)("StaffId")
                 Else
-                    cboTeacher.SelectedValue = -99999L
+                    cboTeacher.SelectedValue = -99999
                 End If
                 If Not IsDBNull(dt.Rows(0)("CheckStaffId")) Then
                     cboCheckedBy.SelectedValue = dt.Rows(0)("CheckStaffId")
                 Else
-                    cboCheckedBy.SelectedValue = -99999L
+                    cboCheckedBy.SelectedValue = -99999
                 End If
             Else
                 ' No matching row also resets both combos to "none".
-                cboTeacher.SelectedValue = -99999L
-                cboCheckedBy.SelectedValue = -99999L
+                cboTeacher.SelectedValue = -99999
+                cboCheckedBy.SelectedValue = -99999
             End If
             ' When no row matched, dtpDate keeps its current value.
             If dt.Rows.Count > 0 Then

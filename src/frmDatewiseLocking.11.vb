@@ -610,7 +610,7 @@ Partial Public Class frmDatewiseLocking
         Else
             ' With no ids, the combo goes back to -9999 and the saved list for this combo is
             ' removed.
-            ctrl.SelectedValue = -9999L
+            ctrl.SelectedValue = -9999
             If cmbString = clscustomarray.Division Then
                 contentDelete(clscustomarray.Division)
             End If
@@ -618,7 +618,7 @@ Partial Public Class frmDatewiseLocking
 
         ' When every item is ticked, the combo is set to -9998.
         If chkCustomSelectAll.Checked = True Then
-            ctrl.SelectedValue = -9998L
+            ctrl.SelectedValue = -9998
         End If
         fillMenulevel()
         fillGrid()
@@ -645,7 +645,7 @@ Partial Public Class frmDatewiseLocking
             Next
         Else
             ' With no saved lists at all the division combo falls back to -9999.
-            cboDivision.SelectedValue = -9999L
+            cboDivision.SelectedValue = -9999
         End If
 
         ' With nothing saved for this combo, the selection is reset to -9999 so it does not stay
@@ -657,7 +657,7 @@ Partial Public Class frmDatewiseLocking
                     contentDelete(clscustomarray.Division)
                 End If
             End If
-            ctrl.SelectedValue = -9999L
+            ctrl.SelectedValue = -9999
         End If
         fillMenulevel()
         fillGrid()

@@ -38,7 +38,7 @@ Public Class frmFinalAssessment
         cboSection.Select()
         ' -99999 is the placeholder value meaning nothing is chosen. The course, term and subject
         ' fills test for it.
-        cboSection.SelectedValue = -99999L
+        cboSection.SelectedValue = -99999
         uVisibleControls(False, pbPeriodicalAssessment, lblpbPercent, lblpbSubject)
         lblpbSubject.Text = ""
 

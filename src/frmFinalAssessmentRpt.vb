@@ -26,7 +26,7 @@ Public Class frmFinalAssessmentRpt
     Private Sub fillCourse()
         cboCourse.DataSource = Nothing
         ucboFillBySort("CourseID", "Description", "Courses", cboCourse, conSchool, True, , , , , "2", "Asc", "CourseOrder")
-        cboCourse.SelectedValue = -9999L
+        cboCourse.SelectedValue = -9999
     End Sub
 
     Private Sub fillTerm()
@@ -36,7 +36,7 @@ Public Class frmFinalAssessmentRpt
         ' that have trials set up for the chosen course are listed, in TermOrder.
         If cboCourse.SelectedValue = -9999L Then
             ucboFillBySort("TermId", "TermName", "USATermMaster", cboTerm, conSchool, True, , , , , "2", "Asc", "")
-            cboTerm.SelectedValue = -9999L
+            cboTerm.SelectedValue = -9999
 
         Else
 

@@ -16,7 +16,7 @@ Public Class frmPeriodicalAssessmentConversion
     Private Sub refreshForm()
         initCombo()
         Me.cboSection.Select()
-        Me.cboSection.SelectedValue = CLng(gcnstGenId)
+        Me.cboSection.SelectedValue = CInt(gcnstGenId)
         uVisibleControls(False, Me.pbPeriodicalAssessment, Me.lblpbPercent, Me.lblpbSubject)
         Me.lblpbSubject.Text = ""
         Dim rounding As String = getFormSettings(Me.Name, "ROUNDING-FORMAT-METHOD", conReg)

@@ -401,19 +401,19 @@ Partial Public Class frmRankGeneration
             deleteTermGeneration(tranObj)
             pgbRank.Value = 30
             termRankGeneration(tranObj)
-            cboTerm.SelectedValue = -99999L
+            cboTerm.SelectedValue = -99999
         ElseIf rbnPeriAssess.Checked Then
             pgbRank.Value = 20
             deletePeriodicGeneration(tranObj)
             pgbRank.Value = 30
             periodicRankGeneration(tranObj)
-            CboAssessType.SelectedValue = -99999L
+            CboAssessType.SelectedValue = -99999
         Else
             pgbRank.Value = 20
             deleteTrialGeneration(tranObj)
             pgbRank.Value = 30
             assessmentRankGeneration(tranObj)
-            CboAssessType.SelectedValue = -99999L
+            CboAssessType.SelectedValue = -99999
         End If
     End Sub
 End Class

@@ -403,13 +403,13 @@ Partial Public Class frmRankGeneration
                     Call deleteTermGeneration(tranObj)
                     ' The selection is reset before Commit and inside the Try, so an exception
                     ' here rolls the delete back.
-                    cboTerm.SelectedValue = -99999L
+                    cboTerm.SelectedValue = -99999
                 ElseIf rbnPeriAssess.Checked = True Then
                     Call deletePeriodicGeneration(tranObj)
-                    CboAssessType.SelectedValue = -99999L
+                    CboAssessType.SelectedValue = -99999
                 Else
                     Call deleteTrialGeneration(tranObj)
-                    CboAssessType.SelectedValue = -99999L
+                    CboAssessType.SelectedValue = -99999
                 End If
                 tranObj.Commit()
                 tranFlag = False

@@ -60,11 +60,11 @@ Partial Public Class frmRemarksEntryMarkDetails
         dttemp = New DataTable
         dttemp = getDataTable(StrQry, conSchool)
         If confirmCourse9Or10 And dttemp.Rows.Count > 0 Then
-            cboTerm.SelectedValue = gcnstTerm1Id
+            cboTerm.SelectedValue = CInt(gcnstTerm1Id)
         ElseIf dttemp.Rows.Count > 0 Then
             cboTerm.SelectedValue = dttemp.Rows(0)("TermId")
         Else
-            cboTerm.SelectedValue = -99999L
+            cboTerm.SelectedValue = -99999
         End If
     End Sub
     Private Sub InitGrid()

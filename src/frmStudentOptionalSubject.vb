@@ -40,7 +40,7 @@ Public Class frmStudentOptionalSubject
         fillCombo()
         ' Division is set from code here, so its SelectedIndexChanged handler does not refill the
         ' lists.
-        cboDivision.SelectedValue = -99999L
+        cboDivision.SelectedValue = -99999
         lvStudNotSetOption.Items.Clear()
         lvStudSetOption.Items.Clear()
         fillListHeader()
@@ -321,11 +321,11 @@ Public Class frmStudentOptionalSubject
                             cboDivision.SelectedValue = -9999
                         Else
                             ucboFillBySort("DivisionID", "Description", "Divisions WHERE 1=2", cboDivision, conSchool, False, False, True, False, False, "2", "Asc", "SlOrder", Nothing)
-                            cboDivision.SelectedValue = -99999L
+                            cboDivision.SelectedValue = -99999
                         End If
                         ucboFillBySort("CourseSubjectId", "SubjectName", "USASubjectMaster INNER JOIN (USACoursePart INNER JOIN USACourseSubject On USACoursePart.CoursePartId = USACourseSubject.CoursePartId) On USASubjectMaster.SubjectId = USACourseSubject.SubjectId WHERE USACoursePart.CourseId=" & cboCourse.SelectedValue & " And USASubjectMaster.SubjectStatus='O'", cboOptSub, conSchool, False, False, True, False, False, "2", "Asc", "SlOrder", Nothing)
                         fillOptionCombo()
-                        cboOptSub.SelectedValue = -99999L
+                        cboOptSub.SelectedValue = -99999
                         lblOptionSubject.Text = "Option"
                         cboCourse.Focus()
                         fillListHeader()

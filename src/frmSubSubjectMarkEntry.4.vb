@@ -407,12 +407,12 @@ Partial Public Class frmSubSubjectMarkEntry
                     ' selects the "nothing selected" entry.
                     dtpDate.Value = dtV.Rows(0).Item("EntryDate")
                     If dtV.Rows(0).Item("StaffId") Is DBNull.Value Then
-                        cboTeacher.SelectedValue = -99999L
+                        cboTeacher.SelectedValue = -99999
                     Else
                         cboTeacher.SelectedValue = dtV.Rows(0).Item("StaffId")
                     End If
                     If dtV.Rows(0).Item("CheckStaffId") Is DBNull.Value Then
-                        cboCheckedBy.SelectedValue = -99999L
+                        cboCheckedBy.SelectedValue = -99999
                     Else
                         cboCheckedBy.SelectedValue = dtV.Rows(0).Item("CheckStaffId")
                     End If

@@ -933,7 +933,7 @@ Public Class frmSubSubjectMarkEntryReport
             Else
                 ' With nothing checked, the combo falls back to -9999 and the stored custom row is
                 ' dropped.
-                ctrl.SelectedValue = -9999L
+                ctrl.SelectedValue = -9999
                 If cmbString = clscustomarray.SubSubject Then
                     Call contentDelete(clscustomarray.SubSubject)
                     Call fillAssessment()
@@ -944,7 +944,7 @@ Public Class frmSubSubjectMarkEntryReport
             ' When Select All is ticked the combo is set back to -9998 and the dependent combos
             ' are refilled again.
             If chkCustomSelectAll.Checked = True Then
-                ctrl.SelectedValue = -9998L
+                ctrl.SelectedValue = -9998
                 If cmbString = clscustomarray.SubSubject Then
                     Call fillAssessment()
                     Call fillTerm()
@@ -978,14 +978,14 @@ Public Class frmSubSubjectMarkEntryReport
         Else
             ' With no stored rows at all the combo goes back to -9999; cont stays 0, so the block
             ' below runs as well.
-            cboSubSubject.SelectedValue = -9999L
+            cboSubSubject.SelectedValue = -9999
         End If
         If cont = 0 Then
             ctrl.Focus()
             If cmbString = clscustomarray.SubSubject And ctrl.SelectedIndex = -1 Then
                 Call contentDelete(clscustomarray.SubSubject)
             End If
-            ctrl.SelectedValue = -9999L
+            ctrl.SelectedValue = -9999
         End If
         chkCustomSelectAll.Checked = False
     End Sub

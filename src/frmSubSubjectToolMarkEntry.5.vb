@@ -208,24 +208,24 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 If Not IsDBNull(dt.Rows(0).Item("StaffId")) Then
                     cboTeacher.SelectedValue = dt.Rows(0).Item("StaffId")
                 Else
-                    ' -99999L is set wherever no staff id is stored, for both the entered-by and
+                    ' -99999 is set wherever no staff id is stored, for both the entered-by and
                     ' the checked-by lists.
-                    cboTeacher.SelectedValue = -99999L
+                    cboTeacher.SelectedValue = -99999
                 End If
 
                 If Not IsDBNull(dt.Rows(0).Item("CheckStaffId")) Then
                     cboCheckedBy.SelectedValue = dt.Rows(0).Item("CheckStaffId")
                 Else
-                    cboCheckedBy.SelectedValue = -99999L
+                    cboCheckedBy.SelectedValue = -99999
                 End If
             Else
-                cboTeacher.SelectedValue = -99999L
-                cboCheckedBy.SelectedValue = -99999L
+                cboTeacher.SelectedValue = -99999
+                cboCheckedBy.SelectedValue = -99999
             End If
             dtpDate.Value = dt.Rows(0).Item("EntryDate")
         Else
-            cboTeacher.SelectedValue = -99999L
-            cboCheckedBy.SelectedValue = -99999L
+            cboTeacher.SelectedValue = -99999
+            cboCheckedBy.SelectedValue = -99999
         End If
     End Sub
 

@@ -144,7 +144,7 @@ Partial Public Class frmTermPromotionRpt
                     ' With no saved format, the -99999 entry is selected instead of leaving the
                     ' combo empty.
                     If SelCustFormatID Is Nothing Then
-                        cmbFormat.SelectedValue = -99999L
+                        cmbFormat.SelectedValue = -99999
                     Else
                         cmbFormat.SelectedValue = SelCustFormatID
                         ' Setting SelectedValue in code does not pass the ActiveControl check in
@@ -156,7 +156,7 @@ Partial Public Class frmTermPromotionRpt
                     ' If the saved format ID is no longer in the list, SelectedValue stays
                     ' Nothing, so this falls back to -99999.
                     If cmbFormat.SelectedValue = Nothing Then
-                        cmbFormat.SelectedValue = -99999L
+                        cmbFormat.SelectedValue = -99999
                     End If
 
                     Call membCount()
@@ -664,7 +664,7 @@ Partial Public Class frmTermPromotionRpt
                 gSelCustomFormatID = -1
 
                 If cmbFormat.SelectedValue = Nothing Then
-                    cmbFormat.SelectedValue = -99999L
+                    cmbFormat.SelectedValue = -99999
                 End If
 
             End With

@@ -79,7 +79,7 @@ Partial Public Class frmTermReportCard
                             If cboTerm.SelectedValue <> -99999L Then
                                 cbocoScholasticTerm.SelectedValue = cboTerm.SelectedValue
                             Else
-                                cbocoScholasticTerm.SelectedValue = -9999L
+                                cbocoScholasticTerm.SelectedValue = -9999
                             End If
                         End If
                         contentDelete(clscustomarray.Term)
@@ -224,7 +224,7 @@ Partial Public Class frmTermReportCard
             chkShowTools.Checked = False
             chkShowTools.Enabled = False
             cbocoScholasticTerm.Enabled = False
-            cbocoScholasticTerm.SelectedValue = -9999L
+            cbocoScholasticTerm.SelectedValue = -9999
         End If
     End Sub
 
@@ -515,7 +515,7 @@ Partial Public Class frmTermReportCard
                 If cboTerm.SelectedValue <> -99999L Then
                     ctrl.SelectedValue = cboTerm.SelectedValue
                 Else
-                    ctrl.SelectedValue = -9999L
+                    ctrl.SelectedValue = -9999
                 End If
                 contentDelete(clscustomarray.Term)
                 chkCustomSelectAll.Checked = False
@@ -523,7 +523,7 @@ Partial Public Class frmTermReportCard
             ' When every item is checked, the combo shows -9998 again, the value that opens the
             ' custom panel.
             If chkCustomSelectAll.Checked = True Then
-                ctrl.SelectedValue = -9998L
+                ctrl.SelectedValue = -9998
             End If
             ctrl.Focus()
 
@@ -558,7 +558,7 @@ Partial Public Class frmTermReportCard
             If cboTerm.SelectedValue <> -99999L Then
                 cbocoScholasticTerm.SelectedValue = cboTerm.SelectedValue
             Else
-                cbocoScholasticTerm.SelectedValue = -9999L
+                cbocoScholasticTerm.SelectedValue = -9999
             End If
 
         End If

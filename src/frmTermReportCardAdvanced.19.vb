@@ -397,7 +397,7 @@ WHERE        (CP.CourseId =" & cboCourse.SelectedValue & ") AND (CFS.TermId in("
             cbocoScholasticTerm.Enabled = False
             ' Resets the co-scholastic term to -9999 and clears co-scholastic remarks while the
             ' option is off.
-            cbocoScholasticTerm.SelectedValue = -9999L
+            cbocoScholasticTerm.SelectedValue = -9999
             chkCoSchoRemarks.Checked = False
             chkCoSchoRemarks.Enabled = False
         End If

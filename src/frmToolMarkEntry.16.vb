@@ -137,7 +137,7 @@ Partial Public Class frmToolMarkEntry
     End Function
 
     Private Sub getStaffDetails(Optional ByVal transObj As OleDb.OleDbTransaction = Nothing)
-        ' A value of -1 means there is no entry record. -99999L is the "none" value used for the
+        ' A value of -1 means there is no entry record. -99999 is the "none" value used for the
         ' staff combos.
         If Me.trialEntryById <> -1 Then
             Dim sql As String
@@ -148,22 +148,22 @@ Partial Public Class frmToolMarkEntry
                 If Not IsDBNull(dt.Rows(0)("StaffId")) Then
                     Me.cboTeacher.SelectedValue = dt.Rows(0)("StaffId")
                 Else
-                    Me.cboTeacher.SelectedValue = -99999L
+                    Me.cboTeacher.SelectedValue = -99999
                 End If
                 If Not IsDBNull(dt.Rows(0)("CheckStaffId")) Then
                     Me.cboCheckedBy.SelectedValue = dt.Rows(0)("CheckStaffId")
                 Else
-                    Me.cboCheckedBy.SelectedValue = -99999L
+                    Me.cboCheckedBy.SelectedValue = -99999
                 End If
 
             Else
-                Me.cboTeacher.SelectedValue = -99999L
-                Me.cboCheckedBy.SelectedValue = -99999L
+                Me.cboTeacher.SelectedValue = -99999
+                Me.cboCheckedBy.SelectedValue = -99999
             End If
             Me.dtpDate.Value = dt.Rows(0)("EntryDate")
         Else
-            Me.cboTeacher.SelectedValue = -99999L
-            Me.cboCheckedBy.SelectedValue = -99999L
+            Me.cboTeacher.SelectedValue = -99999
+            Me.cboCheckedBy.SelectedValue = -99999
         End If
     End Sub
     ''' <summary>

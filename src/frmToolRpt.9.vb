@@ -195,7 +195,7 @@ Partial Public Class frmToolRpt
                 'Check Setting to see Last Format Used
                 strFormat = getFormSettings(Me.Name, "LAST_SEND_SMSFORMAT", conReg, Nothing)
                 If strFormat Is Nothing Then
-                    cmbFormat.SelectedValue = -99999L
+                    cmbFormat.SelectedValue = -99999
                 Else
                     cmbFormat.SelectedValue = strFormat
                     ' Called directly because cmbFormat_SelectedIndexChanged only acts when
@@ -206,7 +206,7 @@ Partial Public Class frmToolRpt
                 ' A saved format that is no longer in the list leaves SelectedValue as Nothing;
                 ' -99999L is the value this form sets when no format is chosen.
                 If cmbFormat.SelectedValue = Nothing Then
-                    cmbFormat.SelectedValue = -99999L
+                    cmbFormat.SelectedValue = -99999
                 End If
 
                 If cboPart.SelectedValue = gcnstPart1Id Then
@@ -340,7 +340,7 @@ Partial Public Class frmToolRpt
             ' If the restored format is gone from the list, fall back to -99999L as on the other
             ' paths.
             If cmbFormat.SelectedValue = Nothing Then
-                cmbFormat.SelectedValue = -99999L
+                cmbFormat.SelectedValue = -99999
             End If
             Me.Cursor = Cursors.Default
         Catch ex As Exception

@@ -74,13 +74,13 @@ Partial Public Class frmTrialMarkEntry
                 ' the value meaning no staff is selected.
                 dtpDate.Value = dtTableDet.Rows(0)("EntryDate")
                 If dtTableDet.Rows(0)("StaffId") Is DBNull.Value Then
-                    cboTeacher.SelectedValue = -99999L
+                    cboTeacher.SelectedValue = -99999
                 Else
                     cboTeacher.SelectedValue = dtTableDet.Rows(0)("StaffId")
                 End If
 
                 If dtTableDet.Rows(0)("CheckStaffId") Is DBNull.Value Then
-                    cboCheckedBy.SelectedValue = -99999L
+                    cboCheckedBy.SelectedValue = -99999
                 Else
                     cboCheckedBy.SelectedValue = dtTableDet.Rows(0)("CheckStaffId")
                 End If

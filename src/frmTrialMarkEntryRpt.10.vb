@@ -354,7 +354,7 @@ Partial Public Class frmTrialMarkEntryRpt
                     ' cmbFormat is the active control.
                     StrStandardsAcad = getFormSettings(Me.Name, "LAST_SEND_SMSFORMAT", conReg, Nothing)
                     If StrStandardsAcad Is Nothing Then
-                        cmbFormat.SelectedValue = -99999L
+                        cmbFormat.SelectedValue = -99999
                     Else
                         cmbFormat.SelectedValue = StrStandardsAcad
                         smsformatSelection()
@@ -362,7 +362,7 @@ Partial Public Class frmTrialMarkEntryRpt
                     ' If the saved value matches no item, SelectedValue ends up Nothing and the
                     ' -99999 value is set instead.
                     If cmbFormat.SelectedValue = Nothing Then
-                        cmbFormat.SelectedValue = -99999L
+                        cmbFormat.SelectedValue = -99999
                     End If
                     If FileName <> Nothing Then
                     End If

@@ -48,7 +48,7 @@ Partial Public Class frmUploadToWeb
                     getTrialId()
                 End If
             Else
-                ctrl.SelectedValue = -9999L
+                ctrl.SelectedValue = -9999
                 If cmbString = clscustomarray.Assessment Then
                     contentDelete(clscustomarray.Assessment)
                     getAssementId()
@@ -63,7 +63,7 @@ Partial Public Class frmUploadToWeb
             ' When select-all is ticked, the combo is set to the Custom entry (-9998) and the
             ' dependent lists are refilled again.
             If chkCustomSelectAll.Checked Then
-                ctrl.SelectedValue = -9998L
+                ctrl.SelectedValue = -9998
                 If cmbString = clscustomarray.Assessment Then
                     fillTerm()
                     fillTrial()
@@ -105,7 +105,7 @@ Partial Public Class frmUploadToWeb
                 End If
             Next
         Else
-            cboTrial.SelectedValue = -9999L
+            cboTrial.SelectedValue = -9999
         End If
 
         If matchFound = 0 Then
@@ -119,7 +119,7 @@ Partial Public Class frmUploadToWeb
                     contentDelete(clscustomarray.Trial)
                 End If
             End If
-            ctrl.SelectedValue = -9999L
+            ctrl.SelectedValue = -9999
 
         End If
         ' Unchecking raises CheckedChanged. With chkLod at 0, that clears every item in lstCustom.

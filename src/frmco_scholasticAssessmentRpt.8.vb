@@ -28,7 +28,7 @@ Partial Public Class frmco_scholasticAssessmentRpt
          cmbFormat.SelectedValue = gSelCustomFormatID
          ' The global is reset to -1 so a stale id does not carry into the next use. If the
          ' restored id is no longer in the list, the selection is set to -99999 instead.
-         gSelCustomFormatID = -1 : If cmbFormat.SelectedValue = Nothing Then cmbFormat.SelectedValue = -99999L
+         gSelCustomFormatID = -1 : If cmbFormat.SelectedValue = Nothing Then cmbFormat.SelectedValue = -99999
          Me.Cursor = Cursors.Default
       Catch ex As Exception
          Me.Cursor = Cursors.Default

@@ -172,7 +172,7 @@ Module mdlCombo
 
         For Each cb In cbox
             ' Selects the All entry, which exists only if the list was filled with isAddAll.
-            cb.SelectedValue = -9999L
+            cb.SelectedValue = -9999
         Next
     End Sub
     Public Sub clearcombo(ByVal obj As Object, ByVal keycode As Long)
