@@ -106,7 +106,7 @@ Partial Public Class frmAssessmentToolMerge
             SelectTeacher()
             ' A return of -1 from the picker leaves the current teacher unchanged.
             If gSelectReturnId <> -1 Then
-                cboTeacher.SelectedValue = gSelectReturnId
+                cboTeacher.SelectedValue = CInt(gSelectReturnId)
                 cboTeacher.Focus()
             End If
         Catch ex As Exception
@@ -504,7 +504,7 @@ Partial Public Class frmAssessmentToolMerge
             popupPosition = "CheckedBy"
             SelectTeacher()
             If gSelectReturnId <> -1 Then
-                cboCheckedBy.SelectedValue = gSelectReturnId
+                cboCheckedBy.SelectedValue = CInt(gSelectReturnId)
                 cboCheckedBy.Focus()
             End If
         Catch ex As Exception

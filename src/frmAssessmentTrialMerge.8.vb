@@ -419,7 +419,7 @@ Partial Public Class frmAssessmentTrialMerge
             popupPosition = "EnteredBy"
             SelectTeacher()
             If gSelectReturnId <> -1 Then
-                cboTeacher.SelectedValue = gSelectReturnId
+                cboTeacher.SelectedValue = CInt(gSelectReturnId)
                 cboTeacher.Focus()
             End If
 
@@ -759,7 +759,7 @@ Partial Public Class frmAssessmentTrialMerge
             popupPosition = "CheckedBy"
             SelectTeacher()
             If gSelectReturnId <> -1 Then
-                cboCheckedBy.SelectedValue = gSelectReturnId
+                cboCheckedBy.SelectedValue = CInt(gSelectReturnId)
                 cboCheckedBy.Focus()
             End If
         Catch ex As Exception

@@ -206,7 +206,7 @@ Public Class frmCoursePart
         cboGradingScale.DataSource = Nothing
         CboCourse.DataSource = Nothing
         ucboFillBySort("CourseID", "Description", "Courses where SectionID=" & cboSection.SelectedValue, CboCourse, conSchool, True, True, False, False, False, "2", "Asc", "CourseOrder", Nothing)
-        CboCourse.SelectedValue = OldCourseId
+        CboCourse.SelectedValue = CInt(OldCourseId)
         ucboFillBySort("USAPartMaster.PartId", "USAPartMaster.PartName", "USAPartMaster", cboPart, conSchool, False, False, True, False, False, "2", "Asc", "USAPartMaster.PartOrder", Nothing)
         ucboFillBySort("DISTINCT USAGradeTypeMaster.GradeTypeId", "GradeTypeName", "USAGradeTypeMaster INNER JOIN USAGradeMaster ON USAGradeTypeMaster.GradeTypeId = USAGradeMaster.GradeTypeId", cboGradingScale, conSchool, False, False, True, False, False, "2", "Asc", "GradeTypeName", Nothing)
 

@@ -1618,7 +1618,7 @@ Public Class frmCourseSubjectTrial
                 Else
                     ucboFillBySort("TrialId", "TrialName", "USATrialMaster WHERE 1=2", cboTrial, conSchool, False, False, True, False, False, "2", "Asc", "", Nothing)
                 End If
-                cboTrial.SelectedValue = partId
+                cboTrial.SelectedValue = CInt(partId)
                 ioTrial = False
         End Select
     End Sub

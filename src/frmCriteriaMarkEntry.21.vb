@@ -508,7 +508,7 @@ Partial Public Class frmCriteriaMarkEntry
             SelectTeacher()
             ' -1 means the popup closed without a choice. The current teacher is then kept.
             If gSelectReturnId <> -1 Then
-                cboTeacher.SelectedValue = gSelectReturnId
+                cboTeacher.SelectedValue = CInt(gSelectReturnId)
                 cboTeacher.Focus()
             End If
         Catch ex As Exception
@@ -578,7 +578,7 @@ Partial Public Class frmCriteriaMarkEntry
             popupPosition = "CheckedBy"
             SelectTeacher()
             If gSelectReturnId <> -1 Then
-                cboCheckedBy.SelectedValue = gSelectReturnId
+                cboCheckedBy.SelectedValue = CInt(gSelectReturnId)
                 cboCheckedBy.Focus()
             End If
         Catch ex As Exception

@@ -110,9 +110,9 @@ FROM USATrialMaster INNER JOIN (USATermMaster INNER JOIN (USASubjectMaster INNER
             ' when the course combo has focus. It must run before tId is set, since the term list
             ' depends on the course.
             If fromFinalSettings Then
-                cboCourse.SelectedValue = cId
+                cboCourse.SelectedValue = CInt(cId)
                 fillTerm()
-                cboTerm.SelectedValue = tId
+                cboTerm.SelectedValue = CInt(tId)
             End If
 
         Catch ex As Exception

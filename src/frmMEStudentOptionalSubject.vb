@@ -623,7 +623,7 @@ Public Class frmMEStudentOptionalSubject
             selectOptSub(strCondition)
             ' Only an id other than -1 from the popup is applied; the From list is then reloaded
             ' for that optional subject.
-            If gSelectReturnId <> -1 Then : cboOptSub.SelectedValue = gSelectReturnId
+            If gSelectReturnId <> -1 Then : cboOptSub.SelectedValue = CInt(gSelectReturnId)
                 cboOption.DataSource = Nothing : cboOption.Items.Clear()
                 ucboFillBySort("DISTINCT USAStudentOptions.SubjectId", "USASubjectMaster.SubjectName", " USASubjectMaster INNER JOIN (USAStudentOptions INNER JOIN USATrialMarkEntry ON USAStudentOptions.CourseSubjectId = USATrialMarkEntry.CourseSubjectId) ON USASubjectMaster.SubjectId = USAStudentOptions.SubjectId WHERE (((USAStudentOptions.CourseSubjectId)=" & Me.cboOptSub.SelectedValue & ")) ", cboOption, conSchool, False, False, True)
                 fillChangeToOptionCombo()
@@ -805,7 +805,7 @@ Public Class frmMEStudentOptionalSubject
 
             End If
             selectOption(strCondition)
-            If gSelectReturnId <> -1 Then : cboOption.SelectedValue = gSelectReturnId
+            If gSelectReturnId <> -1 Then : cboOption.SelectedValue = CInt(gSelectReturnId)
                 btnPopupOption.Focus()
             End If
         Catch ex As Exception
@@ -817,7 +817,7 @@ Public Class frmMEStudentOptionalSubject
         Try
 
             selectChangetoOption()
-            If gSelectReturnId <> -1 Then : cboChangeOption.SelectedValue = gSelectReturnId
+            If gSelectReturnId <> -1 Then : cboChangeOption.SelectedValue = CInt(gSelectReturnId)
                 btnPopupChangeOption.Focus()
             End If
         Catch ex As Exception

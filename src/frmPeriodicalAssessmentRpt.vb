@@ -860,16 +860,16 @@ Public Class frmPeriodicalAssessmentRpt
             ' its dependent combo is filled explicitly before the child value is assigned.
             ' Reordering these lines leaves the child combo without the row to select.
             If otherForm = True Then
-                cboCourse.SelectedValue = cId
+                cboCourse.SelectedValue = CInt(cId)
                 fillDivision()
                 fillTerm()
-                cboTerm.SelectedValue = tId
+                cboTerm.SelectedValue = CInt(tId)
                 fillPeriodicalAssessment()
-                cboPeriodicalAssessment.SelectedValue = pId
+                cboPeriodicalAssessment.SelectedValue = CInt(pId)
                 peridicalAssessmentChange()
                 fillSubject()
                 If (sId <> -9999) Then
-                    cboSubject.SelectedValue = sId
+                    cboSubject.SelectedValue = CInt(sId)
                 End If
             End If
         Catch ex As Exception

@@ -387,7 +387,7 @@ Public Class frmStaffPerformanceGraph
             ' A gSelectReturnId of -1 means the picker closed without a choice, and the current
             ' teacher is kept.
             If gSelectReturnId <> -1 Then
-                cboTeacher.SelectedValue = gSelectReturnId
+                cboTeacher.SelectedValue = CInt(gSelectReturnId)
                 cboTeacher.Focus()
             End If
         Catch ex As Exception

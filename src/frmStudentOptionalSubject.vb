@@ -422,7 +422,7 @@ Public Class frmStudentOptionalSubject
                 ' Setting SelectedValue from code does not run the cboOptSub handler body, because
                 ' the popup button has focus. The label and option list are therefore updated
                 ' here.
-                cboOptSub.SelectedValue = gSelectReturnId
+                cboOptSub.SelectedValue = CInt(gSelectReturnId)
                 lblOptionSubject.Text = cboOptSub.Text & " Option"
                 fillOptionCombo()
                 fillListHeader()
@@ -446,7 +446,7 @@ Public Class frmStudentOptionalSubject
                 ' The option list is reloaded before the picked id is set, so the reload does not
                 ' wipe the new selection.
                 fillOptionCombo()
-                cboOption.SelectedValue = gSelectReturnId
+                cboOption.SelectedValue = CInt(gSelectReturnId)
                 fillListHeader()
                 fillnotSetStudOptionSub()
                 fillSetStudOptionSub()

@@ -74,7 +74,7 @@ Partial Public Class frmStudentPerformanceGraph
             If gSelectReturnId <> -1 Then
                 ' This assignment skips the student handler because the button has focus, so the
                 ' lists are filled here instead.
-                cboStudent.SelectedValue = gSelectReturnId
+                cboStudent.SelectedValue = CInt(gSelectReturnId)
                 If cboCourse.SelectedValue = -9999 Then
                     If cboTerm.SelectedValue = -99999 Then
                         cboTerm.Select()

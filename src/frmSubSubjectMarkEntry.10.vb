@@ -154,7 +154,7 @@ Partial Public Class frmSubSubjectMarkEntry
 
             ' A return id of -1 leaves the current checked-by selection unchanged.
             If gSelectReturnId <> -1 Then
-                cboCheckedBy.SelectedValue = gSelectReturnId
+                cboCheckedBy.SelectedValue = CInt(gSelectReturnId)
                 cboCheckedBy.Focus()
             End If
         Catch ex As Exception

@@ -532,7 +532,7 @@ Partial Public Class frmSubSubjectMarkEntry
             SelectTeacher()
             ' -1 means nothing was picked in the popup, so the current teacher is kept.
             If gSelectReturnId <> -1 Then
-                cboTeacher.SelectedValue = gSelectReturnId
+                cboTeacher.SelectedValue = CInt(gSelectReturnId)
                 cboTeacher.Focus()
             End If
         Catch ex As Exception

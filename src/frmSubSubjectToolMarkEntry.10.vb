@@ -14,7 +14,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
             SelectTeacher()
             ' gSelectReturnId -1 means nothing was picked, so the teacher selection is kept.
             If gSelectReturnId <> -1 Then
-                cboTeacher.SelectedValue = gSelectReturnId
+                cboTeacher.SelectedValue = CInt(gSelectReturnId)
                 cboTeacher.Focus()
             End If
         Catch ex As Exception

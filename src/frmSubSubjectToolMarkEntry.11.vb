@@ -131,7 +131,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
 
             ' A return id of -1 leaves cboCheckedBy unchanged.
             If gSelectReturnId <> -1 Then
-                cboCheckedBy.SelectedValue = gSelectReturnId
+                cboCheckedBy.SelectedValue = CInt(gSelectReturnId)
                 cboCheckedBy.Focus()
             End If
 

@@ -98,7 +98,7 @@ Partial Public Class frmToolMarkEntry
             SelectTeacher()
             ' -1 means nothing was chosen in the teacher popup, so the current selection is kept.
             If gSelectReturnId <> -1 Then
-                cboTeacher.SelectedValue = gSelectReturnId
+                cboTeacher.SelectedValue = CInt(gSelectReturnId)
                 cboTeacher.Focus()
             End If
         Catch ex As Exception

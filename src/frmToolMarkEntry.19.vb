@@ -469,7 +469,7 @@ Partial Public Class frmToolMarkEntry
 
             ' -1 means no teacher was chosen, so the current checked-by value is kept.
             If gSelectReturnId <> -1 Then
-                cboCheckedBy.SelectedValue = gSelectReturnId
+                cboCheckedBy.SelectedValue = CInt(gSelectReturnId)
                 cboCheckedBy.Focus()
             End If
 

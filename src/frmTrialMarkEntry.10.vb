@@ -546,7 +546,7 @@ pt:
 
             ' -1 means the teacher picker returned no selection.
             If gSelectReturnId <> -1 Then
-                cboTeacher.SelectedValue = gSelectReturnId
+                cboTeacher.SelectedValue = CInt(gSelectReturnId)
                 cboTeacher.Focus()
             End If
         Catch ex As Exception

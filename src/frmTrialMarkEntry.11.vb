@@ -569,7 +569,7 @@ Partial Public Class frmTrialMarkEntry
             Me.SelectTeacher()
 
             If (gSelectReturnId <> -1) Then
-                Me.cboCheckedBy.SelectedValue = gSelectReturnId
+                Me.cboCheckedBy.SelectedValue = CInt(gSelectReturnId)
                 Me.cboCheckedBy.Focus()
             End If
         Catch ex As Exception

@@ -187,7 +187,11 @@ Public Class CourseSettings2Tests
         Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (803, 'Hindi', 'HIN', 'T')")
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmStudentOptionalSubject)
         Pick(f.cboCourse, 1)
-        Pick(f.cboOptSub, CourseSettingsTests.CourseSubjectId)
+        ' The optional subject is found through its picker button (frmSelect returns a Long id).
+        Using picker As New MastersTests()
+            picker.AnswerPicker("Test Subject")
+            f.btnPopupOptSub.PerformClick()
+        End Using
         Pick(f.cboOption, 803)
         Assert.True(1 = f.lvStudNotSetOption.Items.Count, All())
         f.btnSaveAll.PerformClick()
