@@ -571,6 +571,20 @@ Namespace Global.System.Data.OleDb
         Public Overrides Function GetEnumerator() As IEnumerator
             Return New DbEnumerator(Me)
         End Function
+
+        ' The columns as Jet's reader describes them; DataTable.Load builds its columns from this.
+        Public Overrides Function GetSchemaTable() As DataTable
+            Dim t As New DataTable("SchemaTable")
+            t.Columns.Add("ColumnName", GetType(String))
+            t.Columns.Add("ColumnOrdinal", GetType(Integer))
+            t.Columns.Add("ColumnSize", GetType(Integer))
+            t.Columns.Add("DataType", GetType(Type))
+            t.Columns.Add("AllowDBNull", GetType(Boolean))
+            For i = 0 To FieldCount - 1
+                t.Rows.Add(_names(i), i, -1, _types(i), True)
+            Next
+            Return t
+        End Function
     End Class
 
     Public NotInheritable Class OleDbDataAdapter

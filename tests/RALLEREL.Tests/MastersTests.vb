@@ -120,6 +120,31 @@ Public Class MastersTests
     End Sub
 
     <Fact>
+    Public Sub Subject_EditsAndDeletesASubjectFoundThroughThePicker()
+        TestData.StartPatched()
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSubject)
+        f.txtSubjectName.Text = "Robotics" : f.txtShortName.Text = "ROB"
+        f.btnSave.PerformClick()
+        f.txtSubjectName.Text = "Astronomy" : f.txtShortName.Text = "AST"
+        f.btnSave.PerformClick()
+        AnswerPicker("Astronomy")
+        f.btnEdit.PerformClick()
+        Dim caption = f.Text, shown = f.txtShortName.Text
+        f.txtShortName.Text = "ASY"
+        f.btnSave.PerformClick()
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USASubjectMaster WHERE SubjectName='Astronomy' AND ShortName='ASY'"))
+        AnswerPicker("Robotics")
+        f.btnEdit.PerformClick()
+        f.btnDelete.PerformClick()
+        f.Close()
+        Assert.Equal("AST", shown)
+        Assert.DoesNotContain("New", caption)
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USASubjectMaster WHERE SubjectName='Robotics'"))
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USASubjectMaster WHERE SubjectName='Astronomy'"))
+        Assert.False(Saw("not supported"))
+    End Sub
+
+    <Fact>
     Public Sub Grade_AddsToAScale()
         TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmGrade)
