@@ -572,7 +572,7 @@ Public Class frmCoursePart
             End If
         Next
         If findRow <> -1 Then
-            dgvCoursePart.Rows(findRow).Cells(cxCourse).Selected = True
+            dgvCoursePart.Rows(findRow).Selected = True
             dgvCoursePart.Select()
             dgvCoursePart.FirstDisplayedScrollingRowIndex = dgvCoursePart.SelectedRows(0).Index
         End If

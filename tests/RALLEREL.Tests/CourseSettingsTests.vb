@@ -41,6 +41,28 @@ Public Class CourseSettingsTests
         Assert.Contains(TestData.Messages, Function(m) m IsNot Nothing AndAlso m.Contains("Course Part already exists"))
     End Sub
 
+    <Fact>
+    Public Sub CoursePart_SavesTwoPartsAndChoosingTheCourseShowsItsParts()
+        TestData.StartPatched()
+        AddCourse()
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCoursePart)
+        For Each part In {gcnstPart2Id, gcnstPart3Id}
+            PickValue(f.cboSection, 1)
+            PickValue(f.CboCourse, 1)
+            PickValue(f.cboPart, part)
+            MastersTests.PickFirst(f.cboGradingScale)
+            f.btnSave.PerformClick()
+        Next
+        f.btnRefresh.PerformClick()
+        PickValue(f.cboSection, 1)
+        PickValue(f.CboCourse, 1)
+        Dim shown = f.dgvCoursePart.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(5).Value)).ToList()
+        f.Close()
+        Assert.Equal(2, MastersTests.Count("SELECT COUNT(*) FROM USACoursePart WHERE CourseId=1 AND PartId IN (2, 3)"))
+        Assert.True(TestData.Messages.Count = 0, NoErrors())
+        Assert.Equal({"I"}, shown)
+    End Sub
+
     ' Ids of the course settings chain the tests add with SQL (above 100: ids up to 100 are predefined).
     Friend Const CoursePartId As Integer = 801, SubjectId As Integer = 801, CourseSubjectId As Integer = 801
     Friend Const AssessmentId As Integer = 801, CsaId As Integer = 801, TermId As Integer = 801, TrialId As Integer = 801, CstId As Integer = 801
