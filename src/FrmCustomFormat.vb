@@ -467,7 +467,7 @@ Public Class FrmCustomFormat
             Dim ds As DataSet = New DataSet
             ' When tranObj is given the read goes through it, so rows not yet committed in that
             ' transaction are seen.
-            cmdText = "select FormatId,ContentsId,Contents,SlOrder,UserAccess from CustomSMSFormatDet where FormatId=" & cboFormat.SelectedValue
+            cmdText = "select FormatId,ContentsId,Contents,SlOrder,UserAccess from CustomSMSFormatDet where FormatId=" & cboFormat.SelectedValue & " order by SlOrder"
             cmd = New OleDbCommand(cmdText, conReg, tranObj)
             da = New OleDbDataAdapter(cmd)
             da.Fill(ds)

@@ -284,18 +284,25 @@ Public Class ReportsTests
     Public Sub CustomFormat_SavesTheChosenContents()
         StartWithMarks()
         Dim formatId = TabulationFormatId()
+        Dim seeded = SavedOrder(formatId)
         Dim frm = OpenFormats(formatId)
         frm.chkContents.SetItemChecked(frm.chkContents.Items.IndexOf("Student Name"), True)
         frm.btnAddContents.PerformClick()
         frm.btnSavFormat.PerformClick()
         Assert.Contains("Saved Sucessfully", Messages)
         frm.Close()
-        Dim saved = getDataTable("SELECT ContentsId FROM CustomSMSFormatDet WHERE FormatId=" & formatId & " ORDER BY slOrder", conReg, Nothing)
-        Assert.Contains(10, saved.Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))))
+        Assert.Contains(10, SavedOrder(formatId))
         frm = OpenFormats(formatId)
         Assert.Contains("Student Name", frm.chkSelectedContents.Items.Cast(Of Object).Select(Function(o) CStr(o)))
+        frm.btnSavFormat.PerformClick()
         frm.Close()
+        Assert.Equal(seeded, SavedOrder(formatId).Take(seeded.Count))
     End Sub
+
+    ''' <summary>The format's ContentsIds in their saved order (slOrder).</summary>
+    Private Shared Function SavedOrder(formatId As Integer) As List(Of Integer)
+        Return getDataTable("SELECT ContentsId FROM CustomSMSFormatDet WHERE FormatId=" & formatId & " ORDER BY slOrder", conReg, Nothing).Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))).ToList()
+    End Function
 
     ''' <summary>The format the patch makes for the tabulation report.</summary>
     Private Shared Function TabulationFormatId() As Integer
