@@ -153,7 +153,6 @@ Public Class WebTests
         Start()
         AddMarks()
         web.AddPortalAccount("1", "secret")
-        FileIO.FileSystem.CreateDirectory("C:\LORRATRA\TOWEB\ESSONLINE\UPLOADS\1")
         Dim frm = OpenUploadToWeb()
         loginPasswords.Enqueue("wrong")
         loginPasswords.Enqueue("secret")
@@ -228,7 +227,6 @@ Public Class WebTests
     Public Sub MarkEntryExchange_UploadsImportsAndCancelsOnTheWebsite()
         Start()
         Dim folder As String = "C:\LORRATRA\TOWEB\RALLEREL\markUpload"
-        FileIO.FileSystem.CreateDirectory(folder)
         File.WriteAllText(folder & "\A_Maths_Term 1_PT_Tool.xlsx", "workbook of marks")
         Dim upload As frmMarkEntryUpload = Global.RALLEREL.My.MyProject.Forms.frmMarkEntryUpload
         Dim import As frmMarkEntryImport = Global.RALLEREL.My.MyProject.Forms.frmMarkEntryImport
@@ -278,7 +276,6 @@ Public Class WebTests
         Start()
         AddMarks()
         AllotToTeacher()
-        FileIO.FileSystem.CreateDirectory("C:\LORRATRA\TOWEB\RALLEREL\markUpload")
         Dim frm = OpenMarkEntryUpload()
 
         frm.btnUpload.PerformClick()
@@ -306,7 +303,6 @@ Public Class WebTests
         Start()
         AddMarks()
         AllotToTeacher()
-        FileIO.FileSystem.CreateDirectory("C:\LORRATRA\TOWEB\RALLEREL\markUpload")
         Dim upload = OpenMarkEntryUpload()
         upload.btnUpload.PerformClick()
         upload.Close()

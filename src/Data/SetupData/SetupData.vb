@@ -5,6 +5,9 @@
 '   <runFolder>/RALLEREL/DATA/Register.mdb  Register.sql  + seed-Register*.sql
 '   <runFolder>/RALLEREL/DATA/SCHOOL<yy><yy>.mdb, one per AcademicYear row of Register.mdb,
 '                                           School.sql    + seed-School*.sql
+' It also makes, under <runFolder> where the program's C:\ paths land (MONO_IOMAP), the folders the
+' program writes into or checks for without making them: C:\LORRATRA\TOWEB\ESSONLINE\UPLOADS\<the
+' seeded INSTALLATION-ID> (Upload to Web) and C:\LORRATRA\TOWEB\RALLEREL\markUpload (toWeb's Mark Entry Upload).
 ' Seed files run in name order. Existing files are replaced. The seed SQL may call ENC(text), the
 ' program's own Encrypt (mdlPassword.vb), and MACHINE(), this machine's name as getPath compares it.
 ' Usage: mono SetupData.exe <programFolder> <runFolder>
@@ -47,6 +50,10 @@ Public Module SetupData
         Dim years As New List(Of String)
         Using con As New SqliteConnection("Data Source=" & register)
             con.Open()
+            Using cmd As New SqliteCommand("SELECT SValue FROM Params WHERE SKey='INSTALLATION-ID'", con)
+                Directory.CreateDirectory(Path.Combine(runFolder, "C:", "LORRATRA", "TOWEB", "ESSONLINE", "UPLOADS", CStr(cmd.ExecuteScalar())))
+            End Using
+            Directory.CreateDirectory(Path.Combine(runFolder, "C:", "LORRATRA", "TOWEB", "RALLEREL", "markUpload"))
             Using cmd As New SqliteCommand("SELECT Description FROM AcademicYear ORDER BY AcademicYearID", con)
                 Using rd As SqliteDataReader = cmd.ExecuteReader()
                     While rd.Read()
