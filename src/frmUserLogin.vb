@@ -53,6 +53,8 @@ Public Class frmUserLogin
                 frm.upload()
             End If
         End If
+        ' Ends the dialog the Hide began, as .NET does; Mono re-enables the forms ShowDialog disabled only on a DialogResult.
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click

@@ -169,9 +169,10 @@ Public Class WebTests
         Assert.Contains("""StudentOfflineId"":17001", sent)
         Assert.Contains("""StudentOfflineId"":17002", sent)
         Assert.Contains(batchId & vbTab & "1" & vbTab & "1" & vbTab & gAcademicYearDesc & vbTab & "MARKSHEET_UPLOAD" & vbTab, File.ReadAllText(Path.Combine(web.Store, "portal", "batches.txt")))
-        ' Signed in: the state the callers compare, the password for the uploads, the 10-hour timer.
+        ' Signed in: the state the callers compare, the password for the uploads, the 10-hour timer, the menu usable again.
         Assert.Equal("z†‰‰|z‹", getParams("RALLEREL_ESS_ONLINE_ISAUTHENTICATEDUSER", conReg))
         Assert.Equal("secret", isAuthenticatedUser)
+        Assert.True(Global.RALLEREL.My.MyProject.Forms.MainMenu.Enabled)
         Assert.True(Global.RALLEREL.My.MyProject.Forms.frmUserLogin.Timer1.Enabled)
         Assert.Equal(36000000, Global.RALLEREL.My.MyProject.Forms.frmUserLogin.Timer1.Interval)
         stopTimer()
@@ -259,8 +260,6 @@ Public Class WebTests
 
     ''' <summary>Opens Mark Entry Upload as its menu does and picks the teacher, course, part, assessment type, term and assessment.</summary>
     Private Shared Function OpenMarkEntryUpload() As frmMarkEntryUpload
-        ' The portal sign-in of UploadToWeb's test leaves MainMenu disabled under Mono (see the report); re-enabled here.
-        Global.RALLEREL.My.MyProject.Forms.MainMenu.Enabled = True
         Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmMarkEntryUpload)
         Choose(frm, frm.cboUser, 702)
         Choose(frm, frm.cboCourse, CourseId)
