@@ -73,13 +73,13 @@ Partial Public Class frmTrialReportCard
                 ' Unlike the other folders, this one is not emptied. CreateDirectory does nothing
                 ' when the folder exists, and older PDFs stay until a file with the same name
                 ' replaces them.
-                pdfPath = "C:\SCPRN\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\REPORTCARDS\"
+                pdfPath = "C:\LORRATRA\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\REPORTCARDS\"
                 My.Computer.FileSystem.CreateDirectory(pdfPath)
             Else
                 ' Only the folder of the chosen file name is kept, and each student's PDF gets its
-                ' own name in it. The file name must contain a backslash, since Remove(-1) throws.
+                ' own name in it. The folder ends at the last "\" or "/" (Mono's dialog gives "/").
                 pdfPath = saveFileDlg.FileName
-                pdfPath = pdfPath.Remove(pdfPath.LastIndexOf("\"))
+                pdfPath = pdfPath.Remove(pdfPath.LastIndexOfAny({"\"c, "/"c}))
             End If
         End If
         For j = 0 To dtStudentPersonalDetails.Rows.Count - 1

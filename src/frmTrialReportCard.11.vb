@@ -68,13 +68,13 @@ Partial Public Class frmTrialReportCard
             ElseIf str = "eSSOnline" Then
                 installationId = getParams("INSTALLATION-ID", conReg)
                 ' This path ends in a backslash, unlike the other two folders.
-                tempLoc = "C:\SCPRN\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\REPORTCARDS\"
+                tempLoc = "C:\LORRATRA\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\REPORTCARDS\"
                 My.Computer.FileSystem.CreateDirectory(tempLoc)
             Else
                 tempLoc = (saveFileDlg.FileName)
                 ' Keeps the folder of the chosen file. For example, "D:\Cards\card.pdf" becomes
                 ' "D:\Cards".
-                tempLoc = tempLoc.Remove(tempLoc.LastIndexOf("\"))
+                tempLoc = tempLoc.Remove(tempLoc.LastIndexOfAny({"\"c, "/"c}))
             End If
         End If
 

@@ -96,7 +96,7 @@ Partial Public Class frmTrialReportCard
                 ' In "Pdf" mode the PDFs go to the folder of the file chosen in saveFileDlg. The
                 ' chosen file name itself is dropped.
                 justCurrentDirectorySaveAll = saveFileDlg.FileName
-                justCurrentDirectorySaveAll = justCurrentDirectorySaveAll.Remove(justCurrentDirectorySaveAll.LastIndexOf("\"))
+                justCurrentDirectorySaveAll = justCurrentDirectorySaveAll.Remove(justCurrentDirectorySaveAll.LastIndexOfAny({"\"c, "/"c}))
             End If
         End If
 

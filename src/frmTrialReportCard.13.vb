@@ -98,10 +98,10 @@ Partial Public Class frmTrialReportCard
                 ' runs are kept.
                 My.Computer.FileSystem.CreateDirectory(uploadFolder)
             Else
-                ' "Pdf" writes next to the file picked in the save dialog. The path must contain a
-                ' backslash, or Remove gets -1 and throws.
+                ' "Pdf" writes next to the file picked in the save dialog: the folder ends at its
+                ' last "\" or "/".
                 uploadFolder = saveFileDlg.FileName
-                uploadFolder = uploadFolder.Remove(uploadFolder.LastIndexOf("\"))
+                uploadFolder = uploadFolder.Remove(uploadFolder.LastIndexOfAny({"\"c, "/"c}))
             End If
         End If
 
