@@ -232,8 +232,7 @@ Partial Public Class frmTermReportCard
         htblUSAUploadReportCardeSSOnline.Add("RemarksCategoryId", remrksId)
         htblUSAUploadReportCardeSSOnline.Add("TermId", termId)
         saveRecords("USAUploadReportCardeSSOnline", htblUSAUploadReportCardeSSOnline, "", conSchool, Nothing)
-        ' Unlike the update path, this name starts with a backslash.
-        strFileName = "\" & "RALLEREL_" & installationId & newId & "_" & installationId & admissionNo & "_" & rcDate & "_TermReportCard-" & cboTerm.Text
+        strFileName = "RALLEREL_" & installationId & newId & "_" & installationId & admissionNo & "_" & rcDate & "_TermReportCard-" & cboTerm.Text
     End Sub
 
     Private Sub generate_Json_ReportCard()
@@ -241,8 +240,8 @@ Partial Public Class frmTermReportCard
 
         Dim r As New Random
 
-        strReportCardFolder = "C:\LORRATRA\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\JSON_REPORTCARDS\"
-        ReportCardDirectory = "C:\LORRATRA\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\REPORTCARDS\"
+        strReportCardFolder = "C:\SCPRN\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\JSON_REPORTCARDS\"
+        ReportCardDirectory = "C:\SCPRN\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\REPORTCARDS\"
         My.Computer.FileSystem.CreateDirectory(strReportCardFolder)
 
         ' Random.Next excludes its upper bound, so the suffix always has nine digits, from
