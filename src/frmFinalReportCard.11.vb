@@ -9,7 +9,7 @@ Partial Public Class frmFinalReportCard
     Inherits System.Windows.Forms.Form
 
     ' Working root of export: the portal folder under it is the one generate_Json_ReportCard lists.
-    Private Const tempDir As String = "C:\SCPRN"
+    Private Const tempDir As String = "C:\LORRATRA"
 
     ''' <summary>
     ''' str picks the output. "U" writes one PDF per student and uploads it to Amazon S3.
@@ -89,7 +89,7 @@ Partial Public Class frmFinalReportCard
         End If
         If str = "eSSOnline" Then
             If My.Computer.FileSystem.DirectoryExists(tempDir & "\" & "FinalReportCard" & "\Excel") = False Then
-                System.IO.Directory.CreateDirectory(tempDir & "\" & "FinalReportCard" & "\Excel")
+                My.Computer.FileSystem.CreateDirectory(tempDir & "\" & "FinalReportCard" & "\Excel")
             Else
                 Directory.Delete(tempDir & "\" & "FinalReportCard" & "\Excel", True)
                 System.IO.Directory.CreateDirectory(tempDir & "\" & "FinalReportCard" & "\Excel")
@@ -101,7 +101,7 @@ Partial Public Class frmFinalReportCard
             ' The portal upload folder is cleared and recreated so only this run's report cards
             ' sit in it.
             deleteDirectory(fileLocation)
-            System.IO.Directory.CreateDirectory(fileLocation)
+            My.Computer.FileSystem.CreateDirectory(fileLocation)
         End If
 
         For StudentIndex As Integer = 0 To dtStudentPersonalDetails.Rows.Count - 1

@@ -157,8 +157,8 @@ Partial Public Class frmFinalReportCard
         Dim newRandom = New Random()
 
 
-        strPath = "C:\SCPRN\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\JSON_REPORTCARDS\"
-        strPhotoPath = "C:\SCPRN\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\REPORTCARDS\"
+        strPath = "C:\LORRATRA\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\JSON_REPORTCARDS\"
+        strPhotoPath = "C:\LORRATRA\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\REPORTCARDS\"
         ' This does nothing when the folder already exists.
         My.Computer.FileSystem.CreateDirectory(strPath) 'check if path exists
 
