@@ -36,7 +36,8 @@ Namespace Global.eSSOnline
         ''' </summary>
         Public Function UploadRALLERELReportCards() As Integer
             Dim folder As String = ""
-            ' The report card forms write under C:\LORRATRA or C:\SCPRN.
+            ' frmTrialReportCard and frmFinalReportCard write under C:\LORRATRA, frmTermReportCard and
+            ' frmTermReportCardAdvanced under C:\SCPRN.
             For Each root As String In New String() {"C:\LORRATRA", "C:\SCPRN"}
                 ' The check sees the file where opening it finds it (Mono reads "\" as a separator only when opening).
                 If File.Exists((root & "\TOWEB\ESSONLINE\UPLOADS\" & installationId & "\RALLEREL\JSON_REPORTCARDS\" & jsonFileName).Replace("\"c, Path.DirectorySeparatorChar)) Then

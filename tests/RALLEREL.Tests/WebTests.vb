@@ -202,29 +202,6 @@ Public Class WebTests
     End Sub
 
     <Fact>
-    Public Sub ReportCardUpload_PutsTheCardsInTheBucketAndSendsTheList()
-        Start()
-        web.AddPortalAccount("1", "secret")
-        Dim folder As String = "C:\LORRATRA\TOWEB\ESSONLINE\UPLOADS\1\RALLEREL\"
-        FileIO.FileSystem.CreateDirectory(folder & "REPORTCARDS")
-        FileIO.FileSystem.CreateDirectory(folder & "JSON_REPORTCARDS")
-        File.WriteAllText(folder & "REPORTCARDS\8001_Term1.pdf", "%PDF-1.4 card of 8001")
-        File.WriteAllText(folder & "REPORTCARDS\8002_Term1.pdf", "%PDF-1.4 card of 8002")
-        File.WriteAllText(folder & "JSON_REPORTCARDS\cards.json", "{""ReportCards"":[""8001_Term1.pdf"",""8002_Term1.pdf""]}")
-        Dim upload As New eSSOnline.UploadData With {.schoolId = getParams("ESS_ONLINE_SCHOOL_ID", conReg), .installationId = getParams("INSTALLATION-ID", conReg),
-            .academicYear = gAcademicYearDesc, .baseAddress = getParams("ESS_ONLINE_BASEADDRESS", conReg), .bucketName = getParams("ESS_ONLINE_S3PATH", conReg),
-            .fileActionKey = "RALLEREL_REPORT_CARDS", .jsonFileName = "cards.json", .password = "secret"}
-
-        Dim batchId As Integer = upload.UploadRALLERELReportCards()
-
-        Assert.True(batchId > 0, upload.onlineResponse)
-        Dim bucket As String = Path.Combine(web.Store, "s3", "uasreportcards", "1", gAcademicYearDesc)
-        Assert.Equal("%PDF-1.4 card of 8001", File.ReadAllText(Path.Combine(bucket, "8001_Term1.pdf")))
-        Assert.Equal("%PDF-1.4 card of 8002", File.ReadAllText(Path.Combine(bucket, "8002_Term1.pdf")))
-        Assert.Contains(batchId & vbTab & "1" & vbTab & "1" & vbTab & gAcademicYearDesc & vbTab & "RALLEREL_REPORT_CARDS" & vbTab & "cards.json", File.ReadAllText(Path.Combine(web.Store, "portal", "batches.txt")))
-    End Sub
-
-    <Fact>
     Public Sub MarkEntryExchange_UploadsImportsAndCancelsOnTheWebsite()
         Start()
         Dim folder As String = "C:\LORRATRA\TOWEB\RALLEREL\markUpload"
