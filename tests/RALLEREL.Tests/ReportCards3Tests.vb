@@ -5,13 +5,19 @@ Imports Xunit
 ''' handlers open them (mnuFinalReportCard, mnuFinalReportCardExactFormat; Welbetra has no caller and
 ''' is opened directly), behind the licence check with the USA* tables made by frmPatch. The cards
 ''' read the termly conversion (USACourseFinalOverAll/Term/Assessment), which CardClass inserts as
-''' the test's own input; the picker and the Save As dialog are answered from a WinForms Timer.
+''' the test's own input; the picker and the Save As dialog are answered from a WinForms Timer. The
+''' final card's eSS Online upload goes to the stand-in server (issue 25).
 ''' </summary>
 Public Class ReportCards3Tests
-    Implements IDisposable
+    Implements IClassFixture(Of WebServerFixture), IDisposable
 
-    ''' <summary>Answers the picker and the Save As dialog (ReportCardsATests).</summary>
+    ''' <summary>Answers the picker, the Save As dialog and the portal sign-in (ReportCardsATests).</summary>
     Private dialogs As CardDialogs
+    Private ReadOnly web As WebServerFixture
+
+    Public Sub New(ByVal fixture As WebServerFixture)
+        web = fixture
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If dialogs IsNot Nothing Then dialogs.Dispose()
@@ -19,17 +25,22 @@ Public Class ReportCards3Tests
 
     ''' <summary>The class (CardClass) with its termly conversion; the card's course, division and students chosen as the user does; Export pressed; the saved card read back.</summary>
     Private Function ExportCard(ByVal f As Form, ByVal cboCourse As ComboBox, ByVal cboDivision As ComboBox, ByVal btnSelStudents As Button, ByVal btnExport As Button, Optional ByVal cboTerm As ComboBox = Nothing) As List(Of String)
-        dialogs = New CardDialogs
-        CardClass.Choose(f, cboCourse, CardClass.CourseId)
-        CardClass.Choose(f, cboDivision, CardClass.DivisionId)
-        If cboTerm IsNot Nothing Then CardClass.Choose(f, cboTerm, gcnstTerm1Id)
-        btnSelStudents.PerformClick()
+        ChooseClass(f, cboCourse, cboDivision, btnSelStudents, cboTerm)
         dialogs.SaveAs = IO.Path.Combine(RunFolder, f.Name & ".xlsx")
         btnExport.PerformClick()
         f.Close()
         Assert.Empty(Messages)
         Return CardClass.ReadBack(dialogs.SaveAs)
     End Function
+
+    ''' <summary>The card's course, division (and term) and students chosen as the user does, the dialogs answered.</summary>
+    Private Sub ChooseClass(ByVal f As Form, ByVal cboCourse As ComboBox, ByVal cboDivision As ComboBox, ByVal btnSelStudents As Button, Optional ByVal cboTerm As ComboBox = Nothing)
+        dialogs = New CardDialogs
+        CardClass.Choose(f, cboCourse, CardClass.CourseId)
+        CardClass.Choose(f, cboDivision, CardClass.DivisionId)
+        If cboTerm IsNot Nothing Then CardClass.Choose(f, cboTerm, gcnstTerm1Id)
+        btnSelStudents.PerformClick()
+    End Sub
 
     Private Shared Sub Start()
         StartBehindLicenceCheck()
@@ -62,6 +73,24 @@ Public Class ReportCards3Tests
         Assert.Equal({"Anu", "Binu"}, card.Where(Function(c) c = "Anu" Or c = "Binu").ToArray())
         Assert.Equal({"Test Subject", "60", "60", "A", "Maths", "36", "36", "B"}, card.SkipWhile(Function(c) c <> "Test Subject").Take(8).ToArray())
         Assert.Contains("Attendance : 45/50  (90%)", card)
+    End Sub
+
+    <Fact>
+    Public Sub FinalReportCard_UploadToeSSOnline_PutsEachStudentsCardInTheBucketAndSendsTheList()
+        StartPatched()
+        CardClass.Make(True)
+        web.PointParams()
+        web.AddPortalAccount("1", "secret")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmFinalReportCard)
+        ChooseClass(f, f.cboCourse, f.cboDivision, f.btnSelStudents)
+        dialogs.SignIn = "secret"
+        f.btnUploadToeSSOnline.PerformClick()
+        f.Close()
+        Assert.Equal({"Final Report Card uploading completed"}, Messages.ToArray())
+        Dim cards = SentCards(web)
+        Assert.Equal(2, cards.Length)
+        Assert.Contains(cards, Function(c) c.Contains("Name  :  Anu") AndAlso c.Contains("(Test Subject    60  60  A)"))
+        Assert.Contains(cards, Function(c) c.Contains("Name  :  Binu") AndAlso c.Contains("(Test Subject    40  40  A)"))
     End Sub
 
     <Fact>

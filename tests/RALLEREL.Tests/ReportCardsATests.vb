@@ -5,7 +5,8 @@ Imports Xunit
 ''' <summary>
 ''' Input and answers the report card tests share (ReportCardsATests, ReportCards1Tests): course VI,
 ''' division VI A, two students, Term-1 trial PT1, marks as mark entry saves them; the pickers
-''' (frmSelectPanel1) answered by ticking every row and the save dialog with a file of the run folder.
+''' (frmSelectPanel1) answered by ticking every row, the save dialog with a file of the run folder and
+''' the portal sign-in with the password given.
 ''' </summary>
 Friend Class CardDialogs
     Implements IDisposable
@@ -13,6 +14,9 @@ Friend Class CardDialogs
     Private WithEvents dialogTimer As New Timer With {.Interval = 100}
     ''' <summary>The file the save dialog answers with.</summary>
     Public SaveAs As String
+    ''' <summary>The password the portal sign-in (frmUserLogin) is answered with, once.</summary>
+    Public SignIn As String
+    Private login As frmUserLogin
 
     Public Sub New()
         dialogTimer.Start()
@@ -20,6 +24,8 @@ Friend Class CardDialogs
 
     Public Sub Dispose() Implements IDisposable.Dispose
         dialogTimer.Dispose()
+        ' The sign-in answered is let go with its 10-hour timer, as the web tests do.
+        If login IsNot Nothing Then stopTimer() : login.Dispose()
     End Sub
 
     Private Sub dialogTimer_Tick(sender As Object, e As EventArgs) Handles dialogTimer.Tick
@@ -32,6 +38,11 @@ Friend Class CardDialogs
                 ' The save dialog: the file name typed into its name box, then its Save button.
                 f.Controls.OfType(Of ComboBox)().First(Function(c) c.TabIndex = 1).Text = SaveAs
                 CType(f.AcceptButton, Button).PerformClick()
+            ElseIf TypeOf f Is frmUserLogin AndAlso f.Visible AndAlso SignIn IsNot Nothing Then
+                login = CType(f, frmUserLogin)
+                login.txtPassword.Text = SignIn
+                SignIn = Nothing
+                login.btnLogin.PerformClick()
             End If
         Next
     End Sub
@@ -89,6 +100,18 @@ Friend Module ReportCardsA
         Throw New Xunit.Sdk.XunitException(cbo.Name & " lists no " & id)
     End Sub
 
+    ''' <summary>
+    ''' The report cards the portal's last batch lists (stubs/WebServer keeps the list it was sent),
+    ''' read from the bucket, after checking the batch is the school's report card list of the year.
+    ''' </summary>
+    Friend Function SentCards(ByVal web As WebServerFixture) As String()
+        Dim batch = File.ReadAllLines(Path.Combine(web.Store, "portal", "batches.txt")).Last().Split(CChar(vbTab))
+        Assert.Equal({"1", "1", gAcademicYearDesc, "RALLEREL_REPORT_CARDS"}, batch.Skip(1).Take(4))
+        Dim list = Newtonsoft.Json.Linq.JObject.Parse(File.ReadAllText(Path.Combine(web.Store, "portal", "1", batch(0) & "_" & batch(5))))
+        Dim bucket As String = Path.Combine(web.Store, "s3", "uasreportcards", "1", gAcademicYearDesc)
+        Return list("ReportCards").Select(Function(c) File.ReadAllText(Path.Combine(bucket, CStr(c)))).ToArray()
+    End Function
+
     ''' <summary>The text of every filled cell of the saved workbook's sheets, one "address=value" each.</summary>
     Friend Function SavedCells(ByVal file As String) As List(Of String)
         Dim cells As New List(Of String)
@@ -112,29 +135,41 @@ End Module
 ''' <summary>
 ''' Report cards A (issues 18 and 19): the trial, periodical assessment, co-scholastic and term
 ''' report cards built from entered marks and saved through the Excel stand-in, read back with its
-''' Workbooks.Open.
+''' Workbooks.Open; the trial card's student-wise PDFs, and the trial and term cards' eSS Online
+''' uploads to the stand-in server (issue 25).
 ''' </summary>
 Public Class ReportCardsATests
-    Implements IDisposable
+    Implements IClassFixture(Of WebServerFixture), IDisposable
 
     Private dialogs As CardDialogs
+    Private ReadOnly web As WebServerFixture
+
+    Public Sub New(ByVal fixture As WebServerFixture)
+        web = fixture
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If dialogs IsNot Nothing Then dialogs.Dispose()
     End Sub
 
-    <Fact>
-    Public Sub TrialReportCard_Export_SavesEachStudentsMarksAndTotal()
-        dialogs = MakeClass()
+    ''' <summary>The trial report card of PT1 (English and Mathematics entered) opened as mnuAssessmentReportCard does, class and students chosen.</summary>
+    Private Function OpenTrialCard() As frmTrialReportCard
         EnterMarks(1, 901, 101, 40, 30)
         EnterMarks(2, 902, 104, 45, 35)
-        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "trial.xlsx")
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmTrialReportCard)
         PickValue(f.cboCourse, 6)
         PickValue(f.cboDivision, 61)
         PickValue(f.cboTerm, 1)
         f.btnSelAssessment.PerformClick()
         f.btnSelStudents.PerformClick()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub TrialReportCard_Export_SavesEachStudentsMarksAndTotal()
+        dialogs = MakeClass()
+        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "trial.xlsx")
+        Dim f = OpenTrialCard()
         f.btnExport.PerformClick()
         f.Close()
         Assert.Empty(Messages)
@@ -143,6 +178,36 @@ Public Class ReportCardsATests
         ' Each subject's max, mark, per cent and grade (8-point scale), then the total over both subjects.
         Assert.Contains("English|50|40|80|B1|Mathematics|50|45|90|A2|TOTAL|100|85|85|A2|Anu", cells)
         Assert.Contains("English|50|30|60|C1|Mathematics|50|35|70|B2|TOTAL|100|65|65|B2|Binu", cells)
+    End Sub
+
+    <Fact>
+    Public Sub TrialReportCard_Pdf_WritesEachStudentsCardIntoTheChosenFolder()
+        dialogs = MakeClass()
+        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "AssessmentReportCard.pdf")
+        ' The system settings' "Studentwise Pdf" option shows the button.
+        setParams("STUDENTWISE_PDFFILE_REPORTCARDS", "True", conReg, Nothing)
+        Dim f = OpenTrialCard()
+        f.btnPdf.PerformClick()
+        f.Close()
+        Assert.Equal({"Assessment Report Card Pdf generated"}, Messages.ToArray())
+        Assert.Equal({"Anu_A1001.pdf", "Binu_A1002.pdf"}, Directory.GetFiles(TestData.RunFolder, "*.pdf").Select(Function(p) Path.GetFileName(p)).OrderBy(Function(n) n))
+        Assert.Contains("English    50  40  80  B1", File.ReadAllText(Path.Combine(TestData.RunFolder, "Anu_A1001.pdf")))
+    End Sub
+
+    <Fact>
+    Public Sub TrialReportCard_UploadToeSSOnline_PutsEachStudentsCardInTheBucketAndSendsTheList()
+        dialogs = MakeClass()
+        web.PointParams()
+        web.AddPortalAccount("1", "secret")
+        dialogs.SignIn = "secret"
+        Dim f = OpenTrialCard()
+        f.btnUploadToeSSOnline.PerformClick()
+        f.Close()
+        Assert.Equal({"Assessment Report Card uploading completed"}, Messages.ToArray())
+        Dim cards = SentCards(web)
+        Assert.Equal(2, cards.Length)
+        Assert.Contains(cards, Function(c) c.Contains("(Anu)") AndAlso c.Contains("English    50  40  80  B1"))
+        Assert.Contains(cards, Function(c) c.Contains("(Binu)") AndAlso c.Contains("English    50  30  60  C1"))
     End Sub
 
     <Fact>
@@ -214,8 +279,40 @@ Public Class ReportCardsATests
     <Fact>
     Public Sub TermReportCard_Export_SavesEachStudentsMarksAndTotal()
         dialogs = MakeClass()
-        ' Term-1 figures the final tabulation worked out from PT1 (internal, of 10) for English
-        ' (course subject 101) and Mathematics (104): Anu 8 and 9, Binu 6 and 7.
+        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "term.xlsx")
+        Dim f = OpenTermCard()
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Dim cells As String = String.Join("|", SavedCells(dialogs.SaveAs))
+        ' Each subject's PT, term total and grand total of 10 and its per cent.
+        Assert.Contains("Anu|Adm.No.|:|A1001", cells)
+        Assert.Contains("English|8|8|8|80|Mathematics|9|9|9|90", cells)
+        Assert.Contains("English|6|6|6|60|Mathematics|7|7|7|70", cells)
+    End Sub
+
+    <Fact>
+    Public Sub TermReportCard_UploadToeSSOnline_PutsEachStudentsCardInTheBucketAndSendsTheList()
+        dialogs = MakeClass()
+        web.PointParams()
+        web.AddPortalAccount("1", "secret")
+        dialogs.SignIn = "secret"
+        Dim f = OpenTermCard()
+        f.btnUploadToeSSOnline.PerformClick()
+        f.Close()
+        Assert.Equal({"Term Report Card uploading completed"}, Messages.ToArray())
+        Dim cards = SentCards(web)
+        Assert.Equal(2, cards.Length)
+        Assert.Contains(cards, Function(c) c.Contains("Name  :  Anu") AndAlso c.Contains("(English    8  8    8    80)"))
+        Assert.Contains(cards, Function(c) c.Contains("Name  :  Binu") AndAlso c.Contains("(English    6  6    6    60)"))
+    End Sub
+
+    ''' <summary>
+    ''' The term report card of Term-1 opened as mnuTermReportCard does, class and students chosen,
+    ''' with the figures the final tabulation worked out from PT1 (internal, of 10) for English
+    ''' (course subject 101) and Mathematics (104): Anu 8 and 9, Binu 6 and 7.
+    ''' </summary>
+    Private Function OpenTermCard() As frmTermReportCard
         Exec("INSERT INTO USACourseFinalSetting (FinalSettingId, CourseSubjectAssessmentId, TermId, AvgBestSum, AvgBestCount) VALUES (1, 101, 1, 'A', 1)")
         Exec("INSERT INTO USACourseFinalSetting (FinalSettingId, CourseSubjectAssessmentId, TermId, AvgBestSum, AvgBestCount) VALUES (2, 116, 1, 'A', 1)")
         Exec("INSERT INTO USACourseFinalSettingDet (FinalSettingDetId, FinalSettingId, TrialId) VALUES (1, 1, 105)")
@@ -231,21 +328,13 @@ Public Class ReportCardsATests
                 Exec("INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, Attendance, Mark, MaxMark) VALUES (?, ?, 1, 'P', ?, 10)", id, id, m)
             Next
         Next
-        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "term.xlsx")
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmTermReportCard)
         PickValue(f.cboCourse, 6)
         PickValue(f.cboDivision, 61)
         PickValue(f.cboTerm, 1)
         f.btnSelStudents.PerformClick()
-        f.btnExport.PerformClick()
-        f.Close()
-        Assert.Empty(Messages)
-        Dim cells As String = String.Join("|", SavedCells(dialogs.SaveAs))
-        ' Each subject's PT, term total and grand total of 10 and its per cent.
-        Assert.Contains("Anu|Adm.No.|:|A1001", cells)
-        Assert.Contains("English|8|8|8|80|Mathematics|9|9|9|90", cells)
-        Assert.Contains("English|6|6|6|60|Mathematics|7|7|7|70", cells)
-    End Sub
+        Return f
+    End Function
 
     <Fact>
     Public Sub PeriodicalAssessmentReportCard_PromotionRule_RefusesCourseWithoutSettingOrGroupLackingInternals()
