@@ -57,8 +57,8 @@ Public Class WebServerFixture
 End Class
 
 ''' <summary>
-''' Web jobs (issue 9): Upload to Web with the portal sign-in, the report card upload into the S3
-''' bucket and the website's mark entry exchange (toWeb), against the stand-in server. Each test
+''' Web jobs (issue 9): Upload to Web with the portal sign-in and the website's mark entry exchange
+''' (toWeb), against the stand-in server (the report card uploads are tested with their cards). Each test
 ''' starts behind the licence check with the patch; the web connectivity option is set by the test.
 ''' </summary>
 Public Class WebTests
