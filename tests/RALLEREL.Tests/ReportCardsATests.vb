@@ -14,6 +14,8 @@ Friend Class CardDialogs
     Private WithEvents dialogTimer As New Timer With {.Interval = 100}
     ''' <summary>The file the save dialog answers with.</summary>
     Public SaveAs As String
+    ''' <summary>The text of the picker rows ticked; every row when Nothing.</summary>
+    Public Tick As String
     ''' <summary>The password the portal sign-in (frmUserLogin) is answered with, once.</summary>
     Public SignIn As String
     Private login As frmUserLogin
@@ -32,7 +34,10 @@ Friend Class CardDialogs
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             Dim p = TryCast(f, frmSelectPanel1)
             If p IsNot Nothing AndAlso p.Visible Then
-                p.chkSelectAll.Checked = True
+                If Tick Is Nothing Then p.chkSelectAll.Checked = True
+                For Each r As DataGridViewRow In p.dgdSelect.Rows
+                    If Tick IsNot Nothing AndAlso r.Cells.Cast(Of DataGridViewCell).Any(Function(c) CStr(c.FormattedValue) = Tick) Then r.Cells("colCheck").Value = True
+                Next
                 p.btnOK.PerformClick()
             ElseIf f.GetType().Name = "DialogForm" AndAlso f.Visible Then
                 ' The save dialog: the file name typed into its name box, then its Save button.
@@ -51,8 +56,8 @@ End Class
 Friend Module ReportCardsA
     ''' <summary>
     ''' Course VI (course settings from the patch's predefined rows) with division VI A, two
-    ''' students with their register rows, overall promotion, and Term-1 trial PT1 (max 50) set for
-    ''' English and Mathematics.
+    ''' students with their register rows and overall promotion. Among the patch's assessments of
+    ''' the course, Term-1 PT1 (max 50) is course subject trial 101 for English, 131 for Mathematics.
     ''' </summary>
     Friend Function MakeClass() As CardDialogs
         TestData.StartBehindLicenceCheck()
@@ -70,8 +75,6 @@ Friend Module ReportCardsA
         Global.RALLEREL.My.MyProject.Forms.frmPatch.runPatch()
         Exec("INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (1, 6, ?)", CInt(genumPromotionMethod.proMtOverAll))
         ' PT1 (trial 105 of the Periodical Test) in Term-1 for English (course subject 101) and Mathematics (104).
-        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (901, 101, 1, 105, 1, 50)")
-        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (902, 116, 1, 105, 1, 50)")
         Messages.Clear()
         Return New CardDialogs
     End Function
@@ -154,13 +157,15 @@ Public Class ReportCardsATests
 
     ''' <summary>The trial report card of PT1 (English and Mathematics entered) opened as mnuAssessmentReportCard does, class and students chosen.</summary>
     Private Function OpenTrialCard() As frmTrialReportCard
-        EnterMarks(1, 901, 101, 40, 30)
-        EnterMarks(2, 902, 104, 45, 35)
+        EnterMarks(1, 101, 101, 40, 30)
+        EnterMarks(2, 131, 104, 45, 35)
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmTrialReportCard)
         PickValue(f.cboCourse, 6)
         PickValue(f.cboDivision, 61)
         PickValue(f.cboTerm, 1)
+        dialogs.Tick = "PT1"
         f.btnSelAssessment.PerformClick()
+        dialogs.Tick = Nothing
         f.btnSelStudents.PerformClick()
         Return f
     End Function
@@ -174,10 +179,13 @@ Public Class ReportCardsATests
         f.Close()
         Assert.Empty(Messages)
         Dim cells As String = String.Join("|", SavedCells(dialogs.SaveAs))
-        Assert.Contains("Anu|Adm.No.|:|A1001", cells)
-        ' Each subject's max, mark, per cent and grade (8-point scale), then the total over both subjects.
-        Assert.Contains("English|50|40|80|B1|Mathematics|50|45|90|A2|TOTAL|100|85|85|A2|Anu", cells)
-        Assert.Contains("English|50|30|60|C1|Mathematics|50|35|70|B2|TOTAL|100|65|65|B2|Binu", cells)
+        Assert.Contains("Anu|Social Science|50|Adm.No.|:|A1001", cells)
+        ' Each subject's max, mark, per cent and grade (8-point scale), then the total over the six
+        ' subjects of the course (PT1 of 50 each; only English and Mathematics entered).
+        Assert.Contains("English|50|40|80|B1|Language 2|50|Language 3|50|Mathematics|50|45|90|A2|", cells)
+        Assert.Contains("A1001|TOTAL|300|85|28|E|", cells)
+        Assert.Contains("English|50|30|60|C1|Language 2|50|Language 3|50|Mathematics|50|35|70|B2|", cells)
+        Assert.Contains("A1002|TOTAL|300|65|22|E|", cells)
     End Sub
 
     <Fact>
@@ -206,8 +214,8 @@ Public Class ReportCardsATests
         Assert.Equal({"Assessment Report Card uploading completed"}, Messages.ToArray())
         Dim cards = SentCards(web)
         Assert.Equal(2, cards.Length)
-        Assert.Contains(cards, Function(c) c.Contains("(Anu)") AndAlso c.Contains("English    50  40  80  B1"))
-        Assert.Contains(cards, Function(c) c.Contains("(Binu)") AndAlso c.Contains("English    50  30  60  C1"))
+        Assert.Contains(cards, Function(c) c.Contains("(Anu ") AndAlso c.Contains("English    50  40  80  B1"))
+        Assert.Contains(cards, Function(c) c.Contains("(Binu ") AndAlso c.Contains("English    50  30  60  C1"))
     End Sub
 
     <Fact>
