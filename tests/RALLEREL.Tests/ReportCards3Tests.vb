@@ -83,12 +83,7 @@ Public Class ReportCards3Tests
         web.AddPortalAccount("1", "secret")
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmFinalReportCard)
         ChooseClass(f, f.cboCourse, f.cboDivision, f.btnSelStudents)
-        dialogs.SignIn = "secret"
-        f.btnUploadToeSSOnline.PerformClick()
-        f.Close()
-        Assert.Equal({"Final Report Card uploading completed"}, Messages.ToArray())
-        Dim cards = SentCards(web)
-        Assert.Equal(2, cards.Length)
+        Dim cards = UploadToeSSOnline(web, dialogs, f, f.btnUploadToeSSOnline, "Final Report Card uploading completed")
         Assert.Contains(cards, Function(c) c.Contains("Name  :  Anu") AndAlso c.Contains("(Test Subject    60  60  A)"))
         Assert.Contains(cards, Function(c) c.Contains("Name  :  Binu") AndAlso c.Contains("(Test Subject    40  40  A)"))
     End Sub

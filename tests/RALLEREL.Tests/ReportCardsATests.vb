@@ -115,6 +115,20 @@ Friend Module ReportCardsA
         Return list("ReportCards").Select(Function(c) File.ReadAllText(Path.Combine(bucket, CStr(c)))).ToArray()
     End Function
 
+    ''' <summary>
+    ''' Presses the card's eSS Online upload with the portal sign-in answered, closes the card, checks
+    ''' the card's own success message alone, and returns the two cards the portal's batch lists.
+    ''' </summary>
+    Friend Function UploadToeSSOnline(ByVal web As WebServerFixture, ByVal dialogs As CardDialogs, ByVal card As Form, ByVal upload As Button, ByVal done As String) As String()
+        dialogs.SignIn = "secret"
+        upload.PerformClick()
+        card.Close()
+        Assert.Equal({done}, Messages.ToArray())
+        Dim cards = SentCards(web)
+        Assert.Equal(2, cards.Length)
+        Return cards
+    End Function
+
     ''' <summary>The text of every filled cell of the saved workbook's sheets, one "address=value" each.</summary>
     Friend Function SavedCells(ByVal file As String) As List(Of String)
         Dim cells As New List(Of String)
@@ -207,13 +221,8 @@ Public Class ReportCardsATests
         dialogs = MakeClass()
         web.PointParams()
         web.AddPortalAccount("1", "secret")
-        dialogs.SignIn = "secret"
         Dim f = OpenTrialCard()
-        f.btnUploadToeSSOnline.PerformClick()
-        f.Close()
-        Assert.Equal({"Assessment Report Card uploading completed"}, Messages.ToArray())
-        Dim cards = SentCards(web)
-        Assert.Equal(2, cards.Length)
+        Dim cards = UploadToeSSOnline(web, dialogs, f, f.btnUploadToeSSOnline, "Assessment Report Card uploading completed")
         Assert.Contains(cards, Function(c) c.Contains("(Anu ") AndAlso c.Contains("English    50  40  80  B1"))
         Assert.Contains(cards, Function(c) c.Contains("(Binu ") AndAlso c.Contains("English    50  30  60  C1"))
     End Sub
@@ -304,13 +313,8 @@ Public Class ReportCardsATests
         dialogs = MakeClass()
         web.PointParams()
         web.AddPortalAccount("1", "secret")
-        dialogs.SignIn = "secret"
         Dim f = OpenTermCard()
-        f.btnUploadToeSSOnline.PerformClick()
-        f.Close()
-        Assert.Equal({"Term Report Card uploading completed"}, Messages.ToArray())
-        Dim cards = SentCards(web)
-        Assert.Equal(2, cards.Length)
+        Dim cards = UploadToeSSOnline(web, dialogs, f, f.btnUploadToeSSOnline, "Term Report Card uploading completed")
         Assert.Contains(cards, Function(c) c.Contains("Name  :  Anu") AndAlso c.Contains("(English    8  8    8    80)"))
         Assert.Contains(cards, Function(c) c.Contains("Name  :  Binu") AndAlso c.Contains("(English    6  6    6    60)"))
     End Sub
