@@ -859,7 +859,14 @@ Public Class FrmCustomFormat
                     cboFormat.Focus()
                 Else
                     Me.Cursor = Cursors.WaitCursor
-                    saveCustomFormat(tranObj, formtID)
+                    tranObj = conReg.BeginTransaction
+                    Try
+                        saveCustomFormat(tranObj, formtID)
+                        tranObj.Commit()
+                    Catch
+                        tranObj.Rollback()
+                        Throw
+                    End Try
                     uMsgI("Saved Sucessfully")
                     ' Reloads the saved format from the database through gSelCustomFormatID.
                     refreshForm()
@@ -950,8 +957,10 @@ Public Class FrmCustomFormat
             If inTran Then
                 tranObj.Rollback()
                 errorTrap(ex.Message, "Item")
+            Else
+                errorTrap(ex.Message, "Item")
             End If
-            errorTrap(ex.Message, "Item")
+            Me.Cursor = Cursors.Default
         End Try
     End Sub
 
