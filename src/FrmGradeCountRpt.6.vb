@@ -214,15 +214,17 @@ Partial Public Class FrmGradeCountRpt
             Cursor = Cursors.WaitCursor
             If Not IsNothing(Me.ActiveControl) Then
                 If Me.ActiveControl.Name = "CboDivison" Then
-                    ' Division grouping is offered only for -9999. Any other value unchecks
-                    ' Division and forces Course, so a hidden, disabled Division is never left
-                    ' selected.
+                    ' Division grouping is offered only for -9999. Any other value, when Division
+                    ' is checked, unchecks Division and forces Course, so a hidden, disabled
+                    ' Division is never left selected.
                     If Me.CboDivison.SelectedValue = -9999L Then
                         Me.rbnDivision.Enabled = True
                     Else
                         Me.rbnDivision.Enabled = False
-                        Me.rbnDivision.Checked = False
-                        Me.rbnCourse.Checked = True
+                        If Me.rbnDivision.Checked Then
+                            Me.rbnDivision.Checked = False
+                            Me.rbnCourse.Checked = True
+                        End If
                     End If
                     ' The student list depends on the division, so it is rebuilt after every user
                     ' change.
