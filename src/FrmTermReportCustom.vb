@@ -234,11 +234,10 @@ Public Class FrmTermReportCustom
             ON USACourseSubject.CourseSubjectId = USACourseSubjectAssessment.CourseSubjectId) INNER JOIN USACourseSubjectTrial ON USACourseSubjectAssessment.CourseSubjectAssessmentId = USACourseSubjectTrial.CourseSubjectAssessmentId
             Where " & SqlQryCond_USACoursePart
 
-        ' rdlcCondition is "eee" when a term mark is null and empty otherwise, taken over all
-        ' terms and students of a subject. A subject with both null and filled term marks gives
-        ' two rows here, and because rdlcCondition is in the outer GROUP BY, that subject's report
-        ' rows come out once for each value.
-        SqlCondition = "SELECT DISTINCT USACourseFinalOverAll.CourseSubjectId, IIF( USACourseFinalTerm.TermMark Is null,'eee' , '') AS rdlcCondition  FROM(USACourseFinalOverAll INNER JOIN USACourseFinalTerm On USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) INNER JOIN  USACourseFinalAssessment On USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId "
+        ' rdlcCondition is "eee" when any term mark is null and empty otherwise, taken over all
+        ' terms and students of a subject. A subject with both null and filled term marks gets
+        ' "eee", so each subject gives one row here and its report rows come out once.
+        SqlCondition = "SELECT USACourseFinalOverAll.CourseSubjectId, Max(IIF( USACourseFinalTerm.TermMark Is null,'eee' , '')) AS rdlcCondition  FROM(USACourseFinalOverAll INNER JOIN USACourseFinalTerm On USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) INNER JOIN  USACourseFinalAssessment On USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId GROUP BY USACourseFinalOverAll.CourseSubjectId "
 
         ' The RIGHT JOIN keeps term rows that have no matching grade, and their GradeName is null.
         SqlTermTotalQry = "SELECT USACourseFinalTerm.TermId, USACourseFinalOverAll.CourseSubjectId, USACourseFinalOverAll.AdmissionNo, USACourseFinalTerm.TermMark, USACourseFinalTerm.TermMarkInPer, USAGradeMaster.GradeName
@@ -570,6 +569,7 @@ Public Class FrmTermReportCustom
         Try
             If Not IsNothing(Me.ActiveControl) Then
                 If Me.ActiveControl.Name = "CboDivison" And CboDivison.SelectedValue <> Nothing Then
+                    FillAssessmentType()
                     rvTermReportCustom.Visible = False
                 End If
             End If
@@ -582,6 +582,7 @@ Public Class FrmTermReportCustom
         Try
             If Not IsNothing(Me.ActiveControl) Then
                 If Me.ActiveControl.Name = "cboTerm" And cboTerm.SelectedValue <> Nothing Then
+                    FillAssessmentType()
                     rvTermReportCustom.Visible = False
                 End If
             End If
