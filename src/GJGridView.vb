@@ -31,9 +31,13 @@ Public Class GJGridView
                     RaiseEvent EnterKeyDown(Me, Nothing)
                 End If
                 getNextCellIndex()
-                Me.CurrentCell = Me.Rows(CurrentRowIndex).Cells(currentColIndex)
+                If currentColIndex <> -1 Then
+                    Me.CurrentCell = Me.Rows(CurrentRowIndex).Cells(currentColIndex)
+                End If
+                Return True
             End If
         End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
     Private Function getNextCellIndex() As Integer
         If CurrentRowIndex = Me.Rows.Count - 1 And CurrentRow.IsNewRow = False And Not Me.Rows.Count = CurrentRow.Index + 1 Then
@@ -70,6 +74,8 @@ Public Class GJGridView
                 _SupressDownKeyColumnIndex = -1
                 ProcessDataGridViewKey = MyBase.ProcessDataGridViewKey(e)
             End If
+        Else
+            ProcessDataGridViewKey = MyBase.ProcessDataGridViewKey(e)
         End If
     End Function
     Public Custom Event CellKeyDown As EventHandler
