@@ -68,11 +68,24 @@ Partial Public Class MainMenu
 
     Private Sub showMenuItem(strMenuItem As String)
         'show item
-        Dim mItem As MenuItem = Menu.FindMenuItem(strMenuItem, Me.Tag)
+        Dim mItem As ToolStripItem = Nothing
+        Dim items As ToolStripItemCollection = Menu1.Items
+        For Each strTag As String In strMenuItem.Split("/")
+            mItem = Nothing
+            If items Is Nothing Then Exit For
+            For Each ctlItem As ToolStripItem In items
+                If Not TypeOf ctlItem Is ToolStripSeparator AndAlso ctlItem.Tag IsNot Nothing AndAlso ctlItem.Tag.ToString() = strTag Then
+                    mItem = ctlItem
+                    Exit For
+                End If
+            Next
+            If mItem Is Nothing Then Exit For
+            items = If(TypeOf mItem Is ToolStripMenuItem, DirectCast(mItem, ToolStripMenuItem).DropDownItems, Nothing)
+        Next
         ' When no item is found, nothing changes.
         If Not mItem Is Nothing Then
             mItem.Enabled = True
-            Menu.MenuItems.Add(mItem)
+            mItem.Visible = True
         End If
     End Sub
 
