@@ -28,15 +28,19 @@ Partial Public Class MainMenu
                         " WHERE ObjectType <> " & 3 & " AND UserPowerId = " & gLoginUserPowerId & " AND AppName=" & mdlGeneral.strSQL("RALLEREL") & " ORDER BY ObjectType, SortOrder"
             dtTemp = New DataTable
             dtTemp = getDataTable(strSQL, conReg, Nothing)
-            ' Lists the parent of each type-2 object that has a UserOption row. The submenu groups
+            ' Lists the parent of each type-2 object granted to the logged-in role. The submenu groups
             ' MNUSETTINGSREPORTS, MNUMARKENTRYREPORT, MNUREPORTCARDS and MNUGRAPHS stay visible
             ' whenever their ObjectId appears here.
             strSQL = " SELECT AppObjects.ObjectId, AppObjects.ObjectCaption, AppObjects.ObjectName" & _
                         " FROM (SELECT A2.ParentId, A2.ObjectType" & _
                         " FROM AppObjects AS A2 INNER JOIN UserOption ON A2.ObjectId = UserOption.ObjectId" & _
-                        " WHERE (((A2.ObjectType)=" & 2 & ")))  AS A INNER JOIN AppObjects ON A.ParentId = AppObjects.ObjectId "
+                        " WHERE (((A2.ObjectType)=" & 2 & ")) AND UserOption.UserPowerId=? AND A2.AppName=?)  AS A INNER JOIN AppObjects ON A.ParentId = AppObjects.ObjectId "
+            Dim cmdSubChild As New OleDb.OleDbCommand(strSQL, conReg)
+            cmdSubChild.Parameters.AddWithValue("?", gLoginUserPowerId)
+            cmdSubChild.Parameters.AddWithValue("?", "RALLEREL")
             dtSubChild = New DataTable
-            dtSubChild = getDataTable(strSQL, conReg, Nothing)
+            Dim daSubChild As New OleDb.OleDbDataAdapter(cmdSubChild)
+            daSubChild.Fill(dtSubChild)
             ' Collects the top-level objects this role should see: type-0 objects granted
             ' directly, the parent of each granted type-1 object, and the grandparent of each
             ' granted type-2 object. DISTINCT removes the repeats that UNION ALL keeps, so one
@@ -341,7 +345,9 @@ Partial Public Class MainMenu
                             hideMenuItem("MNUREPORTS/MNUCBSEEXCELUPLOADSHEETCLASSX")
                         End If
                     Case "MNUPROMOTIONLIST"
-                        dtTemp.Select("ObjectId=" & dt.Rows(i)("ObjectId"))
+                        If dtTemp.Select("ObjectId=" & dt.Rows(i)("ObjectId")).Count = 0 Then
+                            hideMenuItem("MNUREPORTS/MNUPROMOTIONLIST")
+                        End If
                     Case "MNUMASTERS"                                           'Master
                         ' Same direct-child rule as MNUENTRIES. At least one granted item whose
                         ' ParentId is this menu keeps it visible.
