@@ -85,6 +85,7 @@ Public Class clsCustomArray
         Next
 
         ' If several rows share Name, the Id list of the last one is used.
+        arrayId = Nothing
         For i = 0 To Me.dsCustom.Tables(0).Rows.Count - 1
             If Me.dsCustom.Tables(0).Rows(i)("Name") = Name Then
                 arrayId = Split(Me.dsCustom.Tables(0).Rows(i)("Id"), ",")
