@@ -290,7 +290,7 @@ Public Class clsDataset
                     If nofdays > Date.DaysInMonth(occYrMth.Year, occYrMth.Month) Then
                         nofdays = nofdays - 7
                     ElseIf nofdays = Date.DaysInMonth(occYrMth.Year, occYrMth.Month) Then
-                        nofdays = nofdays - 1
+                        nofdays = nofdays - 7
                     End If
                 End If
                 occYrMth = CDate(nofdays + 1 & "/" & occYrMth.Month & "/" & occYrMth.Year)
@@ -335,7 +335,7 @@ Public Class clsDataset
                             End If
                         End If
                     Else
-                        If DateDiff(DateInterval.Day, occToDate.Date, occYrMth.Date) <= 0 And DateDiff(DateInterval.Day, occFrmDate, occYrMth.Date) >= 0 And DateDiff(DateInterval.Day, schFromDate.Date, occYrMth.Date) >= 0 And DateDiff(DateInterval.Day, schToDate.Date, occYrMth.Date) <= 0 Then
+                        If DateDiff(DateInterval.Day, toDate.Date, occYrMth.Date) <= 0 And DateDiff(DateInterval.Day, occFrmDate, occYrMth.Date) >= 0 And DateDiff(DateInterval.Day, schFromDate.Date, occYrMth.Date) >= 0 And DateDiff(DateInterval.Day, schToDate.Date, occYrMth.Date) <= 0 Then
                             If occIsInactive(ds1.Tables(0).Rows(idx).Item("ContactOccassionId"), occYrMth.Date) Then Continue For
                             f = 1
                             If gsendSms Then
@@ -490,10 +490,12 @@ L1:
         ElseIf occCase = 5 Then
             If occDayNo <> -1 And occWeekDay <> -1 Or occDay <> -1 Or occWeekDay > -1 Then
                 occYrMth = schToDate
-                For t As Integer = 0 To arryIdx - 1
-                    If dayFind(ds1, rwIdx, , occMonth(t), Now.Year, , occYrMth) = 2 Then
-                        Return (1)
-                    End If
+                For y As Integer = schFromDate.Year To schToDate.Year
+                    For t As Integer = 0 To arryIdx - 1
+                        If dayFind(ds1, rwIdx, , occMonth(t), y, , occYrMth) = 2 Then
+                            Return (1)
+                        End If
+                    Next
                 Next
                 Return (f)
             End If
