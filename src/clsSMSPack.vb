@@ -79,6 +79,7 @@ Public Class clsSMSPack
             End If
             Exit Function
         Catch ex As Exception
+            uMsgE(ex.Message)
             activeProvider = False
         End Try
     End Function
@@ -89,7 +90,7 @@ Public Class clsSMSPack
                     If IsNothing(setuserName) = False And IsNothing(setPwd) = False Then
                         Dim strSendSMS As String
                         If setProviderId = gEnumProviderId.LM1 Then '1 = LM1
-                            strSendSMS = "https://www.businesssms.co.in/sms.aspx?ID=" & setuserName & "&pwd=" & setPwd
+                            strSendSMS = "https://www.businesssms.co.in/sms.aspx?ID=" & setuserName & "&pwd=" & Uri.EscapeDataString(setPwd)
                             If strSendSMS <> "" Then
                                 Dim client As WebClient = New WebClient()
                                 Dim result As String = client.DownloadString(strSendSMS)
@@ -97,6 +98,8 @@ Public Class clsSMSPack
                                     smsBal = Left(Trim(result), InStr(1, Trim(result), "Expires", CompareMethod.Text) - 1)
                                 ElseIf InStr(1, Trim(result), "is", CompareMethod.Text) > 1 Then
                                     smsBal = Mid(Trim(result), InStr(1, Trim(result), "is", CompareMethod.Text) + 3)
+                                Else
+                                    Return False
                                 End If
                             End If
                         ElseIf setProviderId = gEnumProviderId.MOB Then
@@ -107,6 +110,8 @@ Public Class clsSMSPack
                                 Dim result As String = client.DownloadString(strSendSMS)
                                 If InStr(1, Trim(result), "credits", CompareMethod.Text) > 1 Then
                                     smsBal = getMOBbalance(Trim(result))
+                                Else
+                                    Return False
                                 End If
                             End If
                         ElseIf setProviderId = gEnumProviderId.LM3 Then
@@ -116,19 +121,23 @@ Public Class clsSMSPack
                                 Dim result As String = client.DownloadString(strSendSMS)
                                 If InStr(1, Trim(result), "BALANCE", CompareMethod.Text) > 1 Then
                                     smsBal = getLM3balance(Trim(result))
+                                Else
+                                    Return False
                                 End If
                             End If
                         ElseIf setProviderId = gEnumProviderId.LM4 Then
-                            strSendSMS = "http://alerts.gjinfotech.net/api/v4/?method=account.credits&api_key=" & setPwd
+                            strSendSMS = "http://alerts.gjinfotech.net/api/v4/?method=account.credits&api_key=" & Uri.EscapeDataString(setPwd)
                             If strSendSMS <> "" Then
                                 Dim client As WebClient = New WebClient()
                                 Dim result As String = client.DownloadString(strSendSMS)
                                 If InStr(1, Trim(result), Chr(34) & "data" & Chr(34) & ":{" & Chr(34) & "credits" & Chr(34), CompareMethod.Text) > 1 Then
                                     smsBal = getLM4balance(Trim(result))
+                                Else
+                                    Return False
                                 End If
                             End If
                         ElseIf setProviderId = gEnumProviderId.LM5 Then
-                            strSendSMS = "http://lm5.gjinfotech.net/api/api.php?ver=1&mode=1&action=get_balance&route=2&login_name=" & setuserName & "&api_password=" & setPwd
+                            strSendSMS = "http://lm5.gjinfotech.net/api/api.php?ver=1&mode=1&action=get_balance&route=2&login_name=" & setuserName & "&api_password=" & Uri.EscapeDataString(setPwd)
                             If strSendSMS <> "" Then
                                 Dim client As WebClient = New WebClient()
                                 Dim result As String = client.DownloadString(strSendSMS)
@@ -257,7 +266,7 @@ Public Class clsSMSPack
     Public Function sendMOBSMS(strPhoneNos As String, strMsg As String) As Boolean
         Dim result As String
         strMsg = replaceSpecialCharater(strMsg)
-        Dim strSendSMS As String = "http://user.gjsms.net/api/v1/sms/single.json?token=" & Trim(setPwd) & "&msisdn=" & Uri.EscapeDataString(strPhoneNos) & "&text=" & strMsg & "&sender_id=" & setSenderId & "&route=TRANS"
+        Dim strSendSMS As String = "http://user.gjsms.net/api/v1/sms/single.json?token=" & Uri.EscapeDataString(Trim(setPwd)) & "&msisdn=" & Uri.EscapeDataString(strPhoneNos) & "&text=" & strMsg & "&sender_id=" & setSenderId & "&route=TRANS"
         Dim client As WebClient = New WebClient()
         result = client.DownloadString(strSendSMS)
         sendMOBSMS = smsResult(result)
@@ -265,7 +274,7 @@ Public Class clsSMSPack
     Public Function sendLM1SMS(strPhoneNos As String, strMsg As String) As Boolean
         Dim result As String
         strMsg = replaceSpecialCharater(strMsg)
-        Dim strSendSMS As String = "https://www.businesssms.co.in/sms.aspx?ID=" & setuserName & "&Pwd=" & setPwd & "&PhNo=" & Uri.EscapeDataString(strPhoneNos) & "&Text=" & strMsg
+        Dim strSendSMS As String = "https://www.businesssms.co.in/sms.aspx?ID=" & setuserName & "&Pwd=" & Uri.EscapeDataString(setPwd) & "&PhNo=" & Uri.EscapeDataString(strPhoneNos) & "&Text=" & strMsg
         Dim client As WebClient = New WebClient()
         result = client.DownloadString(strSendSMS)
         sendLM1SMS = smsResult(result)
@@ -273,7 +282,7 @@ Public Class clsSMSPack
     Public Function sendLM3SMS(strPhoneNos As String, strMsg As String) As Boolean
         Dim result As String
         strMsg = replaceSpecialCharater(strMsg)
-        Dim strSendSMS As String = "http://www.full2ads.com/app/smsapi/index.php?key=" & Trim(setPwd) & "&campaign=0&routeid=" & Trim(setuserName) & "&type=text&contacts=" & Uri.EscapeDataString(strPhoneNos) & "&senderid=" & setSenderId & "&msg=" & strMsg
+        Dim strSendSMS As String = "http://www.full2ads.com/app/smsapi/index.php?key=" & Uri.EscapeDataString(Trim(setPwd)) & "&campaign=0&routeid=" & Trim(setuserName) & "&type=text&contacts=" & Uri.EscapeDataString(strPhoneNos) & "&senderid=" & setSenderId & "&msg=" & strMsg
         Dim client As WebClient = New WebClient()
         result = client.DownloadString(strSendSMS)
         sendLM3SMS = smsResult(result)
@@ -281,7 +290,7 @@ Public Class clsSMSPack
     Public Function sendLM4SMS(strPhoneNos As String, strMsg As String) As Boolean
         Dim result As String
         strMsg = replaceSpecialCharater(strMsg)
-        Dim strSendSMS As String = "http://alerts.gjinfotech.net/api/v4/?method=sms&api_key=" & Trim(setPwd) & "&to=" & Uri.EscapeDataString(strPhoneNos) & "&sender=" & setSenderId & "&message=" & strMsg
+        Dim strSendSMS As String = "http://alerts.gjinfotech.net/api/v4/?method=sms&api_key=" & Uri.EscapeDataString(Trim(setPwd)) & "&to=" & Uri.EscapeDataString(strPhoneNos) & "&sender=" & setSenderId & "&message=" & strMsg
         Dim client As WebClient = New WebClient()
         result = client.DownloadString(strSendSMS)
         sendLM4SMS = smsResult(result)
@@ -289,14 +298,14 @@ Public Class clsSMSPack
     Public Function sendLM5SMS(strPhoneNos As String, strMsg As String) As Boolean
         Dim result As String
         strMsg = replaceSpecialCharater(strMsg)
-        Dim strSendSMS As String = "http://lm5.gjinfotech.net/api/api.php?ver=1&mode=1&action=push_sms&type=1&route=2&login_name=" & setuserName & "&api_password=" & Trim(setPwd) & "&message=" & strMsg & "&number=" & Uri.EscapeDataString(strPhoneNos) & "&sender=" & setSenderId
+        Dim strSendSMS As String = "http://lm5.gjinfotech.net/api/api.php?ver=1&mode=1&action=push_sms&type=1&route=2&login_name=" & setuserName & "&api_password=" & Uri.EscapeDataString(Trim(setPwd)) & "&message=" & strMsg & "&number=" & Uri.EscapeDataString(strPhoneNos) & "&sender=" & setSenderId
         Dim client As WebClient = New WebClient()
         result = client.DownloadString(strSendSMS)
         sendLM5SMS = smsResult(result)
     End Function
     Public Function sendLM6SMS(strPhoneNos As String, strMsg As String) As Boolean
         Dim result As String
-        Dim strSendSMS As String = "http://lm6.gjinfotech.net/sendsms?uname=" & setuserName & "&pwd=" & Trim(setPwd) & "&senderid=" & setSenderId & "&to=" & Uri.EscapeDataString(strPhoneNos) & "&msg=" & Uri.EscapeDataString(strMsg) & "&route=T"
+        Dim strSendSMS As String = "http://lm6.gjinfotech.net/sendsms?uname=" & setuserName & "&pwd=" & Uri.EscapeDataString(Trim(setPwd)) & "&senderid=" & setSenderId & "&to=" & Uri.EscapeDataString(strPhoneNos) & "&msg=" & Uri.EscapeDataString(strMsg) & "&route=T"
         Dim client As WebClient = New WebClient()
         result = client.DownloadString(strSendSMS)
         sendLM6SMS = smsResult(result)
@@ -332,8 +341,8 @@ Public Class clsSMSPack
         replaceSpecialCharater = Replace(replaceSpecialCharater, Chr(58), "%3A")
         replaceSpecialCharater = Replace(replaceSpecialCharater, Chr(59), "%3B")
         replaceSpecialCharater = Replace(replaceSpecialCharater, Chr(64), "%40")
-        replaceSpecialCharater = Replace(replaceSpecialCharater, vbLf, "%0a")
         replaceSpecialCharater = Replace(replaceSpecialCharater, vbCrLf, "%0a")
+        replaceSpecialCharater = Replace(replaceSpecialCharater, vbLf, "%0a")
     End Function
     Public Function CheckInternetConnection() As Boolean
         Try
