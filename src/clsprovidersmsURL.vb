@@ -31,7 +31,7 @@ Public Class clsprovidersmsURL
                     ' base URL value, e.g. base + "uid=abc".
                     providerURL = providerURL & dts.Tables(0).Rows(i)("KeyValue") & "=" & dts.Tables(0).Rows(i)("SMSLoginUserName")
                 ElseIf dts.Tables(0).Rows(i)("KeyName") = "SMSLoginPassword" Then
-                    providerURL = providerURL & "&" & dts.Tables(0).Rows(i)("KeyValue") & "=" & pwd
+                    providerURL = providerURL & "&" & dts.Tables(0).Rows(i)("KeyValue") & "=" & Uri.EscapeDataString(pwd)
                 ElseIf dts.Tables(0).Rows(i)("KeyName") = "SMSSenderId" Then
                     providerURL = providerURL & "&" & dts.Tables(0).Rows(i)("KeyValue") & "=" & dts.Tables(0).Rows(i)("SenderID")
                 ElseIf dts.Tables(0).Rows(i)("KeyName") = "SMSReciepient" Then
@@ -74,7 +74,7 @@ Public Class clsprovidersmsURL
                 ElseIf dts.Tables(0).Rows(i)("KeyName") = "BalUserName" Then
                     providerURL = providerURL & dts.Tables(0).Rows(i)("KeyValue") & "=" & dts.Tables(0).Rows(i)("SMSLoginUserName")
                 ElseIf dts.Tables(0).Rows(i)("KeyName") = "BalPassword" Then
-                    providerURL = providerURL & "&" & dts.Tables(0).Rows(i)("KeyValue") & "=" & pwd
+                    providerURL = providerURL & "&" & dts.Tables(0).Rows(i)("KeyValue") & "=" & Uri.EscapeDataString(pwd)
 
                 End If
 
