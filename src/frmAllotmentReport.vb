@@ -201,7 +201,7 @@ Public Class frmAllotmentReport
                                     FROM (USASubjectMaster INNER JOIN USAStudentOptions ON USASubjectMaster.SubjectId = USAStudentOptions.SubjectId) INNER JOIN Students ON USAStudentOptions.AdmissionNo = Students.AdmissionNo
                                 WHERE (((USAStudentOptions.CourseSubjectId)=" & CLng(dtp.Rows(i)("CourseSubjectId")) & ") AND ((USAStudentOptions.SubjectId)=" & CLng(dtp.Rows(i)("OptionalSubID")) & "));", conSchool, Nothing)
 
-                    dtp.Rows(i)("OptionalSubject") = Dt2.Rows(0)("SubjectName")
+                    If Dt2.Rows.Count Then dtp.Rows(i)("OptionalSubject") = Dt2.Rows(0)("SubjectName")
                     Dt2.Rows.Clear()
 
                     StrOptionSubject = "Yes"
@@ -251,8 +251,8 @@ Public Class frmAllotmentReport
             pHash.Add("StrSchool", gSchoolFirstName & " " & gSchoolSecondName)
             pHash.Add("StrPlace", gSchoolPlace)
             pHash.Add("StrCourse", cboCourse.Text)
-            pHash.Add("StrDivision", cboDivision.Text)
-            pHash.Add("StrPart", cboPart.Text)
+            pHash.Add("StrDivision", StrDivision)
+            pHash.Add("StrPart", StrPart)
             pHash.Add("StrSubject", StrSubject)
             pHash.Add("StrOptionSubject", StrOptionSubject)
             pHash.Add("StrTool", StrTool)
@@ -314,6 +314,7 @@ Public Class frmAllotmentReport
             If Not IsNothing(ActiveControl) AndAlso ActiveControl.Name = cboDivision.Name AndAlso cboDivision.SelectedValue <> Nothing Then
                 Call fillPart()
                 Call fillSubject()
+                Call fillUser()
                 rvAllotment.Visible = False
                 cboDivision.Focus()
             End If
