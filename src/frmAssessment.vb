@@ -107,7 +107,7 @@ Public Class frmAssessment
     End Function
 
     Public Function isExistingAssessment(ByVal strTableName As String, Optional ByVal strWhereClause As String = "1=1") As Boolean
-        Dim cmdCheck As New OleDbCommand
+        Dim cmdCheck As OleDbCommand
         If (Not editMode) Then
             strWhereClause = strWhereClause
         Else
@@ -115,11 +115,15 @@ Public Class frmAssessment
         End If
         Dim strSql As String = "SELECT 1 FROM " & strTableName & " Where " & strWhereClause
         cmdCheck = New OleDbCommand(strSql, conSchool)
-        If (cmdCheck.ExecuteScalar = 1) Then
-            isExistingAssessment = True
-        Else
-            isExistingAssessment = False
-        End If
+        Try
+            If (cmdCheck.ExecuteScalar = 1) Then
+                isExistingAssessment = True
+            Else
+                isExistingAssessment = False
+            End If
+        Finally
+            cmdCheck.Dispose()
+        End Try
     End Function
 
     Private Sub save()
