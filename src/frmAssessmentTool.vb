@@ -274,6 +274,7 @@ Public Class frmAssessmentTool
             txtToolName.Focus()
             Cursor = Cursors.Default
         Catch ex As Exception
+            Cursor = Cursors.Default
             errorTrap(ex.Message)
         End Try
     End Sub
