@@ -206,7 +206,7 @@ Partial Public Class frmAssessmentToolMerge
                                     If Not IsDBNull(DtCal.Rows(y)("ToolConvertScore")) Then
                                         totalConvertscore += DtCal.Rows(y)("ToolConvertScore")
                                     End If
-                                    If Sel(y)("Attendance") = "P" Then
+                                    If DtCal.Rows(y)("Attendance") = "P" Then
                                         Atcnt = 1
                                     End If
 
