@@ -7,6 +7,7 @@ Partial Public Class frmAssessmentTrialMerge
     Private Sub customok()
 
         dsCustom.Clear()
+        dsCustom.Tables.Clear()
         dsCustom.Tables.Add()
         ' Every other routine reads Tables(0), so that table must carry the Name, Condition and Id
         ' columns.
@@ -17,9 +18,10 @@ Partial Public Class frmAssessmentTrialMerge
     'to clear the selected subjectid array
     Private Sub customOKk()
 
-        ' Zeroes the array and restarts the fill position. strarray must have room for every
-        ' checked item.
+        ' Zeroes the array and restarts the fill position. strarray is grown to hold every
+        ' item.
         System.Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         'to get the checked subjectIds
         For J As Integer = 0 To lstCustom.Items.Count - 1
@@ -64,10 +66,10 @@ Partial Public Class frmAssessmentTrialMerge
     Private Sub contentDelete(ByVal Name As String)
 
         If dsCustom.Tables(0).Rows.Count > 0 Then
-            For J As Integer = 0 To dsCustom.Tables(0).Rows.Count - 1
+            For J As Integer = dsCustom.Tables(0).Rows.Count - 1 To 0 Step -1
 
-                ' Delete only marks the row, so the row indices stay valid while the loop runs;
-                ' AcceptChanges below then removes the marked rows.
+                ' Rows are walked from the end, so a row that Delete removes at once does not shift
+                ' the rows still to be checked; AcceptChanges below then removes the marked rows.
                 If dsCustom.Tables(0).Rows(J)("Name") = Name Then
                     dsCustom.Tables(0).Rows(J).Delete()
                 End If
