@@ -154,6 +154,7 @@ Public Class frmAttendance
     End Sub
 
     Private Sub initGrid()
+        attendanceId = -1
         With dgvAttendance
             .Rows.Clear()
             .Columns.Clear()
@@ -617,10 +618,11 @@ Public Class frmAttendance
     Private Sub export()
         Dim rowCount As Integer = 0
         Dim misValue As Object = System.Reflection.Missing.Value
+        Dim xlsheet As Microsoft.Office.Interop.Excel.Worksheet = Nothing
+        Dim obj As Microsoft.Office.Interop.Excel.Worksheet = Nothing
         appXL = CreateObject("Excel.Application")
+        Try
         wbXl = appXL.Workbooks.Add
-        Dim xlsheet As Microsoft.Office.Interop.Excel.Worksheet
-        Dim obj As Microsoft.Office.Interop.Excel.Worksheet
         With wbXl.Worksheets
             'Add Dummy Sheet
             obj = .Add(.Item(1), misValue, misValue, misValue)
@@ -676,7 +678,9 @@ Public Class frmAttendance
         ' under a single assessment give rows 7 to 41.
         xlDrawLines(xlsheet, xlRangeStart, xlRowCount + rowCount - 1, 1, 4, 1, True, True, True, True, True, True, True, 2, "0, 0, 0")
         xlSave(appXL, wbXl, xlsheet, False, "Print Preview", False)
+        Finally
         clearExcelObjects(appXL, wbXl, xlsheet, obj, misValue)
+        End Try
     End Sub
 
 #End Region
@@ -905,6 +909,7 @@ Public Class frmAttendance
 
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         Dim tranObj As OleDb.OleDbTransaction
+        Dim prevAttendanceId As Long = attendanceId
         Dim tranBegun As Boolean = False
         Try
             If isValidView() Then
@@ -927,6 +932,7 @@ Public Class frmAttendance
             End If
         Catch ex As Exception
             If tranBegun Then tranObj.Rollback()
+            If tranBegun Then attendanceId = prevAttendanceId
             Me.Cursor = Cursors.Default
             errorTrap(ex.Message, "Item")
             Exit Sub
