@@ -93,7 +93,7 @@ Partial Public Class frmCBSEExactReportCard
             End If
 
             If chkLogo.Checked Then
-                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(tempstickrow, 3).Left + (appXL.CentimetersToPoints(txtLogoLeft.Text)), shXL.Cells(tempstickrow, 3).Top + (appXL.CentimetersToPoints(Val(txtLogoTop.Text))), appXL.CentimetersToPoints(txtLogoWidth.Text), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(tempstickrow, 3).Left + (appXL.CentimetersToPoints(Val(txtLogoLeft.Text))), shXL.Cells(tempstickrow, 3).Top + (appXL.CentimetersToPoints(Val(txtLogoTop.Text))), appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                 ' imgNo counts every picture added to the sheet. The photo code below indexes
                 ' Shapes by it, so each picture added needs its increment.
                 imgNo += 1
@@ -147,7 +147,7 @@ Partial Public Class frmCBSEExactReportCard
             End If
             shXL.Range("C" & xrow, innerBorderEnd & xrow + 1).Cells.WrapText = True
             If chkLogo.Checked Then
-                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(tempstickrow, 3).Left + (appXL.CentimetersToPoints(txtLogoLeft.Text)), shXL.Cells(tempstickrow, 3).Top + (appXL.CentimetersToPoints(Val(txtLogoTop.Text))), appXL.CentimetersToPoints(txtLogoWidth.Text), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(tempstickrow, 3).Left + (appXL.CentimetersToPoints(Val(txtLogoLeft.Text))), shXL.Cells(tempstickrow, 3).Top + (appXL.CentimetersToPoints(Val(txtLogoTop.Text))), appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                 imgNo += 1
             End If
             If chkCBSELogo.Checked Then
@@ -199,8 +199,8 @@ Partial Public Class frmCBSEExactReportCard
                     shXL.Shapes.AddPicture(studentPhotoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(xrow, 4).Left + appXL.CentimetersToPoints(Val(txtPhotoLeft.Text)), shXL.Cells(xrow, 4).Top + appXL.CentimetersToPoints(Val(txtPhotoTop.Text)), appXL.CentimetersToPoints(Val(txtPhotoWidth.Text)), appXL.CentimetersToPoints(Val(txtPhotoHeight.Text)))
                     imgNo += 1
                 Else
-                    ' The counter is raised before the photo is read back through Shapes(imgNo -
-                    ' 1), so this index depends on every earlier picture having raised imgNo too.
+                    ' The counter is raised before the photo is read back through Shapes(imgNo),
+                    ' so this index depends on every earlier picture having raised imgNo too.
                     imgNo += 1
                     ' Pictures.Insert places the picture at the selected cell, so this selection
                     ' sets where the photo lands.
@@ -208,12 +208,12 @@ Partial Public Class frmCBSEExactReportCard
                     shXL.Pictures.Insert(studentPhotoPath).Select()
                     ' -1 is msoTrue. With the aspect ratio locked, setting only the height or only
                     ' the width scales the other side to match.
-                    shXL.Shapes(imgNo - 1).LockAspectRatio = -1
+                    shXL.Shapes(imgNo).LockAspectRatio = -1
                     If rdbStudentPhotoHeight.Checked Then
-                        shXL.Shapes(imgNo - 1).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                        shXL.Shapes(imgNo).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                     Else
 
-                        shXL.Shapes(imgNo - 1).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                        shXL.Shapes(imgNo).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                     End If
 
                 End If
