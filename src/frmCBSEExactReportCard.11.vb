@@ -593,7 +593,7 @@ Partial Public Class frmCBSEExactReportCard
 
                 xRow = xRow + 1
 
-                If chkShowFillColor.Checked = False Then
+                If chkShowFillColor.Checked = True Then
                     rgbColor = "228,223,236"
 
                     shXL.Range("D" & xRow, innerBorderEnd & xRow).Interior.Color = RGB(228, 223, 236)
