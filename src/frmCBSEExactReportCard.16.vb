@@ -211,6 +211,7 @@ Partial Public Class frmCBSEExactReportCard
                             End If
                             setCellValues(shxl, "N" & xRow, "P" & xRow, True, False, 10, True, strPart2ToolsAvg, False, rgbColor, False)
                             part2ToolsCnt = 0
+                            part2ToolsGP = ""
                         Next
                     End If
                     cnt = 0
@@ -471,9 +472,11 @@ Partial Public Class frmCBSEExactReportCard
                                 rgbColor = "255,255,255"
                             End If
                             setCellValues(shxl, "N" & xRow, "P" & xRow, True, False, 10, True, part3Tool1TermMarks, False, rgbColor, False)
-                            ' Only the count is reset for the next tool. The next tool's result
-                            ' depends on this count starting from zero.
+                            ' The count and both grade-point strings are reset for the next tool.
+                            ' The next tool's result depends on them starting from empty.
                             subPart3ToolGradePointCnt = 0
+                            subPart3ToolTermMarks = ""
+                            part3TermGradePoint = ""
                         Next
                         ' The Overall Discipline row always follows the tool rows, so a subject
                         ' with tools shown takes one row per tool plus one.
