@@ -290,14 +290,18 @@ ErrPart:
                 chkBest.Enabled = True
                 chkAvg.Enabled = True
             Else
+                RemoveHandler chkAvg.CheckedChanged, AddressOf chkAvg_CheckedChanged
                 chkBest.Checked = False
                 chkAvg.Checked = False
+                AddHandler chkAvg.CheckedChanged, AddressOf chkAvg_CheckedChanged
                 chkBest.Enabled = False
                 chkAvg.Enabled = False
             End If
         Else
+            RemoveHandler chkAvg.CheckedChanged, AddressOf chkAvg_CheckedChanged
             chkBest.Checked = False
             chkAvg.Checked = False
+            AddHandler chkAvg.CheckedChanged, AddressOf chkAvg_CheckedChanged
             chkBest.Enabled = False
             chkAvg.Enabled = False
         End If
