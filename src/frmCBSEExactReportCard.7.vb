@@ -138,7 +138,7 @@ Partial Public Class frmCBSEExactReportCard
         End If
         xlRange.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
         xlRange.Value = val
-        If wrap Then xlRange.Style.WrapText = True
+        If wrap Then xlRange.WrapText = True
         ' rgbColors must be "r,g,b" with three integer parts, such as "255,255,0". An empty string
         ' leaves the fill untouched, and fewer parts throws.
         If rgbColors <> "" Then
@@ -357,6 +357,7 @@ Partial Public Class frmCBSEExactReportCard
             If dttempTable2.Rows.Count > 0 Then
                 minpercentage2 = dttempTable2.Rows(0)("MinPercentage")
             End If
+            schoolmininum = Math.Max(minpercentage1, minpercentage2)
         End If
 
         Dim promotionRemarks As String
