@@ -113,6 +113,11 @@ Partial Public Class frmCBSEExactReportCard
         End If
 
 
+        ' Upload mode opens a new workbook per student, so the one above is released here.
+        If str = "U" Then
+            clearExcelObjects(appXL, wbXl, old_ws2, old_ws, misValue)
+        End If
+
         lblStudCount.Text = ""
         For i As Integer = 0 To dtStudentPersonalDetails.Rows.Count - 1
             ' Only students with at least one marks row get a card. AdmissionNo is placed into the
@@ -143,6 +148,7 @@ Partial Public Class frmCBSEExactReportCard
                     xRowStart = 0
                     imgNo = 0
                     old_ws2.Cells.Font.Name = "Cambria"
+                    old_ws2.Columns("G:G").WrapText = True
                     If newTabulation = True Then
                         If confirmCourse9Or10 = False Then
                             ' This block must stay identical to the one at the top of the method,
@@ -327,12 +333,12 @@ Partial Public Class frmCBSEExactReportCard
                     xRow += 2
                     If chkPrinciSignature.Checked = True Then
                         old_ws2.Shapes.AddPicture(signaturePath, False, True, old_ws2.Cells(xRow, 10).Left, old_ws2.Cells(xRow, 10).Top, 100, 30)
+                        imgNo += 1
                     End If
                     If chkClassTeacherSignature.Checked = True Then
                         old_ws2.Shapes.AddPicture(classTeacherSignaturePath, False, True, old_ws2.Cells(xRow, 6).Left, old_ws2.Cells(xRow, 6).Top, 100, 30)
+                        imgNo += 1
                     End If
-                    ' This counts one per card that has any signature, not one per picture.
-                    imgNo += 1
                     xRow += 2
                 Else
                     xRow += 4
