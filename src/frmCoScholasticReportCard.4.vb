@@ -299,7 +299,7 @@ Partial Public Class frmCoScholasticReportCard
 
         xRange.Value = val
 
-        If wrap = True Then xRange.Style.WrapText = True
+        If wrap = True Then xRange.WrapText = True
 
 
         ' rgbColors must hold three numbers as "r,g,b". An empty string leaves the fill unchanged.
