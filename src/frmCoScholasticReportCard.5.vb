@@ -46,6 +46,7 @@ Partial Public Class frmCoScholasticReportCard
             ' Every layout counter and the sheet setup are reset here, so each student's PDF
             ' starts at row 1 with no shapes carried over from the previous student.
             If str = "U" Then
+                If st = 0 Then clearExcelObjects(appXL, wbXl, ws2, ws1, misValue)
                 appXL = CreateObject("Excel.Application")
                 wbXl = appXL.Workbooks.Add
                 shts = wbXl.Worksheets
@@ -59,6 +60,7 @@ Partial Public Class frmCoScholasticReportCard
                 borderStartRow = 0
                 imgNo = 0
                 ws2.Cells.Font.Name = "Cambria"
+                ws2.Columns("G:G").WrapText = True
                 xlSetColumnWidth(ws2, 1, {1, 0.42, 1, 15.57, 6.14, 6.14, 6.14, 6.14, 6.14, 4.86, 6.14, 6.14, 6.14, 6.14, 6.14, 6.29, 0.42, 1})
             End If
 
@@ -134,7 +136,7 @@ Partial Public Class frmCoScholasticReportCard
                 If chkLogo.Checked = True Then
                     ' The logos are placed from startAddressRow, not xRow. This keeps them pinned
                     ' to the top of the header however many address rows were written.
-                    ws2.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, ws2.Cells(startAddressRow, 3).Left + appXL.CentimetersToPoints(txtLogoLeft.Text), ws2.Cells(startAddressRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(txtLogoWidth.Text), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                    ws2.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, ws2.Cells(startAddressRow, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)), ws2.Cells(startAddressRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                     imgNo += 1
                 End If
 
@@ -190,7 +192,7 @@ Partial Public Class frmCoScholasticReportCard
                 ws2.Range("C" & xRow, "P" & (xRow + 1)).Cells.WrapText = True
 
                 If chkLogo.Checked = True Then
-                    ws2.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, ws2.Cells(startAddressRow, 3).Left + appXL.CentimetersToPoints(txtLogoLeft.Text), ws2.Cells(startAddressRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(txtLogoWidth.Text), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                    ws2.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, ws2.Cells(startAddressRow, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)), ws2.Cells(startAddressRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                     imgNo += 1
                 End If
 
@@ -237,12 +239,12 @@ Partial Public Class frmCoScholasticReportCard
                         ws2.Pictures.Insert(studentPhotoPath).Select()
                         ' With the aspect ratio locked, setting only the height or only the width
                         ' scales the other side to match.
-                        ws2.Shapes(imgNo - 1).LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
+                        ws2.Shapes(imgNo).LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
 
                         If rdbStudentPhotoHeight.Checked = True Then
-                            ws2.Shapes(imgNo - 1).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                            ws2.Shapes(imgNo).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                         Else
-                            ws2.Shapes(imgNo - 1).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                            ws2.Shapes(imgNo).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                         End If
                     End If
                 End If
@@ -339,11 +341,12 @@ Partial Public Class frmCoScholasticReportCard
                     ' the principal's L to O block and column H starts the class teacher's H to J
                     ' block.
                     ws2.Shapes.AddPicture(signaturePath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, ws2.Cells(xRow, 13).Left, ws2.Cells(xRow, 13).Top, 100, 30)
+                    imgNo += 1
                 End If
                 If chkClassTeacherSignature.Checked = True Then
                     ws2.Shapes.AddPicture(classTeacherSignaturePath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, ws2.Cells(xRow, 8).Left, ws2.Cells(xRow, 8).Top, 100, 30)
+                    imgNo += 1
                 End If
-                imgNo += 1
                 xRow += 2
             Else
                 xRow += 4
