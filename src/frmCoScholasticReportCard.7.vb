@@ -358,19 +358,19 @@ Partial Public Class frmCoScholasticReportCard
                     If drTerm1Tools.Length = 0 Then
                         dr6 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(r2).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm1Id)
                         If dr6.Length > 0 Then
-                            term1Grade = dr6(0).Item("OverAllGrade")
+                            term1Grade = dr6(0).Item("OverAllGrade").ToString()
                         End If
                     End If
                     If drTerm2Tools.Length = 0 Then
                         dr9 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(r2).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm2Id)
                         If dr9.Length > 0 Then
-                            term2Grade = dr9(0).Item("OverAllGrade")
+                            term2Grade = dr9(0).Item("OverAllGrade").ToString()
                         End If
                     End If
                     If drTerm3Tools.Length = 0 Then
                         dr10 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(r2).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm3Id)
                         If dr10.Length > 0 Then
-                            term3Grade = dr10(0).Item("OverAllGrade")
+                            term3Grade = dr10(0).Item("OverAllGrade").ToString()
                         End If
                     End If
                     For r3 As Integer = 0 To dr5.Length - 1
