@@ -383,14 +383,14 @@ Public Class frmCoursePart
                 hshCoursePart.Add("CourseId", CourseListFromTheBox(count).Item("CourseID"))
                 ' This lookup must run before the mark check below. A match loads the existing
                 ' link's id into CoursePartId, which the mark check and the update then use. With
-                ' no match, CoursePartId keeps what the previous course in the loop left there.
+                ' no match, the mark check is skipped.
                 If isExistingRecord1("USACoursePart", "CourseId=" & CourseListFromTheBox(count).Item("CourseID") & " And PartId=" & cboPart.SelectedValue, tranObj) = True Then
                     IsExistUsaCoursePart = True
                 Else
                     IsExistUsaCoursePart = False
                 End If
 
-                If isExistingRecord1("USATrialMarkEntry INNER JOIN USACourseSubject ON USACourseSubject.CourseSubjectId=USATrialMarkEntry.CourseSubjectId", "USACourseSubject.CoursePartId =" & CoursePartId, tranObj) = True Then
+                If IsExistUsaCoursePart = True AndAlso isExistingRecord1("USATrialMarkEntry INNER JOIN USACourseSubject ON USACourseSubject.CourseSubjectId=USATrialMarkEntry.CourseSubjectId", "USACourseSubject.CoursePartId =" & CoursePartId, tranObj) = True Then
                     IsExistMark = True
                 Else
                     IsExistMark = False
@@ -433,7 +433,7 @@ Public Class frmCoursePart
                     IsExistUsaCoursePart = False
                 End If
 
-                If isExistingRecord1("USATrialMarkEntry INNER JOIN USACourseSubject On USACourseSubject.CourseSubjectId=USATrialMarkEntry.CourseSubjectId", "USACourseSubject.CoursePartId =" & CoursePartId, tranObj) = True Then
+                If IsExistUsaCoursePart = True AndAlso isExistingRecord1("USATrialMarkEntry INNER JOIN USACourseSubject On USACourseSubject.CourseSubjectId=USATrialMarkEntry.CourseSubjectId", "USACourseSubject.CoursePartId =" & CoursePartId, tranObj) = True Then
                     IsExistMark = True
                 Else
                     IsExistMark = False
@@ -704,11 +704,12 @@ Public Class frmCoursePart
     Private Sub customOKk()
 
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For count = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(count).Checked = True Then
-                ' SubItems(1) is the zero-width Id column set up in listLoad. strarray has 51
-                ' slots (0 to 50), and index counts the ids filled.
+                ' SubItems(1) is the zero-width Id column set up in listLoad. strarray is grown
+                ' above so that every list item has a slot, and index counts the ids filled.
                 strarray(index) = lstCustom.Items(count).SubItems(1).Text
                 index = index + 1
             End If
@@ -802,6 +803,7 @@ Public Class frmCoursePart
             Else
                 ' No course was checked, so the combo goes back to the all-courses choice.
                 ctrl.SelectedValue = -9999
+                CboCourse.Tag = Nothing
 
             End If
             If chkCustomSelectAll.Checked = True Then
@@ -850,6 +852,7 @@ Public Class frmCoursePart
             flagload = 0
             chkCustomSelectAll.Checked = False
             ctrl.SelectedValue = -9999
+            CboCourse.Tag = Nothing
             chkLod = 0
             flagload = 1
             'Check all Large Multi-select is unchecked and it will load the standard all
@@ -1118,7 +1121,7 @@ Public Class frmCoursePart
                     'Draw the bottom grid line for the cell
                     If e.RowIndex <> dgvCoursePart.Rows.Count - 1 Then
                         If dgvCoursePart.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing Then
-                            If e.RowIndex < dgvCoursePart.Rows.Count - 2 AndAlso Not dgvCoursePart.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString = e.Value.ToString Then
+                            If Not dgvCoursePart.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString = e.Value.ToString Then
                                 e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                             End If
                         Else
