@@ -205,8 +205,8 @@ Public Class frmCoursePromotionSettings
                 uEnableControls(True, cboCourse, rdbInternalAndTerminal, rdbInternalOrTerminal, rdbOverAll)
             End If
 
+            cboCourse.Enabled = False
         End If
-        cboCourse.Enabled = False
     End Sub
     Private Sub loadProDetails(ByVal id As Long)
         Dim dt As New DataTable
@@ -725,11 +725,12 @@ Public Class frmCoursePromotionSettings
     Private Sub customOKk()
         ' Cleared so that ids from an earlier, larger selection do not remain after index.
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked = True Then
-                ' SubItems(1) holds the course id (the zero-width Id column). strarray has 51
-                ' slots, so more than 51 checked courses raise an IndexOutOfRangeException.
+                ' SubItems(1) holds the course id (the zero-width Id column). strarray is grown
+                ' above so that every list item has a slot.
                 strarray(index) = lstCustom.Items(i).SubItems(1).Text
                 index = index + 1
             End If
