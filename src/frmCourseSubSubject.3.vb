@@ -145,6 +145,7 @@ Partial Public Class frmCourseSubSubject
         'CourseSubSubjectTrialId, Sl.No., SubjectId, Sub Subject, Max. Mark, Order, ExistTool
         uDgdfillHeader((dgvCourseSubSubject), "CourseSubSubjectTrialId", "Sl.No.", "SubjectId", "Sub Subject", "Max. Mark", "Order", "ExistTool")
         ' Columns 0, 2 and 6 get a width weight of 0; they carry ids and the existing-row flag.
+        ' Order (5) gets 0 too: fillGrid hides it after View, and save never reads it.
         uDgdSetColumnWidthAuto(dgvCourseSubSubject, 0, 0.5, 0, 3, 1, 0, 0)
         udgdColumnAlign(dgvCourseSubSubject, DataGridViewContentAlignment.MiddleLeft, 1, 3, 4, 5)
         udgdColumnNotSortable(dgvCourseSubSubject, 0, 1, 2, 3, 4, 5, 6)
@@ -277,8 +278,8 @@ Partial Public Class frmCourseSubSubject
                     existSubSubject = True
                     row.DefaultCellStyle.BackColor = gInactiveRowColor
                     row.Cells(5).ReadOnly = False
-                    row.Cells(4).ReadOnly = False
-                    row.Cells(3).ReadOnly = False
+                    row.Cells(4).ReadOnly = True
+                    row.Cells(3).ReadOnly = True
                 Else
                     row.DefaultCellStyle.BackColor = Color.White
                     row.Cells(5).ReadOnly = False
