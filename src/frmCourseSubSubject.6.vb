@@ -110,6 +110,7 @@ Partial Public Class frmCourseSubSubject
                 chkCustomSelectAll.Checked = False
             End If
         Catch ex As Exception
+            errorTrap(ex.Message, "Item")
         End Try
     End Sub
 
@@ -462,7 +463,7 @@ Partial Public Class frmCourseSubSubject
             End With
             ' Column 0 is the SubjectId. It stays in the data but is hidden from the list.
             dgvsub.Columns(0).Visible = False
-            If dgvCourseSubSubject.Rows.Count < 0 Then
+            If dtTool.Rows.Count = 0 Then
                 dgvsub.Visible = False
             Else
                 dgvsub.Visible = True
