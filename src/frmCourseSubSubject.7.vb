@@ -32,7 +32,7 @@ Partial Public Class frmCourseSubSubject
                     ' Column 0 of the pop-up holds the id copied into column 2 on selection, so it
                     ' is hidden from view.
                     dgvsub.Columns(0).Visible = False
-                    If dgvCourseSubSubject.Rows.Count < 0 Then
+                    If dgvsub.Rows.Count = 0 Then
                         dgvsub.Visible = False
                     Else
                         dgvsub.Visible = True
@@ -62,6 +62,7 @@ Partial Public Class frmCourseSubSubject
             If dgvCourseSubSubject.CurrentCell.ColumnIndex = 4 Then
                 ' The total is recalculated on every keystroke in the max mark column, not only
                 ' when the cell is left.
+                dgvCourseSubSubject.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 calc_Total()
             End If
         Catch ex As Exception
@@ -136,7 +137,7 @@ Partial Public Class frmCourseSubSubject
                 If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
                     ' A row with no value in column 0 is removed without the isValidDelete check.
                     ' Any other row is removed only when isValidDelete passes.
-                    If (IsDBNull(dgvCourseSubSubject.CurrentRow.Cells(0).Value)) Or (dgvCourseSubSubject.CurrentRow.Cells(0).Value = Nothing) Then
+                    If (IsDBNull(dgvCourseSubSubject.CurrentRow.Cells(0).Value)) OrElse (dgvCourseSubSubject.CurrentRow.Cells(0).Value = Nothing) Then
                         dgvCourseSubSubject.Rows.Remove(dgvCourseSubSubject.CurrentRow)
                         ' A blank row is appended after each removal, so the grid keeps the same
                         ' number of rows and always ends with an empty one.
@@ -193,7 +194,7 @@ Partial Public Class frmCourseSubSubject
                             dgvsub.Top = rect.Top + rect.Height + .Top
                         End With
                         dgvsub.Columns(0).Visible = False
-                        If dgvCourseSubSubject.Rows.Count < 0 Then
+                        If dgvsub.Rows.Count = 0 Then
                             dgvsub.Visible = False
                         Else
                             dgvsub.Visible = True
@@ -250,7 +251,7 @@ Partial Public Class frmCourseSubSubject
                 Dim row_ind As Integer = dgvCourseSubSubject.Rows.IndexOf(row_Current)
                 If row_ind = dgvCourseSubSubject.Rows.Count - 1 Then
                 Else
-                    If dgvCourseSubSubject.Rows(row_ind).Cells(2).Value <> Nothing And dgvCourseSubSubject.Rows(row_ind).Cells(4).Value And dgvCourseSubSubject.Rows(row_ind + 1).Cells(6).Value <> "True" Then
+                    If dgvCourseSubSubject.Rows(row_ind).Cells(2).Value <> Nothing And dgvCourseSubSubject.Rows(row_ind).Cells(4).Value <> Nothing And dgvCourseSubSubject.Rows(row_ind + 1).Cells(6).Value <> "True" Then
                         dgvCourseSubSubject.Rows(row_ind + 1).ReadOnly = False
                         dgvCourseSubSubject.Rows(row_ind + 1).DefaultCellStyle.BackColor = Color.White
                     ElseIf dgvCourseSubSubject.Visible = False Then
@@ -277,8 +278,10 @@ Partial Public Class frmCourseSubSubject
                 ' After the max mark column the cursor wraps to the name cell of the next row.
                 ' Otherwise it steps one column right only when that cell is visible.
                 If toolGridColIndex = 4 Then
-                    dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex + 1).Cells(3)
-                    dgvCourseSubSubject.CurrentCell.Selected = True
+                    If toolGridRowIndex < dgvCourseSubSubject.Rows.Count - 1 Then
+                        dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex + 1).Cells(3)
+                        dgvCourseSubSubject.CurrentCell.Selected = True
+                    End If
                 Else
                     If dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(toolGridColIndex + 1).Visible = True Then
                         dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(toolGridColIndex + 1)
