@@ -20,10 +20,10 @@ Partial Public Class frmCourseSubSubject
                 ' save daata
                 save(trans)
                 trans.Commit() 'commit tarnsction
+                trig = False
                 If saveRefreshFlag = False Then
                     saverefresh()
                 End If
-                trig = False
                 Me.Cursor = Cursors.Default
             End If
             'Handled MarkEntry in isValidSave() function
