@@ -24,8 +24,8 @@ Partial Public Class frmCourseSubSubjectTool
                 inTran = True
                 save(tran)
                 tran.Commit()
-                saverefresh()
                 inTran = False
+                saverefresh()
                 Me.Cursor = Cursors.Default
             End If
             ' This runs whether or not validation passed, so the flag never carries over into the
