@@ -46,7 +46,7 @@ Partial Public Class frmCourseSubSubjectTool
                 If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
                     ' A row with no value in column 0 is removed without the isValidDelete check.
                     ' Other rows must pass it.
-                    If IsDBNull(dgvCourseSubjectTool.CurrentRow.Cells(0).Value) Or dgvCourseSubjectTool.CurrentRow.Cells(0).Value = Nothing Then
+                    If IsDBNull(dgvCourseSubjectTool.CurrentRow.Cells(0).Value) OrElse dgvCourseSubjectTool.CurrentRow.Cells(0).Value = Nothing Then
                         dgvCourseSubjectTool.Rows.Remove(dgvCourseSubjectTool.CurrentRow)
                         ' A blank row is added after every removal, so the grid keeps the same row
                         ' count.
@@ -114,7 +114,7 @@ Partial Public Class frmCourseSubSubjectTool
                             dgvTool.Top = rect.Top + rect.Height + .Top
                         End With
                         dgvTool.Columns(0).Visible = False
-                        If dgvCourseSubjectTool.Rows.Count < 0 Then
+                        If dgvTool.Rows.Count = 0 Then
                             dgvTool.Visible = False
                         Else
                             dgvTool.Visible = True
@@ -185,7 +185,7 @@ Partial Public Class frmCourseSubSubjectTool
                 If row <> dgvCourseSubjectTool.Rows.Count - 1 Then
                     ' On leaving a row the same rule unlocks the next row. The next row is locked
                     ' only while the grid is hidden; otherwise it keeps its state.
-                    If (dgvCourseSubjectTool.Rows(row).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(row).Cells(5).Value <> Nothing And dgvCourseSubjectTool.Rows(row).Cells(4).Value) And dgvCourseSubjectTool.Rows(row + 1).Cells(6).Value <> "True" Then
+                    If (dgvCourseSubjectTool.Rows(row).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(row).Cells(5).Value <> Nothing And dgvCourseSubjectTool.Rows(row).Cells(4).Value <> Nothing) And dgvCourseSubjectTool.Rows(row + 1).Cells(6).Value <> "True" Then
                         dgvCourseSubjectTool.Rows(row + 1).ReadOnly = False
                         dgvCourseSubjectTool.Rows(row + 1).DefaultCellStyle.BackColor = Color.White
                     ElseIf dgvCourseSubjectTool.Visible = False Then
@@ -218,8 +218,10 @@ Partial Public Class frmCourseSubSubjectTool
                     ' After an edit ends, the grid's own move goes down a row, so this sends focus
                     ' right instead. Leaving column 5, the last entry column, wraps to the tool
                     ' column (3) of the next row.
-                    dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex + 1).Cells(3)
-                    dgvCourseSubjectTool.CurrentCell.Selected = True
+                    If toolGridRowIndex < dgvCourseSubjectTool.Rows.Count - 1 Then
+                        dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex + 1).Cells(3)
+                        dgvCourseSubjectTool.CurrentCell.Selected = True
+                    End If
                 Else
                     ' A hidden next column is skipped by jumping two columns. This covers only one
                     ' hidden column in a row.
@@ -436,7 +438,7 @@ Partial Public Class frmCourseSubSubjectTool
             End With
 
             dgvTool.Columns(0).Visible = False
-            If dgvCourseSubjectTool.Rows.Count < 0 Then
+            If dgvTool.Rows.Count = 0 Then
                 dgvTool.Visible = False
             Else
                 dgvTool.Visible = True
@@ -483,7 +485,7 @@ Partial Public Class frmCourseSubSubjectTool
 
                     End With
                     dgvTool.Columns(0).Visible = False
-                    If dgvCourseSubjectTool.Rows.Count < 0 Then
+                    If dgvTool.Rows.Count = 0 Then
                         dgvTool.Visible = False
                     Else
                         dgvTool.Visible = True
@@ -546,6 +548,7 @@ Partial Public Class frmCourseSubSubjectTool
         Try
             ' Recalculating on every change keeps the total in step while typing.
             If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+                dgvCourseSubjectTool.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 calc_Total()
             End If
 
