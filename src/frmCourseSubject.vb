@@ -585,7 +585,7 @@ Public Class frmCourseSubject
                 For i = 0 To dtCourseSubAss.Rows.Count - 1
                     Call deleteRecords("USACourseSubjectTrial", "CourseSubjectTrialId=" & dtCourseSubAss.Rows(i)("CourseSubjectTrialId"), conSchool, tranObj)
                 Next
-                Call deleteRecords("USACourseSubjectAssessment", "CourseSubjectAssessmentId=" & dtCourseSubAss.Rows(0)("CourseSubjectAssessmentId"), conSchool, tranObj)
+                Call deleteRecords("USACourseSubjectAssessment", "CourseSubjectId=" & courseSubjectId, conSchool, tranObj)
             End If
         End If
         Call deleteRecords("USACourseSubject", "CourseSubjectId=" & courseSubjectId, conSchool, tranObj)
@@ -868,7 +868,7 @@ Public Class frmCourseSubject
                             ' next row is a blank filler row, and on the last row. Rows inside a
                             ' run get no line, so the run reads as one block.
                             If dgvCourseSubject.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing Then
-                                If e.RowIndex < (dgvCourseSubject.Rows.Count - 2) AndAlso (dgvCourseSubject.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString()) Then
+                                If dgvCourseSubject.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
                                     e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                                 End If
                             Else
@@ -1022,10 +1022,10 @@ Public Class frmCourseSubject
 #End Region
 #Region "Custom Method"
     Private Sub customOKk()
-        ' strarray has 51 slots, indexes 0 to 50. Checking more than 51 courses raises an
-        ' IndexOutOfRangeException, which btnCustomOK_Click catches and reports. index ends as the
-        ' count of checked items.
+        ' strarray is grown so that every list item has a slot. index ends as the count of
+        ' checked items.
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked Then
