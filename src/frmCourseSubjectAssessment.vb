@@ -375,7 +375,8 @@ Public Class frmCourseSubjectAssessment
   ''' <summary>
   ''' Builds the comma-separated CourseID list in cboCourse.Tag that the IN (...) clauses use. All
   ''' (-9999) takes every item from index 2 on, because the first two items are not course rows.
-  ''' Custom (-9998) takes customCourseId. Any other value is the single selected id. Example: All
+  ''' Custom (-9998) takes the Id of the stored course selection in dsCustom. Any other value is
+  ''' the single selected id. Example: All
   ''' over courses 4, 7 and 9 gives "4,7,9".
   ''' </summary>
   Private Sub getCourseId()
@@ -391,15 +392,16 @@ Public Class frmCourseSubjectAssessment
         End If
       Next
     ElseIf cboCourse.SelectedValue = -9998L Then
-      cboCourse.Tag = customCourseId
+      For Each drCustom As DataRow In dsCustom.Tables(0).Rows
+        If drCustom("Name") = customArray.Course Then cboCourse.Tag = drCustom("Id")
+      Next
     Else
       cboCourse.Tag = cboCourse.SelectedValue
     End If
   End Sub
 
   ''' <summary>
-  ''' Same rule for subjects. Custom also reads customCourseId, which holds the ids from the latest
-  ''' customAdd call, whether that call was for courses or subjects.
+  ''' Same rule for subjects. Custom reads the Id of the stored subject selection in dsCustom.
   ''' </summary>
   Private Sub getSubjectId()
     cboSubject.Tag = ""
@@ -414,7 +416,9 @@ Public Class frmCourseSubjectAssessment
         End If
       Next
     ElseIf cboSubject.SelectedValue = -9998L Then
-      cboSubject.Tag = customCourseId
+      For Each drCustom As DataRow In dsCustom.Tables(0).Rows
+        If drCustom("Name") = customArray.Subject Then cboSubject.Tag = drCustom("Id")
+      Next
     Else
       cboSubject.Tag = cboSubject.SelectedValue
     End If
@@ -620,7 +624,7 @@ Public Class frmCourseSubjectAssessment
       Else
         txtWeightage.Text = dgvCourseSubjectAssmnt.CurrentRow.Cells(12).Value
       End If
-      If dgvCourseSubjectAssmnt.CurrentRow.Cells(12).Value = Nothing Then
+      If dgvCourseSubjectAssmnt.CurrentRow.Cells(10).Value = Nothing Then
         txtOrder.Text = ""
       Else
         txtOrder.Text = dgvCourseSubjectAssmnt.CurrentRow.Cells(10).Value
@@ -689,7 +693,7 @@ FROM Sections INNER JOIN (USAPartMaster INNER JOIN (USAAssessmentMaster INNER JO
       Else
         txtWeightage.Text = dt.Rows(0).Item("Weightage")
       End If
-      If dt.Rows(0).Item("Weightage") = 0 Then
+      If dt.Rows(0).Item("AssessmentOrder") = 0 Then
         txtOrder.Text = ""
       Else
         txtOrder.Text = dt.Rows(0).Item("AssessmentOrder")
@@ -897,10 +901,11 @@ FROM Sections INNER JOIN (USAPartMaster INNER JOIN (USAAssessmentMaster INNER JO
   End Sub
 
   ''' <summary>
-  ''' strarray has 51 slots (0 to 50), so a 52nd ticked item throws IndexOutOfRangeException. index
+  ''' strarray is sized to hold every listed item. index
   ''' ends as the number of ticked items; 0 means none were ticked.
   ''' </summary>
   Private Sub customOKSave()
+    ReDim strarray(lstCustom.Items.Count)
     Array.Clear(strarray, 0, strarray.Length)
     index = 0
     For i = 0 To lstCustom.Items.Count - 1
@@ -1159,6 +1164,7 @@ WHERE  (((USACoursePart.CourseId) IN(" & cboCourse.Tag & ")));", conSchool)
       cboSection.Focus()
       Cursor = Cursors.Default
     Catch ex As Exception
+      Cursor = Cursors.Default
       errorTrap(ex.Message, "Item")
     End Try
   End Sub
@@ -1208,7 +1214,7 @@ WHERE  (((USACoursePart.CourseId) IN(" & cboCourse.Tag & ")));", conSchool)
             e.Graphics.FillRectangle(brush, e.CellBounds)
             If e.RowIndex <> Me.dgvCourseSubjectAssmnt.Rows.Count - 1 Then
               If Me.dgvCourseSubjectAssmnt.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing Then
-                If e.RowIndex < Me.dgvCourseSubjectAssmnt.Rows.Count - 2 AndAlso Me.dgvCourseSubjectAssmnt.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
+                If Me.dgvCourseSubjectAssmnt.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
                   e.Graphics.DrawLine(pn, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                 End If
 
@@ -1349,7 +1355,7 @@ WHERE  (((USACoursePart.CourseId) IN(" & cboCourse.Tag & ")));", conSchool)
     End Try
   End Sub
 
-  Private Sub chkbxPromotion_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+  Private Sub chkbxPromotion_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles chkbxPromotion.KeyDown
     Try
       If e.KeyValue = 13 Then
         btnSave.Focus()
@@ -1395,7 +1401,7 @@ WHERE  (((USACoursePart.CourseId) IN(" & cboCourse.Tag & ")));", conSchool)
         ElseIf cmbString = customArray.Subject Then
           contentDelete(customArray.Subject)
           customAdd(customArray.Subject, strarray)
-          ' Must follow customAdd so that getSubjectId reads the new customCourseId.
+          ' Must follow customAdd so that getSubjectId reads the newly stored selection.
           getSubjectId()
         End If
       Else
