@@ -126,11 +126,12 @@ Partial Public Class frmCourseSubjectCriteria
             If r.Cells(3).Value IsNot Nothing Then
                 If r.Cells(7).Value = "True" Then
                     existCriteria = True
-                    ' Existing criteria get the inactive colour but stay editable.
+                    ' Criteria with marks get the inactive colour; only their order stays
+                    ' editable, as in CellEnter.
                     r.DefaultCellStyle.BackColor = gInactiveRowColor
                     r.Cells(6).ReadOnly = False ' make it editable
-                    r.Cells(5).ReadOnly = False
-                    r.Cells(4).ReadOnly = False
+                    r.Cells(5).ReadOnly = True
+                    r.Cells(4).ReadOnly = True
                 Else
                     r.DefaultCellStyle.BackColor = Color.White
                     r.Cells(6).ReadOnly = False
@@ -189,9 +190,9 @@ Partial Public Class frmCourseSubjectCriteria
         dgvList.Height = totalHeight
     End Sub
     Private Sub addLastRow()
-        ' Appends only when the current row is the last, so there is always a following row to
-        ' move into.
-        If dgvCourseSubjectCriteria.CurrentRow.Index = dgvCourseSubjectCriteria.Rows.Count - 1 Then
+        ' Appends when the grid is empty or the current row is the last, so there is always a
+        ' following row to move into.
+        If dgvCourseSubjectCriteria.Rows.Count = 0 OrElse dgvCourseSubjectCriteria.CurrentRow.Index = dgvCourseSubjectCriteria.Rows.Count - 1 Then
             dgvCourseSubjectCriteria.Rows.Add()
         End If
     End Sub
