@@ -145,12 +145,12 @@ WHERE  (((USACoursePart.CourseId)=?) AND ((USACoursePart.CoursePartId)=?) AND ((
     End Function
 
     Private Function isValidSave() As Boolean
-        Dim maxMarkSubjectTools, maxMarkCriteria As Integer
+        Dim maxMarkSubjectTools, maxMarkCriteria As Double
 
         calc_Total()
         If maxScoreVisible = True Then
-            ' Val returns a Double that is rounded to Integer on assignment, e.g. "12.5" becomes
-            ' 12 and "13.5" becomes 14.
+            ' Val returns a Double that is kept as is, so fractional marks such as "12.5" are
+            ' compared without rounding.
             maxMarkSubjectTools = Val(txtMaxMark.Text)
             maxMarkCriteria = Val(txtCriteriaMaxmark.Text)
         Else
