@@ -216,7 +216,7 @@ Partial Public Class frmCourseSubjectCriteria
                     ' A row with no id in cell 0 has no stored record and is only removed from the
                     ' grid. A row with an id is deleted from USACourseSubjectToolCriteria by that
                     ' id after isValidDelete and the user's confirmation.
-                    If IsDBNull(dgvCourseSubjectCriteria.CurrentRow.Cells(0).Value) Or dgvCourseSubjectCriteria.CurrentRow.Cells(0).Value = Nothing Then
+                    If IsDBNull(dgvCourseSubjectCriteria.CurrentRow.Cells(0).Value) OrElse dgvCourseSubjectCriteria.CurrentRow.Cells(0).Value = Nothing Then
                         dgvCourseSubjectCriteria.Rows.Remove(dgvCourseSubjectCriteria.CurrentRow)
                         ' A blank row is added after each removal so the grid keeps the same
                         ' number of rows.
@@ -282,7 +282,7 @@ Partial Public Class frmCourseSubjectCriteria
                         End With
                         dgvList.Columns(0).Visible = False
 
-                        If dgvCourseSubjectCriteria.Rows.Count < 0 Then
+                        If dgvList.Rows.Count = 0 Then
                             dgvList.Visible = False
                         Else
                             dgvList.Visible = True
@@ -434,8 +434,10 @@ Partial Public Class frmCourseSubjectCriteria
                 ' After the order column, the move goes to the criteria column of the next row.
                 ' Otherwise it goes one column right, or two when the next column is hidden.
                 If dgvItemColIndex = 6 Then
-                    dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex + 1).Cells(4)
-                    dgvCourseSubjectCriteria.CurrentCell.Selected = True
+                    If dgvItemRowIndex < dgvCourseSubjectCriteria.Rows.Count - 1 Then
+                        dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex + 1).Cells(4)
+                        dgvCourseSubjectCriteria.CurrentCell.Selected = True
+                    End If
                 ElseIf dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(dgvItemColIndex + 1).Visible = True Then
                     dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(dgvItemColIndex + 1)
                     dgvCourseSubjectCriteria.CurrentCell.Selected = True
