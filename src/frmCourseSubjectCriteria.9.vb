@@ -48,7 +48,7 @@ Partial Public Class frmCourseSubjectCriteria
                 Dim indexRow As Integer = dgvCourseSubjectCriteria.Rows.IndexOf(currentRow)
                 ' The last row has no row below it, so its neighbour is never touched.
                 If indexRow <> dgvCourseSubjectCriteria.Rows.Count - 1 Then
-                    If dgvCourseSubjectCriteria.Rows(indexRow).Cells(2).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow).Cells(6).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow).Cells(5).Value And
+                    If dgvCourseSubjectCriteria.Rows(indexRow).Cells(2).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow).Cells(6).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow).Cells(5).Value <> Nothing And
                      dgvCourseSubjectCriteria.Rows(indexRow + 1).Cells(7).Value <> "True" Then
 
                         dgvCourseSubjectCriteria.Rows(indexRow + 1).ReadOnly = False
@@ -121,7 +121,7 @@ Partial Public Class frmCourseSubjectCriteria
             ' name in column 1 into cell 4.
             dgvList.Columns(0).Visible = False
 
-            If dt.Rows.Count < 0 Then
+            If dt.Rows.Count = 0 Then
                 dgvList.Visible = False
             Else
                 dgvList.Visible = True
@@ -161,7 +161,7 @@ Partial Public Class frmCourseSubjectCriteria
 
                     dgvList.Columns(0).Visible = False
 
-                    If dgvCourseSubjectCriteria.Rows.Count < 0 Then
+                    If dgvList.Rows.Count = 0 Then
                         dgvList.Visible = False
                     Else
                         dgvList.Visible = True
@@ -198,6 +198,7 @@ Partial Public Class frmCourseSubjectCriteria
         Try
             If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 5 Then
                 ' The total follows each keystroke in the max score cell, not only the leave.
+                dgvCourseSubjectCriteria.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 calc_Total()
             End If
         Catch ex As Exception
