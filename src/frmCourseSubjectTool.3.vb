@@ -316,8 +316,8 @@ Partial Public Class frmCourseSubjectTool
                     existTool = True
                     row.DefaultCellStyle.BackColor = gInactiveRowColor
                     row.Cells(5).ReadOnly = False
-                    row.Cells(4).ReadOnly = False
-                    row.Cells(3).ReadOnly = False
+                    row.Cells(4).ReadOnly = True
+                    row.Cells(3).ReadOnly = True
                 Else
                     row.DefaultCellStyle.BackColor = Color.White
                     row.Cells(5).ReadOnly = False
