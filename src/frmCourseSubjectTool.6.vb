@@ -362,6 +362,7 @@ Partial Public Class frmCourseSubjectTool
         Try
             ' The total is recomputed both while typing and when the cell is left.
             If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+                dgvCourseSubjectTool.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 calc_Total()
             End If
         Catch ex As Exception
