@@ -18,7 +18,7 @@ Partial Public Class frmCourseSubjectTool
                     ' when the cursor is on the last row.
                     If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 5 Then
                         If dgvCourseSubjectTool.CurrentRow.Index = dgvCourseSubjectTool.Rows.Count - 1 Then
-                            dgvCourseSubjectTool.Rows.Add()
+                            dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.Rows.Add()).Cells(3).Selected = True
                         Else
                             dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).Cells(3).Selected = True
                         End If
@@ -41,7 +41,7 @@ Partial Public Class frmCourseSubjectTool
                 If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
                     ' A row with no id in cell 0 has not been saved, so it is removed from the
                     ' grid only, with no database call and no confirmation.
-                    If IsDBNull(dgvCourseSubjectTool.CurrentRow.Cells(0).Value) Or dgvCourseSubjectTool.CurrentRow.Cells(0).Value = Nothing Then
+                    If IsDBNull(dgvCourseSubjectTool.CurrentRow.Cells(0).Value) OrElse dgvCourseSubjectTool.CurrentRow.Cells(0).Value = Nothing Then
                         dgvCourseSubjectTool.Rows.Remove(dgvCourseSubjectTool.CurrentRow)
                         dgvCourseSubjectTool.Rows.Add()
                         updateGridStatus(dgvCourseSubjectTool)
@@ -108,7 +108,7 @@ Partial Public Class frmCourseSubjectTool
                             dgvTool.Top = rect.Top + rect.Height + .Top
                         End With
                         dgvTool.Columns(0).Visible = False
-                        If dgvCourseSubjectTool.Rows.Count < 0 Then
+                        If dgvTool.Rows.Count = 0 Then
                             dgvTool.Visible = False
                         Else
                             dgvTool.Visible = True
@@ -171,7 +171,7 @@ Partial Public Class frmCourseSubjectTool
                 Dim currentRow As DataGridViewRow = sender.CurrentRow
                 Dim index As Integer = dgvCourseSubjectTool.Rows.IndexOf(currentRow)
                 If index <> dgvCourseSubjectTool.Rows.Count - 1 Then
-                    If dgvCourseSubjectTool.Rows(index).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(index).Cells(5).Value <> Nothing And dgvCourseSubjectTool.Rows(index).Cells(4).Value And dgvCourseSubjectTool.Rows(index + 1).Cells(6).Value <> "True" Then
+                    If dgvCourseSubjectTool.Rows(index).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(index).Cells(5).Value <> Nothing And dgvCourseSubjectTool.Rows(index).Cells(4).Value <> Nothing And dgvCourseSubjectTool.Rows(index + 1).Cells(6).Value <> "True" Then
                         With dgvCourseSubjectTool.Rows(index + 1)
                             .ReadOnly = False
                             .DefaultCellStyle.BackColor = Color.White
@@ -205,8 +205,10 @@ Partial Public Class frmCourseSubjectTool
                 ' SelectionChanged again.
                 blnSelectionChange = False
                 If toolGridColIndex = 5 Then
-                    dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex + 1).Cells(3)
-                    dgvCourseSubjectTool.CurrentCell.Selected = True
+                    If toolGridRowIndex < dgvCourseSubjectTool.Rows.Count - 1 Then
+                        dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex + 1).Cells(3)
+                        dgvCourseSubjectTool.CurrentCell.Selected = True
+                    End If
                 Else
                     If dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(toolGridColIndex + 1).Visible Then
                         dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(toolGridColIndex + 1)
@@ -262,7 +264,7 @@ Partial Public Class frmCourseSubjectTool
                 dgvTool.Top = rect.Top + rect.Height + .Top
             End With
             dgvTool.Columns(0).Visible = False
-            If dgvCourseSubjectTool.Rows.Count < 0 Then
+            If dgvTool.Rows.Count = 0 Then
                 dgvTool.Visible = False
             Else
                 dgvTool.Visible = True
@@ -277,7 +279,7 @@ Partial Public Class frmCourseSubjectTool
     Private Sub txtBoxTool_KeyDown(sender As Object, e As KeyEventArgs)
         ' Key values: 40 is Down and 123 is F12, matching the grid's own shortcuts.
         If e.KeyValue = 40 Then
-            If dgvTool.Visible Then
+            If dgvTool.Visible AndAlso dgvTool.Rows.Count > 0 Then
                 dgvTool.Rows(0).Cells(1).Selected = True
             End If
         ElseIf e.KeyValue = 123 Then
@@ -297,7 +299,7 @@ Partial Public Class frmCourseSubjectTool
                         dgvTool.Top = rect.Top + rect.Height + .Top
                     End With
                     dgvTool.Columns(0).Visible = False
-                    If dgvCourseSubjectTool.Rows.Count < 0 Then
+                    If dgvTool.Rows.Count = 0 Then
                         dgvTool.Visible = False
                     Else
                         dgvTool.Visible = True
