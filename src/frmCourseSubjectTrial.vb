@@ -40,6 +40,7 @@ Public Class frmCourseSubjectTrial
     Private courseSubjectAssessmentId As String
     Private SelectedCourseSubjectAssId As Integer
     Private strEssOnlineSchoolId As String = ""
+    Private saveAborted As Boolean = False
 
 #Region "Form Functions"
 
@@ -342,12 +343,10 @@ Public Class frmCourseSubjectTrial
             uMsgE(" Select Assessment")
             cboTrial.Focus()
             Return False
-        ElseIf cboPart.SelectedValue = gcnstPart2Id Or cboPart.SelectedValue = gcnstPart3Id Then
-            If String.IsNullOrWhiteSpace(txtOrder.Text) Then
-                uMsgE(" Enter Order")
-                txtOrder.Focus()
-                Return False
-            End If
+        ElseIf (cboPart.SelectedValue = gcnstPart2Id Or cboPart.SelectedValue = gcnstPart3Id) AndAlso String.IsNullOrWhiteSpace(txtOrder.Text) Then
+            uMsgE(" Enter Order")
+            txtOrder.Focus()
+            Return False
         ElseIf String.IsNullOrWhiteSpace(txtMaxMark.Text) Then
             uMsgE(" Enter Max.Mark")
             txtMaxMark.Focus()
@@ -360,11 +359,9 @@ Public Class frmCourseSubjectTrial
         ElseIf isValidTrial() Then
             uMsgE("Assessment already added")
             Return False
-        ElseIf cboPart.SelectedValue = gcnstPart2Id Or cboPart.SelectedValue = gcnstPart3Id Then
-            If isExisitAssessment() Then
-                uMsgE("Assessment already added for this Subject")
-                Return False
-            End If
+        ElseIf (cboPart.SelectedValue = gcnstPart2Id Or cboPart.SelectedValue = gcnstPart3Id) AndAlso isExisitAssessment() Then
+            uMsgE("Assessment already added for this Subject")
+            Return False
         End If
         Return True
     End Function
@@ -401,6 +398,7 @@ Public Class frmCourseSubjectTrial
         Dim foundRows As DataRow()
 
         Dim hsTable As New Hashtable
+        saveAborted = False
 
         ' dtCSA holds one row per matching course subject assessment. With "all" or a custom group
         ' in the Course or Subject combo, Tag lists several ids, so one save can cover many
@@ -429,9 +427,10 @@ Public Class frmCourseSubjectTrial
                     ' The upload check is per course subject. An empty strEssOnlineSchoolId skips
                     ' it entirely.
                     If existEssConnect(CLng(dtCSA.Rows(i).Item("CourseSubjectId")), tranObj) = True Then
-                        ' Exit Sub returns normally, so btnSave_Click still commits whatever
-                        ' earlier passes of this loop wrote before the message.
+                        ' saveAborted makes btnSave_Click roll back whatever earlier passes of
+                        ' this loop wrote before the message.
                         uMsgE("Can't Save, mark entry already uploaded")
+                        saveAborted = True
                         Exit Sub
                     End If
                 End If
@@ -965,9 +964,9 @@ Public Class frmCourseSubjectTrial
     End Sub
 
     Private Sub customOKk()
-        ' strarray holds 51 ids (indexes 0 to 50). A 52nd checked item raises an exception, which
-        ' btnCustomOK_Click traps.
+        ' strarray is grown so that every list item has a slot.
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked = True Then
@@ -1503,7 +1502,7 @@ Public Class frmCourseSubjectTrial
 
     Private Sub txtMaxMark_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtMaxMark.KeyPress
         Try
-            decimalTextBox(txtOrder, True, e, 2, False)
+            decimalTextBox(txtMaxMark, True, e, 2, False)
         Catch ex As Exception
             errorTrap(ex.Message, "Item")
         End Try
@@ -1524,7 +1523,11 @@ Public Class frmCourseSubjectTrial
 
                 ' Enable relevant fields 
                 uEnableControls(True, txtMaxMark, btnSave, btnDelete)
-                sqlTrans.Commit()
+                If saveAborted Then
+                    sqlTrans.Rollback()
+                Else
+                    sqlTrans.Commit()
+                End If
                 transFlg = False
                 saveRefresh()
                 ' An open frmSetAssessmentOrder has its term and trial lists reloaded, because
@@ -1652,7 +1655,7 @@ Public Class frmCourseSubjectTrial
                             ' different value. This keeps a run of equal values looking like one
                             ' block.
                             If gvCourseSubTrial.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing Then
-                                If e.RowIndex < gvCourseSubTrial.Rows.Count - 2 AndAlso gvCourseSubTrial.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
+                                If gvCourseSubTrial.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
                                     e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                                 End If
                             Else
