@@ -415,6 +415,7 @@ Partial Public Class frmCriteriaMarkEntry
             End If
         Next
         strAdmissionNo = strAdmissionNo.TrimEnd(",")
+        If strAdmissionNo = String.Empty Then strAdmissionNo = "NULL"
 
         QueryString = "SELECT 1 FROM USAToolMarkEntryDet WHERE USAToolMarkEntryDet.TrialEntryDetId IN " &
                         "(SELECT USATrialMarkEntryDet.TrialEntryDetId From USATrialMarkEntryDet" & vbCrLf &
