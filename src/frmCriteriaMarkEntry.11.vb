@@ -47,7 +47,7 @@ Partial Public Class frmCriteriaMarkEntry
                 FirstCol = CInt(gdr(0)("ColIndex"))
                 If cboPart.Tag = gcnstPart1Id Then
                     For k = FirstCol To HasCriteriaCol - 1
-                        str = .CurrentRow.Cells(k).Value
+                        str = .Rows(Rowno).Cells(k).Value
                         If Not (IsDBNull(str) Or str Is Nothing Or str = "") Then
                             If k <> Colno Then
                                 subTotal = subTotal + Val(.Rows(Rowno).Cells(k).Value)
@@ -206,7 +206,7 @@ Partial Public Class frmCriteriaMarkEntry
                 End If
 
                 ' If no grade matches, the grade cells keep whatever they held before.
-                If gdr.Count > 0 Then
+                If gdr IsNot Nothing AndAlso gdr.Count > 0 Then
                     .Rows(Rowno).Cells(colIndex + 3).Value = gdr(0)("GradeId")
                     .Rows(Rowno).Cells(colIndex + 4).Value = gdr(0)("GradeName")
                 End If
