@@ -96,11 +96,11 @@ Partial Public Class frmCriteriaMarkEntry
             Exit Sub
         End If
         ' Numeric input is stored rounded to two decimals; other text is kept as typed.
-        dgvCriteriaMarkEntry.Rows(Rowno).Cells(ColNo).Value = IIf(IsNumeric(Mark), getTwoDecimals(CDec(Mark)), Mark)
+        dgvCriteriaMarkEntry.Rows(Rowno).Cells(ColNo).Value = If(IsNumeric(Mark), CObj(getTwoDecimals(CDec(Mark))), Mark)
         valueChanged = True
         ' When findGrandMarks rejects the mark, the cell is emptied so no invalid value stays in
         ' the grid.
-        If Not findGrandMarks(CDec(Mark), Rowno, ColNo) Then
+        If IsNumeric(Mark) AndAlso Not findGrandMarks(CDec(Mark), Rowno, ColNo) Then
             Mark = Nothing
             dgvCriteriaMarkEntry.Rows(Rowno).Cells(ColNo).Value = Nothing
             Exit Sub
@@ -380,7 +380,7 @@ Partial Public Class frmCriteriaMarkEntry
             mRange.Value() = val
         End If
         If wrap = True Then
-            mRange.Style.WrapText = True
+            mRange.WrapText = True
         End If
         mRange = Nothing
     End Sub
