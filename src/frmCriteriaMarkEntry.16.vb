@@ -35,11 +35,14 @@ Partial Public Class frmCriteriaMarkEntry
         colCount += 2
 
         Dim noValue As Object = System.Reflection.Missing.Value
+        Dim xlWorkSheet1 As Excel.Worksheet = Nothing
+        Dim xlWorkSheet2 As Excel.Worksheet = Nothing
         appXL = CreateObject("Excel.Application")
+        Try
         wbXl = appXL.Workbooks.Add
         Dim oSheets As Excel.Sheets = wbXl.Worksheets
-        Dim xlWorkSheet1 As Excel.Worksheet = oSheets.Add(oSheets(1))
-        Dim xlWorkSheet2 As Excel.Worksheet = oSheets.Add(oSheets(1))
+        xlWorkSheet1 = oSheets.Add(oSheets(1))
+        xlWorkSheet2 = oSheets.Add(oSheets(1))
         xlWorkSheet1.Cells.Font.Name = "Cambria"
 
         Dim strLogoFile As String = My.Application.Info.DirectoryPath
@@ -253,8 +256,10 @@ Partial Public Class frmCriteriaMarkEntry
                        2, "0, 0, 0")
 
         xlSave(appXL, wbXl, xlWorkSheet1, False, "Print Preview", False)
+        Finally
         ' This runs after xlSave, because xlSave still uses appXL, wbXl and the sheet.
         clearExcelObjects(appXL, wbXl, xlWorkSheet1, xlWorkSheet2, noValue, Nothing)
+        End Try
     End Sub
 
 End Class
