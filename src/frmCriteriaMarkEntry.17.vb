@@ -226,7 +226,7 @@ ErrHandler:
                 For i As Integer = 7 To .UsedRange.Rows.Count Step 1
                     colIndex = 0
                     For j As Integer = 3 To .UsedRange.Columns.Count Step 1
-                        If .Cells(i, j).value IsNot Nothing Then
+                        If .Cells(i, j).value IsNot Nothing AndAlso colIndex < editColIndexList.Count Then
                             ' Column j pairs with editColIndexList(j - 3), and the limit comes
                             ' from grid row 2. Example: column E is checked against the grid cell
                             ' at editColIndexList(2). Val reads a leading number, so text such as
