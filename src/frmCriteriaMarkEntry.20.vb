@@ -51,8 +51,10 @@ Partial Public Class frmCriteriaMarkEntry
                                         Using cellBorderPen As New Pen(SystemColors.ActiveBorder)
                                             e.Graphics.DrawLine(cellBorderPen, r3.X, r3.Bottom, r3.Right, r3.Bottom)
                                         End Using
-                                        e.Graphics.FillRectangle(New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), r3)
-                                        e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor), r3, strFormat)
+                                        Using backBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), foreBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor)
+                                            e.Graphics.FillRectangle(backBrush, r3)
+                                            e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, foreBrush, r3, strFormat)
+                                        End Using
                                     Next
                                     rowSpan = 1
                                 Else
@@ -73,11 +75,13 @@ Partial Public Class frmCriteriaMarkEntry
                                 ' criteria band. With a 60 pixel header: 60 / 3 + 60 / 2 - 4 = 46,
                                 ' otherwise 60 / 3 - 4 = 16.
                                 r2.Height = IIf(rowSpan = 2, (r2.Height / 3 + r2.Height / 2), r2.Height / 3) - 4
-                                e.Graphics.FillRectangle(New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), r2)
-                                Using cellBorderPen As New Pen(SystemColors.ActiveBorder)
-                                    e.Graphics.DrawLine(cellBorderPen, r2.Left, r2.Bottom, r2.Right, r2.Bottom)
+                                Using backBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), foreBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor)
+                                    e.Graphics.FillRectangle(backBrush, r2)
+                                    Using cellBorderPen As New Pen(SystemColors.ActiveBorder)
+                                        e.Graphics.DrawLine(cellBorderPen, r2.Left, r2.Bottom, r2.Right, r2.Bottom)
+                                    End Using
+                                    e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, foreBrush, r2, strFormat)
                                 End Using
-                                e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor), r2, strFormat)
                                 startColIndex += colSpan
                             Next
                         End If
@@ -108,8 +112,10 @@ Partial Public Class frmCriteriaMarkEntry
                                             Using cellBorderPen As New Pen(SystemColors.ActiveBorder)
                                                 e.Graphics.DrawLine(cellBorderPen, r3.X, r3.Bottom, r3.Right, r3.Bottom)
                                             End Using
-                                            e.Graphics.FillRectangle(New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), r3)
-                                            e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor), r3, strFormat)
+                                            Using backBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), foreBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor)
+                                                e.Graphics.FillRectangle(backBrush, r3)
+                                                e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, foreBrush, r3, strFormat)
+                                            End Using
                                         Next
                                         rowSpan = 1
                                     Else
@@ -127,11 +133,13 @@ Partial Public Class frmCriteriaMarkEntry
                                     r2.Y += 1
                                     r2.Width = width - 2
                                     r2.Height = IIf(rowSpan = 2, (r2.Height / 3 + r2.Height / 2), r2.Height / 3) - 4
-                                    e.Graphics.FillRectangle(New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), r2)
-                                    Using cellBorderPen As New Pen(SystemColors.ActiveBorder)
-                                        e.Graphics.DrawLine(cellBorderPen, r2.Left, r2.Bottom, r2.Right, r2.Bottom)
+                                    Using backBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), foreBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor)
+                                        e.Graphics.FillRectangle(backBrush, r2)
+                                        Using cellBorderPen As New Pen(SystemColors.ActiveBorder)
+                                            e.Graphics.DrawLine(cellBorderPen, r2.Left, r2.Bottom, r2.Right, r2.Bottom)
+                                        End Using
+                                        e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, foreBrush, r2, strFormat)
                                     End Using
-                                    e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor), r2, strFormat)
                                     startColIndex += colSpan
                                 Next
                             End If
@@ -148,6 +156,7 @@ Partial Public Class frmCriteriaMarkEntry
                                             colSpan = 1
                                             Dim r3 As Rectangle = dgvCriteriaMarkEntry.GetCellDisplayRectangle(criteriaColIndex, -1, True)
                                             Dim w As Integer = 0
+                                            r3.Y += r3.Height \ 2
                                             For i As Integer = 0 To colSpan - 1
                                                 w += dgvCriteriaMarkEntry.GetCellDisplayRectangle(criteriaColIndex + i, -1, True).Width
                                             Next
@@ -158,8 +167,10 @@ Partial Public Class frmCriteriaMarkEntry
                                             Using cellBorderPen As New Pen(SystemColors.ActiveBorder)
                                                 e.Graphics.DrawLine(cellBorderPen, r3.X, r3.Bottom, r3.Right, r3.Bottom)
                                             End Using
-                                            e.Graphics.FillRectangle(New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), r3)
-                                            e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor), r3, strFormat)
+                                            Using backBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), foreBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor)
+                                                e.Graphics.FillRectangle(backBrush, r3)
+                                                e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, foreBrush, r3, strFormat)
+                                            End Using
                                         Next
                                         ' In this layout rowSpan works the other way round from
                                         ' the branches above. A tool with criteria takes half the
@@ -186,8 +197,10 @@ Partial Public Class frmCriteriaMarkEntry
                                     Using cellBorderPen As New Pen(SystemColors.ActiveBorder)
                                         e.Graphics.DrawLine(cellBorderPen, r2.Left, r2.Bottom, r2.Right, r2.Bottom)
                                     End Using
-                                    e.Graphics.FillRectangle(New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), r2)
-                                    e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor), r2, strFormat)
+                                    Using backBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), foreBrush As New SolidBrush(dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor)
+                                        e.Graphics.FillRectangle(backBrush, r2)
+                                        e.Graphics.DrawString(strText, dgvCriteriaMarkEntry.ColumnHeadersDefaultCellStyle.Font, foreBrush, r2, strFormat)
+                                    End Using
                                     startColIndex += colSpan
                                 Next
                             End If
