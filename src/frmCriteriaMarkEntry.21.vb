@@ -6,6 +6,7 @@ Partial Public Class frmCriteriaMarkEntry
     Implements IObserver
 
 #Region "Variable Summary"
+    Private saveSucceeded As Boolean
 
 #End Region
 
@@ -221,6 +222,7 @@ Partial Public Class frmCriteriaMarkEntry
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Dim tr As OleDbTransaction
         Dim Tr_Begin As Boolean = False
+        saveSucceeded = False
 
         ' Message text of the duplicate-value failure, compared with the caught message in the
         ' Catch block.
@@ -261,6 +263,7 @@ Partial Public Class frmCriteriaMarkEntry
                 ''--------------------------------------------
                 tr.Commit()
                 Tr_Begin = False
+                saveSucceeded = True
                 ''--------------------------------------------
                 ''save System Settings
                 ''--------------------------------------------
@@ -288,7 +291,7 @@ Partial Public Class frmCriteriaMarkEntry
             If Tr_Begin Then
                 tr.Rollback()
             End If
-            If String.Compare(ex.Message, errorNumber) > 0 Then
+            If String.Compare(ex.Message, errorNumber) = 0 Then
                 uMsgE("Network failure, save again")
             Else
                 errorTrap(ex.Message, "Item")
@@ -487,7 +490,7 @@ Partial Public Class frmCriteriaMarkEntry
     End Sub
 
     Private Sub dgvCriteriaMarkEntry_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles dgvCriteriaMarkEntry.CellEndEdit
-        CellEditFlag = True
+        CellEditFlag = False
     End Sub
 
     Private Sub dgvCriteriaMarkEntry_RowEnter(sender As Object, e As DataGridViewCellEventArgs) Handles dgvCriteriaMarkEntry.RowEnter
@@ -521,12 +524,13 @@ Partial Public Class frmCriteriaMarkEntry
 #Region "Form Closing"
     Private Sub frmCriteriaMarkEntry_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
-            ' Only a loaded grid with changes prompts. Yes saves and lets the form close, and
-            ' Cancel keeps it open.
+            ' Only a loaded grid with changes prompts. Yes saves and lets the form close only if
+            ' the save succeeds or no pupil has a mark to lose, and Cancel keeps it open.
             If flagDelete = 1 And valueChanged Then
                 Dim dr As DialogResult = MessageBox.Show("Do you want to save the changes you have made ?", cnstFormCaption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If dr = DialogResult.Yes Then
                     btnSave.PerformClick()
+                    e.Cancel = Not saveSucceeded AndAlso isValidEntry(0)
                 ElseIf dr = DialogResult.No Then
                     e.Cancel = False
                 ElseIf dr = DialogResult.Cancel Then
@@ -652,7 +656,7 @@ Partial Public Class frmCriteriaMarkEntry
 
             ' In method "G" the cancelled cell is given -99999 instead of being blanked.
             If CellEditFlag And entryMethod = "G" And e.Button = Windows.Forms.MouseButtons.Right Then
-                If editColIndexList.Contains(e.RowIndex) Then
+                If editColIndexList.Contains(e.ColumnIndex) Then
                     SendKeys.Send("{Esc}")
                     dgvCriteriaMarkEntry.CurrentRow.Cells(dgvCriteriaMarkEntry.CurrentCell.ColumnIndex).Value = -99999
                 End If
