@@ -176,8 +176,7 @@ Partial Public Class frmCriteriaMarkEntry
             If dtUserLck.Rows.Count > 0 Then
                 For j As Integer = 0 To dtUserLck.Rows.Count - 1
                     If IsDBNull(dtUserLck.Rows(j).Item("ToolId")) = False Then
-                        Tool = Tool & dtUserLck.Rows(j).Item("ToolId").ToString
-                        Tool &= If(j < dtUserLck.Rows.Count - 1, ",", String.Empty)
+                        Tool &= If(Tool = "", String.Empty, ",") & dtUserLck.Rows(j).Item("ToolId").ToString
                     End If
                 Next
             End If
