@@ -552,7 +552,7 @@ Public Class frmCriteriaReport
         ' course and division, not only missing marks.
         If dt.Rows.Count > 0 Then
 
-            Dim SQLString8 As String = "SELECT GradeTypeId FROM USACoursePart WHERE PartId=" & cboPart.SelectedValue & "AND CourseID = " & cboCourse.SelectedValue
+            Dim SQLString8 As String = "SELECT GradeTypeId FROM USACoursePart WHERE PartId=" & cboPart.SelectedValue & " AND CourseID = " & cboCourse.SelectedValue
             Dim GradDtable As New DataTable
             ' Reset before the lookup so a part and course with no USACoursePart row gives -1
             ' rather than the last view's value.
