@@ -6,7 +6,7 @@ Partial Public Class frmDatewiseLocking
         ' data-bound.
         Me.cboTrial.DataSource = Nothing
         Me.cboTrial.Items.Clear()
-        If (Me.cboCourse.SelectedValue <> -99999L Or Me.cboCourse.SelectedValue <> Nothing) And (Me.cboAssessment.SelectedValue <> -99999L) And (Me.cboTerm.SelectedValue <> -99999L) Then
+        If (Me.cboCourse.SelectedValue IsNot Nothing AndAlso Me.cboCourse.SelectedValue <> -99999L) And (Me.cboAssessment.SelectedValue <> -99999L) And (Me.cboTerm.SelectedValue <> -99999L) Then
                 ' DISTINCT is needed because a trial joins once per course-subject-assessment row.
                 ' Without it, the same trial would appear once for each subject that uses it.
                 mdlCombo.ucboFillBySort( _
@@ -49,7 +49,7 @@ Partial Public Class frmDatewiseLocking
         mdlDataGridView.uDgdSetColumnWidthAuto(Me.dgvUserPower, _
                                                {0, 0, 1.2, 0, 1.5, 0, 0, 2, 0, 0, 3.5, 2})
         mdlDataGridView.udgdColumnAlign(Me.dgvUserPower, DataGridViewContentAlignment.MiddleLeft, _
-                                            {2, 4, 10, 10, 7, 12})
+                                            {2, 4, 10, 11, 7, 12})
         ' These indices are the visible text columns: Date, Division, Subject, Option, Tool and
         ' Status.
         mdlDataGridView.udgdColumnNotSortable(Me.dgvUserPower, _
