@@ -23,7 +23,7 @@ Partial Public Class frmDatewiseLocking
             ' in all.
             dtData.Columns.Add("FinalToolId") : dtData.Columns.Add("ToolId")
             dtData.Columns.Add("ToolDate") : dtData.Columns.Add("ToolStatus")
-            dtData.Columns.Add("ToolOrder") : dtData.Columns.Add("ToolName")
+            dtData.Columns.Add("ToolOrder", GetType(Decimal)) : dtData.Columns.Add("ToolName")
             ' Schema only; rows are added below, one per matching tool or one per untouched
             ' final/option row.
             dtFill = dtData.Clone
@@ -78,8 +78,8 @@ Partial Public Class frmDatewiseLocking
                         End If
                     End If
                 Next
-                ' ToolOrder was added with Columns.Add(name), which makes it a String column, so
-                ' it sorts as text: "10" comes before "2".
+                ' ToolOrder was added as a Decimal column, so it sorts by value: 2 comes before
+                ' 10.
                 dtFill.DefaultView.Sort = "DivOrder ASC, SubOrder ASC, SubjectName ASC, OptsubName ASC,ToolOrder ASC,ToolName ASC"
                 dtFill = dtFill.DefaultView.ToTable
             End If
