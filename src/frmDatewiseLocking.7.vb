@@ -195,9 +195,9 @@ Partial Public Class frmDatewiseLocking
                         ' This sits outside the FinalId check. strFinalOptionId is only set when a
                         ' FinalId was found, and otherwise keeps the -1 from the reset.
                         If strFinalOptionId <> -1 Then
-                            ' An option with any tool row, whatever its state, is never released
+                            ' An option with a tool row still marked 'Y' is never released
                             ' here. Releasing those is left to the tool pass.
-                            If Not isExistingRecord("USAUserPowerFinalTool ", "FinalOptionId=" & strFinalOptionId, tranObj) Then
+                            If Not isExistingRecord("USAUserPowerFinalTool ", "FinalOptionId=" & strFinalOptionId & " AND (USAUserPowerFinalTool.Finalised = 'Y')", tranObj) Then
                                 strSQL = "UPDATE       USAUserPowerFinalOption
                                                 SET     Finalised = 'T'
                                                 WHERE  (USAUserPowerFinalOption.FinalOptionId = " & strFinalOptionId & ") "
