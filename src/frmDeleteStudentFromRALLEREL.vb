@@ -65,10 +65,11 @@ Public Class frmDeleteStudentFromRALLEREL
 
         dtTemp = New DataTable
         dtTemp = getDataTable(strQry, conSchool, Nothing)
+        uTxtClear(txtAdmNo, txtStudName, txtCourse, txtDivision)
         strAdmisssionId = dtTemp.Rows(0)("AdmissionNo")
-        txtAdmNo.Text = dtTemp.Rows(0)("AdmissionNoActual")
         txtStudName.Text = dtTemp.Rows(0)("Name")
         txtCourse.Text = dtTemp.Rows(0)("CoursesDescription")
+        txtAdmNo.Text = dtTemp.Rows(0)("AdmissionNoActual")
         ' Divisions is LEFT JOINed, so a student without a division gets empty values here, and
         ' deletion is then refused.
         If IsDBNull(dtTemp.Rows(0)("DivisionDescription")) = False Then
