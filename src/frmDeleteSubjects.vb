@@ -387,21 +387,30 @@ FROM (USACoursePart INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = 
 WHERE (((USACoursePart.CourseId)=" & cboCourse.SelectedValue & ") AND ((USACoursePart.PartId)=" & cboPart.SelectedValue & ") AND ((USACourseSubject.CourseSubjectId)=" & cboSubject.SelectedValue & "))"
         Call New OleDb.OleDbCommand(sql, conSchool, tranObj).ExecuteNonQuery()
 
-        ' Detail rows go before their USACoursePeriodicAssessment header, because the join reaches
-        ' them through that header.
-        sql = "DELETE USACoursePeriodicAssessmentDet.*
+        ' Periodic assessment settings are course-wide, so they are removed only when no other
+        ' subject of the course remains. The count passes tranObj so it runs inside the transaction.
+        cmd = New OleDb.OleDbCommand("SELECT COUNT(*)
+FROM USACoursePart INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId
+WHERE USACoursePart.CourseId=? AND USACourseSubject.CourseSubjectId<>?", conSchool, tranObj)
+        cmd.Parameters.AddWithValue("?", cboCourse.SelectedValue)
+        cmd.Parameters.AddWithValue("?", cboSubject.SelectedValue)
+        If cmd.ExecuteScalar() = 0 Then
+            ' Detail rows go before their USACoursePeriodicAssessment header, because the join reaches
+            ' them through that header.
+            sql = "DELETE USACoursePeriodicAssessmentDet.*
 FROM ((USACoursePeriodicAssessment INNER JOIN USACoursePart ON USACoursePeriodicAssessment.CourseId = USACoursePart.CourseId) INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId) INNER JOIN USACoursePeriodicAssessmentDet ON USACoursePeriodicAssessment.CoursePeriodicId = USACoursePeriodicAssessmentDet.CoursePeriodicId 
 WHERE (((USACoursePart.CourseId)=" & cboCourse.SelectedValue & ") AND ((USACoursePart.PartId)=" & cboPart.SelectedValue & ") AND ((USACourseSubject.CourseSubjectId)=" & cboSubject.SelectedValue & "))"
-        Call New OleDb.OleDbCommand(sql, conSchool, tranObj).ExecuteNonQuery()
+            Call New OleDb.OleDbCommand(sql, conSchool, tranObj).ExecuteNonQuery()
 
-        ' This table is matched to USACoursePart by CourseId alone, so the join only needs the
-        ' selected subject to exist under the course and part. Every periodic assessment row of
-        ' the course is removed, not only rows for this subject. Its detail rows must be deleted
-        ' first, as above.
-        sql = "DELETE USACoursePeriodicAssessment.*
+            ' This table is matched to USACoursePart by CourseId alone, so the join only needs the
+            ' selected subject to exist under the course and part. Every periodic assessment row of
+            ' the course is removed, which is why this runs only when no other subject remains. Its
+            ' detail rows must be deleted first, as above.
+            sql = "DELETE USACoursePeriodicAssessment.*
 FROM (USACoursePeriodicAssessment INNER JOIN USACoursePart ON USACoursePeriodicAssessment.CourseId = USACoursePart.CourseId) INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId
 WHERE (((USACoursePart.CourseId)=" & cboCourse.SelectedValue & ") AND ((USACoursePart.PartId)=" & cboPart.SelectedValue & ") AND ((USACourseSubject.CourseSubjectId)=" & cboSubject.SelectedValue & "))"
-        Call New OleDb.OleDbCommand(sql, conSchool, tranObj).ExecuteNonQuery()
+            Call New OleDb.OleDbCommand(sql, conSchool, tranObj).ExecuteNonQuery()
+        End If
 
         sql = "DELETE USACourseSubSubjectTrialTool.*
 FROM ((USACoursePart INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId) INNER JOIN USACourseSubSubjectTrial ON USACourseSubject.CourseSubjectId = USACourseSubSubjectTrial.CourseSubjectId) INNER JOIN USACourseSubSubjectTrialTool ON USACourseSubSubjectTrial.CourseSubSubjectTrialId = USACourseSubSubjectTrialTool.CourseSubSubjectTrialId
