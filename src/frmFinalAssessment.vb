@@ -1386,6 +1386,7 @@ Public Class frmFinalAssessment
         Try
             If isValidGenerate() AndAlso validPromotion() Then
                 Cursor = Cursors.WaitCursor
+                uVisibleControls(True, pbPeriodicalAssessment, lblpbPercent, lblpbSubject)
 
                 tranObj = conSchool.BeginTransaction()
                 Is_Tran_Began = True
@@ -1419,6 +1420,7 @@ Public Class frmFinalAssessment
             ' Is_Tran_Began is cleared right after Commit, so a failure after commit does not roll
             ' back a finished transaction.
             If Is_Tran_Began Then tranObj.Rollback()
+            Cursor = Cursors.Default
             errorTrap(ex.Message, "Item")
         End Try
 
@@ -1441,7 +1443,7 @@ Public Class frmFinalAssessment
                         ' Draw the bottom grid line.
                         If (e.RowIndex <> (Me.gvAssessment.Rows.Count - 1)) Then
                             If (Me.gvAssessment.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing) Then
-                                If (e.RowIndex < Me.gvAssessment.Rows.Count - 2 AndAlso Me.gvAssessment.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString()) Then
+                                If (e.RowIndex < Me.gvAssessment.Rows.Count - 1 AndAlso Me.gvAssessment.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString()) Then
                                     e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                                 End If
                             Else
