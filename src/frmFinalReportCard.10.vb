@@ -81,9 +81,11 @@ Partial Public Class frmFinalReportCard
                             lblProgressPercentage.Text = "uploading started..."
                             ' strFileActionKey is passed as the action key for this upload.
                             blnSuccessUpload = uploadtoeSSOnline(strFileActionKey)
-                            ' A False result leaves uploadStatus unchanged.
+                            ' A False result sets uploadStatus to 0.
                             If blnSuccessUpload Then
                                 uploadStatus = 1
+                            Else
+                                uploadStatus = 0
                             End If
                             If uploadStatus > 0 Then
                                 lblProgressPercentage.Visible = True
@@ -143,6 +145,8 @@ Partial Public Class frmFinalReportCard
                         blnSuccessUpload = uploadtoeSSOnline(strFileActionKey)
                         If blnSuccessUpload Then
                             uploadStatus = 1
+                        Else
+                            uploadStatus = 0
                         End If
                         If uploadStatus > 0 Then
                             lblProgressPercentage.Visible = True
