@@ -104,6 +104,10 @@ Partial Public Class frmFinalReportCard
             My.Computer.FileSystem.CreateDirectory(fileLocation)
         End If
 
+        If str = "U" Or str = "eSSOnline" Then
+            clearExcelObjects(appXL, wbXl, wsGraphImage, wsData, FName)
+        End If
+
         For StudentIndex As Integer = 0 To dtStudentPersonalDetails.Rows.Count - 1
 #Region "Student Personal Details"
             ' Students with no mark rows get no page, no PDF and no progress update. AdmissionNo
@@ -244,6 +248,8 @@ Partial Public Class frmFinalReportCard
                                 rgbColor = "231,227,249"
                             End If
                             setCellValues(wsGraphImage, "C" & xRow, tableLetter & xRow + 3, True, False, 10, False, gradeValue_Co_Scholastic, True, rgbColor)
+                            ' The four-row block needs one row more than the shared step below.
+                            xRow += 1
 
                             ' From here rgbColor holds the border colour for the divider lines:
                             ' grey with fill, white without.
@@ -301,12 +307,13 @@ Partial Public Class frmFinalReportCard
                     setCellValues(wsGraphImage, "D" & xRow, tableLetter & xRow, True, True, 11, False, "Remarks", , rgbColor)
                     xRow += 1
 
-                    ' Remarks row height defaults to 2 cm. A typed value is read as centimetres
-                    ' and must be numeric.
-                    If txtRemarksHeight.Text = "" Then
+                    ' Remarks row height defaults to 2 cm. A typed value is read as centimetres;
+                    ' a non-numeric value uses the default.
+                    Dim remarksHeight As Double
+                    If txtRemarksHeight.Text = "" OrElse Not Double.TryParse(txtRemarksHeight.Text, remarksHeight) Then
                         wsGraphImage.Range("C" & xRow & ":" & tableLetter & xRow).RowHeight = appXL.CentimetersToPoints(2)
                     Else
-                        wsGraphImage.Range("C" & xRow & ":" & tableLetter & xRow).RowHeight = appXL.CentimetersToPoints(txtRemarksHeight.Text)
+                        wsGraphImage.Range("C" & xRow & ":" & tableLetter & xRow).RowHeight = appXL.CentimetersToPoints(remarksHeight)
                     End If
                     If chkShowFillColor.Checked = False Then
                         rgbColor = ""
