@@ -116,9 +116,9 @@ Partial Class frmFinalReportCard
 
             End If
             If chkLogo.Checked Then
-                ' Logo left and width go through CDbl and throw on blank or non-numeric text. Top
-                ' and height go through Val, which gives 0 instead.
-                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(xrowNext, 3).Left + appXL.CentimetersToPoints(CDbl(txtLogoLeft.Text)), shXL.Cells(xrowNext, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(CDbl(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                ' Logo left, top, width and height go through Val, which gives 0 for blank or
+                ' non-numeric text.
+                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(xrowNext, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)), shXL.Cells(xrowNext, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                 imgNo += 1
             End If
 
@@ -191,7 +191,7 @@ Partial Class frmFinalReportCard
 
             If chkLogo.Checked Then
 
-                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(xrowNext, 3).Left + appXL.CentimetersToPoints(CDbl(txtLogoLeft.Text)), shXL.Cells(xrowNext, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(CDbl(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(xrowNext, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)), shXL.Cells(xrowNext, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                 imgNo += 1
             End If
 
@@ -264,15 +264,15 @@ Partial Class frmFinalReportCard
                     shXL.Cells(xrow, 14).Select()
 
                     shXL.Pictures.Insert(studentPhotoPath).Select()
-                    ' The photo is found by position as imgNo - 1, so imgNo must count every
+                    ' The photo is found by position as imgNo, so imgNo must count every
                     ' picture already added to this sheet. That is why each AddPicture above also
                     ' increments it.
-                    shXL.Shapes(imgNo - 1).LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
+                    shXL.Shapes(imgNo).LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
 
                     If rdbStudentPhotoHeight.Checked Then
-                        shXL.Shapes(imgNo - 1).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                        shXL.Shapes(imgNo).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                     Else
-                        shXL.Shapes(imgNo - 1).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                        shXL.Shapes(imgNo).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                     End If
 
                 End If
