@@ -895,7 +895,7 @@ Partial Public Class frmFinalReportCard
                             setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, False, "Percentile Rank : " & drRankTerm2(0).Item("CoursePercRank"), True, rgbColor, False)
                         End If
                     Else
-                        setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, False, "", True, rgbColor, False)
+                        setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, False, "Nil", True, rgbColor, False)
                     End If
                 Else
                     If IsDBNull(drRankTerm2(0).Item("DivisionRank")) = False Then
@@ -909,7 +909,7 @@ Partial Public Class frmFinalReportCard
                             setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, False, "Percentile Rank : " & drRankTerm2(0).Item("DivisionPercRank"), True, rgbColor, False)
                         End If
                     Else
-                        setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, True, "", True, rgbColor, False)
+                        setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, True, "Nil", True, rgbColor, False)
                     End If
                 End If
             Else
@@ -991,7 +991,7 @@ Partial Public Class frmFinalReportCard
                 Else
                     rgbColor = "255,255,255"
                 End If
-                setCellValues(shXL, "K" & xRow, "P" & xRow, False, True, 10, False, "", True, rgbColor, False)
+                setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, False, True, 10, False, "", True, rgbColor, False)
 
                 initialAssessmentId = ""
                 If chkShowFillColor.Checked = True Then
@@ -1060,7 +1060,7 @@ Partial Public Class frmFinalReportCard
                 endRow = dtSubjectAdditional.Rows.Count + stRow
                 ' Text format is applied to the whole additional-subject body before writing. This
                 ' keeps "mark/max" strings such as "18/25" as written.
-                shXL.Range("E" & stRow, "P" & endRow).Cells.NumberFormat = "@"
+                shXL.Range("E" & stRow, term2ColSpan & endRow).Cells.NumberFormat = "@"
                 For i = 0 To dtSubjectAdditional.Rows.Count - 1
                     xRow += 1
                     drTerm1StudentMarkList = dtStudentOptionDetails.Select("CourseSubjectId=" & dtSubjectAdditional.Rows(i).Item("CourseSubjectId") & " And AdmissionNo=" & admNo)
