@@ -332,6 +332,11 @@ Partial Public Class frmFinalReportCard
 
                 'Printing overall total
                 '************
+                If cboTerm.SelectedValue = gcnstTerm1Id Then
+                    termTotal = term1Total
+                Else
+                    termTotal = term2Total
+                End If
                 If Not rdbPromotionGrade.Checked Then
                     ' Overall columns come after the terminal block. Each subject row fills them
                     ' from TermMark, TermMarkInPer and the term or promotion grade.
@@ -343,8 +348,7 @@ Partial Public Class frmFinalReportCard
                         shXL.Columns(intSubAssessCol + 2).columnwidth = 5
                         intSubAssessCol += 3
                     Else
-                        ' termTotal is assigned above only inside the drTerm1 branch. With no
-                        ' internal assessments, this caption shows whatever value it held before.
+                        ' termTotal is set for the selected term just before this block.
                         Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol + 1) & xRow, True, True, 10, True, "Overall  (" & termTotal & ")", True, rgbColor, False)
                         intPromotionTotalCol = intSubAssessCol
                         intSubAssessCol += 2
@@ -672,13 +676,11 @@ Partial Public Class frmFinalReportCard
                             End If
                         Else
                             ' With no mark row for this assessment, a blank is written so later
-                            ' columns stay in step. In grade-only mode the blank is widened only
-                            ' when the cursor is exactly at column 8 (H): two columns with
-                            ' promotion grade, three without. That matches the widened
-                            ' last-assessment header only when the last internal assessment starts
-                            ' at column 8, e.g. four internal assessments starting from E.
+                            ' columns stay in step. In grade-only mode the blank for the last
+                            ' internal assessment is widened: two columns with promotion grade,
+                            ' three without, matching the widened last-assessment header.
                             If chkGradeOnly.Checked Then
-                                If intSubAssessCol = 8 Then
+                                If i = drTerm1.Length - 1 Then
                                     If rdbPromotionGrade.Checked Then
                                         Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol + 1) & xRow, True, False, 10, True, "", True, rgbColor, False)
                                         intSubAssessCol += 2
@@ -871,14 +873,17 @@ Partial Public Class frmFinalReportCard
 
                                 Else
                                     ' In promotion mode with marks, the mark goes in the current
-                                    ' column and TerminalMarkInper in the column after it. That
-                                    ' percentage cell is two columns wide when chkShowMarkOnly is
-                                    ' set. intTerminalPercCol is kept for the totals row.
+                                    ' column. After the last terminal assessment, TerminalMarkInper
+                                    ' goes in the column after it. That percentage cell is two
+                                    ' columns wide when chkShowMarkOnly is set.
+                                    ' intTerminalPercCol is kept for the totals row.
                                     If IsDBNull(drG1SubjAssess1(0)("Attendance")) Then
                                         If IsDBNull(drG1SubjAssess1(0)("Mark")) Then
                                             Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol) & xRow, False, False, 10, True, "", True, rgbColor, False)
                                             intTerminalTotalCol = intSubAssessCol
-                                            If chkShowMarkOnly.Checked Then
+                                            If i < drTerm2.Length - 1 Then
+                                                intSubAssessCol += 1
+                                            ElseIf chkShowMarkOnly.Checked Then
                                                 Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol + 1) & xRow, getExcelColumnChar(intSubAssessCol + 2) & xRow, True, False, 10, True, "", True, rgbColor, False)
                                                 intTerminalPercCol = intSubAssessCol + 1
                                                 intSubAssessCol += 3
@@ -890,7 +895,9 @@ Partial Public Class frmFinalReportCard
                                         Else
                                             Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol) & xRow, False, False, 10, True, getOriginalVal(drG1SubjAssess1(0)("Mark")), True, rgbColor, False)
                                             intTerminalTotalCol = intSubAssessCol
-                                            If chkShowMarkOnly.Checked Then
+                                            If i < drTerm2.Length - 1 Then
+                                                intSubAssessCol += 1
+                                            ElseIf chkShowMarkOnly.Checked Then
                                                 Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol + 1) & xRow, getExcelColumnChar(intSubAssessCol + 2) & xRow, True, False, 10, True, ourRound(drG1SubjAssess1(0)("TerminalMarkInper")), True, rgbColor, False)
                                                 intTerminalPercCol = intSubAssessCol + 1
                                                 intSubAssessCol += 3
@@ -904,7 +911,9 @@ Partial Public Class frmFinalReportCard
                                         If drG1SubjAssess1(0)("Attendance") = "A" Then
                                             Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol) & xRow, False, False, 10, True, abValue, True, rgbColor, False)
                                             intTerminalTotalCol = intSubAssessCol
-                                            If chkShowMarkOnly.Checked Then
+                                            If i < drTerm2.Length - 1 Then
+                                                intSubAssessCol += 1
+                                            ElseIf chkShowMarkOnly.Checked Then
                                                 Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol + 1) & xRow, getExcelColumnChar(intSubAssessCol + 2) & xRow, True, False, 10, True, abValue, True, rgbColor, False)
                                                 intTerminalPercCol = intSubAssessCol + 1
                                                 intSubAssessCol += 3
@@ -916,7 +925,9 @@ Partial Public Class frmFinalReportCard
                                         Else
                                             Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol) & xRow, False, False, 10, True, getOriginalVal(drG1SubjAssess1(0)("Mark")), True, rgbColor, False)
                                             intTerminalTotalCol = intSubAssessCol
-                                            If chkShowMarkOnly.Checked Then
+                                            If i < drTerm2.Length - 1 Then
+                                                intSubAssessCol += 1
+                                            ElseIf chkShowMarkOnly.Checked Then
                                                 Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol + 1) & xRow, getExcelColumnChar(intSubAssessCol + 2) & xRow, True, False, 10, True, ourRound(drG1SubjAssess1(0)("TerminalMarkInper")), True, rgbColor, False)
                                                 intTerminalPercCol = intSubAssessCol + 1
                                                 intSubAssessCol += 3
@@ -1034,23 +1045,29 @@ Partial Public Class frmFinalReportCard
 
                         Else
                             ' With no terminal mark row, blanks are written to keep the columns in
-                            ' step. In grade-only mode without promotion grade, a blank starting
-                            ' at column 11 (K) takes four columns and any other blank takes three.
+                            ' step. In grade-only mode a blank takes the width of its header: the
+                            ' last terminal assessment takes two columns with promotion grade and
+                            ' four without, and any other takes one or two.
                             If chkGradeOnly.Checked Then
-                                If rdbPromotionGrade.Checked Then
+                                If rdbPromotionGrade.Checked AndAlso i = drTerm2.Length - 1 Then
                                     Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol + 1) & xRow, True, False, 10, True, "", True, rgbColor, False)
                                     intTerminalTotalCol = intSubAssessCol
                                     intSubAssessCol += 2
 
-                                ElseIf intSubAssessCol = 11 Then
+                                ElseIf rdbPromotionGrade.Checked Then
+                                    Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol) & xRow, False, False, 10, True, "", True, rgbColor, False)
+                                    intTerminalTotalCol = intSubAssessCol
+                                    intSubAssessCol += 1
+
+                                ElseIf i = drTerm2.Length - 1 Then
                                     Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol + 3) & xRow, True, False, 10, True, "", True, rgbColor, False)
                                     intTerminalTotalCol = intSubAssessCol
                                     intSubAssessCol += 4
 
                                 Else
-                                    Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol + 2) & xRow, True, False, 10, True, "", True, rgbColor, False)
+                                    Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol + 1) & xRow, True, False, 10, True, "", True, rgbColor, False)
                                     intTerminalTotalCol = intSubAssessCol
-                                    intSubAssessCol += 3
+                                    intSubAssessCol += 2
 
                                 End If
 
@@ -1059,7 +1076,9 @@ Partial Public Class frmFinalReportCard
                                 intTerminalTotalCol = intSubAssessCol
                                 intSubAssessCol += 1
 
-                                If chkShowMarkOnly.Checked Then
+                                If i < drTerm2.Length - 1 Then
+                                    ' The percentage follows the last terminal assessment only.
+                                ElseIf chkShowMarkOnly.Checked Then
                                     Call setCellValues(shXL, getExcelColumnChar(intSubAssessCol) & xRow, getExcelColumnChar(intSubAssessCol + 1) & xRow, True, False, 10, True, "", True, rgbColor, False)
                                     intTerminalPercCol = intSubAssessCol
                                     intSubAssessCol += 2
