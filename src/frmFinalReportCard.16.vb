@@ -300,13 +300,13 @@ Partial Public Class frmFinalReportCard
                         ' has none, the overall grade stays empty.
                         If term1ToolMarks.Length = 0 Then
                             t1Marks = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(index).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm1Id)
-                            If t1Marks.Length > 0 Then
+                            If t1Marks.Length > 0 AndAlso Not IsDBNull(t1Marks(0).Item("OverAllGrade")) Then
                                 overallT1Grade = t1Marks(0).Item("OverAllGrade")
                             End If
                         End If
                         If term2ToolMarks.Length = 0 Then
                             t2Marks = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(index).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm2Id)
-                            If t2Marks.Length > 0 Then
+                            If t2Marks.Length > 0 AndAlso Not IsDBNull(t2Marks(0).Item("OverAllGrade")) Then
                                 overallT2Grade = t2Marks(0).Item("OverAllGrade")
                             End If
                         End If
