@@ -113,14 +113,14 @@ Partial Public Class frmFinalReportCard
                         shXL2.Cells(xChartRowTerm1, 3).Value = dtGraphTerm1.Rows(xCounter2)("MaxPer")
                         shXL2.Cells(xChartRowTerm1, 4).Value = dtGraphTerm1.Rows(xCounter2)("MarkInPer")
                     Next
-                    ' Pads the block to at least six data rows when there are fewer than five
+                    ' Pads the block to five data rows when there are fewer than five
                     ' subjects, so the chart keeps a steady category count. Example: 2 subjects
-                    ' give xCounter = 1, and the loop 1 To 4 adds 4 blank rows, 6 in all. With no
-                    ' subjects, -1 To 4 adds 6 blank rows. With five or more subjects nothing is
+                    ' give xCounter = 1, and the loop 1 To 3 adds 3 blank rows, 5 in all. With no
+                    ' subjects, -1 To 3 adds 5 blank rows. With five or more subjects nothing is
                     ' added.
                     xCounter = dtGraphTerm1.Rows.Count - 1
                     If xCounter < 4 Then
-                        For x1 As Integer = xCounter To 4
+                        For x1 As Integer = xCounter To 3
                             xChartRowTerm1 = xChartRowTerm1 + 1
                             shXL2.Cells(xChartRowTerm1, 1).Value = ""
                             shXL2.Cells(xChartRowTerm1, 2).Value = ""
@@ -188,7 +188,7 @@ Partial Public Class frmFinalReportCard
                     Next
                     xCounter = dtGraphTerm2.Rows.Count - 1
                     If xCounter < 4 Then
-                        For x1 As Integer = xCounter To 4
+                        For x1 As Integer = xCounter To 3
                             xChartRowTerm2 = xChartRowTerm2 + 1
                             shXL2.Cells(xChartRowTerm2, 6).Value = ""
                             shXL2.Cells(xChartRowTerm2, 7).Value = ""
@@ -216,7 +216,7 @@ Partial Public Class frmFinalReportCard
                     ax.MaximumScale = 100
 
                     If rdbPattern.Checked Then
-                        If dtGraphTerm1.Rows.Count > 0 Then
+                        If dtGraphTerm2.Rows.Count > 0 Then
                             ch1.SeriesCollection(1).Interior.Color = RGB(151, 71, 6)
                             ch1.SeriesCollection(1).Interior.Pattern = 14
                             ch1.SeriesCollection(2).Interior.Color = RGB(151, 71, 6)
