@@ -105,10 +105,10 @@ Partial Public Class frmFinalReportCard
 
                 ' Each assessment header spans its trials plus one converted column. In the old
                 ' layout a lone trial gets a two-cell converted column, e.g. starting from E the
-                ' header spans E:G. The extra cell is skipped when the group starts at column 16
-                ' (P).
+                ' header spans E:G. The extra cell is skipped when the converted column falls at
+                ' column 16 (P).
                 If ccount = 1 Then
-                    If xcol <> 16 Then
+                    If xcol + ccount <> 16 Then
                         If newTabulation Then
                             setCellValues(shXL, getExcelColumnChar(xcol) & xRow, getExcelColumnChar(xcol + ccount) & xRow, True, False, 11, True, dtTempData.Rows(i)("AssessmentName"), False, rgbColor, False)
                             xcol = xcol + (ccount + 1)
@@ -282,7 +282,7 @@ Partial Public Class frmFinalReportCard
                     filterData = dtTerm2.Select("AdmissionNo=" & admNo & " And TrialName=" & strSQL(dtExcel.Columns(j).ColumnName) & " And CourseSubjectId=" & dtCourseSubject.Rows(i)("CourseSubjectId"))
                     ' Text format keeps values such as "18/ 25" exactly as written instead of
                     ' letting Excel convert them.
-                    shXL.Range("E" & xRow & ":" & "P" & xRow).Cells.NumberFormat = "@"
+                    shXL.Range("E" & xRow & ":" & LastCellColChar & xRow).Cells.NumberFormat = "@"
 
                     filterData1 = dtFinalSettingDetTerm2.Select("CourseSubjectId=" & dtCourseSubject.Rows(i)("CourseSubjectId") & " And TrialName=" & strSQL(dtExcel.Columns(j).ColumnName))
 
@@ -333,7 +333,7 @@ Partial Public Class frmFinalReportCard
                 Else
                     filterData = dtTerm2.Select("AdmissionNo=" & admNo & " And CourseSubjectId=" & dtCourseSubject.Rows(i)("CourseSubjectId") & " And AssessmentName=" & strSQL(dtExcel.Rows(0)(dtExcel.Columns(j).ColumnName)))
 
-                    shXL.Range("E" & xRow & ":" & "P" & xRow).Cells.NumberFormat = "@"
+                    shXL.Range("E" & xRow & ":" & LastCellColChar & xRow).Cells.NumberFormat = "@"
 
                     If filterData.Length > 0 Then
                         Dim ValueToPutInCell As String
