@@ -89,12 +89,12 @@ Partial Public Class frmFinalReportCard
         Next
 
         ' Pads a short subject list with blank rows. For n subjects below five, the loop runs from
-        ' n-1 to 4. For example, 3 subjects give rows 2..4, which is 3 blank rows, so the range
-        ' holds 6 rows under the header. Five or more subjects get no padding.
+        ' n-1 to 3. For example, 3 subjects give rows 2..3, which is 2 blank rows, so the range
+        ' holds 5 rows under the header. Five or more subjects get no padding.
         Dim xrowIndex As Integer = dtGraphTerm2.Rows.Count - 1
 
         If xrowIndex < 4 Then
-            For ro As Integer = xrowIndex To 4
+            For ro As Integer = xrowIndex To 3
                 xChartRowTerm2 = xChartRowTerm2 + 1
                 shXL2.Cells(xChartRowTerm2, 6).Value = ""
                 shXL2.Cells(xChartRowTerm2, 7).Value = ""
