@@ -167,6 +167,7 @@ Partial Public Class frmFinalReportCard
         strJsonFileName = "report_card_details_" & newRandom.Next(100000000, 999999999) & ".json"
         fileNum = FreeFile()
         FileOpen(fileNum, strPath & strJsonFileName, OpenMode.Output)
+        Try
 
         Print(fileNum, "{")
         Print(fileNum, """ReportCards"":[")
@@ -191,7 +192,9 @@ Partial Public Class frmFinalReportCard
 
         Print(fileNum, "]")
         Print(fileNum, "}")
-        FileClose(fileNum)
+        Finally
+            FileClose(fileNum)
+        End Try
 
 
     End Sub
