@@ -11,8 +11,8 @@ Partial Public Class frmFinalReportCard
         Dim term1GradeName As String = ""
         Dim term2GradeName As String = ""
         Dim term1GradeName_CourseConfirm As String = ""
-        Dim drPromotionGrade() As DataRow
-        Dim drPromotionGrade_NI() As DataRow
+        Dim drPromotionGrade() As DataRow = New DataRow() {}
+        Dim drPromotionGrade_NI() As DataRow = New DataRow() {}
         Dim dtTerm1Grade As New DataTable
         Dim dtTerm2Grade As New DataTable
         Dim dtTerm1Grade_CourseConfirm As New DataTable
@@ -20,9 +20,8 @@ Partial Public Class frmFinalReportCard
         dtGrade = getGrade()
 
         If dtGrade.Rows.Count > 0 Then
-            ' Grades whose band starts below the school minimum count as failing grades. Only the
-            ' first such row's GradeId is used in the filters below, so the row order of dtGrade
-            ' decides which failing grade is matched.
+            ' Grades whose band starts below the school minimum count as failing grades. Every
+            ' such row's GradeId is used in the filters below.
             drPromotionGrade = dtGrade.Select("MinPercentage<" & schoolMinPer)
         End If
 
@@ -63,19 +62,20 @@ Partial Public Class frmFinalReportCard
 
 
         If drPromotionGrade.Length > 0 Then
+            Dim failGradeIds As String = String.Join(",", Array.ConvertAll(drPromotionGrade, Function(r As DataRow) CStr(r.Item("GradeId"))))
             If confirmCourse9Or10 = True And showSingleTermFor9And10 = True Then
                 If chkShowPromotionGrade.Checked = True Then
                     ' The radio button picks the column: PromotionGradeId when rdbPromotionGrade
                     ' is checked, otherwise TermGradeId.
                     If rdbPromotionGrade.Checked = True Then
                         ' Finds this student's promotion-counted rows in the chosen term that have
-                        ' no grade or the failing grade. Any match makes the student not
+                        ' no grade or a failing grade. Any match makes the student not
                         ' qualified. admNo is inserted without quotes, so it must be a numeric
                         ' admission number.
-                        drPromotionGrade_NI = dtStudentMarkDetails.Select("AdmissionNo=" + admNo + " AND (PromotionGradeId IS NULL OR PromotionGradeId=" & drPromotionGrade(0)("GradeId") & ")" _
+                        drPromotionGrade_NI = dtStudentMarkDetails.Select("AdmissionNo=" + admNo + " AND (PromotionGradeId IS NULL OR PromotionGradeId IN (" & failGradeIds & "))" _
                                                                        & " AND ConsiderPromotion='Y'" & " AND TermId=" & cboTerm.SelectedValue)
                     Else
-                        drPromotionGrade_NI = dtStudentMarkDetails.Select("AdmissionNo=" + admNo + " AND (TermGradeId IS NULL OR TermGradeId=" & drPromotionGrade(0)("GradeId") & ")" _
+                        drPromotionGrade_NI = dtStudentMarkDetails.Select("AdmissionNo=" + admNo + " AND (TermGradeId IS NULL OR TermGradeId IN (" & failGradeIds & "))" _
                                                                        & " AND ConsiderPromotion='Y'" & " AND TermId=" & cboTerm.SelectedValue)
                     End If
                 End If
@@ -84,10 +84,10 @@ Partial Public Class frmFinalReportCard
                     If rdbPromotionGrade.Checked = True Then
                         ' Outside the single-term 9/10 path only term 2 is checked, whatever term
                         ' is selected in cboTerm.
-                        drPromotionGrade_NI = dtStudentMarkDetails.Select("AdmissionNo=" + admNo + " AND (PromotionGradeId IS NULL OR PromotionGradeId=" & drPromotionGrade(0)("GradeId") & ")" _
+                        drPromotionGrade_NI = dtStudentMarkDetails.Select("AdmissionNo=" + admNo + " AND (PromotionGradeId IS NULL OR PromotionGradeId IN (" & failGradeIds & "))" _
                                                & " AND ConsiderPromotion='Y'" & " AND TermId=" & gcnstTerm2Id)
                     Else
-                        drPromotionGrade_NI = dtStudentMarkDetails.Select("AdmissionNo=" + admNo + " AND (TermGradeId IS NULL OR TermGradeId=" & drPromotionGrade(0)("GradeId") & ")" _
+                        drPromotionGrade_NI = dtStudentMarkDetails.Select("AdmissionNo=" + admNo + " AND (TermGradeId IS NULL OR TermGradeId IN (" & failGradeIds & "))" _
                                                    & " AND ConsiderPromotion='Y'" & " AND TermId=" & gcnstTerm2Id)
                     End If
 
