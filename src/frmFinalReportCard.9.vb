@@ -90,13 +90,14 @@ Partial Public Class frmFinalReportCard
               "ON USACourseSubject.CourseSubjectId = USACourseSubjectAssessment.CourseSubjectId) INNER JOIN USACourseSubjectTrial ON USACourseSubjectAssessment.CourseSubjectAssessmentId = USACourseSubjectTrial.CourseSubjectAssessmentId" & vbCrLf & _
               "Where " & strCondCourseSubject
 
-        ' This subquery has no WHERE clause, so it covers every student and subject. DISTINCT
-        ' keeps one row per subject and value, so a subject where some terms have a TermMark and
-        ' others do not returns both 'eee' and ''. The GROUP BY in the main query includes
-        ' rdlcCondition, so each of those rows stays separate.
-        strRdlcCondQry = "SELECT DISTINCT USACourseFinalOverAll.CourseSubjectId, IIF( USACourseFinalTerm.TermMark Is null,'eee' , '') AS rdlcCondition " & _
+        ' This subquery has no WHERE clause, so it covers every student and subject. GROUP BY
+        ' keeps one row per subject, so a subject where any term row lacks a TermMark returns
+        ' 'eee', and otherwise ''. The GROUP BY in the main query includes
+        ' rdlcCondition, which has a single value per subject.
+        strRdlcCondQry = "SELECT USACourseFinalOverAll.CourseSubjectId, MAX(IIF( USACourseFinalTerm.TermMark Is null,'eee' , '')) AS rdlcCondition " & _
                             " FROM(USACourseFinalOverAll INNER JOIN USACourseFinalTerm On USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) " & _
-                            "INNER JOIN  USACourseFinalAssessment On USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId "
+                            "INNER JOIN  USACourseFinalAssessment On USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId " & _
+                            "GROUP BY USACourseFinalOverAll.CourseSubjectId "
 
         ' Only the outer join rows matter here. The RIGHT JOIN keeps term totals that have no
         ' grade, leaving GradeName NULL.
@@ -236,7 +237,7 @@ Partial Public Class frmFinalReportCard
             .Value = val
 
             If wrap = True Then
-                .Style.WrapText = True
+                .WrapText = True
             End If
 
             ' rgbColors must be "r,g,b", for example "217,217,217". Fewer than three parts fails
