@@ -84,6 +84,8 @@ Partial Public Class frmFinalReportCardWelbetra
 
         lblStudCount.Text = ""
         If str = "U" Then
+            ' Upload mode builds its own instance per student, so the one created above is released.
+            Call clearExcelObjects(appXL, wbXl, shRCl, xws, xMissing, Nothing)
             ' Upload mode empties both folders on every run, so they hold only this run's files.
             ' DeleteDirectory throws if a file inside is still in use.
             If FileIO.FileSystem.DirectoryExists("C:\LORRATRA\FinalReportCard\Excel") = False Then
@@ -143,7 +145,7 @@ Partial Public Class frmFinalReportCardWelbetra
                     If chkGradeOnly.Checked And dtAssessments.Rows.Count = 7 Then
                         Call xlSetColumnWidth(shRCl, 1, {1, 0.42, 1, 17, 10.71, 10.71, 10.71, 10.71, 10.71, 10.71, 10.71, 10.71, 0.42, 1})
                     ElseIf chkGradeOnly.Checked And dtAssessments.Rows.Count = 5 Then
-                        Call xlSetColumnWidth(shRCl, 1, {1, 0.42, 1, 20, 15, 15, 15, 12, 15, 15, 0.42, 1})
+                        Call xlSetColumnWidth(shRCl, 1, {1, 0.42, 1, 20, 15, 15, 15, 15, 15, 15, 0.42, 1})
                     Else
                         If newTabulation Then
                             If confirmCourse9Or10 And showSingleTermFor9And10 Then
@@ -266,6 +268,8 @@ Partial Public Class frmFinalReportCardWelbetra
                                 rgbColor = "231,227,249"
                             End If
                             Call setCellValues(shRCl, "C" & xRow, selTerm & xRow + 3, True, False, 10, False, gradeValue_Co_Scholastic, True, rgbColor, False)
+                            ' The four-row block needs one row more than the shared step below.
+                            xRow += 1
                             ' rgbColor now holds the line colour for xlDrawLines: grey when fill
                             ' colours are on, white when they are off.
                             If chkShowFillColor.Checked Then
@@ -329,11 +333,12 @@ Partial Public Class frmFinalReportCardWelbetra
                         xRow += 1
 
                         ' Remarks height is given in centimetres and defaults to 2 cm (about 56.7
-                        ' points). The text is converted as typed, so anything non-numeric throws.
-                        If txtRemarksHeight.Text = "" Then
+                        ' points). A non-numeric value uses the default.
+                        Dim remarksHeight As Double
+                        If txtRemarksHeight.Text = "" OrElse Not Double.TryParse(txtRemarksHeight.Text, remarksHeight) Then
                             shRCl.Range("C" & xRow & ":" & selTerm & xRow).RowHeight = appXL.CentimetersToPoints(2)
                         Else
-                            shRCl.Range("C" & xRow & ":" & selTerm & xRow).RowHeight = appXL.CentimetersToPoints(txtRemarksHeight.Text)
+                            shRCl.Range("C" & xRow & ":" & selTerm & xRow).RowHeight = appXL.CentimetersToPoints(remarksHeight)
                         End If
 
                         If chkShowFillColor.Checked = False Then
