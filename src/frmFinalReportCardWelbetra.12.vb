@@ -367,6 +367,7 @@ Partial Public Class frmFinalReportCardWelbetra
 
                     If chkGradeOnly.Checked Then
                         If dr3.Length > 0 Then
+                            dbltermMark1 += Val(dr3(0)("TermMark"))
                             If rdbPromotionGrade.Checked Then
                                 ' The grade is merged over intEnd and intEnd + 1 to match the
                                 ' two-column Grade caption. The radio button picks PromotionGrade
@@ -811,7 +812,7 @@ Partial Public Class frmFinalReportCardWelbetra
 
                 ' The radio button chooses course or division rank. With both options checked,
                 ' "Rank : r/n, Percentile Rank : p" is written at size 10; a single option writes
-                ' one part at size 11. A DBNull rank shows "Nil" for term 1.
+                ' one part at size 11. A DBNull rank shows "Nil".
                 If rdbCourseWiseRank.Checked Then
                     If Not IsDBNull(drRank1(0)("CourseRank")) Then
                         If chkShowPercentileRank.Checked And chkShowRank.Checked Then
@@ -852,7 +853,7 @@ Partial Public Class frmFinalReportCardWelbetra
             End If
             If drRank2.Length > 0 Then
                 If rdbCourseWiseRank.Checked Then
-                    ' A DBNull term-2 rank leaves the merged cell empty.
+                    ' A DBNull term-2 rank shows "Nil", as for term 1.
                     If Not IsDBNull(drRank2(0)("CourseRank")) Then
                         If chkShowPercentileRank.Checked And chkShowRank.Checked Then
                             setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 10, False, "Rank : " & drRank2(0)("CourseRank") & "/" & studentCountTerm1 & ", Percentile Rank : " & drRank2(0)("CoursePercRank"), True, rgbColor, False)
@@ -865,7 +866,7 @@ Partial Public Class frmFinalReportCardWelbetra
                         End If
                     Else
 
-                        setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, False, "", True, rgbColor, False)
+                        setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, False, "Nil", True, rgbColor, False)
                     End If
                 Else
                     If Not IsDBNull(drRank2(0)("DivisionRank")) Then
@@ -879,7 +880,7 @@ Partial Public Class frmFinalReportCardWelbetra
                             setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, False, "Percentile Rank : " & drRank2(0)("DivisionPercRank"), True, rgbColor, False)
                         End If
                     Else
-                        setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, True, "", True, rgbColor, False)
+                        setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, True, "Nil", True, rgbColor, False)
                     End If
                 End If
             Else
@@ -962,7 +963,7 @@ Partial Public Class frmFinalReportCardWelbetra
                 Else
                     rgbColor = "255,255,255"
                 End If
-                setCellValues(shXL, "K" & xRow, "P" & xRow, False, True, 10, False, "", True, rgbColor, False)
+                setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, False, True, 10, False, "", True, rgbColor, False)
                 Dim proAssmTitle As String = ""
                 If chkShowFillColor.Checked Then
                     shXL.Range("E" & CStr(xRow), strBorderEnd & CStr(xRow)).Interior.Color = RGB(224, 228, 170)
@@ -1032,7 +1033,7 @@ Partial Public Class frmFinalReportCardWelbetra
                 Dim sSubRow As Integer = xRow + 1
                 Dim EndsubRow As Integer = dtSubjectAdditional.Rows.Count + sSubRow
 
-                shXL.Range("E" & CStr(sSubRow), "P" & CStr(EndsubRow)).Cells.NumberFormat = "@"
+                shXL.Range("E" & CStr(sSubRow), strTermCell2 & CStr(EndsubRow)).Cells.NumberFormat = "@"
 
                 ' One row per additional subject.
                 For s As Integer = 0 To dtSubjectAdditional.Rows.Count - 1
