@@ -209,8 +209,9 @@ Partial Public Class frmFinalReportCardWelbetra
                                 rgbColor = "255,255,255"
                             End If
                             setCellValues(shxl, "N" & xRow, "P" & xRow, True, False, 10, True, termTool2remarks, False, rgbColor)
-                            ' Reset so the next tool's term count starts from zero.
+                            ' Reset so the next tool's term count and marks start from zero.
                             intTermToolCount = 0
+                            strTerm1Term2ToolMarks = ""
                         Next
                     End If
 
@@ -479,6 +480,8 @@ Partial Public Class frmFinalReportCardWelbetra
                             End If
                             setCellValues(shxl, "N" & xRow, "P" & xRow, True, False, 10, True, term4remarks, False, rgbColor)
                             intTerm4Count = 0
+                            term3to4remarks = ""
+                            strtotaltoolMarks = ""
                         Next
 
                         xRow += 1
