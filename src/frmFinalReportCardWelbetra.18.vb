@@ -124,11 +124,11 @@ Partial Public Class frmFinalReportCardWelbetra
                         shXL2.Cells(xChartRowTerm1, 4).Value = dtGraphTerm1.Rows(curTermOne).Item("MarkInPer")
                     Next
                     endChartRowTerm1 = dtGraphTerm1.Rows.Count - 1
-                    ' Tables with fewer than five subjects are padded with blank rows up to six
-                    ' category rows; e.g. 3 subjects give endChartRowTerm1 = 2, and 2 To 4 adds 3
-                    ' blank rows, while an empty table adds 6.
+                    ' Tables with fewer than five subjects are padded with blank rows up to five
+                    ' category rows; e.g. 3 subjects give endChartRowTerm1 = 2, and 2 To 3 adds 2
+                    ' blank rows, while an empty table adds 5.
                     If endChartRowTerm1 < 4 Then
-                        For extraChartRowTerm1 As Integer = endChartRowTerm1 To 4
+                        For extraChartRowTerm1 As Integer = endChartRowTerm1 To 3
                             xChartRowTerm1 += 1
                             shXL2.Cells(xChartRowTerm1, 1).Value = ""
                             shXL2.Cells(xChartRowTerm1, 2).Value = ""
@@ -200,7 +200,7 @@ Partial Public Class frmFinalReportCardWelbetra
                     Next
                     endChartRowTerm1 = dtGraphTerm2.Rows.Count - 1
                     If endChartRowTerm1 < 4 Then
-                        For extraChartRowTerm1 As Integer = endChartRowTerm1 To 4
+                        For extraChartRowTerm1 As Integer = endChartRowTerm1 To 3
                             xChartRowTerm2 += 1
                             shXL2.Cells(xChartRowTerm2, 6).Value = ""
                             shXL2.Cells(xChartRowTerm2, 7).Value = ""
@@ -227,7 +227,7 @@ Partial Public Class frmFinalReportCardWelbetra
                     With chrt
 
                         If rdbPattern.Checked = True Then
-                            If dtGraphTerm1.Rows.Count > 0 Then
+                            If dtGraphTerm2.Rows.Count > 0 Then
                                 .SeriesCollection(1).Interior.Color = RGB(151, 71, 6)
                                 .SeriesCollection(1).Interior.Pattern = 14
                                 .SeriesCollection(2).Interior.Color = RGB(151, 71, 6)
