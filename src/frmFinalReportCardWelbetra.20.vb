@@ -72,9 +72,9 @@ Partial Public Class frmFinalReportCardWelbetra
             shXL2.Cells(xChartRowTerm1, 4).Value = dtGraphTerm1.Rows(r)("MarkInPer")
         Next
         ' With fewer than five subjects, blank rows are added and become empty categories. For
-        ' example, 3 subjects gives indices 2 to 4, which adds 3 blank rows.
+        ' example, 3 subjects gives indices 3 to 4, which adds 2 blank rows.
         If dtGraphTerm1.Rows.Count - 1 < 4 Then
-            For rest = dtGraphTerm1.Rows.Count - 1 To 4
+            For rest = dtGraphTerm1.Rows.Count To 4
                 xChartRowTerm1 += 1
                 shXL2.Cells(xChartRowTerm1, 1).Value = ""
                 shXL2.Cells(xChartRowTerm1, 2).Value = ""
