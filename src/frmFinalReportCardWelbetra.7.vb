@@ -28,8 +28,8 @@ Partial Public Class frmFinalReportCardWelbetra
         ' dtGrade is reloaded on every call, replacing the form-level table.
         dtGrade = getGrade()
         If dtGrade.Rows.Count > 0 Then
-            ' Grades whose minimum lies below the school minimum count as failing. Only the first
-            ' row returned is used below, through its GradeId.
+            ' Grades whose minimum lies below the school minimum count as failing. All rows
+            ' returned are used below, through their GradeIds.
             resultNeedImprove = dtGrade.Select("MinPercentage<" & schoolMinPer)
         End If
 
@@ -91,9 +91,11 @@ Partial Public Class frmFinalReportCardWelbetra
 
         If resultNeedImprove IsNot Nothing AndAlso resultNeedImprove.Length > 0 Then
 
+            Dim failGradeIds As String = String.Join(",", Array.ConvertAll(resultNeedImprove, Function(r As DataRow) CStr(r.Item("GradeId"))))
+
             ' In single-term mode the selected term's rows are tested; otherwise only Term 2 rows
-            ' count. A row fails the pupil when its grade is missing or equals the failing grade,
-            ' and only subjects with ConsiderPromotion='Y' take part.
+            ' count. A row fails the pupil when its grade is missing or is one of the failing
+            ' grades, and only subjects with ConsiderPromotion='Y' take part.
             If confirmCourse9Or10 And showSingleTermFor9And10 Then
 
                 If chkShowPromotionGrade.Checked Then
@@ -101,18 +103,18 @@ Partial Public Class frmFinalReportCardWelbetra
                     ' setPromotionSetting checks rdbPromotionGrade for Internal/Terminal and
                     ' rdbOverAllGrade for Internal+Terminal.
                     If rdbPromotionGrade.Checked Then
-                        resultNeedImproveTerm = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (PromotionGradeId IS NULL OR PromotionGradeId=" & resultNeedImprove(0).Item("GradeId") & ")" & " AND ConsiderPromotion='Y'" & " AND TermId=" & cboTerm.SelectedValue)
+                        resultNeedImproveTerm = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (PromotionGradeId IS NULL OR PromotionGradeId IN (" & failGradeIds & "))" & " AND ConsiderPromotion='Y'" & " AND TermId=" & cboTerm.SelectedValue)
                     Else
-                        resultNeedImproveTerm = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (TermGradeId IS NULL OR TermGradeId=" & resultNeedImprove(0).Item("GradeId") & ")" & " AND ConsiderPromotion='Y'" & " AND TermId=" & cboTerm.SelectedValue)
+                        resultNeedImproveTerm = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (TermGradeId IS NULL OR TermGradeId IN (" & failGradeIds & "))" & " AND ConsiderPromotion='Y'" & " AND TermId=" & cboTerm.SelectedValue)
                     End If
                 End If
             Else
                 If chkShowPromotionGrade.Checked Then
                     If rdbPromotionGrade.Checked Then
-                        resultNeedImproveTerm = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (PromotionGradeId IS NULL OR PromotionGradeId=" & resultNeedImprove(0).Item("GradeId") & ")" & " AND ConsiderPromotion='Y'" & " AND TermId=" & gcnstTerm2Id)
+                        resultNeedImproveTerm = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (PromotionGradeId IS NULL OR PromotionGradeId IN (" & failGradeIds & "))" & " AND ConsiderPromotion='Y'" & " AND TermId=" & gcnstTerm2Id)
                     Else
 
-                        resultNeedImproveTerm = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (TermGradeId IS NULL OR TermGradeId=" & resultNeedImprove(0).Item("GradeId") & ")" & " AND ConsiderPromotion='Y'" & " AND TermId=" & gcnstTerm2Id)
+                        resultNeedImproveTerm = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (TermGradeId IS NULL OR TermGradeId IN (" & failGradeIds & "))" & " AND ConsiderPromotion='Y'" & " AND TermId=" & gcnstTerm2Id)
                     End If
                 End If
             End If
