@@ -126,10 +126,11 @@ Partial Public Class frmFinalReportCardWelbetra
                          & vbCrLf & "            Where " & strCriteriaUSA
 
         ' This has no WHERE, so it covers every student and term. It yields 'eee' for a subject
-        ' when a term mark is null and '' otherwise.
-        strQryCondition = "SELECT DISTINCT USACourseFinalOverAll.CourseSubjectId, IIF( USACourseFinalTerm.TermMark Is null,'eee' , '') AS rdlcCondition " _
+        ' when any term mark is null and '' otherwise.
+        strQryCondition = "SELECT USACourseFinalOverAll.CourseSubjectId, IIF( Count(*) > Count(USACourseFinalTerm.TermMark),'eee' , '') AS rdlcCondition " _
                         & " FROM(USACourseFinalOverAll INNER JOIN USACourseFinalTerm On USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId)" _
-                        & " INNER JOIN  USACourseFinalAssessment On USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId "
+                        & " INNER JOIN  USACourseFinalAssessment On USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId " _
+                        & " GROUP BY USACourseFinalOverAll.CourseSubjectId"
 
         ' The RIGHT JOIN keeps term rows that have no grade, and those rows carry a NULL
         ' GradeName. Student and term filtering comes only from the outer join keys.
