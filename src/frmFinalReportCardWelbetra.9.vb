@@ -110,9 +110,10 @@ Partial Public Class frmFinalReportCardWelbetra
                                     "Where " & strTrialDatesSelection
         '
 
-        strCdnTable = "SELECT DISTINCT USACourseFinalOverAll.CourseSubjectId, IIF( USACourseFinalTerm.TermMark Is null,'eee' , '') AS rdlcCondition  FROM(USACourseFinalOverAll INNER JOIN " &
+        strCdnTable = "SELECT USACourseFinalOverAll.CourseSubjectId, IIF( Count(*) > Count(USACourseFinalTerm.TermMark),'eee' , '') AS rdlcCondition  FROM(USACourseFinalOverAll INNER JOIN " &
                                      "USACourseFinalTerm On USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) INNER JOIN " &
-                                     " USACourseFinalAssessment On USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId "
+                                     " USACourseFinalAssessment On USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId " &
+                                     " GROUP BY USACourseFinalOverAll.CourseSubjectId"
 
         ' The RIGHT JOIN keeps term rows whose TermGradeId has no match in USAGradeMaster. Those
         ' rows still supply TermMark and TermMarkInPer, with a null GradeName.
@@ -243,7 +244,7 @@ Partial Public Class frmFinalReportCardWelbetra
         ' width.
         ocell.Value = val
         If (wrap) Then
-            ocell.Style.WrapText = True
+            ocell.WrapText = True
         End If
         ' rgbColors must be "r,g,b" with three parts, such as "220,230,241". An empty string
         ' leaves the fill unchanged.
