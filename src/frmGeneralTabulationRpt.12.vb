@@ -27,7 +27,6 @@ Partial Public Class frmGeneralTabulationRpt
                     uEnableControls(False, cboSection, cboCourse, CboDivison, cboTerm, chkSubjectwise, cboSubject, btnPrint, btnView, dgvTrialMarkEntryRpt, chkSelectAll, btnSMS, rbnFemale, rbnAll, rbnMale, rbnCourse, rbnDivision, btnSelStudents, chkSelectAll, rbnTop, txtTop, rbnGreater, txtGreater, btnRefresh, btnClose, rbnAssess, rbnPeriAssess, rbnTerm)
                     tbSendSms.BringToFront()
                     rtxtSMS.Clear()
-                    cmbFormat.Focus()
                     dtSMS.Rows.Clear()
                     iCount = 0
                     For n As Integer = 0 To dgvTrialMarkEntryRpt.Rows.Count - 1
@@ -101,6 +100,7 @@ Partial Public Class frmGeneralTabulationRpt
                     If cmbFormat.SelectedValue = Nothing Then
                         cmbFormat.SelectedValue = -99999
                     End If
+                    cmbFormat.Focus()
                     membCount()
                     ' In grade mode "B" only the grade can be sent. Each Checked change here also
                     ' runs that box's CheckedChanged handler, so the stored SHOW_SCORESHEET value
@@ -291,6 +291,7 @@ Partial Public Class frmGeneralTabulationRpt
                                     SaveFormSettings(Name, "LAST_SEND_SMSFORMAT", cmbFormat.SelectedValue, conReg, Nothing)
                                     smsTabRefresh()
                                 Else
+                                    w.Close()
                                     uMsgI("Message not send.")
                                 End If
                             Else
@@ -305,6 +306,7 @@ Partial Public Class frmGeneralTabulationRpt
                                 smsTabRefresh()
                             End If
                         Else
+                            w.Close()
                             uMsgI("Your SMS balance is " & clsSMSPack.smsBal & ".Message not send.")
                         End If
                     End If
@@ -312,6 +314,7 @@ Partial Public Class frmGeneralTabulationRpt
                 End If
             End If
         Catch ex As Exception
+            If w IsNot Nothing Then w.Close()
             Cursor = Cursors.Default
             errorTrap(ex.Message, "Item")
         End Try
@@ -496,8 +499,9 @@ Partial Public Class frmGeneralTabulationRpt
                 .getContents(cArrHide, cArrCust)
                 .gSelCustomFormatID = cmbFormat.SelectedValue
                 .rptFormName = Name
-                .ShowDialog()
+                .StartPosition = FormStartPosition.Manual
                 FrmCustomFormat.Location = New Point(tbSendSms.Left + Me.Left, tbSendSms.Top + Me.Top)
+                .ShowDialog()
                 FrmCustomFormat.BringToFront()
             End With
             cmbFormat.DataSource = Nothing : cmbFormat.Items.Clear()
