@@ -75,6 +75,7 @@ Partial Public Class frmGeneralTabulationRpt
     Private Sub clrGrid()
         With dgvTrialMarkEntryRpt
             .Columns.Clear()
+            Call initGrid()
             .Rows.Clear()
             .Rows.Add()
 
