@@ -1,4 +1,5 @@
 Imports System.Data.OleDb
+Imports System.Globalization
 Imports Microsoft.Reporting.WinForms
 
 Partial Public Class frmGeneralTabulationRpt
@@ -771,9 +772,9 @@ Partial Public Class frmGeneralTabulationRpt
         ' Only the first checked option whose text is not empty adds a filter. The rest are
         ' ignored.
         If rbnTop.Checked = True And txtTop.Text <> "" Then
-            ' txtTop's text goes into the filter as typed, so it must be a number the filter
-            ' parser accepts. Rows tied at the cut-off all pass because they share a rank.
-            Condition = Condition + " And Rank <= " + txtTop.Text
+            ' Val reads the leading number of txtTop's text, and that number goes into the
+            ' filter. Rows tied at the cut-off all pass because they share a rank.
+            Condition = Condition & " And Rank <= " & Val(txtTop.Text).ToString(CultureInfo.InvariantCulture)
         ElseIf rbnAverage.Checked = True And txtAverage.Text <> "" Then
             Dim fromrank As Double
             Dim torank As Double
@@ -783,22 +784,22 @@ Partial Public Class frmGeneralTabulationRpt
             ' text and returns 0 when there is none.
             fromrank = (Rank / 2) - (Val(txtAverage.Text) / 2)
             torank = (Rank / 2) + (Val(txtAverage.Text) / 2)
-            Condition = Condition & " And Rank > " & fromrank & " And Rank <= " & torank
+            Condition = Condition & " And Rank > " & fromrank.ToString(CultureInfo.InvariantCulture) & " And Rank <= " & torank.ToString(CultureInfo.InvariantCulture)
         ElseIf rbnLast.Checked = True And txtLast.Text <> "" Then
             ' Last N ranks. Example: worst rank 40 and N = 5 give Rank > 35, which keeps ranks 36
             ' to 40. Tied ranks can let more than N rows through.
-            Condition = Condition & " And Rank > " & (Rank - Val(txtLast.Text))
+            Condition = Condition & " And Rank > " & (Rank - Val(txtLast.Text)).ToString(CultureInfo.InvariantCulture)
         ElseIf rbnGreater.Checked = True And txtGreater.Text <> "" Then
             ' Val gives the leading number of the text. The bound is inclusive.
-            Condition = Condition & " And Percentage >= " & Val(txtGreater.Text)
+            Condition = Condition & " And Percentage >= " & Val(txtGreater.Text).ToString(CultureInfo.InvariantCulture)
         ElseIf rbnLesser.Checked = True And txtLesser.Text <> "" Then
-            Condition = Condition & " And Percentage <= " & Val(txtLesser.Text)
+            Condition = Condition & " And Percentage <= " & Val(txtLesser.Text).ToString(CultureInfo.InvariantCulture)
         ElseIf rbnBetween.Checked = True And (txtBWFrom.Text <> "" Or txtBWTo.Text <> "") Then
             If txtBWFrom.Text <> "" Then
-                Condition = Condition & " And Percentage >= " & Val(txtBWFrom.Text)
+                Condition = Condition & " And Percentage >= " & Val(txtBWFrom.Text).ToString(CultureInfo.InvariantCulture)
             End If
             If txtBWTo.Text <> "" Then
-                Condition = Condition & " And Percentage <= " & Val(txtBWTo.Text)
+                Condition = Condition & " And Percentage <= " & Val(txtBWTo.Text).ToString(CultureInfo.InvariantCulture)
             End If
         End If
 
