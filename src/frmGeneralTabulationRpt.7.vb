@@ -194,6 +194,7 @@ Partial Public Class frmGeneralTabulationRpt
                             ' were collected.
                             If dtOpSubj.Rows.Count > 0 Then
                                 For a As Integer = 0 To dtOpSubj.Rows.Count - 1
+                                    If IsDBNull(dtOpSubj.Rows(a).Item("optionalSubjectId")) Then Continue For
                                     drr = Set_Rank("optionalSubjectId=" & strCSV(dtOpSubj.Rows(a).Item("optionalSubjectId")) & " and CourseId = " & dtCourse.Rows(j).Item("CourseId"))
                                     k = FillGridRows(drr, dtCourse.Rows(j).Item("Course") & " " & dtOpSubj.Rows(a).Item("optionalSubject"), k)
                                 Next
@@ -207,6 +208,7 @@ Partial Public Class frmGeneralTabulationRpt
                         For j As Integer = 0 To dtDivision.Rows.Count - 1
                             If dtOpSubj.Rows.Count > 0 Then
                                 For a As Integer = 0 To dtOpSubj.Rows.Count - 1
+                                    If IsDBNull(dtOpSubj.Rows(a).Item("optionalSubjectId")) Then Continue For
                                     drr = Set_Rank("optionalSubjectId=" & strCSV(dtOpSubj.Rows(a).Item("optionalSubjectId")) & " and DivisionId = " & dtDivision.Rows(j).Item("DivisionId"))
                                     k = FillGridRows(drr, dtDivision.Rows(j).Item("Division") & " " & dtOpSubj.Rows(a).Item("optionalSubject"), k)
                                 Next
@@ -219,8 +221,10 @@ Partial Public Class frmGeneralTabulationRpt
                     For j As Integer = 0 To dtOpSubj.Rows.Count - 1
                         ' Here the grouping is by optional subject alone, with one block per
                         ' distinct subject.
-                        drr = Set_Rank("optionalSubjectId = " & dtOpSubj.Rows(j).Item("optionalSubjectId"))
-                        k = FillGridRows(drr, dtOpSubj.Rows(j).Item("optionalSubject"), k)
+                        If Not IsDBNull(dtOpSubj.Rows(j).Item("optionalSubjectId")) Then
+                            drr = Set_Rank("optionalSubjectId = " & dtOpSubj.Rows(j).Item("optionalSubjectId"))
+                            k = FillGridRows(drr, dtOpSubj.Rows(j).Item("optionalSubject"), k)
+                        End If
                     Next
                 End If
             End If
