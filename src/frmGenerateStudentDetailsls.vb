@@ -106,6 +106,7 @@ Public Class frmGenerateStudentDetailsls
         wbXl = appXL.Workbooks.Add
         Dim wsXl As Microsoft.Office.Interop.Excel.Worksheet
         Dim wsXlNEW As Microsoft.Office.Interop.Excel.Worksheet
+        Try
         With wbXl.Worksheets
             ' Each Add inserts before the current first sheet, so the sheet added second, wsXlNEW,
             ' becomes the leftmost one. Only wsXlNEW is filled.
@@ -168,10 +169,9 @@ Public Class frmGenerateStudentDetailsls
 
         xRow = 2
 
-        ' ProgressBar.Value must stay between 0 and Maximum. Here Maximum is the StudentRegister
-        ' row count, while Value runs up to dt.Rows.Count - 1, so the register is expected to hold
-        ' at least as many rows as the student list.
-        ProgressBar1.Maximum = dt2.Rows.Count
+        ' ProgressBar.Value must stay between 0 and Maximum. Here Maximum is the student list
+        ' row count, and Value runs up to dt.Rows.Count - 1, so it never goes past Maximum.
+        ProgressBar1.Maximum = dt.Rows.Count
 
         ' The first pass writes one sheet row per student in dt order, so the student at index i
         ' always sits on row i + 2. The option, category and ID passes below rebuild the row
@@ -446,6 +446,10 @@ Public Class frmGenerateStudentDetailsls
 
         Label3.Text = "Completed"
         xlSaveFileName(appXL, wbXl, wsXlNEW, False, "Print Preview", False, file_name)
+        Catch
+            clearExcelObjects(appXL, wbXl, wsXl, wsXlNEW, misval, Nothing)
+            Throw
+        End Try
         clearExcelObjects(appXL, wbXl, wsXl, wsXlNEW, misval, Nothing)
 
         ProgressBar1.Visible = False
@@ -593,7 +597,7 @@ Public Class frmGenerateStudentDetailsls
 
                 strQry2 = "SELECT DISTINCT USASubjectMaster.SubjectId, USASubjectMaster.SubjectName, USASubjectMaster.ShortName, USASubjectMaster.SubjectCode, USASubjectMaster.SubjectStatus, USACoursePart.CoursePartId, Courses.CourseID, USACourseSubject.CourseSubjectId, USACourseSubject.SlOrder" & vbCrLf &
 "FROM USASubjectMaster INNER JOIN ((((Courses INNER JOIN Divisions ON (Courses.CourseId = Divisions.CourseId) AND (Courses.CourseID = Divisions.CourseID)) INNER JOIN Students ON (Divisions.DivisionId = Students.DivisionId) AND (Divisions.DivisionID = Students.DivisionID) AND (Courses.CourseID = Students.CourseID)) INNER JOIN USACoursePart ON Courses.CourseId = USACoursePart.CourseId) INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId) ON USASubjectMaster.SubjectId = USACourseSubject.SubjectId" & vbCrLf &
-"WHERE USASubjectMaster.SubjectCode Is Not Null AND USACoursePart.CoursePartId=110" &
+"WHERE USASubjectMaster.SubjectCode Is Not Null AND USACoursePart.CoursePartId=" & getCoursePartId(conSchool, CLng(cboCourse.SelectedValue), gcnstPart1Id) &
 " AND Courses.CourseID=" & CLng(cboCourse.SelectedValue) & vbCrLf &
 "ORDER BY USACourseSubject.SlOrder"
 
