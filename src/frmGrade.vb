@@ -386,6 +386,7 @@ Public Class frmGrade
             btnDelete.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.DeleteAction)
             Cursor = Cursors.Default
         Catch ex As Exception
+            Cursor = Cursors.Default
             Call errorTrap(ex.Message, "Item")
         End Try
     End Sub
@@ -413,6 +414,7 @@ Public Class frmGrade
                 Cursor = Cursors.Default
             End If
         Catch ex As Exception
+            Cursor = Cursors.Default
             Call errorTrap(ex.Message, "Item")
         End Try
     End Sub
@@ -446,6 +448,7 @@ Public Class frmGrade
             cboType.Focus()
             Cursor = Cursors.Default
         Catch ex As Exception
+            Cursor = Cursors.Default
             Call errorTrap(ex.Message, "Item")
         End Try
     End Sub
@@ -572,7 +575,7 @@ Public Class frmGrade
                     ' and right line are drawn).
                     If e.RowIndex <> Me.gvGradeList.Rows.Count - 1 Then
                         If Me.gvGradeList.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing Then
-                            If e.RowIndex < Me.gvGradeList.Rows.Count - 2 AndAlso
+                            If e.RowIndex < Me.gvGradeList.Rows.Count - 1 AndAlso
                                 Me.gvGradeList.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
                                 e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                             End If
