@@ -131,12 +131,12 @@ Public Class frmImportStudentAttendance
     Private Function checkMaxdays() As Boolean
         Dim strsql As String
         If cboDivision.SelectedValue = -9999L Then
-            ' The picker's short-format text goes straight into a #date# literal, so how the range
-            ' is read depends on how that text parses as a date.
-            strsql = "select divisions.DivisionId,COUNT(AttDate)as MaxDays from (StudentAttendanceMaster inner join (Divisions inner join Courses on Divisions.CourseID=Courses.CourseID) on StudentAttendanceMaster.DivisionId=divisions.DivisionID) where divisions.CourseID=" & cboCourse.SelectedValue & " and AttDate between #" & dtpStart.Text & "# and #" & dtpEnd.Text & "# " & vbCrLf & "group by divisions.DivisionId having COUNT(AttDate)<>0"
+            ' The picker dates go into #date# literals written month-first, which is how such a
+            ' literal is read.
+            strsql = "select divisions.DivisionId,COUNT(AttDate)as MaxDays from (StudentAttendanceMaster inner join (Divisions inner join Courses on Divisions.CourseID=Courses.CourseID) on StudentAttendanceMaster.DivisionId=divisions.DivisionID) where divisions.CourseID=" & cboCourse.SelectedValue & " and AttDate between #" & dtpStart.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# and #" & dtpEnd.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# " & vbCrLf & "group by divisions.DivisionId having COUNT(AttDate)<>0"
             dtcheck = getDataTable(strsql, conSchool)
         Else
-            strsql = "select divisions.DivisionId,COUNT(AttDate)as MaxDays from (StudentAttendanceMaster inner join (Divisions inner join Courses on Divisions.CourseID=Courses.CourseID) on StudentAttendanceMaster.DivisionId=divisions.DivisionID) where divisions.DivisionID=" & cboDivision.SelectedValue & " and AttDate between #" & dtpStart.Text & "# and #" & dtpEnd.Text & "#" & vbCrLf & "group by divisions.DivisionId having COUNT(AttDate)<>0"
+            strsql = "select divisions.DivisionId,COUNT(AttDate)as MaxDays from (StudentAttendanceMaster inner join (Divisions inner join Courses on Divisions.CourseID=Courses.CourseID) on StudentAttendanceMaster.DivisionId=divisions.DivisionID) where divisions.DivisionID=" & cboDivision.SelectedValue & " and AttDate between #" & dtpStart.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# and #" & dtpEnd.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#" & vbCrLf & "group by divisions.DivisionId having COUNT(AttDate)<>0"
             dtcheck = getDataTable(strsql, conSchool)
         End If
         If dtcheck.Rows.Count > 0 Then
@@ -196,7 +196,7 @@ Public Class frmImportStudentAttendance
         Dim checkId As Long
         ' The HAVING filter used in checkMaxdays is not needed here. Rows exist only for divisions
         ' with at least one dated master in the range, so MaxDays is at least 1.
-        strsql = "select divisions.DivisionId,COUNT(AttDate)as MaxDays from (StudentAttendanceMaster inner join (Divisions inner join Courses on Divisions.CourseID=Courses.CourseID) on StudentAttendanceMaster.DivisionId=divisions.DivisionID) where divisions.CourseID=" & cboCourse.SelectedValue & " and AttDate between #" & dtpStart.Text & "# and #" & dtpEnd.Text & "# "
+        strsql = "select divisions.DivisionId,COUNT(AttDate)as MaxDays from (StudentAttendanceMaster inner join (Divisions inner join Courses on Divisions.CourseID=Courses.CourseID) on StudentAttendanceMaster.DivisionId=divisions.DivisionID) where divisions.CourseID=" & cboCourse.SelectedValue & " and AttDate between #" & dtpStart.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# and #" & dtpEnd.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# "
         ' Division -9999 leaves the query course-wide, giving one row per division of the course.
         If cboDivision.SelectedValue <> -9999L Then
             strsql += " and StudentAttendanceMaster.DivisionID=" & cboDivision.SelectedValue
@@ -284,10 +284,10 @@ Public Class frmImportStudentAttendance
 
             ' The count is by admission number and date range over all attendance masters, with no
             ' filter on the division.
-            strsql = "SELECT Count(StudentAttendanceDetails.AdmissionNo) AS AbsentDays" & vbCrLf & "                        FROM StudentAttendanceMaster INNER JOIN StudentAttendanceDetails ON StudentAttendanceMaster.AttendanceId = StudentAttendanceDetails.AttendanceId" & vbCrLf & "                        WHERE (StudentAttendanceDetails.AdmissionNo=" & dtM.Rows(j).Item("AdmissionNo") & ") AND  AttDate between #" & dtpStart.Text & "# and #" & dtpEnd.Text & "# AND ((StudentAttendanceDetails.ForNoon)='A')"
+            strsql = "SELECT Count(StudentAttendanceDetails.AdmissionNo) AS AbsentDays" & vbCrLf & "                        FROM StudentAttendanceMaster INNER JOIN StudentAttendanceDetails ON StudentAttendanceMaster.AttendanceId = StudentAttendanceDetails.AttendanceId" & vbCrLf & "                        WHERE (StudentAttendanceDetails.AdmissionNo=" & dtM.Rows(j).Item("AdmissionNo") & ") AND  AttDate between #" & dtpStart.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# and #" & dtpEnd.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# AND ((StudentAttendanceDetails.ForNoon)='A')"
             cmd = New OleDbCommand(strsql, conSchool, tranObj)
             TotForNoon = cmd.ExecuteScalar
-            strsql = " SELECT Count(StudentAttendanceDetails.AdmissionNo) AS AbsentDays" & vbCrLf & "                        FROM StudentAttendanceMaster INNER JOIN StudentAttendanceDetails ON StudentAttendanceMaster.AttendanceId = StudentAttendanceDetails.AttendanceId" & vbCrLf & "                        WHERE (StudentAttendanceDetails.AdmissionNo=" & dtM.Rows(j).Item("AdmissionNo") & ")  and AttDate between #" & dtpStart.Text & "# and #" & dtpEnd.Text & "# AND ((StudentAttendanceDetails.AfterNoon)='A')"
+            strsql = " SELECT Count(StudentAttendanceDetails.AdmissionNo) AS AbsentDays" & vbCrLf & "                        FROM StudentAttendanceMaster INNER JOIN StudentAttendanceDetails ON StudentAttendanceMaster.AttendanceId = StudentAttendanceDetails.AttendanceId" & vbCrLf & "                        WHERE (StudentAttendanceDetails.AdmissionNo=" & dtM.Rows(j).Item("AdmissionNo") & ")  and AttDate between #" & dtpStart.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# and #" & dtpEnd.Value.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# AND ((StudentAttendanceDetails.AfterNoon)='A')"
             cmd = New OleDbCommand(strsql, conSchool, tranObj)
             TotAfterNoon = cmd.ExecuteScalar
             ' Each absent session counts as half a day. For example, 3 forenoon and 1 afternoon
