@@ -150,7 +150,7 @@ Public Class frmLogin
                 End If
             End If
 
-
+            saveDefaultUser()
         End If
     End Sub
 
@@ -288,7 +288,6 @@ Public Class frmLogin
         Try
             If isValid() = True Then
                 login()
-                saveDefaultUser()
             End If
         Catch ex As Exception
             uMsgE(ex.Message)
