@@ -182,10 +182,12 @@ Partial Public Class frmMarkEntryImport
     ''' <summary>
     ''' Part 1 compares each mark with the MaxMark of the tool in the same position: column 4 uses
     ''' dtToolDet row 0 and column 6 uses row 2. Entry method "M" compares with the highest
-    ''' GradePoint for gradeTypeId. maxMark is shared form state and is zeroed on entry and on exit.
+    ''' GradePoint for gradeTypeId. maxMark is shared form state and is zeroed on entry; on exit it
+    ''' holds the first maximum that a mark exceeded, or 0 when every mark passes.
     ''' </summary>
     Private Function ToolMaxMarkChecking(ByVal xlSheet As Microsoft.Office.Interop.Excel.Worksheet, ByVal tranObj As OleDbTransaction)
         Dim isTrue As Integer = 0
+        Dim exceededMax As Integer = 0
         maxMark = 0
         For rowValue As Integer = 6 To xlSheet.UsedRange.Rows.Count
             If cboPart.Tag = gcnstPart1Id Then
@@ -204,6 +206,7 @@ Partial Public Class frmMarkEntryImport
 
                         mark = Val(wsXl.Cells(rowValue, colvalue).value)
                         If mark > maxMark Then
+                            If isTrue = 0 Then exceededMax = maxMark
                             isTrue = 1
                         End If
                     End If
@@ -220,13 +223,14 @@ Partial Public Class frmMarkEntryImport
                         maxMark = dt.Rows(0)(0).ToString
                         mark = Val(wsXl.Cells(rowValue, colvalue).value)
                         If mark > maxMark Then
+                            If isTrue = 0 Then exceededMax = maxMark
                             isTrue = 1
                         End If
                     End If
                 Next
             End If
         Next
-        maxMark = 0
+        maxMark = exceededMax
         If isTrue = 1 Then
             Return True
         Else
