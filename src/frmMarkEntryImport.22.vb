@@ -10,7 +10,9 @@ Partial Public Class frmMarkEntryImport
             sSQL = "Select MaxMark " & " FROM USACourseSubjectAssessment INNER JOIN USACourseSubjectTrial ON USACourseSubjectAssessment.CourseSubjectAssessmentId = USACourseSubjectTrial.CourseSubjectAssessmentId 
         WHERE USACourseSubjectAssessment.AssessmentId =" & cboAssessment.SelectedValue & " And USACourseSubjectTrial.TermId =" & cboTerm.SelectedValue & " And USACourseSubjectTrial.TrialId =" & cboTrial.SelectedValue & " AND USACourseSubjectAssessment.CourseSubjectId = " & courseSubid
             dt = getDataTable(sSQL, conSchool, tranObj)
-            maxMark = dt.Rows(0).Item("MaxMark")
+            If dt.Rows.Count > 0 Then
+                maxMark = dt.Rows(0).Item("MaxMark")
+            End If
         Else
             'For other orgs the grade point should come from grade master.
             If entryMethod = "M" Then
