@@ -365,8 +365,8 @@ Partial Public Class frmMarkEntryImport
         lblPer.Visible = False
         lblUser.Visible = False
         Try
-            ' Timer1 is turned back on only at the end of the normal path. The Catch block does
-            ' not turn it back on.
+            ' Timer1 is turned back on at the end of the normal path and at the start of the
+            ' Catch block.
             MainMenu.Timer1.Enabled = False
             Me.Cursor = Cursors.WaitCursor
             If isValidImport() Then
@@ -497,6 +497,7 @@ Partial Public Class frmMarkEntryImport
             Me.Cursor = Cursors.Default
             MainMenu.Timer1.Enabled = True
         Catch ex As Exception
+            MainMenu.Timer1.Enabled = True
             If tranOpen = True Then
                 tran.Rollback()
             End If
