@@ -244,7 +244,7 @@ Partial Public Class frmMarkEntryImport
                     ' The sub-subject lock is checked first and reported with its own "sub
                     ' subject" message. The subject-level lock is checked only if this one does
                     ' not match.
-                    If dtdatewise_Subsubject.Rows(i)("CourseSubjectId") = dtdatewise.Rows(j)("CourseSubjectId") And dtdatewise_Subsubject.Rows(i)("SubSubjectId") = dtdatewise.Rows(j)("SubSubjectId") And dtdatewise_Subsubject.Rows(i)("Finalised") = "Y" And Convert.ToDateTime(dtdatewise_Subsubject.Rows(i)("LockDate")) <= CDate(getServerDate()) And dtdatewise_Subsubject.Rows(i)("DivisionId") = dtdatewise.Rows(j)("DivisionId") Then
+                    If dtdatewise_Subsubject.Rows(i)("CourseSubjectId") = dtdatewise.Rows(j)("CourseSubjectId") And dtdatewise_Subsubject.Rows(i)("SubSubjectId") = dtdatewise.Rows(j)("SubSubjectId") And dtdatewise_Subsubject.Rows(i)("Finalised") = "Y" AndAlso Not IsDBNull(dtdatewise_Subsubject.Rows(i)("LockDate")) AndAlso Convert.ToDateTime(dtdatewise_Subsubject.Rows(i)("LockDate")) <= CDate(getServerDate()) And dtdatewise_Subsubject.Rows(i)("DivisionId") = dtdatewise.Rows(j)("DivisionId") Then
                         validate1 = 1
                     End If
                 Next
