@@ -24,8 +24,8 @@ Partial Public Class frmMarkEntryImport
         dlgOpen.InitialDirectory = My.Computer.FileSystem.SpecialDirectories.MyDocuments
         dlgOpen.Filter = "Excel files (*.xlsx)|*.xlsx"
         dlgOpen.FileName = markImportExcelDir
-        appXL = New Excel.Application
         If Dir(dlgOpen.FileName) <> "" Then
+            appXL = New Excel.Application
             lblUser.Text = " "
             lblUser.Text = userName + " - " + subName + " Importing"
             wbXl = appXL.Workbooks.Open(dlgOpen.FileName)
@@ -126,8 +126,8 @@ Partial Public Class frmMarkEntryImport
                                                     Next
                                                     If wsXl.Cells(rCnt, col).value IsNot Nothing Then
                                                         mark = Val(wsXl.Cells(rCnt, col).value)
-                                                        toolSum = toolSum + Val(wsXl.Cells(rCnt, col).value)
                                                         If mark >= 0 Then
+                                                            toolSum = toolSum + Val(wsXl.Cells(rCnt, col).value)
                                                             dttolMark.Rows.Add(sheetCreate, mark, DBNull.Value, courseSubjectToolId)
                                                         Else
                                                             ' A negative mark is stored like a blank cell: a
@@ -163,6 +163,7 @@ Partial Public Class frmMarkEntryImport
                                                     ' columns from it. For that reason getGrade is
                                                     ' called again right before each grade Select.
                                                     getGrade(tranObj)
+                                                    grade = 0
                                                     dr = dt.Select(("MinPercentage<=" & markPer & " AND MaxPercentage>=" & markPer))
                                                     If dr.Count > 0 Then
                                                         grade = dr(0).Item("GradeId")
@@ -206,12 +207,13 @@ Partial Public Class frmMarkEntryImport
                                                         markPer = Int(markPer) + 1
                                                     End If
                                                     getGrade(tranObj)
+                                                    grade = 0
                                                     dr = dt.Select(("GradePoint =" & markPer))
                                                     If dr.Count > 0 Then
                                                         grade = dr(0).Item("GradeId")
                                                     End If
-                                                    toolSum = toolSum + Val(wsXl.Cells(rCnt, col).value)
                                                     If mark >= 0 Then
+                                                        toolSum = toolSum + Val(wsXl.Cells(rCnt, col).value)
                                                         ' Under method M each tool row keeps both the raw
                                                         ' value and the grade found for its rounded point.
                                                         dttolMark.Rows.Add(sheetCreate, mark, grade, courseSubjectToolId)
@@ -237,6 +239,7 @@ Partial Public Class frmMarkEntryImport
                                                     markPer = Int(markPer) + 1
                                                 End If
                                                 getGrade(tranObj)
+                                                grade = 0
                                                 dr = dt.Select(("GradePoint=" & markPer))
                                                 If dr.Count > 0 Then
                                                     grade = dr(0).Item("GradeId")
@@ -297,6 +300,7 @@ Partial Public Class frmMarkEntryImport
                                                     markPer = Int(markPer) + 1
                                                 End If
                                                 getGrade(tranObj)
+                                                grade = 0
                                                 dr = dt.Select(("GradePoint=" & markPer))
                                                 If dr.Count > 0 Then
                                                     grade = dr(0).Item("GradeId")
@@ -344,8 +348,8 @@ Partial Public Class frmMarkEntryImport
                                                 Next
                                                 If wsXl.Cells(rCnt, col).value IsNot Nothing Then
                                                     mark = Val(wsXl.Cells(rCnt, col).value)
-                                                    toolSum = toolSum + Val(wsXl.Cells(rCnt, col).value)
                                                     If mark >= 0 Then
+                                                        toolSum = toolSum + Val(wsXl.Cells(rCnt, col).value)
                                                         dttolMark.Rows.Add(sheetCreate, mark, DBNull.Value, courseSubjectToolId)
                                                     Else
                                                         sheetCreate = 1
@@ -363,6 +367,7 @@ Partial Public Class frmMarkEntryImport
                                                 mark = getTwoDecimals(toolSum)
                                                 markPer = ourRound(mark / maxMark * 100)
                                                 getGrade(tranObj)
+                                                grade = 0
                                                 dr = dt.Select(("MinPercentage<=" & markPer & " AND MaxPercentage>=" & markPer))
                                                 If dr.Count > 0 Then
                                                     grade = dr(0).Item("GradeId")
@@ -400,12 +405,13 @@ Partial Public Class frmMarkEntryImport
                                                     markPer = Int(markPer) + 1
                                                 End If
                                                 getGrade(tranObj)
+                                                grade = 0
                                                 dr = dt.Select(("GradePoint =" & markPer))
                                                 If dr.Count > 0 Then
                                                     grade = dr(0).Item("GradeId")
                                                 End If
-                                                toolSum = toolSum + Val(wsXl.Cells(rCnt, col).value)
                                                 If mark >= 0 Then
+                                                    toolSum = toolSum + Val(wsXl.Cells(rCnt, col).value)
                                                     dttolMark.Rows.Add(sheetCreate, mark, grade, courseSubjectToolId)
                                                 Else
                                                     sheetCreate = 1
@@ -425,6 +431,7 @@ Partial Public Class frmMarkEntryImport
                                                 markPer = Int(markPer) + 1
                                             End If
                                             getGrade(tranObj)
+                                            grade = 0
                                             dr = dt.Select(("GradePoint=" & markPer))
                                             If dr.Count > 0 Then
                                                 grade = dr(0).Item("GradeId")
@@ -476,6 +483,7 @@ Partial Public Class frmMarkEntryImport
                                                 markPer = Int(markPer) + 1
                                             End If
                                             getGrade(tranObj)
+                                            grade = 0
                                             dr = dt.Select(("GradePoint=" & markPer))
                                             If dr.Count > 0 Then
                                                 grade = dr(0).Item("GradeId")
@@ -504,9 +512,9 @@ Partial Public Class frmMarkEntryImport
 errHandler:
                         ' Also reached by falling through after a successful save. Err.Number is
                         ' then 0, so the objects released above are not released again and control
-                        ' goes straight to deleting the file. Error 1004 goes to L1, which
+                        ' goes straight to deleting the file. Any error goes to L1, which
                         ' releases the Excel objects first.
-                        If Err.Number <> 1004 Then GoTo L2
+                        If Err.Number = 0 Then GoTo L2
                         GoTo L1
                     End If
                 Else
