@@ -246,7 +246,7 @@ Partial Public Class frmMarkEntryMissingRpt
     Private Sub cboDivision_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboDivision.SelectedIndexChanged
         Try
             If Not IsNothing(Me.ActiveControl) Then
-                If (Me.ActiveControl.Name = "cboDivision") And (cboDivision.SelectedValue = Nothing) Then
+                If (Me.ActiveControl.Name = "cboDivision") And (cboDivision.SelectedValue <> Nothing) Then
                     cboDivision.Focus()
                     fillUser()
                     ReportViewer1.Visible = False
@@ -472,6 +472,7 @@ Partial Public Class frmMarkEntryMissingRpt
             Me.Cursor = Cursors.Default
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             errorTrap(ex.Message, "Item")
         End Try
     End Sub
