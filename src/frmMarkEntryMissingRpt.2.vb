@@ -267,7 +267,7 @@ Partial Public Class frmMarkEntryMissingRpt
 
         ' Tool and criteria tables are LEFT JOINed, so a tool with no criteria still appears, with
         ' null criteria columns.
-        Dim queryForMarkEntryToolsInSub As String = "SELECT Courses.CourseID ,courses.Description ,Divisions.DivisionID,Divisions.Description as division, Divisions.SlOrder as DivOrder,
+        Dim queryForMarkEntryToolsInSub As String = "SELECT DISTINCT Courses.CourseID ,courses.Description ,Divisions.DivisionID,Divisions.Description as division, Divisions.SlOrder as DivOrder,
         USACoursePart.CoursePartId,USASubjectMaster.SubjectId,USASubjectMaster.SubjectName,
         USACourseSubject.CourseSubjectId,USACourseSubjectAssessment.CourseSubjectAssessmentId,
         USACourseSubjectTrial.CourseSubjectTrialId,USATrialMaster.TrialName ,USATrialMaster.TrialId ,USAToolMaster.ToolName,
