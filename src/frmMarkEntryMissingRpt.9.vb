@@ -67,7 +67,7 @@ Partial Public Class frmMarkEntryMissingRpt
                     dtFinal1.Clear()
                     UserShown = "YES"
                     dtUserMark.Columns.Add("UserName")
-                    dtUserMark.Columns.Add("UserId", GetType(Integer))
+                    dtUserMark.Columns.Add("UserId")
                     dtUserMark.Columns.Add("StaffName")
                     dtFinal1.Columns.Clear()
                     Dim strToolUsers As String = ""
@@ -165,15 +165,16 @@ Partial Public Class frmMarkEntryMissingRpt
                             ' Reset per entry so names do not carry into the next row.
                             strStaffName = ""
                             strUserName = ""
+                            strUserId = ""
                             strToolUsers = ""
                         End If
 
                     Next
 
                     ' -9999 keeps every annotated row; any other value keeps only rows whose
-                    ' UserId equals it.
+                    ' UserId list holds it.
                     If cboUser.SelectedValue <> -9999 Then
-                        drUserDet = dtUserMark.Select("UserId =" & cboUser.SelectedValue)
+                        drUserDet = dtUserMark.Select("', ' + UserId + ',' LIKE '*, " & cboUser.SelectedValue & ",*'")
                         ' When no row matches the selected user, dtFinal1 stays empty with no
                         ' columns and the "No Data" message is shown.
                         If drUserDet.Length > 0 Then
@@ -362,6 +363,7 @@ Partial Public Class frmMarkEntryMissingRpt
                                 strStaffName = ""
                                 strUserName = ""
                                 strToolUsers = ""
+                                strUserId = ""
                                 strAddstaff = ""
                             End If
                         Next
