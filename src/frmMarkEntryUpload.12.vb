@@ -14,14 +14,15 @@ Partial Public Class frmMarkEntryUpload
         termName = Nothing
         assessmentName = Nothing
         Dim misvalue As Object = System.Reflection.Missing.Value
+        Dim wsXl, wsXlAbs As Excel.Worksheet
 
         appXL = CreateObject("Excel.Application")
+        Try
         wbXl = appXL.Workbooks.Add
         Dim wsXlSheets As Excel.Sheets
         wsXlSheets = wbXl.Worksheets
-        Dim wsXl, wsXlAbs As Excel.Worksheet
         For ws = 1 To wsXlSheets.Count - 1
-            wsXlSheets(ws).Delete()
+            wsXlSheets(1).Delete()
         Next
         wsXl = wsXlSheets.Add(wsXlSheets(1))
         wsXlAbs = wsXlSheets.Add(wsXlSheets(1))
@@ -84,7 +85,7 @@ Partial Public Class frmMarkEntryUpload
                 setCellValues(wsXl, Alphabet(m + 3) & xRow + 3, Alphabet(m + 3) & xRow + 3, True, True, 11, True, dttool.Rows(m).Item("ToolName").ToString, True, False)
                 setCellValues(wsXl, Alphabet(m + 3) & xRow + 4, Alphabet(m + 3) & xRow + 4, True, True, 11, True, dttool.Rows(m).Item("MaxMark").ToString, True, False)
                 wsXl.Range(Alphabet(m + 3) & xRow + 3).Orientation = 90
-                wsXl.Range(Alphabet(m + 3) & xRow + 4).Font.Color = Drawing.Color.Blue
+                wsXl.Range(Alphabet(m + 3) & xRow + 4).Font.Color = ColorTranslator.ToOle(Drawing.Color.Blue)
                 dwidth.Add(18)
             Next
             xlSetColumnWidth(wsXl, 1, dwidth.ToArray)
@@ -99,7 +100,7 @@ Partial Public Class frmMarkEntryUpload
                 setCellValues(wsXl, Alphabet(m + 2) & xRow + 3, Alphabet(m + 2) & xRow + 3, True, True, 11, True, dttool.Rows(m).Item("ToolName").ToString, True, False)
                 setCellValues(wsXl, Alphabet(m + 2) & xRow + 4, Alphabet(m + 2) & xRow + 4, True, True, 11, True, dt.Rows(0).Item(0).ToString, True, False)
                 wsXl.Range(Alphabet(m + 2) & xRow + 3).Orientation = 90
-                wsXl.Range(Alphabet(m + 2) & xRow + 4).Font.Color = Drawing.Color.Blue
+                wsXl.Range(Alphabet(m + 2) & xRow + 4).Font.Color = ColorTranslator.ToOle(Drawing.Color.Blue)
                 dwidth.Add(18)
             Next
             xlSetColumnWidth(wsXl, 1, dwidth.ToArray)
@@ -189,6 +190,10 @@ Partial Public Class frmMarkEntryUpload
             .PaperSize = Excel.XlPaperSize.xlPaperA4
             .PrintGridlines = False
         End With
+        Catch ex As Exception
+            clearExcelObjects(appXL, wbXl, wsXl, wsXlAbs, misvalue, Nothing)
+            Throw
+        End Try
 
         Try
             Dim xlSheetsNames As List(Of String) = New List(Of String)
