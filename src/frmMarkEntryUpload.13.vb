@@ -90,7 +90,7 @@ Partial Public Class frmMarkEntryUpload
 
         Dim count As Integer = wss.Count ' it's important to evaluate and store number of worksheets before loop
         For i = 1 To count - 1
-            wss(i).Delete()
+            wss(1).Delete()
         Next
 
         wsToolMark = wss.Add(wss(1))
@@ -137,7 +137,7 @@ Partial Public Class frmMarkEntryUpload
             setCellValues(wsToolMark, Alphabet(i + 3) & xRow + 3, Alphabet(i + 3) & xRow + 3, True, True, 11, True, dttool.Rows(i)("ToolName").ToString(), True)
             setCellValues(wsToolMark, Alphabet(i + 3) & xRow + 4, Alphabet(i + 3) & xRow + 4, True, True, 11, True, dttool.Rows(i)("MaxMark").ToString(), True)
             wsToolMark.Range(Alphabet(i + 3) & xRow + 3).Orientation = 90
-            wsToolMark.Range(Alphabet(i + 3) & xRow + 4).Font.Color = Color.Blue
+            wsToolMark.Range(Alphabet(i + 3) & xRow + 4).Font.Color = ColorTranslator.ToOle(Color.Blue)
             colWidth.Add(18)
         Next
 
@@ -232,9 +232,11 @@ Partial Public Class frmMarkEntryUpload
                 If Dir(path & "\" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubjectTool & ".xlsx") <> "" Then
                     Kill(path & "\" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubjectTool & ".xlsx")
                 End If
+                uploadCount += 1
+            Else
+                clearExcelObjects(appXL, wbXl, wsToolMark, wsToolMarkDetails, FileNames)
             End If
 
-            uploadCount += 1
 
         Catch ex As Exception
             clearExcelObjects(appXL, wbXl, wsToolMark, wsToolMarkDetails, FileNames)
