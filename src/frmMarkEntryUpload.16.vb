@@ -55,11 +55,12 @@ Partial Public Class frmMarkEntryUpload
         Dim M As Object = Reflection.Missing.Value
 
         appXL = CreateObject("Excel.Application")
+        Try
         wbXl = appXL.Workbooks.Add
         Dim wsSheets As Microsoft.Office.Interop.Excel.Sheets
         wsSheets = wbXl.Worksheets
         For intCount As Integer = 1 To wsSheets.Count - 1
-            wsSheets(intCount).Delete()
+            wsSheets(1).Delete()
         Next
         Dim wsTools As Microsoft.Office.Interop.Excel.Worksheet = wsSheets.Add(wsSheets(1))
         Dim wsAdmnNo As Microsoft.Office.Interop.Excel.Worksheet = wsSheets.Add(wsSheets(1))
@@ -373,6 +374,11 @@ Partial Public Class frmMarkEntryUpload
         Catch ex As Exception
             clearExcelObjects(appXL, wbXl, wsTools, wsAdmnNo, M, Nothing)
             errorTrap(ex.Message, "Item")
+        End Try
+        Catch ex As Exception
+            appXL.DisplayAlerts = False
+            appXL.Quit()
+            Throw
         End Try
     End Sub
 
