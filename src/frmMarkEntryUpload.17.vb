@@ -187,7 +187,7 @@ Partial Public Class frmMarkEntryUpload
 
             setCellValues(inStudShtName, "B" & xRow, "B" & xRow, False, False, 11, False, dtStud.Rows(rowcnt).Item("Name").ToString, True)
 
-            If dtCriteriaMarkDet.Rows.Count > 0 Then
+            If dtToolMarkDet.Rows.Count > 0 Then
                 If cboPart.Tag = gcnstPart1Id Then
                     colorIndex = 2
                     For rowMark As Integer = 0 To dtToolMarkDet.Rows.Count - 1
