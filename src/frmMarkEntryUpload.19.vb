@@ -34,6 +34,7 @@ Partial Public Class frmMarkEntryUpload
             For i = 0 To dtUsers.Rows.Count - 1
                 optSubId = 0
                 list.Clear()
+                ToolId = 0
                 courseSubid = 0
                 SubSubjectId = 0
                 If IsDBNull(dtUsers.Rows(i).Item("SubjectId")) = False Then
@@ -64,7 +65,7 @@ Partial Public Class frmMarkEntryUpload
                             If optSubId > 0 Then
                                 ' AndAlso skips the SubjectId comparison when SubjectId is null.
                                 ' The other conditions use And, so all of them are evaluated.
-                                If IsDBNull(dtUsers.Rows(j).Item("SubjectId")) = False AndAlso courseSubid = dtUsers.Rows(j).Item("CourseSubjectId") And courseid = dtUsers.Rows(j).Item("CourseId") And userId = dtUsers.Rows(j).Item("UserId") And divisionId = dtUsers.Rows(j).Item("DivisionId") And coursePartid = dtUsers.Rows(j).Item("CoursePartId") And optSubId = dtUsers.Rows(j).Item("SubjectId") And (Not IsDBNull(dtUsers.Rows(j).Item("ToolId"))) Then
+                                If IsDBNull(dtUsers.Rows(j).Item("SubjectId")) = False AndAlso courseSubid = dtUsers.Rows(j).Item("CourseSubjectId") And courseid = dtUsers.Rows(j).Item("CourseId") And userId = dtUsers.Rows(j).Item("UserId") And divisionId = dtUsers.Rows(j).Item("DivisionId") And coursePartid = dtUsers.Rows(j).Item("CoursePartId") AndAlso optSubId = dtUsers.Rows(j).Item("SubjectId") And (Not IsDBNull(dtUsers.Rows(j).Item("ToolId"))) Then
                                     dtTempTool.Rows.Add(dtUsers.Rows(j).Item("ToolId"))
                                 End If
                             Else
@@ -224,6 +225,7 @@ Partial Public Class frmMarkEntryUpload
             For i = 0 To dtUsers.Rows.Count - 1
                 list.Clear()
                 optSubId = 0
+                ToolId = 0
                 courseSubid = 0
                 SubSubjectId = 0
                 If IsDBNull(dtUsers.Rows(i).Item("SubjectId")) = False Then
@@ -277,7 +279,7 @@ Partial Public Class frmMarkEntryUpload
 
                             For j = 0 To dtUsers.Rows.Count - 1
                                 If optSubId > 0 Then
-                                    If IsDBNull(dtUsers.Rows(j).Item("SubjectId")) = False AndAlso courseSubid = dtUsers.Rows(j).Item("CourseSubjectId") And courseid = dtUsers.Rows(j).Item("CourseId") And userId = dtUsers.Rows(j).Item("UserId") And divisionId = dtUsers.Rows(j).Item("DivisionId") And coursePartid = dtUsers.Rows(j).Item("CoursePartId") And optSubId = dtUsers.Rows(j).Item("SubjectId") And (Not IsDBNull(dtUsers.Rows(j).Item("ToolId"))) Then
+                                    If IsDBNull(dtUsers.Rows(j).Item("SubjectId")) = False AndAlso courseSubid = dtUsers.Rows(j).Item("CourseSubjectId") And courseid = dtUsers.Rows(j).Item("CourseId") And userId = dtUsers.Rows(j).Item("UserId") And divisionId = dtUsers.Rows(j).Item("DivisionId") And coursePartid = dtUsers.Rows(j).Item("CoursePartId") AndAlso optSubId = dtUsers.Rows(j).Item("SubjectId") And (Not IsDBNull(dtUsers.Rows(j).Item("ToolId"))) Then
                                         dtTempTool.Rows.Add(dtUsers.Rows(j).Item("ToolId"))
                                     End If
                                 Else
