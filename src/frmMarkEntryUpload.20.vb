@@ -169,15 +169,16 @@ Partial Public Class frmMarkEntryUpload
 
     Private Function SetToLength(ByVal strMsg As String, ByVal maxLen As Integer, ByVal strFill As String, ByVal strPos As String) As String
         If strPos = "Right" Then
-            strMsg = strMsg & StrDup(maxLen - strMsg.Length, strFill)
+            strMsg = strMsg & StrDup(Math.Max(0, maxLen - strMsg.Length), strFill)
         Else
-            strMsg = StrDup(maxLen - strMsg.Length, strFill) & strMsg
+            strMsg = StrDup(Math.Max(0, maxLen - strMsg.Length), strFill) & strMsg
         End If
         Return strMsg
     End Function
 
     Private Sub sendMsg(ByVal user As String, ByVal course As String, ByVal part As String, ByVal term As String, ByVal assessment As String)
         Dim strMsg As String
+        Try
         strMsg = "User                     Course                      Part                Term                Assessment                    "
         LogWriteHeading(strMsg, w)
 
@@ -186,7 +187,9 @@ Partial Public Class frmMarkEntryUpload
         LogWriteHeading(strMsg, w)
         setTextTOFile(user, course, part, term, assessment)
 
-        w.Close()
+        Finally
+            w.Close()
+        End Try
     End Sub
 
     Private Sub frmMarkEntryUpload_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -249,6 +252,7 @@ Partial Public Class frmMarkEntryUpload
 
         Catch ex As Exception
             Me.Cursor = Cursors.Default
+            MainMenu.Timer1.Enabled = True
             errorTrap(ex.Message, "Item")
             pgbUpldMrk.Visible = False
             lblPer.Visible = False
