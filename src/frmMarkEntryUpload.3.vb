@@ -232,7 +232,7 @@ Partial Public Class frmMarkEntryUpload
 
                 For dtsubIncluded_Index As Integer = 0 To dtUnlockFinalSub.Rows.Count - 1
 
-                    If dtUnlockFinalSub.Rows(dtsubIncluded_Index)("CourseSubjectId") = dtDatewise.Rows(dtCopyAll_Index)("CourseSubjectId") And dtUnlockFinalSub.Rows(dtsubIncluded_Index)("SubSubjectId") = dtDatewise.Rows(dtCopyAll_Index)("SubSubjectId") And dtUnlockFinalSub.Rows(dtsubIncluded_Index)("Finalised") = "Y" And Convert.ToDateTime(dtUnlockFinalSub.Rows(dtsubIncluded_Index)("LockDate")) <= getServerDate() And dtUnlockFinalSub.Rows(dtsubIncluded_Index)("DivisionId") = dtDatewise.Rows(dtCopyAll_Index)("DivisionId") Then
+                    If IsDBNull(dtUnlockFinalSub.Rows(dtsubIncluded_Index)("Finalised")) = False AndAlso IsDBNull(dtUnlockFinalSub.Rows(dtsubIncluded_Index)("LockDate")) = False AndAlso (dtUnlockFinalSub.Rows(dtsubIncluded_Index)("CourseSubjectId") = dtDatewise.Rows(dtCopyAll_Index)("CourseSubjectId") And dtUnlockFinalSub.Rows(dtsubIncluded_Index)("SubSubjectId") = dtDatewise.Rows(dtCopyAll_Index)("SubSubjectId") And dtUnlockFinalSub.Rows(dtsubIncluded_Index)("Finalised") = "Y" And Convert.ToDateTime(dtUnlockFinalSub.Rows(dtsubIncluded_Index)("LockDate")) <= getServerDate() And dtUnlockFinalSub.Rows(dtsubIncluded_Index)("DivisionId") = dtDatewise.Rows(dtCopyAll_Index)("DivisionId")) Then
                         intsubIncluded = 1
                     End If
                 Next
