@@ -48,7 +48,7 @@ Partial Public Class frmMarkEntryUpload
             'Delete extra worksheets 
             '----------------------------
             For i As Integer = 1 To .Count - 1
-                .Item(i).Delete()
+                .Item(1).Delete()
             Next
 1001:
             '---------------------------------------------------------
@@ -127,7 +127,7 @@ Partial Public Class frmMarkEntryUpload
         End If
         xRow = 5
         For stdIndx As Integer = 0 To dtStud.Rows.Count - 1
-            If dtStud.Rows(stdIndx)("AdmissionNo") IsNot Nothing Then
+            If Not IsDBNull(dtStud.Rows(stdIndx)("AdmissionNo")) Then
                 attPresentCount = attPresentCount + 1
                 setCellValues(xlStudSheet, "A" & xRow + stdIndx, "A" & xRow + stdIndx, False, False, 11, True, dtStud.Rows(stdIndx)("AdmissionNo").ToString, True, False)
                 setCellValues(xlEntrySheet, "A" & xRow + stdIndx, "A" & xRow + stdIndx, False, False, 11, True, dtStud.Rows(stdIndx)("ClassNo").ToString, True, False)
