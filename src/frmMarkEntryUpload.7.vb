@@ -94,7 +94,7 @@ Partial Public Class frmMarkEntryUpload
         Dim xlSheets As Excel.Sheets = wbXl.Worksheets
         'deleting sheets except 1
         For i = 1 To xlSheets.Count - 1
-            xlSheets(i).Delete()
+            xlSheets(1).Delete()
         Next
         Dim xlWorkSheet1 As Excel.Worksheet
         Dim WorkSheet2 As Excel.Worksheet
@@ -223,9 +223,12 @@ Partial Public Class frmMarkEntryUpload
                 If Dir(strPath1 & "\" & divName & "_" & subName & "(" & subSubjectName & ")" & "_" & termName & "_" & assessmentName & "_" & subSubject & ".xlsx") <> "" Then
                     Kill(strPath1 & "\" & divName & "_" & subName & "(" & subSubjectName & ")" & "_" & termName & "_" & assessmentName & "_" & subSubject & ".xlsx")
                 End If
+                uploadCount += 1
+            Else
+                'clearing excel variables
+                clearExcelObjects(appXL, wbXl, xlWorkSheet1, WorkSheet2, missVal, Nothing)
             End If
             ''2'PRIMARY TAB
-            uploadCount += 1
 
         Catch ex As Exception
             'clearing excel variables
