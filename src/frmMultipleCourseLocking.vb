@@ -89,6 +89,7 @@ Public Class frmMultipleCourseLocking
     Private Sub initCombo()
 
         fillCourse()
+        getCourseId()
         fillAssessment()
         fillTerm()
         fillTrial()
@@ -166,6 +167,7 @@ Public Class frmMultipleCourseLocking
     ''' </summary>
     Private Sub customOKk()
         System.Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked Then
@@ -959,6 +961,7 @@ Public Class frmMultipleCourseLocking
             ' With nothing checked, the combo falls back to all courses and the stored custom list
             ' is dropped.
             ctrl.SelectedValue = -9999
+            getCourseId()
             If cmbString = clscustomarray.Division Then
                 contentDelete(clscustomarray.Division)
             End If
@@ -999,6 +1002,7 @@ Public Class frmMultipleCourseLocking
                 End If
             End If
             ctrl.SelectedValue = -9999
+            getCourseId()
         End If
         chkCustomSelectAll.Checked = False
         fillAssessment()
