@@ -340,7 +340,7 @@ Public Class frmOnlinemarkentryuploadessConnect
             strCondDivSubSubj = strCondDivSubSubj & " And USAUploadMarkEntryeSSOnline.UploadStatus= " & strSQL(cboUploadStatus.Text)
         End If
         If cboDownloadStatus.SelectedValue <> -9999 Then
-            If cboUploadStatus.Text <> "QUEUED" Then
+            If cboUploadStatus.Text = "COMPLETED" Then
                 If strSQL(cboDownloadStatus.SelectedItem) = strSQL("YES") Then
                     strCondDivSubSubj = strCondDivSubSubj & " And USAUploadMarkEntryeSSOnline.DownloadStatus= " & strSQL("Y")
                 Else
