@@ -269,10 +269,11 @@ Partial Public Class frmPatch
         Catch ex As Exception
             ' tranAct is False when the failure came before BeginTransaction, for example during
             ' table creation or the master inserts. In that case sqlTran was never assigned. The
-            ' exception is not rethrown, so the caller cannot tell that the patch failed.
+            ' error is then written to the message box, so the run ends with its problems message.
             If tranAct = True Then
                 sqlTran.Rollback()
             End If
+            setErrorOut(ex.Message)
         End Try
     End Sub
     ''' <summary>
