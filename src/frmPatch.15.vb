@@ -116,6 +116,8 @@ Partial Public Class frmPatch
             End If
             ' After a patch run the reset option is hidden until the form is reopened.
             ChkResetMrkEntry.Visible = False
+        Else
+            Me.Cursor = Cursors.Default
         End If
     End Sub
 
