@@ -521,12 +521,13 @@ Partial Public Class frmPatch
                         ResetSettings(tranObj)
 
                         tranObj.Commit()
+                        isSpecialPatchRunning = False
 
                         ' The flag is set to True only after the school transaction has committed.
                         ' A failure before the commit leaves it False, so the migration is
                         ' attempted again on the next run.
                         strQry = "UPDATE Params Set Params.SValue = ""True"" WHERE (((Params.SKey)=""1819_Special_Patch""))"
-                        cmd = New OleDb.OleDbCommand(strQry, conReg, tranObj)
+                        cmd = New OleDb.OleDbCommand(strQry, conReg)
                         cmd.ExecuteNonQuery()
 
                         isSpecialPatchRunning = False
