@@ -596,9 +596,9 @@ Public Class frmPeriodicalAssessmentConversion
         dtGrade = getGrade(tranObj)
         Dim minPercent As Integer
         ' The grade whose MinPercentage equals minPercent serves as the lowest grade for absent
-        ' students and for failed promotion checks. When dtGrade holds exactly one row, minPercent
-        ' is set to 0 instead of being read from it.
-        If dtGrade.Rows.Count - 1 <> 0 Then
+        ' students and for failed promotion checks. When dtGrade holds no rows, minPercent
+        ' is set to 0.
+        If dtGrade.Rows.Count > 0 Then
             minPercent = dtGrade.Compute("MIN(MinPercentage)", "")
         Else
             minPercent = 0
