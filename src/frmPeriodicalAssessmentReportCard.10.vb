@@ -43,7 +43,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             For i As Integer = 0 To dtAssessment.Rows.Count - 1
 
                 Call setCellValues(shXl, getExcelColumnChar(xCol2) & xRow, getExcelColumnChar(xCol2) & xRow, False, True, 10, True, dtAssessment.Rows(i).Item("AssessmentShort") & vbNewLine & "(" & dtAssessment.Rows(i).Item("ConvertScore") & ")", True, rgbColor)
-                shXl.Range(getExcelColumnChar(xCol2) & xRow, getExcelColumnChar(xCol2) & xRow).Style.WrapText = True
+                shXl.Range(getExcelColumnChar(xCol2) & xRow, getExcelColumnChar(xCol2) & xRow).WrapText = True
 
                 xCol2 = xCol2 + 1
 
@@ -149,16 +149,16 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                                 Call setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, IIf(IsDBNull(maxMark(0).Item("PTGrade")), "", maxMark(0).Item("PTGrade")), False, rgbColor)
                             End If
 
-                            ' Later assessments' marks are written only at xCol1 + 3 and xCol1 +
-                            ' 4, matching the header layout built above.
+                            ' Later assessments' marks are written from xCol1 + 3 onwards, one
+                            ' column per assessment, matching the header layout built above.
                             If j = xCol1 + 3 Then
                                 rgbColor = "216,228,188"
                                 Call setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, IIf(IsDBNull(maxMark(0).Item("Mark")), "", maxMark(0).Item("Mark")), False, rgbColor)
                             End If
 
-                            If j = xCol1 + 4 Then
+                            If j >= xCol1 + 4 Then
                                 rgbColor = "216,228,188"
-                                Call setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, IIf(IsDBNull(maxMark(0).Item("Mark")), "", maxMark(0).Item("Mark")), False, rgbColor)
+                                Call setCellValues(shXl, getExcelColumnChar(xCol1 + 2 + k) & xRow, getExcelColumnChar(xCol1 + 2 + k) & xRow, False, False, 11, True, IIf(IsDBNull(maxMark(0).Item("Mark")), "", maxMark(0).Item("Mark")), False, rgbColor)
                             End If
 
                             ' The chart sheet receives this assessment's percentage, or an empty
@@ -171,9 +171,8 @@ Partial Public Class frmPeriodicalAssessmentReportCard
 
                             Exit For
                         Else
-                            ' With no mark row, this branch blanks the current column and every
-                            ' following mark column, moving j past each one. The outer loop then
-                            ' ends on its next step.
+                            ' With no mark row, this branch blanks this assessment's columns and,
+                            ' as on a hit, leaves j on the last of them for the next pass.
                             If j = xCol1 Then
                                 rgbColor = "183,222,232"
                                 Call setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
@@ -181,16 +180,14 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                                 Call setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, True, False, 11, True, "", False, rgbColor)
                                 j = j + 1
                                 Call setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
-                                j = j + 1
                             End If
 
                             If j = xCol1 + 3 Then
                                 rgbColor = "216,228,188"
                                 Call setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
-                                j = j + 1
                             End If
 
-                            If j = xCol1 + 4 Then
+                            If j = xCol1 + 4 AndAlso j < counter1 Then
                                 rgbColor = "216,228,188"
                                 Call setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
                             End If
@@ -424,9 +421,9 @@ Partial Public Class frmPeriodicalAssessmentReportCard
         ey = xRow
 
         rgbColor = "166,166,166"
-        ' The border range is fixed at columns 3 to 16 (C to P), which is where the table ends
-        ' with three assessments.
-        Call xlDrawLines(shXl, ex, ey, 3, 16, 1, True, True, True, True, True, True, True, 2, rgbColor)
+        ' The border range covers columns 3 to 16 (C to P), which is where the table ends
+        ' with three assessments, and reaches further when more assessments shift the totals.
+        Call xlDrawLines(shXl, ex, ey, 3, Math.Max(16, c4 + 1), 1, True, True, True, True, True, True, True, 2, rgbColor)
 
         pgbTermRC.Value = 50
         lblProgressPercentage.Text = "50 % of " & studName
