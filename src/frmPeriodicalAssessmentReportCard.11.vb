@@ -37,7 +37,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             For iAssess As Integer = 0 To dtAssessment.Rows.Count - 1
                 If dtAssessment.Rows(iAssess).Item("AssessmentId") = gcnstPeriodicalTestId Then 'Periodical Assessment
                     setCellValues(shXl, getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow, False, True, 10, True, dtAssessment.Rows(iAssess).Item("AssessmentShort") & vbCrLf & "(" & dtAssessment.Rows(iAssess).Item("ConvertScore") & ")", True, rgbColor)
-                    shXl.Range(getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow).Style.WrapText = True
+                    shXl.Range(getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow).WrapText = True
                     xSubCountStartCol += 1
 
                     setCellValues(shXl, getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow, True, True, 10, True, " %", True, rgbColor)
@@ -48,7 +48,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
 
                 ElseIf dtAssessment.Rows(iAssess).Item("AssessmentId") = gcnstNoteBookSubmissionId Then 'NoteBook Submission
                     setCellValues(shXl, getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow, False, True, 10, True, dtAssessment.Rows(iAssess).Item("AssessmentShort") & vbCrLf & "(" & dtAssessment.Rows(iAssess).Item("ConvertScore") & ")", True, rgbColor)
-                    shXl.Range(getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow).Style.WrapText = True
+                    shXl.Range(getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow).WrapText = True
                     xSubCountStartCol += 1
 
                     setCellValues(shXl, getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow, True, True, 10, True, " %", True, rgbColor)
@@ -59,7 +59,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
 
                 ElseIf dtAssessment.Rows(iAssess).Item("AssessmentId") = gcnstSubjectEnrichmentActivityId Then 'Subject Enrichment Activities
                     setCellValues(shXl, getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow, False, True, 10, True, dtAssessment.Rows(iAssess).Item("AssessmentShort") & vbCrLf & "(" & dtAssessment.Rows(iAssess).Item("ConvertScore") & ")", True, rgbColor)
-                    shXl.Range(getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow).Style.WrapText = True
+                    shXl.Range(getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow).WrapText = True
                     xSubCountStartCol += 1
 
                     setCellValues(shXl, getExcelColumnChar(xSubCountStartCol) & xRow, getExcelColumnChar(xSubCountStartCol) & xRow, True, True, 10, True, " %", True, rgbColor)
@@ -194,7 +194,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 ' This cell is rewritten on every pass. It ends with SeperateGrade of the last
                 ' assessment read, or blank when that assessment has no row.
                 rgbColor = "221,217,196"
-                If drMarkDetailsPerAss.Length > 0 Then
+                If drMarkDetailsPerAss IsNot Nothing AndAlso drMarkDetailsPerAss.Length > 0 Then
                     setCellValues(shXl, getExcelColumnChar(xSubCountColMinusEno) & xRow, getExcelColumnChar(xSubCountColMinusEno) & xRow, False, False, 11, True, IIf(IsDBNull(drMarkDetailsPerAss(0).Item("SeperateGrade")), "", drMarkDetailsPerAss(0).Item("SeperateGrade")), False, rgbColor)
                 Else
                     setCellValues(shXl, getExcelColumnChar(xSubCountColMinusEno) & xRow, getExcelColumnChar(xSubCountColMinusEno) & xRow, False, False, 11, True, "", False, rgbColor)
