@@ -44,7 +44,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             rgbColor = "231,227,241"
             For j As Integer = 0 To dtAssessment.Rows.Count - 1
                 setCellValues(shXl, mdlExcel.getExcelColumnChar(d) & xRow, mdlExcel.getExcelColumnChar(d) & xRow, False, True, 10, True, dtAssessment.Rows(j)("AssessmentShort") & vbNewLine & "(" & dtAssessment.Rows(j)("ConvertScore") & ")", True, rgbColor)
-                shXl.Range(mdlExcel.getExcelColumnChar(d) & xRow, mdlExcel.getExcelColumnChar(d) & xRow).Style.WrapText = True
+                shXl.Range(mdlExcel.getExcelColumnChar(d) & xRow, mdlExcel.getExcelColumnChar(d) & xRow).WrapText = True
 
                 d = d + 1
                 ' Only the first assessment gets its own % and Grade columns, so it spans three
@@ -87,7 +87,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
 
                 ' A student option row, when present, supplies the displayed subject name and the
                 ' keys for the chart lookup.
-                arrAssmtSub = dtStudentOptionDetails.Select("CourseSubjectId=" & dtSubjects.Rows(k)("CourseSubjectId") & " AND AdmissionNo=" & admNo)
+                arrAssmtSub = dtStudentOptionDetails.Select("CourseSubjectId=" & arrAssmtSubDetails(k)("CourseSubjectId") & " AND AdmissionNo=" & admNo)
                 xRow += 1
                 xGraphRow += 1
                 If arrAssmtSub.Length > 0 Then
@@ -97,12 +97,12 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                     arrSubDetails = dtGraphValues.Select("CourseSubjectId=" & strSQL(arrAssmtSub(0)("CourseSubjectId")) & " And SubjectId=" & strSQL(arrAssmtSub(0)("SubjectId")))
 
                 Else
-                    setCellValues(shXl, "C" & xRow, "F" & xRow, True, False, 11, False, dtSubjects.Rows(k)("SubjectName"), False, rgbColor)
+                    setCellValues(shXl, "C" & xRow, "F" & xRow, True, False, 11, False, arrAssmtSubDetails(k)("SubjectName"), False, rgbColor)
 
-                    shXL2.Cells(xGraphRow, 1).Value = dtSubjects.Rows(k)("ShortName") 'Bar Graph
+                    shXL2.Cells(xGraphRow, 1).Value = arrAssmtSubDetails(k)("ShortName") 'Bar Graph
                     ' Without an option row the class chart values are matched by subject name
                     ' instead.
-                    arrSubDetails = dtGraphValues.Select("SubjectName=" & strSQL(dtSubjects.Rows(k)("SubjectName"))) 'Bar Graph
+                    arrSubDetails = dtGraphValues.Select("SubjectName=" & strSQL(arrAssmtSubDetails(k)("SubjectName"))) 'Bar Graph
                 End If
 
                 counCol1 = 0
@@ -118,7 +118,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                     ' at index counCol1.
                     For i As Integer = counCol1 To dtAssessment.Rows.Count - 1
                         arrAssmtDetails = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " 
-                                            And PeriodicAssessmentId=" & cboPeriodicalAssessment.SelectedValue & " And SubjectId=" & dtSubjects.Rows(k)("SubjectId") & " And AssessmentId=" & dtAssessment.Rows(i)("AssessmentId"))
+                                            And PeriodicAssessmentId=" & cboPeriodicalAssessment.SelectedValue & " And SubjectId=" & arrAssmtSubDetails(k)("SubjectId") & " And AssessmentId=" & dtAssessment.Rows(i)("AssessmentId"))
                         If arrAssmtDetails.Length > 0 Then
                             blnFound = True
 
@@ -159,8 +159,8 @@ Partial Public Class frmPeriodicalAssessmentReportCard
 
                             Exit For
                         Else
-                            ' On a miss j is advanced after every blank cell, so the checks below
-                            ' can fall through and blank the later columns in this same pass.
+                            ' On a miss j is left on the last blank cell, as on a hit, so the next
+                            ' pass starts at the following assessment's column.
                             If j = c Then
                                 rgbColor = "183,222,232"
                                 setCellValues(shXl, mdlExcel.getExcelColumnChar(j) & xRow, mdlExcel.getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
@@ -170,19 +170,16 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                                 j = j + 1
 
                                 setCellValues(shXl, mdlExcel.getExcelColumnChar(j) & xRow, mdlExcel.getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
-                                j = j + 1
                             End If
 
                             If j = c + 3 Then
                                 rgbColor = "216,228,188"
                                 setCellValues(shXl, mdlExcel.getExcelColumnChar(j) & xRow, mdlExcel.getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
-                                j = j + 1
                             End If
 
                             If j = c + 4 Then
                                 rgbColor = "216,228,188"
                                 setCellValues(shXl, mdlExcel.getExcelColumnChar(j) & xRow, mdlExcel.getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
-                                j = j + 1
                             End If
                             If j = c + 5 Then
                                 rgbColor = "216,228,188"
@@ -223,7 +220,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 ' This lookup is not filtered by periodic assessment. The first matching row's
                 ' TotalMarkInPer feeds the chart.
                 arrStudMarkDetails = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " 
-                                             And SubjectId=" & dtSubjects.Rows(k)("SubjectId"))
+                                             And SubjectId=" & arrAssmtSubDetails(k)("SubjectId"))
 
                 ' One chart-data row is added per promotion subject, in the order the subjects are
                 ' written.
@@ -238,7 +235,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                     If arrAssmtSub.Length > 0 Then
                         dtGraph.Rows(n)("SubjectName") = arrAssmtSub(0)("ShortName")
                     Else
-                        dtGraph.Rows(n)("SubjectName") = dtSubjects.Rows(k)("ShortName")
+                        dtGraph.Rows(n)("SubjectName") = arrAssmtSubDetails(k)("ShortName")
                     End If
                     ' Empty strings leave the class maximum and average unset when no class
                     ' figures exist for the subject.
@@ -332,19 +329,16 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                                 j = j + 1
 
                                 setCellValues(shXl, mdlExcel.getExcelColumnChar(j) & xRow, mdlExcel.getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
-                                j = j + 1
                             End If
 
                             If j = c + 3 Then
                                 rgbColor = "216,228,188"
                                 setCellValues(shXl, mdlExcel.getExcelColumnChar(j) & xRow, mdlExcel.getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
-                                j = j + 1
                             End If
 
                             If j = c + 4 Then
                                 rgbColor = "216,228,188"
                                 setCellValues(shXl, mdlExcel.getExcelColumnChar(j) & xRow, mdlExcel.getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
-                                j = j + 1
                             End If
                             If j = c + 5 Then
                                 rgbColor = "216,228,188"
