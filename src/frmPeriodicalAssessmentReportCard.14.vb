@@ -262,7 +262,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                         End If
 
                     Else
-                        setCellValues(shXl, stGradeDetailCol & p2Str, stGradeValue_CoScholasticCol & p2Str, True, False, 10, False, "", False, rgbColor)
+                        setCellValues(shXl, stGradeDetail_CoScholasticCol & p2Str, stGradeDetail_CoScholasticCol & p2Str, True, False, 10, False, "", False, rgbColor)
                     End If
                 Else
                     Dim OverallDiscipline As String = ""
@@ -414,13 +414,13 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 ' class teacher image is always placed in column D.
                 shXl.Shapes.AddPicture(signaturePath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue,
                                                      shXl.Cells(xRow, xlPrincipalStartCol).Left, shXl.Cells(xRow, xlPrincipalStartCol).Top, 100, 30)
+                imgNo += 1
             End If
             If chkClassTeacherSignature.Checked = True Then
                 shXl.Shapes.AddPicture(classTeacherSignaturePath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue,
                                                 shXl.Cells(xRow, 4).Left, shXl.Cells(xRow, 4).Top, 100, 30)
+                imgNo += 1
             End If
-            ' imgNo rises once per signature block, not once per picture.
-            imgNo += 1
             xRow = xRow + 2
         Else
             xRow = xRow + 4
