@@ -89,7 +89,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
 
             ' Each pass handles the assessment at index xD, which equals j - AssStartCol. The
             ' graph column advances in step with it.
-            For j = AssStartCol To dtAssessment.Rows.Count + AssStartCol + 3
+            For j = AssStartCol To dtAssessment.Rows.Count + AssStartCol - 1
 
                 ' Both branches end with Exit For, so this loop looks at a single assessment per
                 ' pass.
