@@ -37,7 +37,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             rgbColor = "231,227,241"
             For k = 0 To dtAssessment.Rows.Count - 1
                 setCellValues(shXl, getExcelColumnChar(xAColChar) & xRow, getExcelColumnChar(xAColChar) & xRow, False, True, 10, True, dtAssessment.Rows(k)("AssessmentShort") & vbNewLine & "(" & dtAssessment.Rows(k)("ConvertScore") & ")", True, rgbColor)
-                shXl.Range(getExcelColumnChar(xAColChar) & xRow, getExcelColumnChar(xAColChar) & xRow).Style.WrapText = True
+                shXl.Range(getExcelColumnChar(xAColChar) & xRow, getExcelColumnChar(xAColChar) & xRow).WrapText = True
                 xAColChar += 1
                 shXL2.Cells(xGraphRow, xGraphCol).Value = dtAssessment.Rows(k)("AssessmentShort")
                 xGraphCol += 1
@@ -186,10 +186,10 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             setCellValues(shXl, getExcelColumnChar(p) & xRow, getExcelColumnChar(p) & xRow, False, True, 10, True, getOriginalVal(t), False, rgbColor)
             ' The maximum is the Total header value times the number of promotion subjects. For
             ' example, 50 × 4 = 200, and a summed total of 160 gives 80%. A zero total mark or no
-            ' promotion subjects makes t_t 0, and the Decimal division then throws. t_t is an
+            ' promotion subjects makes t_t 0, and the percentage is then 0. t_t is an
             ' Integer, so a fractional total mark is rounded.
             t_t = PTOrNBorSE_Total_Mark * r.Length
-            tPer = t / t_t * 100
+            tPer = If(t_t = 0, 0D, t / t_t * 100)
 
             'Total Mark Percent
             setCellValues(shXl, getExcelColumnChar(t_e) & xRow, getExcelColumnChar(t_e) & xRow, False, True, 10, True, ourRound(tPer), False, rgbColor)
@@ -215,6 +215,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 If drSO.Length > 0 Then
                     setCellValues(shXl, "C" & xRow, "F" & xRow, True, False, 11, False, drSO(0)("SubjectName"), False, rgbColor)
 
+                    xGraphRow += 1
                     shXL2.Cells(xGraphRow, 1).Value = drSO(0)("ShortName")
                 Else
                     setCellValues(shXl, "C" & xRow, "F" & xRow, True, False, 11, False, r2(i)("SubjectName"), False, rgbColor)
