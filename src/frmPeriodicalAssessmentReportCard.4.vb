@@ -502,7 +502,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             Dim j As Integer
             With xlsheet
                 j = 0
-                For cnt = FirstCol To heights.Count
+                For cnt = FirstCol To FirstCol + heights.Count - 1
                     .Rows(cnt).RowHeight = heights(j)
                     j += 1
                 Next
@@ -531,8 +531,8 @@ Partial Public Class frmPeriodicalAssessmentReportCard
         xlRange.VerticalAlignment = Excel.XlVAlign.xlVAlignCenter
         xlRange.Value = val
         If wrap = True Then
-            ' This sets WrapText on the range's style rather than on the range alone.
-            xlRange.Style.WrapText = True
+            ' This sets WrapText on the range alone, not on its shared style.
+            xlRange.WrapText = True
         End If
         Dim colors() As String = Split(rgbColors, ",")
         xlRange.Interior.Color = RGB(colors(0), colors(1), colors(2))
