@@ -107,7 +107,9 @@ Partial Public Class frmPeriodicalAssessmentReportCard
     Private Function getPercentileRank(ADMISSION As Integer, studentsCount As Integer)
         Dim drwArr() As DataRow = dtRank.Select("AdmissionNo=" & ADMISSION)
         'return code by counting no.of students who scored less marks than current student
-        Return getTwoDecimals((dtRank.Select("TotalMark < " & drwArr(0)("TotalMark")).Count / studentsCount) * 100)
+        Dim strFilter As String = "TotalMark < " & drwArr(0)("TotalMark")
+        If rdbCourseWiseRank.Checked = False Then strFilter &= " AND DivisionId=" & cboDivision.SelectedValue
+        Return getTwoDecimals((dtRank.Select(strFilter).Count / studentsCount) * 100)
     End Function
 
     ''' <summary>
