@@ -70,4 +70,19 @@ Public Class StartTests
         Assert.False(menu.mnuReports.Visible)
         menu.Close()
     End Sub
+
+    <Fact>
+    Public Sub MainMenuHidesReportGroupsAndItemsNotGrantedToTheRole()
+        StartPatched()
+        gLoginUserPowerId = 2
+        Dim cmd = conReg.CreateCommand()
+        cmd.CommandText = "INSERT INTO UserOption (UserPowerID, ObjectId, ActionId) VALUES (2, 50018, NULL)"
+        cmd.ExecuteNonQuery()
+        Dim menu As New MainMenu
+        menu.Show()
+        Assert.True(menu.mnuMarkEntryReports.Available)
+        Assert.False(menu.mnuGraphs.Available)
+        Assert.False(menu.mnuPromotionList.Available)
+        menu.Close()
+    End Sub
 End Class
