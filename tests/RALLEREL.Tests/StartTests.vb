@@ -61,6 +61,20 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub WrongPasswordLeavesTheDefaultUser()
+        Dim login As frmLogin = LoginForm("not the password")
+        Dim cmd = conReg.CreateCommand()
+        cmd.CommandText = "INSERT INTO Users (UserID, Name, UPassword, UserPowerID, StDefault) VALUES (2, 'teacher', 'x', 2, 0)"
+        cmd.ExecuteNonQuery()
+        RunLoginStep(login, "refreshForm")
+        login.txtPassword.Text = "not the password"
+        login.cboUserName.SelectedValue = 2
+        RunLoginStep(login, "btnLogin_Click")
+        Assert.Equal({"Invalid Password"}, Messages)
+        Assert.Equal("admin", CStr(getDataTable("SELECT Name FROM Users WHERE StDefault<>0", conReg, Nothing).Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub MainMenuHidesMenusWithoutUserOptions()
         StartPatched()
         gLoginUserPowerId = 2   ' Teacher: no UserOption rows in the seed
