@@ -102,8 +102,6 @@ Partial Public Class frmTermPromotionRpt
 
                     rtxtSMS.Clear()
 
-                    cmbFormat.Focus()
-
                     dtSMS.Rows.Clear()
 
                     Dim memIdx As Integer = 0
@@ -158,6 +156,7 @@ Partial Public Class frmTermPromotionRpt
                     If cmbFormat.SelectedValue = Nothing Then
                         cmbFormat.SelectedValue = -99999
                     End If
+                    cmbFormat.Focus()
 
                     Call membCount()
 
@@ -350,6 +349,7 @@ Partial Public Class frmTermPromotionRpt
                                     smsTabRefresh()
 
                                 Else
+                                    w.Close()
                                     uMsgI("Message not send.")
                                 End If
                             Else
@@ -368,6 +368,7 @@ Partial Public Class frmTermPromotionRpt
                             End If
 
                         Else
+                            w.Close()
                             uMsgI("Your SMS balance is " + CStr(clsSMSPack.smsBal) + ".Message not send.")
                         End If
 
@@ -378,6 +379,7 @@ Partial Public Class frmTermPromotionRpt
 
             End If
         Catch ex As Exception
+            If w IsNot Nothing Then w.Close()
             Me.Cursor = Cursors.Default
             errorTrap(ex.Message, "Item")
         End Try
@@ -640,9 +642,9 @@ Partial Public Class frmTermPromotionRpt
                 .gSelCustomFormatID = cmbFormat.SelectedValue
                 .rptFormName = Me.Name
 
-                .ShowDialog()
-
+                .StartPosition = FormStartPosition.Manual
                 FrmCustomFormat.Location = New Point(tbSendSms.Left + Me.Left, tbSendSms.Top + Me.Top)
+                .ShowDialog()
 
                 FrmCustomFormat.BringToFront()
                 ' DataSource is cleared before Items.Clear, because WinForms does not allow Items
