@@ -97,7 +97,6 @@ Partial Public Class frmToolRpt
                 uEnableControls(False, cboAssessment, cboCourse, CboDivison, cboTerm, cboTrial, chkGrade, chkAdmission, cboSubject, cboPart, btnPrint, btnView, dgvToolMarkEntryRpt, chkSelectAll, btnSMS, cboPart, btnClose, btnRefresh)
                 tbSendSms.BringToFront()
                 rtxtSMS.Clear()
-                cmbFormat.Focus()
 
                 dtSMS.Rows.Clear()
                 Dim rowIndex As Integer = 0
@@ -208,6 +207,7 @@ Partial Public Class frmToolRpt
                 If cmbFormat.SelectedValue = Nothing Then
                     cmbFormat.SelectedValue = -99999
                 End If
+                cmbFormat.Focus()
 
                 If cboPart.SelectedValue = gcnstPart1Id Then
                     lblScoreSheet.Text = "Tool Name, Mark"
@@ -319,9 +319,10 @@ Partial Public Class frmToolRpt
 
                 .gSelCustomFormatID = cmbFormat.SelectedValue
                 .rptFormName = Me.Name
+                .StartPosition = FormStartPosition.Manual
+                FrmCustomFormat.Location = New Point(tbSendSms.Left + Me.Left, tbSendSms.Top + Me.Top)
                 .ShowDialog()
             End With
-            FrmCustomFormat.Location = New Point(tbSendSms.Left + Me.Left, tbSendSms.Top + Me.Top)
             FrmCustomFormat.BringToFront()
 
             cmbFormat.DataSource = Nothing
@@ -445,6 +446,7 @@ Partial Public Class frmToolRpt
 
             ' A zero balance sends nothing and leaves the SMS tab as it is.
             If clsSMSPack.smsBal = 0 Then
+                w.Close()
                 uMsgI("Your SMS balance is " & clsSMSPack.smsBal & ".Message not send.")
             Else
                 ' With a balance of 5 and totMsgCnt 8 the user is asked whether to send 5; No
@@ -468,6 +470,7 @@ Partial Public Class frmToolRpt
                         'Refresh SMS Tab
                         smsTabRefresh()
                     Else
+                        w.Close()
                         uMsgI("Message not send.")
                     End If
                 Else
@@ -488,6 +491,7 @@ Partial Public Class frmToolRpt
 
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            If w IsNot Nothing Then w.Close()
             Me.Cursor = Cursors.Default
             errorTrap(ex.Message, "Item")
         End Try
