@@ -286,7 +286,6 @@ Partial Public Class frmTrialMarkEntryRpt
                     uEnableControls(False, cboAssessment, cboCourse, CboDivison, cboTerm, cboTrial, chkGrade, chkAdmission, cboSubject, cboPart, btnPrint, btnView, dgvTrialMarkEntryRpt, chkSelectAll, btnSMS, chkMarkOnly, cboPart, rbnConToWeightage, rbnConvertToMaxMark, rbnActualMark, chkPromotion, lblConvertMaxMark)
                     tbSendSms.BringToFront()
                     rtxtSMS.Clear()
-                    cmbFormat.Focus()
                     dtSMS.Rows.Clear()
 
 
@@ -364,6 +363,7 @@ Partial Public Class frmTrialMarkEntryRpt
                     If cmbFormat.SelectedValue = Nothing Then
                         cmbFormat.SelectedValue = -99999
                     End If
+                    cmbFormat.Focus()
                     If FileName <> Nothing Then
                     End If
 
@@ -642,6 +642,7 @@ Partial Public Class frmTrialMarkEntryRpt
                         ' With a zero balance nothing is sent and the last used format is not
                         ' saved.
                         If clsSMSPack.smsBal = 0 Then
+                            w.Close()
                             uMsgI("Your SMS balance is " & clsSMSPack.smsBal & ".Message not send.")
                         Else
                             ' The user confirms before sending when the total exceeds the balance.
@@ -664,6 +665,7 @@ Partial Public Class frmTrialMarkEntryRpt
                                     SaveFormSettings(Me.Name, "LAST_SEND_SMSFORMAT", cmbFormat.SelectedValue, conReg, Nothing)
                                     smsTabRefresh()
                                 Else
+                                    w.Close()
                                     uMsgI("Message not send.")
                                 End If
                             Else
@@ -750,6 +752,7 @@ Partial Public Class frmTrialMarkEntryRpt
                 End If
             End If
         Catch ex As Exception
+            If w IsNot Nothing Then w.Close()
             Me.Cursor = Cursors.Default
             errorTrap(ex.Message, "Item")
         End Try
