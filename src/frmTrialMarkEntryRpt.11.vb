@@ -294,11 +294,12 @@ Partial Public Class frmTrialMarkEntryRpt
                 .gSelCustomFormatID = cmbFormat.SelectedValue
                 .rptFormName = Me.Name
 
+                .StartPosition = FormStartPosition.Manual
+                My.Forms.FrmCustomFormat.Location = New Point(tbSendSms.Left + Me.Left, tbSendSms.Top + Me.Top)
                 .ShowDialog()
 
             End With
 
-            My.Forms.FrmCustomFormat.Location = New Point(tbSendSms.Left + Me.Left, tbSendSms.Top + Me.Top)
             My.Forms.FrmCustomFormat.BringToFront()
             ' The DataSource is cleared first because the Items of a data-bound ComboBox cannot be
             ' modified.
