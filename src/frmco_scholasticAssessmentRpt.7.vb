@@ -187,7 +187,6 @@ Partial Public Class frmco_scholasticAssessmentRpt
 
             tbSendSms.BringToFront()
             rtxtSMS.Clear()
-            cmbFormat.Focus()
 
             dtSMS.Rows.Clear()
             Dim z As Integer = 0
@@ -228,6 +227,7 @@ Partial Public Class frmco_scholasticAssessmentRpt
             If cmbFormat.SelectedValue = Nothing Then
                 cmbFormat.SelectedValue = -99999
             End If
+            cmbFormat.Focus()
 
             membCount()
 
@@ -356,6 +356,7 @@ Partial Public Class frmco_scholasticAssessmentRpt
                     sendSMS = True
                     ' A zero balance sends nothing.
                     If clsSMSPack.smsBal = 0 Then
+                        w.Close()
                         uMsgI("Your SMS balance is " & clsSMSPack.smsBal & ".Message not send.")
                     Else
                         ' When more messages are needed than the balance allows, the user must
@@ -377,6 +378,7 @@ Partial Public Class frmco_scholasticAssessmentRpt
                                 SaveFormSettings(Me.Name, "LAST_SEND_SMSFORMAT", cmbFormat.SelectedValue, conReg)
                                 smsTabRefresh()
                             Else
+                                w.Close()
                                 uMsgI("Message not send.")
                             End If
                         Else
@@ -396,6 +398,7 @@ Partial Public Class frmco_scholasticAssessmentRpt
                 Me.Cursor = Cursors.Default
             End If
         Catch ex As Exception
+            If w IsNot Nothing Then w.Close()
             Me.Cursor = Cursors.Default
             errorTrap(ex.Message, "Item")
         End Try
