@@ -16,8 +16,9 @@ Partial Public Class frmco_scholasticAssessmentRpt
             .getContents(alFormatId, alFormatName)
             .gSelCustomFormatID = CInt(cmbFormat.SelectedValue)
             .rptFormName = Me.Name
-            .ShowDialog()
+            .StartPosition = FormStartPosition.Manual
             My.Forms.FrmCustomFormat.Location = New Point(tbSendSms.Left + Me.Left, tbSendSms.Top + Me.Top)
+            .ShowDialog()
             My.Forms.FrmCustomFormat.BringToFront()
          End With
 
