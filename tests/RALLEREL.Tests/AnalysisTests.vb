@@ -185,6 +185,24 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub GeneralTabulation_OptionalSubjectListsTheStudentsWhoTakeIt()
+        Start()
+        AddSection()
+        Exec("UPDATE USASubjectMaster SET SubjectStatus='O' WHERE SubjectId=?", 901)
+        Exec("INSERT INTO USAStudentOptions (OptionId, AdmissionNo, CourseSubjectId, SubjectId) VALUES (?,?,?,?)", 901, 9001, CourseSubjectId, 901)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmGeneralTabulationRpt)
+        f.rbnAssess.Checked = True
+        For Each division As Integer In {DivisionId, -9999}
+            ChooseAndView(f, f.btnView, f.cboSection, 901, f.cboCourse, CourseId, f.CboDivison, division, f.cboSubject, CourseSubjectId, f.cboTerm, TermId, f.CboAssessType, TrialId)
+            Dim rows = GridRows(f.dgvTrialMarkEntryRpt)
+            Assert.Contains(rows, Function(r) r.Contains("Anu"))
+            Assert.DoesNotContain(rows, Function(r) r.Contains("Biju"))
+        Next
+        Assert.Empty(Messages)
+        f.Close()
+    End Sub
+
+    <Fact>
     Public Sub GradeCountReport_CountsTheGradesOfTheAssessment()
         Start()
         AddSection()
