@@ -87,6 +87,7 @@ Partial Public Class frmTermPromotionRpt
     Private Sub clrGrid()
         With dgvTrialMarkEntryRpt
             .Columns.Clear()
+            Call initGrid()
             .Rows.Clear()
             .Rows.Add()
             .Columns(1).ReadOnly = True
