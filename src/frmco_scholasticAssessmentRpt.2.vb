@@ -71,6 +71,7 @@ Partial Public Class frmco_scholasticAssessmentRpt
     Private Sub clrGrid()
         With dgvTrialMarkEntryRpt
             .Columns.Clear()
+            Call initGrid()
             .Rows.Clear()
             .Rows.Add()
             .Columns(1).ReadOnly = True
