@@ -148,8 +148,8 @@ Partial Public Class frmCourseSubSubjectTool
     End Sub
     ''' <summary>
     ''' A row counts as filled when its serial cell has a value. Filled rows with ExistTool "True"
-    ''' already have marks entered; they get the inactive colour but stay editable. Empty rows are
-    ''' cleared and locked.
+    ''' already have marks entered; they get the inactive colour and only their order stays
+    ''' editable, as in CellEnter. Empty rows are cleared and locked.
     ''' </summary>
     Private Sub updateGridStatus(ByVal grid As DataGridView)
         existTool = False
@@ -163,8 +163,8 @@ Partial Public Class frmCourseSubSubjectTool
                     existTool = True
                     courseSubtoolRow.DefaultCellStyle.BackColor = gInactiveRowColor
                     courseSubtoolRow.Cells(5).ReadOnly = False
-                    courseSubtoolRow.Cells(4).ReadOnly = False
-                    courseSubtoolRow.Cells(3).ReadOnly = False
+                    courseSubtoolRow.Cells(4).ReadOnly = True
+                    courseSubtoolRow.Cells(3).ReadOnly = True
                 Else
                     courseSubtoolRow.DefaultCellStyle.BackColor = Color.White
                     courseSubtoolRow.Cells(5).ReadOnly = False
