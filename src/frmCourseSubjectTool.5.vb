@@ -462,8 +462,8 @@ Partial Public Class frmCourseSubjectTool
                 transPending = True
                 save(tranObj)
                 tranObj.Commit()
-                saverefresh()
                 transPending = False
+                saverefresh()
                 Cursor = Cursors.Default
             End If
             ' Runs whether or not validation passed, so a form locked by existing mark entry is
