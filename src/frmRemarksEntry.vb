@@ -1191,7 +1191,7 @@ Public Class frmRemarksEntry
                 If Me.dgvCoursePeriodicAssessment.CurrentCell.ColumnIndex = cxRemarks Then
                     ' A row with no RemarksEntryDetId has not been stored yet. It always gets a
                     ' replacement blank row at the end, so the row count stays the same.
-                    If IsDBNull(dgvCoursePeriodicAssessment.CurrentRow.Cells(cxRemarksEntryDetId).Value) Or dgvCoursePeriodicAssessment.CurrentRow.Cells(cxRemarksEntryDetId).Value = Nothing Then
+                    If IsDBNull(dgvCoursePeriodicAssessment.CurrentRow.Cells(cxRemarksEntryDetId).Value) OrElse dgvCoursePeriodicAssessment.CurrentRow.Cells(cxRemarksEntryDetId).Value = Nothing Then
                         Dim strSelText As Object = dgvCoursePeriodicAssessment.CurrentRow.Cells(cxRemarks).Value
                         dgvCoursePeriodicAssessment.Rows.Remove(dgvCoursePeriodicAssessment.CurrentRow)
                         If strSelText <> Nothing Then
@@ -1254,7 +1254,7 @@ Public Class frmRemarksEntry
                             dgvRemarks.Top = (Rect.Top + Rect.Height + .Top)
                         End With
                         dgvRemarks.Columns(cxPopToolId).Visible = False
-                        If dgvCoursePeriodicAssessment.Rows.Count < 0 Then
+                        If dgvRemarks.Rows.Count = 0 Then
                             dgvRemarks.Visible = False
                         Else : dgvRemarks.Visible = True
                         End If
@@ -1333,7 +1333,7 @@ Public Class frmRemarksEntry
                         dgvRemarks.Top = (Rect.Top + Rect.Height + .Top)
                     End With
                     dgvRemarks.Columns(cxPopToolId).Visible = False
-                    If dgvCoursePeriodicAssessment.Rows.Count < 0 Then
+                    If dgvRemarks.Rows.Count = 0 Then
                         dgvRemarks.Visible = False
                     Else : dgvRemarks.Visible = True
                     End If
@@ -1380,7 +1380,7 @@ Public Class frmRemarksEntry
                 dgvRemarks.Top = (Rect.Top + Rect.Height + .Top)
             End With
             dgvRemarks.Columns(cxPopToolId).Visible = False
-            If dgvCoursePeriodicAssessment.Rows.Count < 0 Then
+            If dgvRemarks.Rows.Count = 0 Then
                 dgvRemarks.Visible = False
             Else : dgvRemarks.Visible = True
             End If
@@ -1435,7 +1435,7 @@ Public Class frmRemarksEntry
                         dgvRemarks.Top = (Rect.Top + Rect.Height + .Top)
                     End With
                     dgvRemarks.Columns(cxPopToolId).Visible = False
-                    If dgvCoursePeriodicAssessment.Rows.Count < 0 Then
+                    If dgvRemarks.Rows.Count = 0 Then
                         dgvRemarks.Visible = False
                     Else : dgvRemarks.Visible = True
                     End If
@@ -1571,8 +1571,8 @@ Public Class frmRemarksEntry
                     isTran = True
                     delete(tranObj)
                     tranObj.Commit()
-                    refreshForm()
                     isTran = False
+                    refreshForm()
                     uMsgE("Deleted Succesfully")
                     Me.Cursor = Cursors.Default
                 End If
