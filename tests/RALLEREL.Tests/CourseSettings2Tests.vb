@@ -148,6 +148,66 @@ Public Class CourseSettings2Tests
     End Sub
 
     <Fact>
+    Public Sub CourseSubSubjectTool_HidesAnEmptyToolListSoTheDownKeyStaysInTheCell()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (802, 'Reading', 'RD', 'N')")
+        Exec("INSERT INTO USACourseSubSubjectTrial (CourseSubSubjectTrialId, CourseSubjectTrialId, CourseSubjectId, SubjectId, MaxScore, SubSubjectOrder) VALUES (801, 801, 801, 802, 25, 1)")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubSubjectTool)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboSubSubject, 802)
+        Pick(f.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        f.btnView.PerformClick()
+        ' A tool name that no tool master row starts with, then Down in the text box.
+        f.dgvCourseSubjectTool.CurrentCell = f.dgvCourseSubjectTool.Rows(0).Cells(3)
+        f.dgvCourseSubjectTool.BeginEdit(True)
+        f.dgvCourseSubjectTool.EditingControl.Text = "Zz"
+        Dim listShown = f.dgvTool.Visible
+        f.GetType().GetMethod("txtBoxTool_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.dgvCourseSubjectTool.EditingControl, New KeyEventArgs(Keys.Down)})
+        f.Close()
+        Assert.False(listShown, All())
+    End Sub
+
+    ''' <summary>The tools screen on assessment 801, shown, with tool 101 (Class Response, order 1) on row 0 and its max. mark cell in edit.</summary>
+    Private Shared Function EditToolMaxMark() As frmCourseSubjectTool
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectTool)
+        Pick(f.cboSection, 1)
+        Pick(f.cboCourse, 1)
+        Pick(f.cboPart, CourseSettingsTests.CoursePartId)
+        Pick(f.cboSubject, CourseSettingsTests.CourseSubjectId)
+        Pick(f.cboAssessment, CourseSettingsTests.CsaId)
+        Pick(f.cboTerm, CourseSettingsTests.TermId)
+        Pick(f.cboTrial, CourseSettingsTests.TrialId)
+        f.btnView.PerformClick()
+        With f.dgvCourseSubjectTool.Rows(0)
+            .Cells(2).Value = 101 : .Cells(3).Value = "Class Response" : .Cells(5).Value = 1
+        End With
+        f.dgvCourseSubjectTool.CurrentCell = f.dgvCourseSubjectTool.Rows(0).Cells(4)
+        f.dgvCourseSubjectTool.BeginEdit(True)
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub CourseSubjectTool_TotalFollowsTheMaxMarkTypedAndAClearedMarkLeavesTheRowQuietly()
+        StartPatched()
+        CourseSettingsTests.AddSettings(4)
+        Dim f = EditToolMaxMark()
+        f.dgvCourseSubjectTool.EditingControl.Text = "20"
+        Dim total = f.txtToolMaxMark.Text
+        ' The mark is cleared again and the user moves on to the next row.
+        f.dgvCourseSubjectTool.EditingControl.Text = ""
+        f.dgvCourseSubjectTool.EndEdit()
+        f.dgvCourseSubjectTool.CurrentCell = f.dgvCourseSubjectTool.Rows(1).Cells(3)
+        f.Close()
+        Assert.Equal("20", total)
+        Assert.Empty(Messages)
+    End Sub
+
+    <Fact>
     Public Sub CoursePromotionSettings_SavesTheCoursePromotionMethod()
         StartPatched()
         CourseSettingsTests.AddCourse()
