@@ -266,6 +266,33 @@ Public Class MarkEntry2Tests
         Assert.Equal(100D, CDec(rows.Rows(1)("AttPercentage")))
     End Sub
 
+    <Fact>
+    Public Sub StudentAttendanceImportReadsTheRangeDayFirst()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        For d = 1 To 4
+            Exec("INSERT INTO StudentAttendanceMaster (AttendanceId, DivisionId, AttDate) VALUES (?,?,?)", d, Division, New Date(2019, 7, d))
+        Next
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmImportStudentAttendance)
+            Choose(f, f.cboCourse, Course)
+            Choose(f, f.cboDivision, Division)
+            Choose(f, f.cboTerm, Term)
+            Choose(f, f.cboAssessment, 901)
+            Choose(f, f.cboTrial, Trial)
+            f.dtpStart.Value = New Date(2019, 7, 2)
+            f.dtpEnd.Value = New Date(2019, 7, 3)
+            f.btnImport.PerformClick()
+            f.Close()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.True(Saw("Imported Successfully"), String.Join("|", Messages))
+        Assert.Equal(2D, CDec(Exec("SELECT MaxDays FROM USAAttendanceMaster WHERE TrialId=901")))
+    End Sub
+
     ''' <summary>Cancels the file dialogs (save/open) a screen shows while it lives.</summary>
     Private Class DialogCanceller
         Implements IDisposable
