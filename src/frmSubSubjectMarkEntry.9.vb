@@ -492,7 +492,7 @@ Partial Public Class frmSubSubjectMarkEntry
             ' during validation has no transaction to undo.
             If trFlag = True Then trSave.Rollback()
             Dim str As String = "The changes you requested to the table were not successful because they would create duplicate values in the index, primary key, or relationship."
-            If String.Compare(ex.Message, str) > 0 Then
+            If String.Compare(ex.Message, str) = 0 Then
                 uMsgE("Network failure, save again")
             Else
                 errorTrap(ex.Message, "Item")
