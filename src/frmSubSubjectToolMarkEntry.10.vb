@@ -72,7 +72,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
             If transFlag = True Then trans.Rollback()
             'primary key, forein key 
             Dim cnstErrMsg As String = "The changes you requested to the table were not successful because they would create duplicate values in the index, primary key, or relationship."
-            If String.Compare(ex.Message, cnstErrMsg) > 0 Then
+            If String.Compare(ex.Message, cnstErrMsg) = 0 Then
                 uMsgE("Network failure, save again")
             Else
                 errorTrap(ex.Message, "Item")
