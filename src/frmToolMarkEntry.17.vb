@@ -485,7 +485,7 @@ Partial Public Class frmToolMarkEntry
                 thisTransaction.Rollback()
             End If
             msg = "The changes you requested to the table were not successful because they would create duplicate values in the index, primary key, or relationship."
-            If String.Compare(ex.Message, msg) > 0 Then
+            If String.Compare(ex.Message, msg) = 0 Then
                 uMsgE("Network failure, save again")
             Else
                 errorTrap(ex.Message, "Item")
