@@ -145,7 +145,7 @@ Partial Public Class frmTrialMarkEntry
             If transBegun Then
                 oleDbTransaction.Rollback()
             End If
-            If String.Compare(ex.Message, "The changes you requested to the table were not successful because they would create duplicate values in the index, primary key, or relationship.") > 0 Then
+            If String.Compare(ex.Message, "The changes you requested to the table were not successful because they would create duplicate values in the index, primary key, or relationship.") = 0 Then
                 uMsgE("Network failure, save again")
             Else
                 errorTrap(ex.Message, "Item")
