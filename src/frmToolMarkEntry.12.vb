@@ -287,7 +287,7 @@ Partial Public Class frmToolMarkEntry
         End If
 
         If wrap Then
-            range.Style.WrapText = True
+            range.WrapText = True
         End If
 
         range = Nothing
