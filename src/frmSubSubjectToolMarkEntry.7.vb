@@ -357,7 +357,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
             xlRng.Value() = val
         End If
         If wrap = True Then
-            xlRng.Style.WrapText = True
+            xlRng.WrapText = True
         End If
 
         ' Drops this reference to the COM range once formatting is done.
