@@ -69,8 +69,7 @@ Partial Public Class frmCriteriaMarkEntry
             ' 7 give "4,7".
             For i As Integer = 0 To tempDt.Rows.Count - 1
                 If Not IsDBNull(tempDt.Rows(i)("ToolId")) Then
-                    toolString += tempDt.Rows(i)("ToolId").ToString
-                    toolString += If(i < tempDt.Rows.Count - 1, ",", String.Empty)
+                    toolString &= If(toolString = "", String.Empty, ",") & tempDt.Rows(i)("ToolId").ToString
                 End If
             Next
         End If
