@@ -109,8 +109,7 @@ Partial Public Class frmCriteriaMarkEntry
         If dtFinalTool.Rows.Count > 0 Then
             For toolCount = 0 To dtFinalTool.Rows.Count - 1 Step 1
                 If Not IsDBNull(dtFinalTool.Rows(toolCount).Item("ToolId")) Then
-                    strFinalTool = strFinalTool & dtFinalTool.Rows(toolCount).Item("ToolId").ToString
-                    strFinalTool = strFinalTool & If(toolCount < dtFinalTool.Rows.Count - 1, ",", String.Empty)
+                    strFinalTool &= If(strFinalTool = "", String.Empty, ",") & dtFinalTool.Rows(toolCount).Item("ToolId").ToString
                 End If
             Next
         End If
@@ -167,8 +166,7 @@ Partial Public Class frmCriteriaMarkEntry
         If dtUserLck.Rows.Count > 0 Then
             For count As Integer = 0 To dtUserLck.Rows.Count - 1 Step 1
                 If Not IsDBNull(dtUserLck.Rows(count).Item("ToolId")) Then
-                    Tool = Tool & dtUserLck.Rows(count).Item("ToolId").ToString
-                    Tool &= If(count < dtUserLck.Rows.Count - 1, ",", String.Empty)
+                    Tool &= If(Tool = "", String.Empty, ",") & dtUserLck.Rows(count).Item("ToolId").ToString
                 End If
             Next
         End If
