@@ -109,8 +109,7 @@ Partial Public Class frmCriteriaMarkEntry
         If dtToolMaster.Rows.Count > 0 Then
             For d = 0 To dtToolMaster.Rows.Count - 1
                 If Not IsDBNull(dtToolMaster.Rows(d)("ToolId")) Then
-                    finalisedTool = finalisedTool & dtToolMaster.Rows(d)("ToolId").ToString 'Already finalised
-                    finalisedTool = finalisedTool & If(d < dtToolMaster.Rows.Count - 1, ",", String.Empty)
+                    finalisedTool &= If(finalisedTool = "", String.Empty, ",") & dtToolMaster.Rows(d)("ToolId").ToString 'Already finalised
                 End If
             Next
         End If
@@ -171,8 +170,7 @@ Partial Public Class frmCriteriaMarkEntry
         If dtUserLck.Rows.Count > 0 Then
             For d = 0 To dtUserLck.Rows.Count - 1
                 If Not IsDBNull(dtUserLck.Rows(d)("ToolId")) Then
-                    Tool = Tool & dtUserLck.Rows(d)("ToolId").ToString
-                    Tool += If(d < dtUserLck.Rows.Count - 1, ",", String.Empty)
+                    Tool &= If(Tool = "", String.Empty, ",") & dtUserLck.Rows(d)("ToolId").ToString
                 End If
             Next
         End If
