@@ -119,8 +119,7 @@ Partial Public Class frmCriteriaMarkEntry
         If dtUserFinaliseTool.Rows.Count > 0 Then
             For UserTool As Integer = 0 To dtUserFinaliseTool.Rows.Count - 1
                 If IsDBNull(dtUserFinaliseTool.Rows(UserTool)("ToolId")) = False Then
-                    statusId = statusId & dtUserFinaliseTool.Rows(UserTool)("ToolId").ToString()
-                    statusId = statusId & If(UserTool < dtUserFinaliseTool.Rows.Count - 1, ",", String.Empty)
+                    statusId &= If(statusId = "", String.Empty, ",") & dtUserFinaliseTool.Rows(UserTool)("ToolId").ToString()
                 End If
             Next
         End If
@@ -187,8 +186,7 @@ Partial Public Class frmCriteriaMarkEntry
         If dtUserLck.Rows.Count > 0 Then
             For LckId As Integer = 0 To dtUserLck.Rows.Count - 1
                 If IsDBNull(dtUserLck.Rows(LckId)("ToolId")) = False Then
-                    Tool &= dtUserLck.Rows(LckId)("ToolId").ToString()
-                    Tool &= If(LckId < dtUserLck.Rows.Count - 1, ",", String.Empty)
+                    Tool &= If(Tool = "", String.Empty, ",") & dtUserLck.Rows(LckId)("ToolId").ToString()
                 End If
             Next
         End If
