@@ -101,8 +101,7 @@ Partial Public Class frmCriteriaMarkEntry
         If dtUserToolsFinal.Rows.Count > 0 Then
             For Ctr As Integer = 0 To dtUserToolsFinal.Rows.Count - 1
                 If Not IsDBNull(dtUserToolsFinal.Rows(Ctr)("ToolId")) Then
-                    tools += dtUserToolsFinal.Rows(Ctr)("ToolId").ToString()
-                    tools += If(Ctr < dtUserToolsFinal.Rows.Count - 1, ",", String.Empty)
+                    tools &= If(tools = "", String.Empty, ",") & dtUserToolsFinal.Rows(Ctr)("ToolId").ToString()
                 End If
             Next
         End If
@@ -155,8 +154,7 @@ Partial Public Class frmCriteriaMarkEntry
         If dtUserLck.Rows.Count > 0 Then
             For Ctr As Integer = 0 To dtUserLck.Rows.Count - 1
                 If Not IsDBNull(dtUserLck.Rows(Ctr)("ToolId")) Then
-                    Tool += dtUserLck.Rows(Ctr)("ToolId").ToString()
-                    Tool += If(Ctr < dtUserLck.Rows.Count - 1, ",", String.Empty)
+                    Tool &= If(Tool = "", String.Empty, ",") & dtUserLck.Rows(Ctr)("ToolId").ToString()
                 End If
             Next
         End If
