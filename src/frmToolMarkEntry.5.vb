@@ -128,8 +128,7 @@ Partial Public Class frmToolMarkEntry
                 If IsDBNull(dtFinalTool.Rows(iEventIndex)("ToolId")) = False Then
                     ' lookupID becomes a comma list such as 3,7,12 for the NOT IN filter below.
                     ' When it stays empty, the queries below leave that filter out.
-                    lookupID = lookupID & (dtFinalTool.Rows(iEventIndex)("ToolId").ToString())
-                    lookupID = lookupID & (If(iEventIndex < dtFinalTool.Rows.Count - 1, ",", String.Empty))
+                    lookupID &= If(lookupID = "", String.Empty, ",") & dtFinalTool.Rows(iEventIndex)("ToolId").ToString()
                 End If
             Next
         End If
@@ -193,8 +192,7 @@ Partial Public Class frmToolMarkEntry
                 If IsDBNull(dtUserLck.Rows(iRowIndex)("ToolId")) = False Then
                     ' Tool collects the remaining ToolIds as a comma list. It filters dtToolLck
                     ' and is copied to statusTool.
-                    Tool = Tool & (dtUserLck.Rows(iRowIndex)("ToolId").ToString())
-                    Tool += If(iRowIndex < dtUserLck.Rows.Count - 1, ",", String.Empty)
+                    Tool &= If(Tool = "", String.Empty, ",") & dtUserLck.Rows(iRowIndex)("ToolId").ToString()
                 End If
             Next
         End If
