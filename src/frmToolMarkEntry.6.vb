@@ -104,8 +104,7 @@ Partial Public Class frmToolMarkEntry
         If dtFlag.Rows.Count > 0 Then
             For i As Integer = 0 To dtFlag.Rows.Count - 1
                 If Not IsDBNull(dtFlag.Rows(i).Item("ToolId")) Then
-                    arrListStr1 = arrListStr1 & dtFlag.Rows(i).Item("ToolId").ToString()
-                    arrListStr1 = arrListStr1 & If(i < dtFlag.Rows.Count - 1, ",", String.Empty)
+                    arrListStr1 &= If(arrListStr1 = "", String.Empty, ",") & dtFlag.Rows(i).Item("ToolId").ToString()
 
                 End If
             Next
@@ -159,8 +158,7 @@ Partial Public Class frmToolMarkEntry
         If dtUserLck.Rows.Count > 0 Then
             For i As Integer = 0 To dtUserLck.Rows.Count - 1
                 If Not IsDBNull(dtUserLck.Rows(i).Item("ToolId")) Then
-                    Tool = Tool & dtUserLck.Rows(i).Item("ToolId").ToString()
-                    Tool = Tool & If(i < dtUserLck.Rows.Count - 1, ",", String.Empty)
+                    Tool &= If(Tool = "", String.Empty, ",") & dtUserLck.Rows(i).Item("ToolId").ToString()
 
                 End If
             Next
@@ -213,8 +211,7 @@ Partial Public Class frmToolMarkEntry
         If dtUserLck.Rows.Count > 0 Then
             For i As Integer = 0 To dtUserLck.Rows.Count - 1
                 If Not IsDBNull(dtUserLck.Rows(i).Item("ToolId")) Then
-                    Tool = Tool & dtUserLck.Rows(i).Item("ToolId").ToString()
-                    Tool = Tool & If(i < dtUserLck.Rows.Count - 1, ",", String.Empty)
+                    Tool &= If(Tool = "", String.Empty, ",") & dtUserLck.Rows(i).Item("ToolId").ToString()
 
                 End If
             Next
