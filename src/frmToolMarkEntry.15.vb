@@ -88,12 +88,7 @@ Partial Public Class frmToolMarkEntry
             ' and 9 give "3,7,9".
             For intRWORD As Integer = 0 To dtToolLists.Rows.Count - 1
                 If Not IsDBNull(dtToolLists.Rows(intRWORD).Item("ToolId")) Then
-                    strTool = strTool + dtToolLists.Rows(intRWORD).Item("ToolId").ToString
-                    If intRWORD < dtToolLists.Rows.Count - 1 Then
-                        strTool = strTool & ","
-                    Else
-                        strTool = strTool & String.Empty
-                    End If
+                    strTool &= If(strTool = "", String.Empty, ",") & dtToolLists.Rows(intRWORD).Item("ToolId").ToString
                 End If
             Next
         End If
@@ -150,8 +145,7 @@ Partial Public Class frmToolMarkEntry
         If dtUserLck.Rows.Count > 0 Then
             For intRWORD As Integer = 0 To dtUserLck.Rows.Count - 1
                 If Not IsDBNull(dtUserLck.Rows(intRWORD).Item("ToolId")) Then
-                    Tool = Tool + dtUserLck.Rows(intRWORD).Item("ToolId").ToString
-                    Tool = Tool & If(intRWORD < dtUserLck.Rows.Count - 1, ",", String.Empty)
+                    Tool &= If(Tool = "", String.Empty, ",") & dtUserLck.Rows(intRWORD).Item("ToolId").ToString
                 End If
             Next
         End If
