@@ -239,6 +239,20 @@ Public Class MarkEntry2Tests
     End Sub
 
     <Fact>
+    Public Sub AttendanceDeleteAfterChangingTheSelectionKeepsTheViewedAttendance()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        Exec("INSERT INTO USAAttendanceMaster (AttendanceId, DivisionId, MaxDays, TermId, TrialId) VALUES (?,?,?,?,?)", 1, Division, 50, Term, Trial)
+        Exec("INSERT INTO USAAttendanceDet (AttendanceDetId, AttendanceId, AdmissionNo, NoofDays, AttPercentage) VALUES (?,?,?,?,?)", 1, 1, 9001, 45, 90)
+        Dim f = OpenAttendance()
+        Choose(f, f.cboAssessment, -9999)
+        f.btnDelete.PerformClick()
+        f.Close()
+        Assert.True(Saw("No data is saved to delete"), String.Join("|", Messages))
+        Assert.Equal(1, CInt(Exec("SELECT COUNT(*) FROM USAAttendanceDet WHERE AttendanceId=1")))
+    End Sub
+
+    <Fact>
     Public Sub StudentAttendanceIsImportedFromTheDailyRegister()
         StartPatched()
         MarkEntryTests.AddCourseSettings()
