@@ -29,7 +29,7 @@ Partial Public Class frmMarkEntryUpload
         xlSheets = wbXl.Worksheets
         Dim i As Integer
         For i = 1 To xlSheets.Count - 1
-            xlSheets(i).Delete()
+            xlSheets(1).Delete()
         Next
         xlWs = xlSheets.Add(xlSheets(1), Type.Missing, Type.Missing, Type.Missing)
         xlWSGr = xlSheets.Add(xlSheets(1), Type.Missing, Type.Missing, Type.Missing)
@@ -93,7 +93,7 @@ Partial Public Class frmMarkEntryUpload
                 setCellValues(xlWs, Alphabet(i + 3) & xRow + 3, Alphabet(i + 3) & xRow + 3, True, True, 11, True, dttool.Rows(i).Item("ToolName").ToString, True, False)
                 setCellValues(xlWs, Alphabet(i + 3) & xRow + 4, Alphabet(i + 3) & xRow + 4, True, True, 11, True, dttool.Rows(i).Item("MaxMark").ToString, True, False)
                 xlWs.Range(Alphabet(i + 3) & xRow + 3).Orientation = 90
-                xlWs.Range(Alphabet(i + 3) & xRow + 4).Font.Color = System.Drawing.Color.Blue
+                xlWs.Range(Alphabet(i + 3) & xRow + 4).Font.Color = ColorTranslator.ToOle(System.Drawing.Color.Blue)
                 Col.Add(18)
             Next
             xlSetColumnWidth(xlWs, 1, Col.ToArray)
@@ -109,7 +109,7 @@ Partial Public Class frmMarkEntryUpload
                     setCellValues(xlWs, Alphabet(i + 2) & xRow + 3, Alphabet(i + 2) & xRow + 3, True, True, 11, True, dttool.Rows(i).Item("ToolName").ToString, True, False)
                     setCellValues(xlWs, Alphabet(i + 2) & xRow + 4, Alphabet(i + 2) & xRow + 4, True, True, 11, True, dt.Rows(0).Item(0).ToString, True, False)
                     xlWs.Range(Alphabet(i + 2) & xRow + 3).Orientation = 90
-                    xlWs.Range(Alphabet(i + 2) & xRow + 4).Font.Color = System.Drawing.Color.Blue
+                    xlWs.Range(Alphabet(i + 2) & xRow + 4).Font.Color = ColorTranslator.ToOle(System.Drawing.Color.Blue)
                     Col.Add(18)
                 Next
                 xlSetColumnWidth(xlWs, 1, Col.ToArray)
