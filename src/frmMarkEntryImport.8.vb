@@ -23,9 +23,9 @@ Partial Public Class frmMarkEntryImport
         fd.InitialDirectory = My.Computer.FileSystem.SpecialDirectories.MyDocuments
         fd.Filter = "Excel files (*.xlsx)|*.xlsx"
         fd.FileName = markImportExcelDir
-        appXL = New Excel.Application
 
         If Dir(fd.FileName) <> "" Then
+            appXL = New Excel.Application
             lblUser.Text = " "
             lblUser.Text = userName + " - " + subName + " Importing"
             wbXl = appXL.Workbooks.Open(fd.FileName)
@@ -222,7 +222,7 @@ Partial Public Class frmMarkEntryImport
                         clearExcelObjects(appXL, wbXl, wsXl, Nothing, x1, Nothing)
 
 GoTo0:
-                        If Err.Number = 1004 Then GoTo GoTo1
+                        If Err.Number <> 0 Then GoTo GoTo1
 
                         GoTo GoTo2
                     End If
