@@ -62,10 +62,10 @@ Partial Public Class frmMarkEntryImport
         openFileDialog.Filter = "Excel files (*.xlsx)|*.xlsx"
         openFileDialog.FileName = markImportExcelDir
 
-        appXL = New Microsoft.Office.Interop.Excel.Application
         ' Dir returns an empty string when the file does not exist, and that case is recorded
         ' as "Tool file didn't get".
         If Dir(openFileDialog.FileName) <> "" Then
+            appXL = New Microsoft.Office.Interop.Excel.Application
 
             lblUser.Text = " "
             lblUser.Text = userName & " - " & subName & " Importing"
@@ -1385,10 +1385,10 @@ Partial Public Class frmMarkEntryImport
                         wsXl.SaveAs(openFileDialog.FileName)
                         clearExcelObjects(appXL, wbXl, wsXl, Nothing, System.Reflection.Missing.Value)
 ExitSub:
-                        ' Only error 1004 leads to the cleanup at AdmNoVali. After a
+                        ' Any error leads to the cleanup at AdmNoVali. After a
                         ' successful save Err.Number is 0 and execution continues after this
                         ' If.
-                        If Err.Number = 1004 Then
+                        If Err.Number <> 0 Then
                             GoTo AdmNoVali
                         End If
                     End If
