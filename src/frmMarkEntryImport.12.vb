@@ -63,11 +63,11 @@ Partial Public Class frmMarkEntryImport
         op.Filter = "Excel files (*.xlsx)|*.xlsx"
         op.FileName = markImportExcelDir
 
-        appXL = New Excel.Application
 
         ' Dir returns an empty string when the file does not exist. That case only logs a status
         ' row for the subject and imports nothing.
         If Dir(op.FileName, vbNormal) <> "" Then
+            appXL = New Excel.Application
             lblUser.Text = " "
             lblUser.Text = userName & " - " & subName & " Importing"
 
@@ -1003,9 +1003,9 @@ Partial Public Class frmMarkEntryImport
 
 errexit:
                         ' With Err.Number 0, the objects were already released just above, so c1
-                        ' is skipped to avoid releasing them twice. An error numbered 1004 jumped
+                        ' is skipped to avoid releasing them twice. An error jumped
                         ' here before that release ran, so it goes through c1.
-                        If Err.Number <> 1004 Then
+                        If Err.Number = 0 Then
                             GoTo exitcriteria
                         Else
                             GoTo c1
