@@ -96,12 +96,10 @@ Partial Public Class frmMarkEntryImport
         objDialog.Filter = "Excel files (*.xlsx)|*.xlsx"
         objDialog.FileName = markImportExcelDir
 
-        ' A new Excel instance is started on every call, before the file check.
-        appXL = New Excel.Application
-
         ' Dir returns an empty string when no file matches the path. A missing file goes to the
         ' last Else and is only logged.
         If Dir(objDialog.FileName) <> "" Then
+            appXL = New Excel.Application
 
             lblUser.Text = " "
             lblUser.Text = userName & " - " & subName & " Importing"
@@ -2069,10 +2067,9 @@ Partial Public Class frmMarkEntryImport
                         clearExcelObjects(appXL, wbXl, wsXl, Nothing, System.Reflection.Missing.Value)
 ErrPro:
                         ' With no error, Err.Number is 0, so control jumps to DeleteFile and skips
-                        ' the second clearExcelObjects call. Only error 1004 falls through to the
-                        ' clearExcelObjects call below and then reaches DeleteFile. Any other
-                        ' error number jumps to DeleteFile directly.
-                        If Err.Number <> 1004 Then
+                        ' the second clearExcelObjects call. Any error falls through to the
+                        ' clearExcelObjects call below and then reaches DeleteFile.
+                        If Err.Number = 0 Then
                             GoTo DeleteFile
                         End If
                     End If
@@ -2098,7 +2095,7 @@ ErrPro:
                 End If
             End If
             ' This is reached after a completed import, after a failed checkValidExcel, and after
-            ' a SaveAs error 1004.
+            ' a SaveAs error.
             clearExcelObjects(appXL, wbXl, wsXl, Nothing, System.Reflection.Missing.Value)
 DeleteFile:
             ' The workbook is deleted on every path that found the file, whether the import
