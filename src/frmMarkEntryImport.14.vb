@@ -112,11 +112,11 @@ Partial Public Class frmMarkEntryImport
         openFileDialog1.Filter = "Excel files (*.xlsx)|*.xlsx"
 
         openFileDialog1.FileName = markImportExcelDir
-        appXL = New Microsoft.Office.Interop.Excel.Application
         Dim filterCriteria1 As String = Dir(openFileDialog1.FileName)
         Call getSubSubjectIds(tranObj)
 
         If filterCriteria1 <> "" Then
+            appXL = New Microsoft.Office.Interop.Excel.Application
             lblUser.Text = " "
             lblUser.Text = userName + " - " + subName + " Importing"
             wbXl = appXL.Workbooks.Open(openFileDialog1.FileName)
@@ -214,7 +214,7 @@ Partial Public Class frmMarkEntryImport
                             On Error GoTo 4
                             wsXl.SaveAs(openFileDialog1.FileName)
                             Call clearExcelObjects(appXL, wbXl, wsXl, ws, obj, Nothing)
-4:                          If Err.Number <> 1004 Then
+4:                          If Err.Number = 0 Then
                                 GoTo 3
                             End If
                         End If
@@ -225,7 +225,7 @@ Partial Public Class frmMarkEntryImport
                         On Error GoTo 5
                         wsXl.SaveAs(openFileDialog1.FileName)
                         Call clearExcelObjects(appXL, wbXl, wsXl, wsXl3, obj, Nothing)
-5:                      If Err.Number <> 1004 Then
+5:                      If Err.Number = 0 Then
                             GoTo 3
                         End If
                     End If
