@@ -50,8 +50,8 @@ Partial Public Class frmMarkEntryImport
         ' downloaded path.
         txtFileName.FileName = markImportExcelDir
 
-        appXL = New Microsoft.Office.Interop.Excel.Application
         If Not Dir(txtFileName.FileName) = "" Then
+            appXL = New Microsoft.Office.Interop.Excel.Application
             lblUser.Text = " " : lblUser.Text = userName & " - " & subName & " Importing"
             wbXl = appXL.Workbooks.Open(txtFileName.FileName)
             iRowCnt = 0
@@ -248,13 +248,13 @@ Partial Public Class frmMarkEntryImport
                             ' Alerts are off so that SaveAs over the existing file does not stop
                             ' for a prompt.
                             appXL.DisplayAlerts = False
-                            ' Error 1004 from SaveAs jumps to the shared cleanup. Without an
+                            ' An error from SaveAs jumps to the shared cleanup. Without an
                             ' error, execution falls through ErrH with Err.Number 0.
                             On Error GoTo ErrH
                             wsXl.SaveAs(txtFileName.FileName)
                             Call clearExcelObjects(appXL, wbXl, wsXl, Nothing, oMissing, Nothing)
 ErrH:
-                            If Err.Number = 1004 Then
+                            If Err.Number <> 0 Then
                                 GoTo endY
                             End If
                         End If
@@ -265,7 +265,7 @@ ErrH:
                         wsXl.SaveAs(txtFileName.FileName)
                         Call clearExcelObjects(appXL, wbXl, wsXl, Nothing, oMissing, Nothing)
 ErrX:
-                        If Err.Number = 1004 Then
+                        If Err.Number <> 0 Then
                             GoTo endY
                         End If
                     End If
