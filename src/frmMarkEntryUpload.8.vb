@@ -11,10 +11,12 @@ Partial Public Class frmMarkEntryUpload
     Private Sub getMaxMark()
         Dim str As String = "Select MaxMark  FROM USACourseSubjectAssessment INNER JOIN USACourseSubjectTrial ON USACourseSubjectAssessment.CourseSubjectAssessmentId = USACourseSubjectTrial.CourseSubjectAssessmentId 
         WHERE USACourseSubjectAssessment.AssessmentId =" & cboAssessment.SelectedValue & " And USACourseSubjectTrial.TermId =" & cboTerm.SelectedValue & " And USACourseSubjectTrial.TrialId =" & cboTrial.SelectedValue & " AND USACourseSubjectAssessment.CourseSubjectId = " & courseSubid
-        ' Expects at least one row for this assessment, term, trial and course subject; only the
-        ' first row's MaxMark is used.
+        ' With no row for this assessment, term, trial and course subject, maxMark keeps its
+        ' earlier value; only the first row's MaxMark is used.
         dt = getDataTable(str, conSchool)
-        maxMark = dt.Rows(0)("MaxMark")
+        If dt.Rows.Count > 0 Then
+            maxMark = dt.Rows(0)("MaxMark")
+        End If
     End Sub
     Private Sub getSubSubjectMaxMark()
         Dim str As String = "SELECT USACourseSubSubjectTrial.MaxScore
