@@ -305,4 +305,30 @@ Public Class WebTests
         Dim dt = getDataTable("SELECT AdmissionNo, Mark, Attendance FROM USATrialMarkEntryDet ORDER BY AdmissionNo", conSchool)
         Assert.Equal({"7001:21:P", "7002::A"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("AdmissionNo") & ":" & If(IsDBNull(r("Mark")), "", CStr(CDec(r("Mark")))) & ":" & r("Attendance")))
     End Sub
+
+    ''' <summary>The teacher also has a sub-subject; the subject's datewise lock is dated next month and the sub-subject's lock row is not finalised and has no date.</summary>
+    <Fact>
+    Public Sub MarkEntryUploadAndImport_PassASubSubjectLockRowWithoutADate()
+        Start()
+        AddMarks()
+        AllotToTeacher()
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 702, "Algebra", "ALG", "N")
+        Exec("INSERT INTO USAUserPowerSubSubject (UserPowerSubSubjectId, UserId, CourseSubjectId, DivisionId, SubjectId) VALUES (?,?,?,?,?)", 701, 702, CourseSubjectId, DivisionId, 702)
+        Exec("INSERT INTO USAUserPowerFinal (FinalId, CourseSubjectId, DivisionId, CourseSubjectTrialId, Finalised, LockDate) VALUES (?,?,?,?,?,?)", 701, CourseSubjectId, DivisionId, CourseSubjectTrialId, "N", Date.Today.AddMonths(1))
+        Exec("INSERT INTO USAUserPowerFinalSubSubject (FinalSubSubjectId, FinalId, SubSubjectId, Finalised, LockDate) VALUES (?,?,?,?,?)", 701, 701, 702, "N", DBNull.Value)
+        Dim upload = OpenMarkEntryUpload()
+        upload.btnUpload.PerformClick()
+        upload.Close()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmMarkEntryImport)
+        Choose(frm, frm.cboUser, 702)
+        Choose(frm, frm.cboCourse, CourseId)
+        Choose(frm, frm.cboPart, CInt(gcnstPart1Id))
+        Choose(frm, frm.cboAssessment, AssessmentId)
+        Choose(frm, frm.cboTerm, TermId)
+        Choose(frm, frm.cboTrial, TrialId)
+        frm.btnImport.PerformClick()
+        frm.Close()
+
+        Assert.Equal({"Uploaded successfully", "Imported successfully"}, Messages.ToArray())
+    End Sub
 End Class
