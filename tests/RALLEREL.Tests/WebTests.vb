@@ -306,6 +306,26 @@ Public Class WebTests
         Assert.Equal({"7001:21:P", "7002::A"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("AdmissionNo") & ":" & If(IsDBNull(r("Mark")), "", CStr(CDec(r("Mark")))) & ":" & r("Attendance")))
     End Sub
 
+    ''' <summary>After the upload the teacher is also allotted a tool of an optional subject, in an allotment row of its own.</summary>
+    <Fact>
+    Public Sub MarkEntryUploadCancel_TakesTheSheetBackBesideAnOptionalSubjectsTool()
+        Start()
+        AddMarks()
+        AllotToTeacher()
+        Dim frm = OpenMarkEntryUpload()
+        frm.btnUpload.PerformClick()
+        frm.Close()
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 703, "Statistics", "STA", "N")
+        Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId, SubjectId, ToolId) VALUES (?,?,?,?,?,?)", 702, 702, CourseSubjectId, DivisionId, 703, 101)
+
+        frm = OpenMarkEntryUpload()
+        frm.btnCancel.PerformClick()
+        frm.Close()
+
+        Assert.Equal({"Uploaded successfully", "Uploaded details and Online Mark entries of specified Criteria will be deleted!" & vbCrLf & "Do you want to continue ?", "Uploaded details deleted successfully"}, Messages.ToArray())
+        Assert.Equal(0, CInt(Exec("SELECT COUNT(*) FROM USAUploadMark WHERE UploadStatus='Y'")))
+    End Sub
+
     ''' <summary>The teacher also has a sub-subject; the subject's datewise lock is dated next month and the sub-subject's lock row is not finalised and has no date.</summary>
     <Fact>
     Public Sub MarkEntryUploadAndImport_PassASubSubjectLockRowWithoutADate()
