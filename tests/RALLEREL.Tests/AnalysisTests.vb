@@ -337,6 +337,22 @@ Public Class AnalysisTests
         Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("UserName")) = "Mini" AndAlso CStr(r("SubjectName")) = "Test Subject" AndAlso CStr(r("TrialName")) = "Unit Test 1")
     End Sub
 
+    ''' <summary>A failed upload of a sub-subject, never downloaded, is listed when the failed uploads are asked for.</summary>
+    <Fact>
+    Public Sub OnlineUploadReportESSConnect_ListsAFailedSubSubjectUpload()
+        Start()
+        Exec("INSERT INTO Staffs (StaffID, Name, TeachingStaff) VALUES (?,?,?)", 901, "Mini", True)
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 902, "Algebra", "ALG", "N")
+        Exec("INSERT INTO USAUserPowerSubSubject (UserPowerSubSubjectId, UserId, CourseSubjectId, DivisionId, SubjectId) VALUES (?,?,?,?,?)", 901, 901, CourseSubjectId, DivisionId, 902)
+        Exec("INSERT INTO USAUploadMarkEntryeSSOnline (UploadId, CourseSubjectId, TermId, TrialId, DivisionId, StaffId, UploadStatus, SubSubjectId) VALUES (?,?,?,?,?,?,?,?)", 901, CourseSubjectId, TermId, TrialId, DivisionId, 901, "FAILED", 902)
+        Dim f = Open(New frmOnlinemarkentryuploadessConnect)
+        f.cboUploadStatus.SelectedItem = "FAILED"
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId)
+        Dim dt = ReportRows(f.rvUploadRpt)
+        f.Close()
+        Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r("SubSubject").ToString() = "Algebra" AndAlso CStr(r("UploadStatus")) = "FAILED")
+    End Sub
+
     <Fact>
     Public Sub PeriodicalAssessmentReport_ShowsTheGroupsMarks()
         Start()
