@@ -76,10 +76,10 @@ Partial Public Class frmFinalReportCard
         Next
 
         If dtGraphTerm1.Rows.Count - 1 < 4 Then
-            ' Fewer than 5 subjects are padded to 6 data rows. For example, 3 subjects give b = 2
-            ' to 4, so 3 blank rows; 0 subjects give 6 blank rows. With 5 or more subjects nothing
+            ' Fewer than 5 subjects are padded to 5 data rows. For example, 3 subjects give b = 2
+            ' to 3, so 2 blank rows; 0 subjects give 5 blank rows. With 5 or more subjects nothing
             ' is added.
-            For b = dtGraphTerm1.Rows.Count - 1 To 4
+            For b = dtGraphTerm1.Rows.Count - 1 To 3
                 xChartRowTerm1 = xChartRowTerm1 + 1
                 shXL2.Cells(xChartRowTerm1, 1).Value = ""
                 shXL2.Cells(xChartRowTerm1, 2).Value = ""
