@@ -80,11 +80,11 @@ Partial Public Class frmFinalReportCardWelbetra
         Next
 
         ' Subject lists of up to five rows (Count - 1 below 4) get blank rows appended so the
-        ' chart keeps a fixed number of category slots. With 2 subjects the loop runs 1 To 4,
-        ' adding four blank rows, so the range holds the header plus six rows.
+        ' chart keeps a fixed number of category slots. With 2 subjects the loop runs 1 To 3,
+        ' adding three blank rows, so the range holds the header plus five rows.
         Select Case dtGraphTerm2.Rows.Count - 1
             Case Is < 4
-                For xGraph As Integer = dtGraphTerm2.Rows.Count - 1 To 4
+                For xGraph As Integer = dtGraphTerm2.Rows.Count - 1 To 3
                     xChartRowTerm2 = xChartRowTerm2 + 1
                     shXL2.Cells(xChartRowTerm2, 6).Value = ""
                     shXL2.Cells(xChartRowTerm2, 7).Value = ""
