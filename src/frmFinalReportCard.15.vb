@@ -330,13 +330,13 @@ Partial Public Class frmFinalReportCard
                         drwPart3ToolMarks3 = dtPart3ToolMarks.Select("TermId=" & gcnstTerm3Id)
                         If drwPart3ToolMarks1.Length = 0 Then
                             drwPart3TrialMarks1 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm1Id)
-                            If drwPart3TrialMarks1.Length > 0 Then
+                            If drwPart3TrialMarks1.Length > 0 AndAlso Not IsDBNull(drwPart3TrialMarks1(0).Item("OverAllGrade")) Then
                                 xTerm1Gr = drwPart3TrialMarks1(0).Item("OverAllGrade")
                             End If
                         End If
                         If drwPart3ToolMarks2.Length = 0 Then
                             drwPart3TrialMarks2 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm2Id)
-                            If drwPart3TrialMarks2.Length > 0 Then
+                            If drwPart3TrialMarks2.Length > 0 AndAlso Not IsDBNull(drwPart3TrialMarks2(0).Item("OverAllGrade")) Then
                                 xTerm2Gr = drwPart3TrialMarks2(0).Item("OverAllGrade")
                             End If
                         End If
