@@ -370,14 +370,14 @@ Partial Public Class frmFinalReportCardWelbetra
                         If dRowsToolTerm1.Length = 0 Then
                             dRowsTrialTerm1 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i)("TrialId") &
                                 " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm1Id)
-                            If dRowsTrialTerm1.Length > 0 Then
+                            If dRowsTrialTerm1.Length > 0 AndAlso Not IsDBNull(dRowsTrialTerm1(0)("OverAllGrade")) Then
                                 overallTerm1Mark = dRowsTrialTerm1(0)("OverAllGrade")
                             End If
                         End If
                         If dRowsToolTerm2.Length = 0 Then
                             dRowsTrialTerm2 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i)("TrialId") &
                                " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm2Id)
-                            If dRowsTrialTerm2.Length > 0 Then
+                            If dRowsTrialTerm2.Length > 0 AndAlso Not IsDBNull(dRowsTrialTerm2(0)("OverAllGrade")) Then
                                 overallTerm2Mark = dRowsTrialTerm2(0)("OverAllGrade")
                             End If
                         End If
