@@ -318,13 +318,13 @@ Partial Public Class frmFinalReportCardWelbetra
                             ' The lookup is by trial, student and term; when several rows match,
                             ' only the first is used.
                             drTrialMarks1 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(ctr)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm1Id)
-                            If drTrialMarks1.Length > 0 Then
+                            If drTrialMarks1.Length > 0 AndAlso Not IsDBNull(drTrialMarks1(0)("OverAllGrade")) Then
                                 discOverAllgrade1 = drTrialMarks1(0)("OverAllGrade")
                             End If
                         End If
                         If term3Marks2.Length = 0 Then
                             drTrialMarks2 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(ctr)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm2Id)
-                            If drTrialMarks2.Length > 0 Then
+                            If drTrialMarks2.Length > 0 AndAlso Not IsDBNull(drTrialMarks2(0)("OverAllGrade")) Then
                                 discOverAllgrade2 = drTrialMarks2(0)("OverAllGrade")
                             End If
                         End If
