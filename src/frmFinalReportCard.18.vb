@@ -224,9 +224,10 @@ Partial Public Class frmFinalReportCard
                             End If
 
                             setCellValues(shxl, "N" & xRow, "P" & xRow, True, False, 10, True, strToolTermBestValue, False, rgbColor, False)
-                            ' The count is reset after each tool row so the next tool starts
-                            ' counting from zero.
+                            ' The count and marks are reset after each tool row so the next tool
+                            ' starts from zero.
                             intTotCount = 0
+                            strAllToolMarks = ""
 
                         Next
                     End If
@@ -501,9 +502,11 @@ Partial Public Class frmFinalReportCard
                                 rgbColor = "255,255,255"
                             End If
                             setCellValues(shxl, "N" & xRow, "P" & xRow, True, False, 10, True, strToolTermBestValue, False, rgbColor, False)
-                            ' Only the count is reset per tool; the counter restarts at zero for
-                            ' the next tool.
+                            ' The count and both lists are reset per tool, so the next tool starts
+                            ' from zero.
                             intToolTotCount = 0
+                            strAllToolMarks = ""
+                            strTotalAllGradePoint = ""
                         Next
                         ' After the tool rows of an indicator, one Overall Discipline row is added
                         ' in bold with the overall grade in N–P.
