@@ -135,11 +135,11 @@ Partial Public Class frmFinalReportCardWelbetra
 
             End If
             If chkLogo.Checked = True Then
-                ' Left and width go through CDbl, which throws on blank or non-numeric text. Top
-                ' and height go through Val, which turns such text into 0.
-                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(heightPosition, 3).Left + appXL.CentimetersToPoints(CDbl(txtLogoLeft.Text)),
+                ' Left, top, width and height go through Val, which turns blank or non-numeric
+                ' text into 0.
+                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(heightPosition, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)),
                                    shXL.Cells(heightPosition, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)),
-                                   appXL.CentimetersToPoints(CDbl(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                                   appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                 imgNo += 1
             End If
 
@@ -202,9 +202,9 @@ Partial Public Class frmFinalReportCardWelbetra
             ' Wrap text here reaches column P, while the other layout stops at column O.
             shXL.Range("C" & CStr(xrow), "P" & CStr(xrow + 1)).Cells.WrapText = True
             If chkLogo.Checked = True Then
-                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(heightPosition, 3).Left + appXL.CentimetersToPoints(CDbl(txtLogoLeft.Text)),
+                shXL.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, shXL.Cells(heightPosition, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)),
                                    shXL.Cells(heightPosition, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)),
-                                   appXL.CentimetersToPoints(CDbl(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                                   appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                 imgNo += 1
             End If
 
