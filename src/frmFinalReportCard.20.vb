@@ -100,14 +100,14 @@ Partial Public Class frmFinalReportCard
 
                     If dtTrialSort.Rows.Count > 0 Then maxMarkCount = dtTrialSort.Rows.Count
 
-                    ' With a single trial and not at column P (16), old tabulation merges the
-                    ' convert column over two cells, so the group is one column wider. For
+                    ' With a single trial whose convert column is not at P (16), old tabulation
+                    ' merges the convert column over two cells, so the group is one column wider. For
                     ' example, at E with one trial: trial E, convert F:G, next group at H. With
                     ' three trials: E..H, next at I.
                     If maxMarkCount = 1 Then
 
 
-                        If mcnt <> 16 Then
+                        If mcnt + maxMarkCount <> 16 Then
                             If newTabulation Then
                                 setCellValues(shXL, "" & mdlExcel.getExcelColumnChar(mcnt) & xRow, "" & mdlExcel.getExcelColumnChar(mcnt + maxMarkCount) & xRow, True, False, 11, True, dtTrial.Rows(tCnt)("AssessmentName"), False, rgbColor, False)
 
@@ -307,7 +307,7 @@ Partial Public Class frmFinalReportCard
                         Dim dr() As DataRow = dtTerm1.Select("AdmissionNo=" & admNo & " And TrialName=" & strSQL(dtDeclare.Columns(cd).ColumnName) & " And CourseSubjectId=" & dtTerm1Sub1.Rows(subIdCnt)("CourseSubjectId"))
                         ' Text format keeps entries such as "18/ 25" as typed instead of letting
                         ' Excel convert them.
-                        shXL.Range("E" & xRow, "P" & xRow).Cells.NumberFormat = "@"
+                        shXL.Range("E" & xRow, lastCol & xRow).Cells.NumberFormat = "@"
 
                         ' A blank cell is written when the subject has no setting for this trial
                         ' or the student has no row, so the columns stay aligned.
@@ -356,7 +356,7 @@ Partial Public Class frmFinalReportCard
                         ' Convert columns are looked up by the assessment name kept in dtDeclare
                         ' row 0.
                         Dim dr() As DataRow = dtTerm1.Select("AdmissionNo" & "=" & admNo & " And CourseSubjectId" & "=" & dtTerm1Sub1.Rows(subIdCnt)("CourseSubjectId") & " And AssessmentName" & "=" & strSQL(dtDeclare.Rows(0)(dtDeclare.Columns(cd).ColumnName)))
-                        shXL.Range("E" & xRow, "P" & xRow).Cells.NumberFormat = "@"
+                        shXL.Range("E" & xRow, lastCol & xRow).Cells.NumberFormat = "@"
 
                         If dr.Length > 0 Then
                             Dim cellval As String
