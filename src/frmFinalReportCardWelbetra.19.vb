@@ -109,7 +109,7 @@ Partial Public Class frmFinalReportCardWelbetra
                     ' converted score merged over F:G. In the new layout it spans E to F and the
                     ' next assessment starts at G.
                     If rowSpan = 1 Then
-                        If (xColTrialList <> 16) Then
+                        If (xColTrialList + rowSpan <> 16) Then
                             If (newTabulation) Then
                                 setCellValues(shXL, getExcelColumnChar(xColTrialList) & xRow, getExcelColumnChar(xColTrialList + rowSpan) & xRow, True, False, 11, True, dtTrialList.Rows(i)("AssessmentName"), False, rgbColor)
                                 xColTrialList = xColTrialList + rowSpan + 1
@@ -273,7 +273,7 @@ Partial Public Class frmFinalReportCardWelbetra
                         viewMark = dtTerm1.Select("AdmissionNo=" & admNo & " And TrialName=" & strSQL(dtColumnList.Columns(k).ColumnName) & " And CourseSubjectId=" & dtCopySubjectList.Rows(j)("CourseSubjectId"))
                         ' Text format keeps entries such as "45/ 50" as typed instead of letting
                         ' Excel turn them into a number or date.
-                        shXL.Range("E" & xRow, "P" & xRow).Cells.NumberFormat = "@"
+                        shXL.Range("E" & xRow, strColRowNo & xRow).Cells.NumberFormat = "@"
                         ' Only subjects set up for this trial get a mark. The rest get an empty
                         ' cell so the column still advances.
                         If dtFinalSettingDetTerm1.Select("CourseSubjectId=" & dtCopySubjectList.Rows(j)("CourseSubjectId") & " And TrialName=" & strSQL(dtColumnList.Columns(k).ColumnName)).Length > 0 Then
@@ -315,7 +315,7 @@ Partial Public Class frmFinalReportCardWelbetra
                         intStrLElement = dtColumnList.Columns(k).ColumnName
                         intStrLElement.Remove(intStrLElement.Length - 1)
                         viewMark = dtTerm1.Select("AdmissionNo=" & admNo & " And CourseSubjectId=" & dtCopySubjectList.Rows(j)("CourseSubjectId") & " And AssessmentName=" & strSQL(dtColumnList.Rows(0).Item(dtColumnList.Columns(k).ColumnName)))
-                        shXL.Range("E" & xRow, "P" & xRow).Cells.NumberFormat = "@"
+                        shXL.Range("E" & xRow, strColRowNo & xRow).Cells.NumberFormat = "@"
 
                         If viewMark.Length > 0 Then
                             Dim strCovTo As String
