@@ -107,9 +107,9 @@ Partial Public Class frmFinalReportCardWelbetra
                     End If
                     If trialCount = 1 Then
                         ' An old-tabulation single-trial assessment gets an extra column so its
-                        ' convert caption can span two cells. An assessment starting at column 16
-                        ' (P) is not widened.
-                        If colNoTri <> 16 Then
+                        ' convert caption can span two cells. An assessment whose convert column
+                        ' is 16 (P) is not widened.
+                        If colNoTri + trialCount <> 16 Then
                             If newTabulation = True Then
                                 setCellValues(shXL, getExcelColumnChar(colNoTri) & xRow, getExcelColumnChar(colNoTri + trialCount) & xRow, True, False, 11, True, dtBeh.Rows(assmntName).Item("AssessmentName"), False, rgbColor, False)
                                 colNoTri = colNoTri + trialCount + 1
@@ -296,7 +296,7 @@ Partial Public Class frmFinalReportCardWelbetra
                         rws = dtTerm2.Select("AdmissionNo=" & admNo & " And TrialName=" & mdlGeneral.strSQL(dtFinalTotal.Columns(dt1).ColumnName) & " And CourseSubjectId=" & dtTemp1.Rows(j).Item("CourseSubjectId"))
                         ' Text format stops Excel from turning values like "15/ 20" into a date or
                         ' a fraction.
-                        shXL.Range("E" & xRow, "P" & xRow).Cells.NumberFormat = "@"
+                        shXL.Range("E" & xRow, maxCol & xRow).Cells.NumberFormat = "@"
                         ' If this trial is not configured for the subject, the cell is written
                         ' blank so the columns still line up.
                         If dtFinalSettingDetTerm2.Select("CourseSubjectId=" & dtTemp1.Rows(j).Item("CourseSubjectId") & " And TrialName=" & mdlGeneral.strSQL(dtFinalTotal.Columns(dt1).ColumnName)).Length > 0 Then
@@ -338,7 +338,7 @@ Partial Public Class frmFinalReportCardWelbetra
                         Dim assesKey As String = assesName.Remove(assesName.Length - 1)
                         rws = dtTerm2.Select("AdmissionNo=" & admNo & " And CourseSubjectId=" & dtTemp1.Rows(j).Item("CourseSubjectId") & " And AssessmentName=" & mdlGeneral.strSQL(dtFinalTotal.Rows(0).Item(dtFinalTotal.Columns(dt1).ColumnName)))
 
-                        shXL.Range("E" & xRow, "P" & xRow).Cells.NumberFormat = "@"
+                        shXL.Range("E" & xRow, maxCol & xRow).Cells.NumberFormat = "@"
                         Dim strmarkCaption As String
 
                         ' A student with no row for the assessment gets a blank convert cell of
