@@ -175,8 +175,7 @@ Partial Public Class frmFinalReportCardWelbetra
                     End If
                 End If
                 ' Any term value other than gcnstTerm1Id is treated as term 2. termTotal is
-                ' assigned here, inside the internal-assessment branch, and the Overall headings
-                ' below read it.
+                ' assigned again before the Overall headings, which read it.
                 If cboTerm.SelectedValue = gcnstTerm1Id Then
                     TempTotalMark = internalTotalTerm1
                     termTotal = term1Total
@@ -304,6 +303,11 @@ Partial Public Class frmFinalReportCardWelbetra
 
             ' Overall headings. The variant chosen here must match the overall cells written per
             ' subject after the terminal block.
+            If cboTerm.SelectedValue = gcnstTerm1Id Then
+                termTotal = term1Total
+            Else
+                termTotal = term2Total
+            End If
             If rdbPromotionGrade.Checked = False Then
                 If chkGradeOnly.Checked = True Then
                     If dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5 Then
@@ -683,11 +687,10 @@ Partial Public Class frmFinalReportCardWelbetra
 
                     Else
                         ' No promotion-counted mark row for this assessment, so a blank cell of
-                        ' matching width keeps later columns aligned. In grade-only mode the
-                        ' position pc = 8 (column H) is taken as the widened last internal column.
-                        ' That holds only when three single-width internal columns come before it.
+                        ' matching width keeps later columns aligned. In grade-only mode the last
+                        ' internal assessment takes the widened last internal column.
                         If chkGradeOnly.Checked = True Then
-                            If pc = 8 Then
+                            If Ial = drAssessments.Length - 1 Then
                                 If dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5 Then
                                     setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc) & xRow, True, False, 10, True, "", True, rgbColor)
                                     pc += 1
@@ -922,15 +925,16 @@ Partial Public Class frmFinalReportCardWelbetra
                                     pc += 1
                                 End If
                             Else
-                                ' In promotion mark mode each exam writes its mark and then its
-                                ' terminal percentage: two columns, or three with chkShowMarkOnly.
-                                ' The heading gave each exam one column followed by a single %
-                                ' block. The two line up when there is one exam assessment.
+                                ' In promotion mark mode each exam writes its mark. After the last
+                                ' exam its terminal percentage follows: one column, or two with
+                                ' chkShowMarkOnly, as the heading's single % block.
                                 If IsDBNull(drStudentMarkDetailsPromotion(0)("Attendance")) Then
                                     If IsDBNull(drStudentMarkDetailsPromotion(0)("Mark")) Then
                                         setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc) & xRow, False, False, 10, True, "", True, rgbColor)
                                         totalTerm1TB_Col = pc
-                                        If chkShowMarkOnly.Checked = True Then
+                                        If Ex < drExamam.Length - 1 Then
+                                            pc += 1
+                                        ElseIf chkShowMarkOnly.Checked = True Then
                                             setCellValues(shXL, getExcelColumnChar(pc + 1) & xRow, getExcelColumnChar(pc + 2) & xRow, True, False, 10, True, "", True, rgbColor)
                                             perTerm1PB_Col = pc + 1
                                             pc += 3
@@ -942,7 +946,9 @@ Partial Public Class frmFinalReportCardWelbetra
                                     Else
                                         setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc) & xRow, False, False, 10, True, getOriginalVal(drStudentMarkDetailsPromotion(0)("Mark")), True, rgbColor)
                                         totalTerm1TB_Col = pc
-                                        If chkShowMarkOnly.Checked = True Then
+                                        If Ex < drExamam.Length - 1 Then
+                                            pc += 1
+                                        ElseIf chkShowMarkOnly.Checked = True Then
                                             setCellValues(shXL, getExcelColumnChar(pc + 1) & xRow, getExcelColumnChar(pc + 2) & xRow, True, False, 10, True, ourRound(drStudentMarkDetailsPromotion(0)("TerminalMarkInper")), True, rgbColor)
                                             perTerm1PB_Col = pc + 1
                                             pc += 3
@@ -956,7 +962,9 @@ Partial Public Class frmFinalReportCardWelbetra
                                     If drStudentMarkDetailsPromotion(0)("Attendance") = "A" Then
                                         setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc) & xRow, False, False, 10, True, abValue, True, rgbColor)
                                         totalTerm1TB_Col = pc
-                                        If chkShowMarkOnly.Checked = True Then
+                                        If Ex < drExamam.Length - 1 Then
+                                            pc += 1
+                                        ElseIf chkShowMarkOnly.Checked = True Then
                                             setCellValues(shXL, getExcelColumnChar(pc + 1) & xRow, getExcelColumnChar(pc + 2) & xRow, True, False, 10, True, abValue, True, rgbColor)
                                             perTerm1PB_Col = pc + 1
                                             pc += 3
@@ -968,7 +976,9 @@ Partial Public Class frmFinalReportCardWelbetra
                                     Else
                                         setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc) & xRow, False, False, 10, True, getOriginalVal(drStudentMarkDetailsPromotion(0)("Mark")), True, rgbColor)
                                         totalTerm1TB_Col = pc
-                                        If chkShowMarkOnly.Checked = True Then
+                                        If Ex < drExamam.Length - 1 Then
+                                            pc += 1
+                                        ElseIf chkShowMarkOnly.Checked = True Then
                                             setCellValues(shXL, getExcelColumnChar(pc + 1) & xRow, getExcelColumnChar(pc + 2) & xRow, True, False, 10, True, ourRound(drStudentMarkDetailsPromotion(0)("TerminalMarkInper")), True, rgbColor)
                                             perTerm1PB_Col = pc + 1
                                             pc += 3
@@ -1128,20 +1138,20 @@ Partial Public Class frmFinalReportCardWelbetra
                     Else
                         If chkGradeOnly.Checked = True Then
                             If rdbPromotionGrade.Checked = True Then
-                                If dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5 Then
+                                If dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5 Or Ex < drExamam.Length - 1 Then
                                     setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc) & xRow, True, False, 10, True, "", True, rgbColor)
                                 Else
                                     setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc + 1) & xRow, True, False, 10, True, "", True, rgbColor)
                                 End If
 
                                 totalTerm1TB_Col = pc
-                                pc = If(dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5, pc + 1, pc + 2)
+                                pc = If(dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5 Or Ex < drExamam.Length - 1, pc + 1, pc + 2)
 
                             Else
-                                ' pc = 11 (column K) is taken as the last exam heading, which gets
-                                ' a four-column blank. Everywhere else in the wide layout the
-                                ' blank spans three columns.
-                                If pc = 11 Then
+                                ' In the wide layout the last exam heading gets a four-column blank
+                                ' and the others two, as their headings. The compact layout takes
+                                ' pc = 11 (column K) as the last exam heading.
+                                If If(dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5, pc = 11, Ex = drExamam.Length - 1) Then
                                     If dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5 Then
                                         setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc + 1) & xRow, True, False, 10, True, "", True, rgbColor)
                                     Else
@@ -1155,23 +1165,26 @@ Partial Public Class frmFinalReportCardWelbetra
                                     If dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5 Then
                                         setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc) & xRow, True, False, 10, True, "", True, rgbColor)
                                     Else
-                                        setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc + 2) & xRow, True, False, 10, True, "", True, rgbColor)
+                                        setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc + 1) & xRow, True, False, 10, True, "", True, rgbColor)
                                     End If
 
                                     totalTerm1TB_Col = pc
-                                    pc = If(dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5, pc + 1, pc + 3)
+                                    pc = If(dtAssessments.Rows.Count = 7 Or dtAssessments.Rows.Count = 5, pc + 1, pc + 2)
 
                                 End If
                             End If
 
                         Else
-                            ' Blank exam cells in promotion mark mode still cover both the mark
-                            ' and the % columns, so the grade column stays in place.
+                            ' Blank exam cells in promotion mark mode cover the mark column, and
+                            ' after the last exam the % column too, so the grade column stays in
+                            ' place.
                             If rdbPromotionGrade.Checked = True Then
                                 setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc) & xRow, False, False, 10, True, "", True, rgbColor)
                                 totalTerm1TB_Col = pc
                                 pc += 1
-                                If chkShowMarkOnly.Checked = True Then
+                                If Ex < drExamam.Length - 1 Then
+                                    ' The percentage follows the last exam only.
+                                ElseIf chkShowMarkOnly.Checked = True Then
                                     setCellValues(shXL, getExcelColumnChar(pc) & xRow, getExcelColumnChar(pc + 1) & xRow, True, False, 10, True, "", True, rgbColor)
                                     perTerm1PB_Col = pc
                                     pc += 2
