@@ -160,16 +160,15 @@ Partial Public Class frmFinalReportCard
                                "INNER JOIN USACourseSubjectTrial ON USACourseSubjectAssessment.CourseSubjectAssessmentId = USACourseSubjectTrial.CourseSubjectAssessmentId" &
                         vbCrLf & "            " &
                         "Where " & strCond1
-        ' There is no WHERE clause, so this covers every student in the table. DISTINCT is over
-        ' the subject and the flag, so a subject with both null and set TermMark values yields one
-        ' 'eee' row and one '' row. rdlcCondition is in the outer GROUP BY, so both rows reach
-        ' dtTerm1.
-        Dim strCondQry As String = "SELECT DISTINCT USACourseFinalOverAll.CourseSubjectId, IIF( " +
-                        "USACourseFinalTerm.TermMark Is null,'eee' , '') AS rdlcCondition  " +
+        ' There is no WHERE clause, so this covers every student in the table. GROUP BY keeps one
+        ' row per subject: 'eee' when any TermMark is null, '' otherwise.
+        Dim strCondQry As String = "SELECT USACourseFinalOverAll.CourseSubjectId, MAX(IIF( " +
+                        "USACourseFinalTerm.TermMark Is null,'eee' , '')) AS rdlcCondition  " +
                         "FROM(USACourseFinalOverAll INNER JOIN USACourseFinalTerm " +
                         "On USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId) INNER JOIN  " +
                         "USACourseFinalAssessment " +
-                        "On USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId "
+                        "On USACourseFinalTerm.FinalTermId = USACourseFinalAssessment.FinalTermId " +
+                        "GROUP BY USACourseFinalOverAll.CourseSubjectId "
         ' There is no student filter here; rows are limited by the outer join and WHERE. The RIGHT
         ' JOIN keeps totals that have no grade, with GradeName left null.
         Dim strTermTotalQry As String = "SELECT USACourseFinalTerm.TermId, USACourseFinalOverAll.CourseSubjectId, " +
