@@ -1495,7 +1495,7 @@ Public Class frmCoursewisePeriodicalAssessment
                     ' Draw the bottom border and right border of the cell
                     If e.RowIndex <> dgvCoursePeriodicAssessment.Rows.Count - 1 Then
                         If dgvCoursePeriodicAssessment.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing Then
-                            If e.RowIndex < dgvCoursePeriodicAssessment.Rows.Count - 2 AndAlso dgvCoursePeriodicAssessment.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
+                            If e.RowIndex < dgvCoursePeriodicAssessment.Rows.Count - 1 AndAlso dgvCoursePeriodicAssessment.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
                                 e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                             End If
                         Else
