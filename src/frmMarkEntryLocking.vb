@@ -1123,7 +1123,7 @@ Public Class frmMarkEntryLocking
                         ' The bottom line is drawn only where the next row's value differs or is
                         ' empty. Equal values in consecutive rows then read as one merged cell.
                         If dgvMarkEntryLocking.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing Then
-                            If e.RowIndex < dgvMarkEntryLocking.Rows.Count - 2 AndAlso dgvMarkEntryLocking.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString <> e.Value.ToString Then
+                            If e.RowIndex < dgvMarkEntryLocking.Rows.Count - 1 AndAlso dgvMarkEntryLocking.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString <> e.Value.ToString Then
                                 'if next Row cell value same as existing value then not draw 
                                 e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
 
