@@ -809,7 +809,7 @@ Public Class frmRemarks
                         ' A bottom line separates runs. It is drawn where the next row is blank,
                         ' where it holds another category, or on the last row.
                         If dgvRemarks.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing Then
-                            If e.RowIndex < dgvRemarks.Rows.Count - 2 AndAlso dgvRemarks.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
+                            If e.RowIndex < dgvRemarks.Rows.Count - 1 AndAlso dgvRemarks.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
                                 e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                             End If
                         Else
