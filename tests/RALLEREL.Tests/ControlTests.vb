@@ -464,6 +464,23 @@ Public Class ControlTests
     End Sub
 
     <Fact>
+    Public Sub GenerateStudentDetails_AllDivisionsWritesTheSubjectCodes()
+        Start()
+        Exec(conSchool, "UPDATE Courses SET ConfirmCourse=? WHERE CourseID=?", gcnstCourseNine, CourseId)
+        Exec(conSchool, "UPDATE USASubjectMaster SET SubjectCode=? WHERE SubjectId=?", "184", 801)
+        Exec(conSchool, "UPDATE Students SET Gender=?", "F")
+        AnswerPickerWith(0)
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmGenerateStudentDetailsls)
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.CboDivision, -9999)
+        frm.btnGenerate.PerformClick()
+        frm.Close()
+        Assert.True(Messages.Count = 0, String.Join(" | ", Messages))
+        Dim ws = ReadSheet("Temp.xlsx")
+        Assert.Equal({"Anu:184", "Biju:184"}, {"2", "3"}.Select(Function(r) Convert.ToString(ws.Range("E" & r).Value) & ":" & Convert.ToString(ws.Range("K" & r).Value)))
+    End Sub
+
+    <Fact>
     Public Sub CbseUploadSheet_WritesEachStudentsInternalMarkUnderTheSubjectCode()
         Start()
         Exec(conSchool, "UPDATE Courses SET ConfirmCourse=? WHERE CourseID=?", gcnstCourseTen, CourseId)
