@@ -157,6 +157,20 @@ Public Class ReportsTests
     End Sub
 
     <Fact>
+    Public Sub AllotmentReport_ListsAnOptionalSubjectNoStudentChoseYet()
+        StartWithMarks()
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 802, "Second Language", "SL", "O")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 803, "Hindi", "HIN", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 802, CoursePartId, 802, 2, "Y")
+        Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId, SubjectId) VALUES (?,?,?,?,?)", 801, 1, 802, DivisionId, 803)
+        Dim frm = Open(New frmAllotmentReport)
+        ChooseAndView(frm, frm.btnView, frm.cboCourse, CourseId)
+        Dim rows = ReportRows(frm.rvAllotment)
+        frm.Close()
+        Assert.Equal({"Second Language"}, rows.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("SubjectName"))))
+    End Sub
+
+    <Fact>
     Public Sub CourseSubjectToolReport_ListsTheTools()
         StartWithMarks()
         Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 801, "Oral")
