@@ -324,6 +324,18 @@ Public Class AnalysisTests
         Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) r.ItemArray.Contains("Anu"))
     End Sub
 
+    <Fact>
+    Public Sub TermReportCustom_ShowsEachRowOnceWhenOneTermMarkIsMissing()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        Exec("UPDATE USACourseFinalTerm SET TermMark=NULL WHERE FinalTermId=?", 9002)
+        Dim f = Open(New FrmTermReportCustom)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId, f.cboSubject, CourseSubjectId, f.CboAssessType, AssessmentId)
+        Dim dt = ReportRows(f.rvTermReportCustom)
+        f.Close()
+        Assert.Equal(1, dt.Rows.Cast(Of DataRow).Count(Function(r) r.ItemArray.Contains("Anu")))
+    End Sub
+
     ''' <summary>The eSS Connect upload log row is the test's input: no part of the program or the stand-in server writes that table.</summary>
     <Fact>
     Public Sub OnlineUploadReportESSConnect_ListsWhatTheTeacherUploaded()
