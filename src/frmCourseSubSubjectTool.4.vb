@@ -201,6 +201,7 @@ Partial Public Class frmCourseSubSubjectTool
     Private Sub firstRowStyle()
         If existTool = False Then
             dgvCourseSubjectTool.Rows(0).DefaultCellStyle.BackColor = Color.White
+            dgvCourseSubjectTool.Rows(0).ReadOnly = False
             dgvCourseSubjectTool.Rows(0).Cells(3).ReadOnly = False
             dgvCourseSubjectTool.Rows(0).Cells(4).ReadOnly = False
             dgvCourseSubjectTool.Rows(0).Cells(5).ReadOnly = False

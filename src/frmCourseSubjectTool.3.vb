@@ -291,6 +291,7 @@ Partial Public Class frmCourseSubjectTool
         ' With no saved tools, row 0 becomes the editable entry row and its serial is set to 1.
         If existTool = False Then
             dgvCourseSubjectTool.Rows(0).DefaultCellStyle.BackColor = Color.White
+            dgvCourseSubjectTool.Rows(0).ReadOnly = False
             dgvCourseSubjectTool.Rows(0).Cells(3).ReadOnly = False
             dgvCourseSubjectTool.Rows(0).Cells(4).ReadOnly = False
             dgvCourseSubjectTool.Rows(0).Cells(5).ReadOnly = False
