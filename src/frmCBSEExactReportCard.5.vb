@@ -213,8 +213,10 @@ Partial Public Class frmCBSEExactReportCard
                 chkAvg.Enabled = True
             End If
         Else
+            RemoveHandler chkAvg.CheckedChanged, AddressOf chkAvg_CheckedChanged
             chkBest.Checked = False
             chkAvg.Checked = False
+            AddHandler chkAvg.CheckedChanged, AddressOf chkAvg_CheckedChanged
             chkBest.Enabled = False
             chkAvg.Enabled = False
         End If
