@@ -195,11 +195,12 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             If chkPrinciSignature.Checked = True Then
                 ' Images are 100 by 30 points, placed at the top left of the head's first column.
                 shXl.Shapes.AddPicture(signaturePath, MsoTriState.msoFalse, MsoTriState.msoTrue, shXl.Cells(xRow, xlPrincipalStartCol).Left, shXl.Cells(xRow, xlPrincipalStartCol).Top, 100, 30)
+                imgNo += 1
             End If
             If chkClassTeacherSignature.Checked = True Then
                 shXl.Shapes.AddPicture(classTeacherSignaturePath, MsoTriState.msoFalse, MsoTriState.msoTrue, shXl.Cells(xRow, 4).Left, shXl.Cells(xRow, 4).Top, 100, 30)
+                imgNo += 1
             End If
-            imgNo += 1
             xRow += 2
         Else
             xRow += 4
