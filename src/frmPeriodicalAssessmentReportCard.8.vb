@@ -502,13 +502,13 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                             ' imgNo. The index lands on the photo only while imgNo stays in step
                             ' with the shapes already on the sheet, so adding or removing a
                             ' picture earlier in the card changes which shape gets resized.
-                            xlWorksheet.Shapes(imgNo - 1).LockAspectRatio = True
+                            xlWorksheet.Shapes(imgNo).LockAspectRatio = True
                             ' The aspect ratio is locked first, so setting only the height or only
                             ' the width scales the other side with it.
                             If rdbStudentPhotoHeight.Checked = True Then
-                                xlWorksheet.Shapes(imgNo - 1).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                xlWorksheet.Shapes(imgNo).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             Else
-                                xlWorksheet.Shapes(imgNo - 1).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                xlWorksheet.Shapes(imgNo).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             End If
                         End If
 
@@ -638,7 +638,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 ' DBNull and written as empty instead.
                 xlWorkSheet.Cells(xRowLeft, 6).Value = d2.Textinfo.ToTitleCase(d2.TextInfo.ToLower(dtStudentPersonalDetails.Rows(stud)("GName")))
                 xlWorkSheet.Range("F" & xRowLeft, "G" & xRowLeft).Merge()
-                xlWorkSheet.Range("F" & xRowLeft, "G" & xRowLeft).Style.WrapText = False
+                xlWorkSheet.Range("F" & xRowLeft, "G" & xRowLeft).WrapText = False
                 xlWorkSheet.Cells(xRowLeft, 6).HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
 
                 ' Only a father or mother as guardian adds a row for the other parent. Any other
@@ -656,7 +656,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                     End If
 
                     xlWorkSheet.Range("F" & xRowLeft, "G" & xRowLeft).Merge()
-                    xlWorkSheet.Range("F" & xRowLeft, "G" & xRowLeft).Style.WrapText = False
+                    xlWorkSheet.Range("F" & xRowLeft, "G" & xRowLeft).WrapText = False
                     xlWorkSheet.Cells(xRowLeft, 6).HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
                 End If
 
@@ -673,7 +673,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                     End If
 
                     xlWorkSheet.Range("F" & xRowLeft, "G" & xRowLeft).Merge()
-                    xlWorkSheet.Range("F" & xRowLeft, "G" & xRowLeft).Style.WrapText = False
+                    xlWorkSheet.Range("F" & xRowLeft, "G" & xRowLeft).WrapText = False
                     xlWorkSheet.Cells(xRowLeft, 6).HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
                 End If
 
