@@ -36,7 +36,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             rgbColor = "231,227,241"
             For j = 0 To dtAssessment.Rows.Count - 1
                 setCellValues(shXl, getExcelColumnChar(xAssessmentColumn) & xRow, getExcelColumnChar(xAssessmentColumn) & xRow, False, True, 10, True, dtAssessment.Rows(j)("AssessmentShort") & vbCrLf & "(" & dtAssessment.Rows(j)("ConvertScore") & ")", True, rgbColor)
-                shXl.Range(getExcelColumnChar(xAssessmentColumn) & xRow, getExcelColumnChar(xAssessmentColumn) & xRow).Style.WrapText = True
+                shXl.Range(getExcelColumnChar(xAssessmentColumn) & xRow, getExcelColumnChar(xAssessmentColumn) & xRow).WrapText = True
                 xAssessmentColumn = xAssessmentColumn + 1
 
                 ' Each assessment name also goes across the chart sheet's header row, one column
