@@ -29,7 +29,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             rgbColor = "231,227,241"
             For iRow As Integer = 0 To dtAssessment.Rows.Count - 1
                 setCellValues(shXl, getExcelColumnChar(xColGrade) & xRow, getExcelColumnChar(xColGrade) & xRow, False, True, 10, True, dtAssessment.Rows(iRow).Item("AssessmentShort") & vbCrLf & "(" & dtAssessment.Rows(iRow).Item("ConvertScore") & ")", True, rgbColor)
-                shXl.Range(getExcelColumnChar(xColGrade) & xRow, getExcelColumnChar(xColGrade) & xRow).Style.WrapText = True
+                shXl.Range(getExcelColumnChar(xColGrade) & xRow, getExcelColumnChar(xColGrade) & xRow).WrapText = True
                 xColGrade = xColGrade + 1
                 shXL2.Cells(xGraphRow, xGraphCol).Value = dtAssessment.Rows(iRow).Item("AssessmentShort")
                 xGraphCol += 1
