@@ -42,7 +42,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 ' second line.
                 setCellValues(shXl, getExcelColumnChar(intAssessmentCol) & xRow, getExcelColumnChar(intAssessmentCol) & xRow, False, True, 10, True, dtAssessment.Rows(Assessment)("AssessmentShort") & vbNewLine & _
                                         "(" & dtAssessment.Rows(Assessment)("ConvertScore") & ")", True, rgbColor)
-                shXl.Range(getExcelColumnChar(intAssessmentCol) & xRow, getExcelColumnChar(intAssessmentCol) & xRow).Style.WrapText = True
+                shXl.Range(getExcelColumnChar(intAssessmentCol) & xRow, getExcelColumnChar(intAssessmentCol) & xRow).WrapText = True
                 intAssessmentCol += 1
                 ' Assessment names also label the chart sheet's columns along its current
                 ' xGraphRow.
