@@ -44,7 +44,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             rgbColor = "231,227,241"
             For i = 0 To dtAssessment.Rows.Count - 1
                 setCellValues(shXl, getExcelColumnChar(exCol) & xRow, getExcelColumnChar(exCol) & xRow, False, True, 10, True, dtAssessment.Rows(i)("AssessmentShort") & vbCrLf & "(" & dtAssessment.Rows(i)("ConvertScore") & ")", True, rgbColor)
-                shXl.Range(getExcelColumnChar(exCol) & xRow, getExcelColumnChar(exCol) & xRow).Style.WrapText = True
+                shXl.Range(getExcelColumnChar(exCol) & xRow, getExcelColumnChar(exCol) & xRow).WrapText = True
                 exCol = exCol + 1
                 ' The chart sheet gets one header cell per assessment, in the same order as the
                 ' report columns.
