@@ -197,6 +197,8 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 FileIO.FileSystem.CreateDirectory("C:\SCPRN\TOWEB\RALLEREL\uploadPeriodicAssessmentReportcard")
             End If
             targetuploadFolder = "C:\SCPRN\TOWEB\RALLEREL\uploadPeriodicAssessmentReportcard"
+            ' Each student gets a new workbook below, so the one made above is released here.
+            clearExcelObjects(appXL, wbXl, xlWorkSheet, xlWorkSheet2, missing, xlWorkSheet1)
         End If
 
         For stud As Integer = 0 To dtStudentPersonalDetails.Rows.Count - 1
