@@ -511,7 +511,7 @@ Partial Public Class frmTermReportCard
         xlCells.VerticalAlignment = Microsoft.Office.Interop.Excel.XlVAlign.xlVAlignCenter
         ' The value is written as text. Any conversion is left to Excel.
         xlCells.Value = val
-        If wrap = True Then xlCells.Style.WrapText = True
+        If wrap = True Then xlCells.WrapText = True
         If rgbColors <> "" Then
             Dim resColor() As String = Split(rgbColors, ",")
             ' RGB converts each string part to an integer in the 0 to 255 range.
