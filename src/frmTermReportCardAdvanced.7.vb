@@ -46,9 +46,7 @@ Partial Public Class frmTermReportCardAdvanced
         rng.Value = val
 
         If wrap = True Then
-            ' WrapText is set on the range's Style object, so it applies to the named style and to
-            ' every cell that uses that style.
-            rng.Style.WrapText = True
+            rng.WrapText = True
         End If
 
         If rgbColors <> "" Then
