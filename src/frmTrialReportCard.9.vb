@@ -232,7 +232,7 @@ Partial Public Class frmTrialReportCard
         Range.VerticalAlignment = excel.Constants.xlCenter
         Range.Value = val
         If wrap Then
-            Range.Style.WrapText = True
+            Range.WrapText = True
         End If
         Dim rgbColor As String()
         rgbColor = Split(rgbColors, ",")
