@@ -385,7 +385,7 @@ Partial Public Class frmTrialReportCard
                 shtXL.Cells(j1, 5).Value = ":"
                 shtXL.Cells(j1, 6).Value = currentCulture.TextInfo.ToTitleCase(currentCulture.TextInfo.ToLower(dtStudentPersonalDetails.Rows(j).Item("GName")))
                 shtXL.Range("F" & j1, "H" & j1).Merge()
-                shtXL.Range("F" & j1 & ":" & "H" & j1).Style.WrapText = False
+                shtXL.Range("F" & j1 & ":" & "H" & j1).WrapText = False
                 If str1 = "Father" Then
                     j1 = j1 + 1
                     shtXL.Rows(j1).RowHeight = 15
@@ -398,7 +398,7 @@ Partial Public Class frmTrialReportCard
                         shtXL.Cells(j1, 6).Value = currentCulture.TextInfo.ToTitleCase(currentCulture.TextInfo.ToLower(dtStudentPersonalDetails.Rows(j).Item("MotherName")))
                     End If
                     shtXL.Range("F" & j1, "H" & j1).Merge()
-                    shtXL.Range("F" & j1 & ":" & "H" & j1).Style.WrapText = False
+                    shtXL.Range("F" & j1 & ":" & "H" & j1).WrapText = False
                 End If
 
                 If str1 = "Mother" Then
@@ -413,7 +413,7 @@ Partial Public Class frmTrialReportCard
                         shtXL.Cells(j1, 6).Value = currentCulture.TextInfo.ToTitleCase(currentCulture.TextInfo.ToLower(dtStudentPersonalDetails.Rows(j).Item("FatherName")))
                     End If
                     shtXL.Range("F" & j1, "H" & j1).Merge()
-                    shtXL.Range("F" & j1 & ":" & "H" & j1).Style.WrapText = False
+                    shtXL.Range("F" & j1 & ":" & "H" & j1).WrapText = False
                 End If
                 ' The shaded detail block is one row taller when a second parent row was added.
                 ' With startRow 10 and a father as guardian, C10:H23 is shaded; otherwise C10:H22.
