@@ -468,7 +468,7 @@ Partial Public Class frmTrialReportCard
                 ' unchanged. For example, "ABC DEF" becomes "Abc Def". A null GName fails here.
                 xlWorkSheet2.Cells(divCount, 6).Value = ti.ToTitleCase(ti.ToLower(dtStudentPersonalDetails.Rows(i).Item("GName")))
                 xlWorkSheet2.Range("F" & divCount, "H" & divCount).Merge()
-                xlWorkSheet2.Range("F" & divCount, "H" & divCount).Style.WrapText = False
+                xlWorkSheet2.Range("F" & divCount, "H" & divCount).WrapText = False
                 xlWorkSheet2.Cells(divCount, 6).HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
 
                 If gRelation = "Father" Then
@@ -485,7 +485,7 @@ Partial Public Class frmTrialReportCard
                         xlWorkSheet2.Cells(divCount, 6).Value = ti.ToTitleCase(ti.ToLower(dtStudentPersonalDetails.Rows(i).Item("MotherName")))
                     End If
                     xlWorkSheet2.Range("F" & divCount, "H" & divCount).Merge()
-                    xlWorkSheet2.Range("F" & divCount, "H" & divCount).Style.WrapText = False
+                    xlWorkSheet2.Range("F" & divCount, "H" & divCount).WrapText = False
 
                 End If
 
@@ -503,7 +503,7 @@ Partial Public Class frmTrialReportCard
                         xlWorkSheet2.Cells(divCount, 6).Value = ti.ToTitleCase(ti.ToLower(dtStudentPersonalDetails.Rows(i).Item("FatherName")))
                     End If
                     xlWorkSheet2.Range("F" & divCount, "H" & divCount).Merge()
-                    xlWorkSheet2.Range("F" & divCount, "H" & divCount).Style.WrapText = False
+                    xlWorkSheet2.Range("F" & divCount, "H" & divCount).WrapText = False
 
                 End If
                 If gRelation = "Father" Or gRelation = "Mother" Then
