@@ -400,7 +400,7 @@ Partial Public Class frmTrialReportCard
                 ' unchanged. "ABC DEF" becomes "Abc Def" only after ToLower.
                 xlMarkSheet.Cells(DateRow, 6).Value = enCulture.TextInfo.ToTitleCase(enCulture.TextInfo.ToLower(dtStudentPersonalDetails.Rows(k)("GName")))
                 xlMarkSheet.Range("F" & DateRow, "I" & DateRow).Merge()
-                xlMarkSheet.Range("F" & DateRow, "I" & DateRow).Style.WrapText = False
+                xlMarkSheet.Range("F" & DateRow, "I" & DateRow).WrapText = False
                 xlMarkSheet.Cells(DateRow, 6).HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
 
                 ' When the named guardian is the father, the mother's name follows on its own row,
@@ -417,7 +417,7 @@ Partial Public Class frmTrialReportCard
                         xlMarkSheet.Cells(DateRow, 6).Value = enCulture.TextInfo.ToTitleCase(enCulture.TextInfo.ToLower(dtStudentPersonalDetails.Rows(k)("MotherName")))
                     End If
                     xlMarkSheet.Range("F" & DateRow, "H" & DateRow).Merge()
-                    xlMarkSheet.Range("F" & DateRow, "H" & DateRow).Style.WrapText = False
+                    xlMarkSheet.Range("F" & DateRow, "H" & DateRow).WrapText = False
                 End If
                 If Temp = "Mother" Then
                     DateRow = DateRow + 1
@@ -431,7 +431,7 @@ Partial Public Class frmTrialReportCard
                         xlMarkSheet.Cells(DateRow, 6).Value = enCulture.TextInfo.ToTitleCase(enCulture.TextInfo.ToLower(dtStudentPersonalDetails.Rows(k)("FatherName")))
                     End If
                     xlMarkSheet.Range("F" & DateRow, "H" & DateRow).Merge()
-                    xlMarkSheet.Range("F" & DateRow, "H" & DateRow).Style.WrapText = False
+                    xlMarkSheet.Range("F" & DateRow, "H" & DateRow).WrapText = False
                 End If
 
                 pgBarAssessment.Value = 30 : lblStudPer.Text = "30% of" & dtStudentPersonalDetails.Rows(k).Item("Name")
