@@ -96,7 +96,7 @@ Partial Public Class frmTrialReportCard
         shXL.Cells(xRowLeft, 6).Value = cultureInfo.TextInfo.ToTitleCase(cultureInfo.TextInfo.ToLower(gName))
         ' Merging F:H without wrapping lets long names spill across while the row stays 15 high.
         shXL.Range("F" & xRowLeft & ":" & "H" & xRowLeft).Merge
-        shXL.Range("F" & xRowLeft & ":" & "H" & xRowLeft).Style.WrapText = False
+        shXL.Range("F" & xRowLeft & ":" & "H" & xRowLeft).WrapText = False
         shXL.Cells(xRowLeft, 6).HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
         ' A father as guardian adds a Mother row, and a mother adds a Father row.
         If guardianCaption = "Father" Then
@@ -115,7 +115,7 @@ Partial Public Class frmTrialReportCard
 
             End If
             shXL.Range("F" & xRowLeft & ":" & "H" & xRowLeft).Merge
-            shXL.Range("F" & xRowLeft & ":" & "H" & xRowLeft).Style.WrapText = False
+            shXL.Range("F" & xRowLeft & ":" & "H" & xRowLeft).WrapText = False
             ' This uses the same shade as the name row.
             shXL.Range("C" & xRowLeft & ":" & "H" & xRowLeft).Interior.Color = RGB(231, 227, 249)
 
@@ -138,7 +138,7 @@ Partial Public Class frmTrialReportCard
             End If
 
             shXL.Range("F" & xRowLeft & ":" & "H" & xRowLeft).Merge
-            shXL.Range("F" & xRowLeft & ":" & "H" & xRowLeft).Style.WrapText = False
+            shXL.Range("F" & xRowLeft & ":" & "H" & xRowLeft).WrapText = False
 
             shXL.Range("C" & xRowLeft & ":" & "H" & xRowLeft).Interior.Color = RGB(231, 227, 249)
         End If
