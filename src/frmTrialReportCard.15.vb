@@ -86,7 +86,7 @@ Partial Public Class frmTrialReportCard
         ' machine.
         shXL.Cells(xRowLeft, 6).Value = cultInfo.TextInfo.ToTitleCase(cultInfo.TextInfo.ToLower(gName))
         shXL.Range("F" & xRowLeft, "H" & xRowLeft).Merge()
-        shXL.Range("F" & xRowLeft, "H" & xRowLeft).Style.WrapText = False
+        shXL.Range("F" & xRowLeft, "H" & xRowLeft).WrapText = False
 
         shXL.Cells(xRowLeft, 6).HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
 
@@ -105,7 +105,7 @@ Partial Public Class frmTrialReportCard
             End If
 
             shXL.Range("F" & xRowLeft, "H" & xRowLeft).Merge()
-            shXL.Range("F" & xRowLeft, "H" & xRowLeft).Style.WrapText = False
+            shXL.Range("F" & xRowLeft, "H" & xRowLeft).WrapText = False
             shXL.Range("C" & xRowLeft, endCol & xRowLeft).Interior.Color = RGB(231, 227, 249)
         End If
 
@@ -122,7 +122,7 @@ Partial Public Class frmTrialReportCard
             End If
 
             shXL.Range("F" & xRowLeft, "H" & xRowLeft).Merge()
-            shXL.Range("F" & xRowLeft, "H" & xRowLeft).Style.WrapText = False
+            shXL.Range("F" & xRowLeft, "H" & xRowLeft).WrapText = False
             shXL.Range("C" & xRowLeft, endCol & xRowLeft).Interior.Color = RGB(231, 227, 249)
         End If
 
