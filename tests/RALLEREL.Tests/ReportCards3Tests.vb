@@ -110,6 +110,23 @@ Public Class ReportCards3Tests
     End Sub
 
     <Fact>
+    Public Sub CBSEExactReportCard_CoScholasticUnticked_ClearsBestAndAverage()
+        StartPatched()
+        CardClass.Make(True)
+        Exec("UPDATE Courses SET ConfirmCourse=? WHERE CourseID=?", gcnstCourseNine, CardClass.CourseId)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCBSEExactReportCard)
+        CardClass.Choose(f, f.cboCourse, CardClass.CourseId)
+        ' Course IX offers Best (ticked) and Average with the co-scholastic subjects; untick them.
+        f.chkShowCo_Scholastic_Subjects.Checked = False
+        f.chkShowCo_Scholastic_Subjects.Checked = True
+        Assert.True(f.chkBest.Checked)
+        f.chkShowCo_Scholastic_Subjects.Checked = False
+        Dim ticked = {f.chkBest.Checked, f.chkAvg.Checked}
+        f.Close()
+        Assert.Equal({False, False}, ticked)
+    End Sub
+
+    <Fact>
     Public Sub FinalReportCardWelbetra_ExportWithoutCourse_SaysSelectCourse()
         Start()
         Dim f As New frmFinalReportCardWelbetra
