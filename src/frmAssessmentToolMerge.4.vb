@@ -49,7 +49,7 @@ Partial Public Class frmAssessmentToolMerge
                     If finalOptionId <> -1 Then
                         strSQL = "SELECT USAUserPowerFinalTool.FinalToolId
                                     FROM (USAUserPowerFinal INNER JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId) INNER JOIN USAUserPowerFinalTool ON USAUserPowerFinalOption.FinalOptionId = USAUserPowerFinalTool.FinalOptionId
-                                    WHERE (((USAUserPowerFinalTool.FinalId)=" & finalId & ") AND ((USAUserPowerFinalTool.FinalOptionId)=" & finalOptionId & ") AND ((USAUserPowerFinalTool.ToolId)=" & cboTool.SelectedValue & ") AND ((USAUserPowerFinal.DivisionId)=" & cboDivison.SelectedValue & ") AND ((USAUserPowerFinal.CourseSubjectTrialId)=" & courseSubjectTrialId & ") AND ((USAUserPowerFinalTool.Finalised)='Y') AND ((USAUserPowerFinalTool.LockDate)<= " & "#" & Convert.ToDateTime(getServerDate) & "#))"
+                                    WHERE (((USAUserPowerFinalTool.FinalId)=" & finalId & ") AND ((USAUserPowerFinalTool.FinalOptionId)=" & finalOptionId & ") AND ((USAUserPowerFinalTool.ToolId)=" & cboTool.SelectedValue & ") AND ((USAUserPowerFinal.DivisionId)=" & cboDivison.SelectedValue & ") AND ((USAUserPowerFinal.CourseSubjectTrialId)=" & courseSubjectTrialId & ") AND ((USAUserPowerFinalTool.Finalised)='Y') AND ((USAUserPowerFinalTool.LockDate)<= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#))"
                         Dim dt As DataTable = getDataTable(strSQL, conSchool)
                         If dt.Rows.Count > 0 Then
                             Return True
@@ -72,7 +72,7 @@ Partial Public Class frmAssessmentToolMerge
                 strSQL = "Select   USAUserPowerFinalTool.FinalToolId
                                         FROM      USAUserPowerFinalTool INNER JOIN
                                         USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId
-                                        WHERE    (USAUserPowerFinalTool.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") AND ((USAUserPowerFinalTool.ToolId)=" & cboTool.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                        WHERE    (USAUserPowerFinalTool.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") AND ((USAUserPowerFinalTool.ToolId)=" & cboTool.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 Dim dt As DataTable = getDataTable(strSQL, conSchool)
                 If dt.Rows.Count > 0 Then 'Entry date locked
                     Return True
@@ -121,7 +121,7 @@ Partial Public Class frmAssessmentToolMerge
                                             FROM    USAUserPowerFinalTool INNER JOIN
                                             USAUserPowerFinal ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId
                                             WHERE (USAUserPowerFinalTool.FinalId = " & finalId & ") AND (USAUserPowerFinalTool.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") AND 
-                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                             dtLckdUsers = getDataTable(strSQL, conSchool)
 
                         End If
@@ -132,7 +132,7 @@ Partial Public Class frmAssessmentToolMerge
                     strSQL = "Select   USAUserPowerFinalTool.FinalToolId,USAUserPowerFinalTool.ToolId
                                         FROM      USAUserPowerFinalTool INNER JOIN
                                         USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId
-                                        WHERE    (USAUserPowerFinalTool.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                        WHERE    (USAUserPowerFinalTool.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     dtLckdUsers = getDataTable(strSQL, conSchool)
                 End If
             End If

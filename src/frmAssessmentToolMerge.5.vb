@@ -145,7 +145,7 @@ Partial Public Class frmAssessmentToolMerge
                         'tool Based finalsave
                         sqlQuery = " UPDATE ( (USAUserPowerFinal LEFT JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId)
                           LEFT JOIN USAUserPowerFinalTool ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId)  SET  USAUserPowerFinalTool.Finalised = 'Y'
-                          Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalTool.ToolId IN (" & cboTool.SelectedValue & ")) And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                          Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalTool.ToolId IN (" & cboTool.SelectedValue & ")) And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         Dim cmdO As OleDbCommand = New OleDbCommand(sqlQuery, conSchool, tranObj)
                         cmdO.ExecuteNonQuery()
 
@@ -156,7 +156,7 @@ Partial Public Class frmAssessmentToolMerge
                                 , " (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalTool.ToolId IN (" & cboTool.SelectedValue & ")) And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") AND (USAUserPowerFinalTool.Finalised = 'Y')", tranObj) Then
                             sqlQuery = " UPDATE   USAUserPowerFinalOption INNER JOIN
                                 USAUserPowerFinal ON USAUserPowerFinalOption.FinalId = USAUserPowerFinal.FinalId  SET  USAUserPowerFinalOption.Finalised = 'Y'
-                               Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                               Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                             Dim cmdOO As OleDbCommand = New OleDbCommand(sqlQuery, conSchool, tranObj)
                             cmdOO.ExecuteNonQuery()
                             ' The final record is updated only when no finalised option row
@@ -166,7 +166,7 @@ Partial Public Class frmAssessmentToolMerge
                                     , " (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalOption.Finalised = 'Y')", tranObj) Then
                                 sqlQuery = " UPDATE   USAUserPowerFinal
                                    SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                                 Dim cmdOOO As OleDbCommand = New OleDbCommand(sqlQuery, conSchool, tranObj)
                                 cmdOOO.ExecuteNonQuery()
                             End If
@@ -176,7 +176,7 @@ Partial Public Class frmAssessmentToolMerge
                         ' division and trial for the chosen tool.
                         sqlQuery = "  Update   USAUserPowerFinalTool INNER Join
                           USAUserPowerFinal On USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId   SET   USAUserPowerFinalTool.Finalised = 'Y'
-                        Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalTool.ToolId IN (" & cboTool.SelectedValue & ")) And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                        Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalTool.ToolId IN (" & cboTool.SelectedValue & ")) And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         Dim cmdI As OleDbCommand = New OleDbCommand(sqlQuery, conSchool, tranObj)
                         cmdI.ExecuteNonQuery()
                         ' The final record is updated only when no finalised tool row is found for
@@ -186,7 +186,7 @@ Partial Public Class frmAssessmentToolMerge
                                 , " (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalTool.ToolId IN (" & cboTool.SelectedValue & ")) AND (USAUserPowerFinalTool.Finalised = 'Y')", tranObj) Then
                             sqlQuery = " UPDATE   USAUserPowerFinal
                                     SET   Finalised = 'Y'
-                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                             Dim cmdII As OleDbCommand = New OleDbCommand(sqlQuery, conSchool, tranObj)
                             cmdII.ExecuteNonQuery()
                         End If

@@ -117,14 +117,14 @@ Partial Public Class frmAssessmentTrialMerge
                     ' then the parent row. Every step writes only rows whose lock date is on or
                     ' before the server date.
                     sql = "UPDATE (USAUserPowerFinal LEFT JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId) LEFT JOIN USAUserPowerFinalTool ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId SET USAUserPowerFinalTool.Finalised = 'Y'
-                         Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                         Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     slctcomd = New OleDbCommand(sql, conSchool, tranObj)
                     slctcomd.ExecuteNonQuery()
 
                     ' Option rows are limited to the subject chosen in cboOption.
                     sql = "UPDATE USAUserPowerFinal INNER JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId SET USAUserPowerFinalOption.Finalised = 'Y'
-                                Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     slctcomd = New OleDbCommand(sql, conSchool, tranObj)
                     slctcomd.ExecuteNonQuery()
@@ -134,7 +134,7 @@ Partial Public Class frmAssessmentTrialMerge
                     If isExistingRecord("USAUserPowerFinal INNER JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId", " (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalOption.Finalised = 'Y')", tranObj) = False Then
                         sql = " UPDATE   USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         slctcomd = New OleDbCommand(sql, conSchool, tranObj)
                         slctcomd.ExecuteNonQuery()
 
@@ -144,14 +144,14 @@ Partial Public Class frmAssessmentTrialMerge
                     ' this division and trial with a passed lock date is finalised.
                     sql = "  Update   USAUserPowerFinalTool INNER Join
                           USAUserPowerFinal On USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId   SET   USAUserPowerFinalTool.Finalised = 'Y'
-                        Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                        Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     slctcomd = New OleDbCommand(sql, conSchool, tranObj)
                     slctcomd.ExecuteNonQuery()
 
                     sql = " UPDATE   USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     slctcomd = New OleDbCommand(sql, conSchool, tranObj)
                     slctcomd.ExecuteNonQuery()
 
@@ -174,13 +174,13 @@ Partial Public Class frmAssessmentTrialMerge
                             ' has a USAUserPower row.
                             If isExistingRecord("USAUserPower", "UserId=" & gLoginUserId & " And CourseSubjectId in(" & dtCourseSubjectId.Rows(k)("CourseSubjectId") & ") And DivisionId=" & cboDivison.SelectedValue & " And SubjectId=" & dtSubSave.Rows(0)("SubjectId"), tranObj) = True Then
                                 sql = "UPDATE (USAUserPowerFinal LEFT JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId) LEFT JOIN USAUserPowerFinalTool ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId SET USAUserPowerFinalTool.Finalised = 'Y'
-                                        Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  And (USAUserPowerFinalOption.SubjectId = " & dtSubSave.Rows(0)("SubjectId") & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                        Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  And (USAUserPowerFinalOption.SubjectId = " & dtSubSave.Rows(0)("SubjectId") & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                                 slctcomd = New OleDbCommand(sql, conSchool, tranObj)
                                 slctcomd.ExecuteNonQuery()
 
                                 sql = "UPDATE USAUserPowerFinal INNER JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId SET USAUserPowerFinalOption.Finalised = 'Y'
-                                   Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & dtSubSave.Rows(0)("SubjectId") & ") And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                   Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & dtSubSave.Rows(0)("SubjectId") & ") And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                                 slctcomd = New OleDbCommand(sql, conSchool, tranObj)
                                 slctcomd.ExecuteNonQuery()
@@ -191,7 +191,7 @@ Partial Public Class frmAssessmentTrialMerge
                                 If isExistingRecord("USAUserPowerFinal INNER JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId", " (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalOption.Finalised = 'Y')", tranObj) = False Then
                                     sql = " UPDATE   USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                                     slctcomd = New OleDbCommand(sql, conSchool, tranObj)
                                     slctcomd.ExecuteNonQuery()
                                 End If
@@ -202,14 +202,14 @@ Partial Public Class frmAssessmentTrialMerge
                         ' parent row are finalised without a subject filter.
                         sql = "  Update   USAUserPowerFinalTool INNER Join
                                  USAUserPowerFinal On USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId   SET   USAUserPowerFinalTool.Finalised = 'Y'
-                                 Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                 Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                         slctcomd = New OleDbCommand(sql, conSchool, tranObj)
                         slctcomd.ExecuteNonQuery()
 
                         sql = " UPDATE   USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                         slctcomd = New OleDbCommand(sql, conSchool, tranObj)
                         slctcomd.ExecuteNonQuery()

@@ -268,7 +268,7 @@ Partial Public Class frmAssessmentTrialMerge
                                             FROM    USAUserPowerFinalTool INNER JOIN
                                             USAUserPowerFinal ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId
                                             WHERE (USAUserPowerFinalTool.FinalId = " & finalId & ") AND (USAUserPowerFinalTool.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") AND 
-                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         dt1 = getDataTable(strSelect, conSchool, Nothing)
 
                         If dt1.Rows.Count > 0 Then
@@ -287,7 +287,7 @@ Partial Public Class frmAssessmentTrialMerge
                             strSelect = "SELECT  USAUserPowerFinalOption.FinalOptionId
                                     FROM  USAUserPowerFinalOption INNER JOIN
                                     USAUserPowerFinal ON USAUserPowerFinalOption.FinalId = USAUserPowerFinal.FinalId
-                                    WHERE (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & finalId & ") And (USAUserPowerFinalOption.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinalOption.Finalised = 'Y') And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                    WHERE (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & finalId & ") And (USAUserPowerFinalOption.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinalOption.Finalised = 'Y') And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                             cmd1 = New OleDbCommand(strSelect, conSchool)
 
                             If cmd1.ExecuteScalar IsNot Nothing Then
@@ -307,7 +307,7 @@ Partial Public Class frmAssessmentTrialMerge
                     strSelect = "Select   USAUserPowerFinalTool.FinalToolId
                                         FROM      USAUserPowerFinalTool INNER JOIN
                                         USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId
-                                        WHERE    (USAUserPowerFinalTool.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                        WHERE    (USAUserPowerFinalTool.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivison.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     dt1 = getDataTable(strSelect, conSchool, Nothing)
 
                     If dt1.Rows.Count > 0 Then
@@ -321,7 +321,7 @@ Partial Public Class frmAssessmentTrialMerge
                         ' row itself, which must be finalised and past its lock date.
                         strSelect = "SELECT  FinalId
                          FROM   USAUserPowerFinal
-                         WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & finalId & ") AND (DivisionId = " & cboDivison.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'Y') And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                         WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & finalId & ") AND (DivisionId = " & cboDivison.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'Y') And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         cmd1 = New OleDbCommand(strSelect, conSchool)
 
                         If cmd1.ExecuteScalar IsNot Nothing Then

@@ -77,7 +77,7 @@ Partial Public Class frmCriteriaMarkEntry
                                             FROM    USAUserPowerFinalTool INNER JOIN
                                             USAUserPowerFinal ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId
                                             WHERE (USAUserPowerFinalTool.FinalId = " & finalId & ") AND (USAUserPowerFinalTool.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinal.DivisionId = " & CLng(cboDivision.SelectedValue) & ") AND 
-                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                                 dtUserToolsFinal = getDataTable(sqlStr, conSchool, Nothing)
 
                             End If
@@ -87,7 +87,7 @@ Partial Public Class frmCriteriaMarkEntry
                         sqlStr = "Select   USAUserPowerFinalTool.FinalToolId,USAUserPowerFinalTool.ToolId
                                         FROM      USAUserPowerFinalTool INNER JOIN
                                         USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId
-                                        WHERE    (USAUserPowerFinal.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & CLng(cboDivision.SelectedValue) & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <=" & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                        WHERE    (USAUserPowerFinal.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & CLng(cboDivision.SelectedValue) & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <=" & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         dtUserToolsFinal = getDataTable(sqlStr, conSchool, Nothing)
 
 

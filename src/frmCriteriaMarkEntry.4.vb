@@ -49,7 +49,7 @@ Partial Public Class frmCriteriaMarkEntry
                                             USAUserPowerFinalOption ON USAUserPowerFinalTool.FinalOptionId = USAUserPowerFinalOption.FinalOptionId INNER JOIN
                                             USAUserPowerFinal ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId
                                             WHERE (USAUserPowerFinalTool.FinalId = " & mainFinalId & ") AND (USAUserPowerFinalTool.FinalOptionId = " & subjectFinalId & ") AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND 
-                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                                 tempDt = getDataTable(strSql, conSchool, Nothing)
                             End If
                         End If
@@ -57,7 +57,7 @@ Partial Public Class frmCriteriaMarkEntry
                         strSql = "Select   USAUserPowerFinalTool.FinalToolId,USAUserPowerFinalTool.ToolId
                                         FROM      USAUserPowerFinalTool INNER JOIN
                                         USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId
-                                        WHERE    (USAUserPowerFinal.FinalId = " & mainFinalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                        WHERE    (USAUserPowerFinal.FinalId = " & mainFinalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         tempDt = getDataTable(strSql, conSchool, Nothing)
                     End If
                 End If

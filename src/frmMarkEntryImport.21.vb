@@ -151,7 +151,7 @@ Partial Public Class frmMarkEntryImport
                 ' matching option row are not changed.
                 qryUpload = " UPDATE ( (USAUserPowerFinal LEFT JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId)
                           LEFT JOIN USAUserPowerFinalTool ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId)  SET  USAUserPowerFinalTool.Finalised = 'Y'
-                          Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & optSubId & ") And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                          Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & optSubId & ") And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
 
                 cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
@@ -160,7 +160,7 @@ Partial Public Class frmMarkEntryImport
 
                 qryUpload = " UPDATE   USAUserPowerFinalOption INNER JOIN
                                 USAUserPowerFinal ON USAUserPowerFinalOption.FinalId = USAUserPowerFinal.FinalId  SET  USAUserPowerFinalOption.Finalised = 'Y'
-                                Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & optSubId & ") And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                                Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & optSubId & ") And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
 
                 cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
@@ -176,7 +176,7 @@ Partial Public Class frmMarkEntryImport
 
                     qryUpload = " UPDATE   USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
                     cmdUpload.ExecuteNonQuery()
@@ -186,7 +186,7 @@ Partial Public Class frmMarkEntryImport
 
                 qryUpload = " UPDATE ( (USAUserPowerFinal LEFT JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId)
                           LEFT JOIN USAUserPowerFinalTool ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId)  SET  USAUserPowerFinalTool.Finalised = 'Y'
-                          Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalTool.ToolId IN (" & TempTool & ")) And (USAUserPowerFinalOption.SubjectId = " & optSubId & ") And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                          Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalTool.ToolId IN (" & TempTool & ")) And (USAUserPowerFinalOption.SubjectId = " & optSubId & ") And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
                 cmdUpload.ExecuteNonQuery()
 
@@ -199,7 +199,7 @@ Partial Public Class frmMarkEntryImport
 
                     qryUpload = " UPDATE   USAUserPowerFinalOption INNER JOIN
                                 USAUserPowerFinal ON USAUserPowerFinalOption.FinalId = USAUserPowerFinal.FinalId  SET  USAUserPowerFinalOption.Finalised = 'Y'
-                                Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & optSubId & ") And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                                Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & optSubId & ") And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
 
                     cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
@@ -213,7 +213,7 @@ Partial Public Class frmMarkEntryImport
 
                         qryUpload = " UPDATE   USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                         cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
                         cmdUpload.ExecuteNonQuery()
@@ -228,13 +228,13 @@ Partial Public Class frmMarkEntryImport
             If TempTool = "" Then
                 If SubSubjectId > 0 Then
                     qryUpload = "UPDATE USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId SET USAUserPowerFinalSubSubject.Finalised = 'Y'
-                         Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  And (USAUserPowerFinalSubSubject.SubSubjectId = " & SubSubjectId & ") And USAUserPowerFinalSubSubject.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                         Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  And (USAUserPowerFinalSubSubject.SubSubjectId = " & SubSubjectId & ") And USAUserPowerFinalSubSubject.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
                     cmdUpload.ExecuteNonQuery()
 
                     qryUpload = " Update  USAUserPowerFinalTool INNER Join
                           USAUserPowerFinal On USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId   SET   USAUserPowerFinalTool.Finalised = 'Y'
-                        Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                        Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
                     cmdUpload.ExecuteNonQuery()
 
@@ -242,7 +242,7 @@ Partial Public Class frmMarkEntryImport
                     ' and division whose lock date has passed is set to 'Y'.
                     qryUpload = " UPDATE   USAUserPowerFinalOption INNER JOIN
                                 USAUserPowerFinal ON USAUserPowerFinalOption.FinalId = USAUserPowerFinal.FinalId  SET  USAUserPowerFinalOption.Finalised = 'Y'
-                                Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                                Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
 
@@ -257,7 +257,7 @@ Partial Public Class frmMarkEntryImport
 
                         qryUpload = " UPDATE USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                         cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
                         cmdUpload.ExecuteNonQuery()
@@ -268,13 +268,13 @@ Partial Public Class frmMarkEntryImport
                     ' finalised without any child check. Only the lock-date condition applies.
                     qryUpload = " Update  USAUserPowerFinalTool INNER Join
                           USAUserPowerFinal On USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId   SET   USAUserPowerFinalTool.Finalised = 'Y'
-                        Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                        Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
                     cmdUpload.ExecuteNonQuery()
 
                     qryUpload = " UPDATE USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
                     cmdUpload.ExecuteNonQuery()
@@ -286,7 +286,7 @@ Partial Public Class frmMarkEntryImport
                 ' none of those tools has Finalised = 'Y' afterwards.
                 qryUpload = " Update  USAUserPowerFinalTool INNER Join
                           USAUserPowerFinal On USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId   SET   USAUserPowerFinalTool.Finalised = 'Y'
-                        Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalTool.ToolId IN (" & TempTool & ")) And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                        Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalTool.ToolId IN (" & TempTool & ")) And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
                 cmdUpload.ExecuteNonQuery()
 
@@ -298,7 +298,7 @@ Partial Public Class frmMarkEntryImport
 
                     qryUpload = " UPDATE   USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & divisionId & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     cmdUpload = New OleDbCommand(qryUpload, conSchool, tranObj)
                     cmdUpload.ExecuteNonQuery()

@@ -246,7 +246,7 @@ Partial Public Class frmSubSubjectMarkEntry
         strSql =
             "Select USAUserPowerFinalSubSubject.FinalSubSubjectId
                     From USAUserPowerFinal INNER Join USAUserPowerFinalSubSubject On USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId
-                    Where (((USAUserPowerFinalSubSubject.Finalised) = 'Y') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And ((USAUserPowerFinalSubSubject.SubSubjectId) = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "# )"
+                    Where (((USAUserPowerFinalSubSubject.Finalised) = 'Y') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And ((USAUserPowerFinalSubSubject.SubSubjectId) = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# )"
         Dim cmd As OleDbCommand = New OleDbCommand(strSql, conSchool)
         ' ExecuteScalar returns Nothing when no finalised sub-subject row with a lock date on or
         ' before the server date exists.
@@ -266,7 +266,7 @@ Partial Public Class frmSubSubjectMarkEntry
 
         dt = getDataTable("Select USAUserPowerFinal.FinalId,USAUserPowerFinalSubSubject.FinalSubSubjectId
                            From USAUserPowerFinal Left Join USAUserPowerFinalSubSubject On USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId
-                    Where (((USAUserPowerFinal.Finalised) = 'Y') And ((USAUserPowerFinal.LockDate) Is Not Null) And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ")And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "# )", conSchool)
+                    Where (((USAUserPowerFinal.Finalised) = 'Y') And ((USAUserPowerFinal.LockDate) Is Not Null) And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ")And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# )", conSchool)
         If dt.Rows.Count > 0 Then
             ' Only the first row decides, because both branches return. It counts as locked when
             ' that row has no sub-subject entry, meaning the whole subject was finalised without

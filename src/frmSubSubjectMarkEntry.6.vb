@@ -86,7 +86,7 @@ Partial Public Class frmSubSubjectMarkEntry
             '----------------
             sql = "Select USAUserPowerFinalSubSubject.FinalSubSubjectId
                     From USAUserPowerFinal INNER Join USAUserPowerFinalSubSubject On USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId
-                    Where (((USAUserPowerFinalSubSubject.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And ((USAUserPowerFinalSubSubject.SubSubjectId) = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "# )"
+                    Where (((USAUserPowerFinalSubSubject.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And ((USAUserPowerFinalSubSubject.SubSubjectId) = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# )"
 
             Dim cmdIfLocked As New OleDbCommand(sql, conSchool, tranObj)
 
@@ -101,7 +101,7 @@ Partial Public Class frmSubSubjectMarkEntry
             ' per-sub-subject one above.
             sql = "Select 1
                     From USAUserPowerFinal Left Join USAUserPowerFinalSubSubject On USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId
-                    Where (((USAUserPowerFinal.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "# )"
+                    Where (((USAUserPowerFinal.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# )"
 
             cmdIfLocked = New OleDbCommand(sql, conSchool, tranObj)
 
@@ -113,7 +113,7 @@ Partial Public Class frmSubSubjectMarkEntry
             '-----------------------
             sql = "UPDATE USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId SET USAUserPowerFinalSubSubject.Finalised = 'Y'
                          Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") " & _
-                             " And (USAUserPowerFinalSubSubject.SubSubjectId = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                             " And (USAUserPowerFinalSubSubject.SubSubjectId = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
             ' Only sub-subject rows whose LockDate is on or before the server date move to 'Y'.
             ' Rows with a later LockDate are left as they are.
@@ -122,7 +122,7 @@ Partial Public Class frmSubSubjectMarkEntry
 
             sql = "UPDATE USAUserPowerFinal INNER JOIN USAUserPowerFinalTool ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId SET USAUserPowerFinalTool.Finalised = 'Y'
                          Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")" & _
-                             " And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                             " And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
             cmdPowerUpdt = New OleDbCommand(sql, conSchool, tranObj)
             cmdPowerUpdt.ExecuteNonQuery()
@@ -138,7 +138,7 @@ Partial Public Class frmSubSubjectMarkEntry
                 If Not isExistingRecord("USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId", " (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalSubSubject.Finalised <> 'Y')", tranObj) Then
                     sql = " UPDATE   USAUserPowerFinal" & vbCrLf & _
                           "                                    SET   Finalised = 'Y' " & vbCrLf & _
-                          "                                    Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                          "                                    Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     Dim cmdUpdateFinal As New OleDbCommand(sql, conSchool, tranObj)
                     cmdUpdateFinal.ExecuteNonQuery()
                 End If
@@ -273,7 +273,7 @@ Partial Public Class frmSubSubjectMarkEntry
 
         sql = "Select USAUserPowerFinalSubSubject.FinalSubSubjectId
                     From USAUserPowerFinal INNER Join USAUserPowerFinalSubSubject On USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId
-                    Where (((USAUserPowerFinalSubSubject.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And ((USAUserPowerFinalSubSubject.SubSubjectId) = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "# )"
+                    Where (((USAUserPowerFinalSubSubject.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And ((USAUserPowerFinalSubSubject.SubSubjectId) = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# )"
 
         Dim cmd As New OleDbCommand(sql, conSchool)
 
@@ -294,7 +294,7 @@ Partial Public Class frmSubSubjectMarkEntry
 
         sql = "Select USAUserPowerFinal.FinalId,USAUserPowerFinalSubSubject.FinalSubSubjectId " & vbCrLf & _
                  "                 From USAUserPowerFinal left Join USAUserPowerFinalSubSubject On USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId" & vbCrLf & _
-                    "                    Where (((USAUserPowerFinal.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "# )"
+                    "                    Where (((USAUserPowerFinal.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# )"
 
         dt = getDataTable(sql, conSchool, Nothing)
         ' The loop returns on the first row, so only that row decides. The division counts as

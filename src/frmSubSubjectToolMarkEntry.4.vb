@@ -200,7 +200,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
         ' locks it. The date goes between # delimiters as a date literal.
         strSql = "Select USAUserPowerFinalSubSubject.FinalSubSubjectId
                     From USAUserPowerFinal INNER Join USAUserPowerFinalSubSubject On USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId
-                    Where (((USAUserPowerFinalSubSubject.Finalised) = 'Y') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And ((USAUserPowerFinalSubSubject.SubSubjectId) = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= #" & Convert.ToDateTime(mdlDatabase.getServerDate()) & "# )"
+                    Where (((USAUserPowerFinalSubSubject.Finalised) = 'Y') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And ((USAUserPowerFinalSubSubject.SubSubjectId) = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= #" & Convert.ToDateTime(mdlDatabase.getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# )"
         Dim cmd As New OleDbCommand(strSql, conSchool)
         If Not cmd.ExecuteScalar Is Nothing Then
             Return True
@@ -217,7 +217,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
         ' returned. The left join keeps trials that have no sub-subject rows.
         dtUWCLock = mdlDatabase.getDataTable("Select USAUserPowerFinal.FinalId,USAUserPowerFinalSubSubject.FinalSubSubjectId
                        From USAUserPowerFinal Left Join USAUserPowerFinalSubSubject On USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId
-                    Where (((USAUserPowerFinal.Finalised) = 'Y') And ((USAUserPowerFinal.LockDate) Is Not Null) And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(mdlDatabase.getServerDate) & "# )", conSchool, Nothing)
+                    Where (((USAUserPowerFinal.Finalised) = 'Y') And ((USAUserPowerFinal.LockDate) Is Not Null) And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(mdlDatabase.getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# )", conSchool, Nothing)
         If dtUWCLock.Rows.Count > 0 Then
             ' Both branches return, so only the first joined row decides. A sub-subject row under
             ' the finalised trial leaves the lock to the per-sub-subject check above; no such row

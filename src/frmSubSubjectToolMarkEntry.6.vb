@@ -234,7 +234,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
 
             SQL = "Select USAUserPowerFinalSubSubject.FinalSubSubjectId" & vbCrLf & _
                 "                    From USAUserPowerFinal INNER Join USAUserPowerFinalSubSubject On USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId" & vbCrLf & _
-                "                    Where (((USAUserPowerFinalSubSubject.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And ((USAUserPowerFinalSubSubject.SubSubjectId) = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "# )"
+                "                    Where (((USAUserPowerFinalSubSubject.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And ((USAUserPowerFinalSubSubject.SubSubjectId) = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# )"
             ' This check must run before the update below, because that update turns the same 'T'
             ' rows into 'Y' and they could no longer be found.
             If New OleDbCommand(SQL, conSchool, tranObj).ExecuteScalar IsNot Nothing Then
@@ -242,7 +242,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
             End If
 
             SQL = "UPDATE USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId SET USAUserPowerFinalSubSubject.Finalised = 'Y'" & vbCrLf & _
-                 "                         Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  And (USAUserPowerFinalSubSubject.SubSubjectId = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                 "                         Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  And (USAUserPowerFinalSubSubject.SubSubjectId = " & cboSubSubject.SelectedValue & ") And USAUserPowerFinalSubSubject.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
             Call New OleDbCommand(SQL, conSchool, tranObj).ExecuteNonQuery()
 
             ' The parent record becomes 'Y' only after no sub-subject row under it remains
@@ -250,13 +250,13 @@ Partial Public Class frmSubSubjectToolMarkEntry
             If isExistingRecord("USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId", " (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalSubSubject.Finalised <> 'Y')", tranObj) = False Then
                 SQL = " UPDATE   USAUserPowerFinal" & vbCrLf & _
                         "                                    SET   Finalised = 'Y' " & vbCrLf & _
-                        "                                    Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                        "                                    Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 Call New OleDbCommand(SQL, conSchool, tranObj).ExecuteNonQuery()
             End If
 
             SQL = "Select USAUserPowerFinal.FinalId" & vbCrLf & _
                 "                    From USAUserPowerFinal Left Join USAUserPowerFinalSubSubject On USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId" & vbCrLf & _
-                "                    Where (((USAUserPowerFinal.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "# )"
+                "                    Where (((USAUserPowerFinal.Finalised) = 'T') And ((USAUserPowerFinal.CourseSubjectTrialId) = " & courseSubjectTrialId & ") And ((USAUserPowerFinal.DivisionId) = " & cboDivision.SelectedValue & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# )"
             ' This is a second, independent test at parent level. Either this test or the
             ' sub-subject test is enough to set the lock to "T".
             If New OleDbCommand(SQL, conSchool, tranObj).ExecuteScalar IsNot Nothing Then
@@ -264,7 +264,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
             End If
 
             SQL = "UPDATE USAUserPowerFinal INNER JOIN USAUserPowerFinalTool ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId SET USAUserPowerFinalTool.Finalised = 'Y'" & vbCrLf & _
-                    "                         Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                    "                         Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
             Call New OleDbCommand(SQL, conSchool, tranObj).ExecuteNonQuery()
 
             ' Here the parent becomes 'Y' only when both its option rows and its sub-subject rows
@@ -273,7 +273,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 If isExistingRecord("USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId", " (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalSubSubject.Finalised <> 'Y')", tranObj) = False Then
                     SQL = " UPDATE   USAUserPowerFinal" & vbCrLf & _
                         "                                    SET   Finalised = 'Y' " & vbCrLf & _
-                        "                                    Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                        "                                    Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     Call New OleDbCommand(SQL, conSchool, tranObj).ExecuteNonQuery()
                 End If
             End If

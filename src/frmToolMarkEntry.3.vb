@@ -101,7 +101,7 @@ Partial Public Class frmToolMarkEntry
                                             FROM    USAUserPowerFinalTool INNER JOIN
                                            USAUserPowerFinal ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId
                                             WHERE (USAUserPowerFinalTool.FinalId = " & finalId & ") AND (USAUserPowerFinalTool.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND 
-                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate) & "#"
+                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                             Dim tblFinalTool As DataTable = getDataTable(strCommand, conSchool, Nothing)
                             If tblFinalTool.Rows.Count > 0 Then
                                 ' Locked only when every tool counted in toolNo is finalised and
@@ -118,7 +118,7 @@ Partial Public Class frmToolMarkEntry
                                 strCommand = "SELECT  USAUserPowerFinalOption.FinalOptionId
                                     FROM  USAUserPowerFinalOption INNER JOIN
                                     USAUserPowerFinal ON USAUserPowerFinalOption.FinalId = USAUserPowerFinal.FinalId
-                                    WHERE (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & finalId & ") And (USAUserPowerFinalOption.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinalOption.Finalised = 'Y') And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate) & "#"
+                                    WHERE (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & finalId & ") And (USAUserPowerFinalOption.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinalOption.Finalised = 'Y') And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                                 ' Reached only when no finalised tool under this option has passed
                                 ' its lock date. The option's own Finalised flag and LockDate then
                                 ' decide.
@@ -143,7 +143,7 @@ Partial Public Class frmToolMarkEntry
                     strCommand = "Select   USAUserPowerFinalTool.FinalToolId
                                         FROM      USAUserPowerFinalTool INNER JOIN
                                         USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId
-                                        WHERE    (USAUserPowerFinalTool.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate) & "#"
+                                        WHERE    (USAUserPowerFinalTool.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     Dim tblFinalTool As DataTable = getDataTable(strCommand, conSchool, Nothing)
                     If tblFinalTool.Rows.Count > 0 Then
                         ' This uses the same all-tools rule as the option branch. Because no
@@ -157,7 +157,7 @@ Partial Public Class frmToolMarkEntry
                         '**** if no tool exist for that sub option & lock date then execute to check sub option lock date****
                         strCommand = "SELECT  FinalId
                          FROM   USAUserPowerFinal
-                         WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & finalId & ") AND (DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'Y') And USAUserPowerFinal.LockDate < #" & Convert.ToDateTime(getServerDate) & "#"
+                         WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & finalId & ") AND (DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'Y') And USAUserPowerFinal.LockDate < #" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         ' This whole-final query compares LockDate with strict less-than, so a
                         ' lock date equal to the server date does not lock at this level. The
                         ' other queries use less-or-equal.
@@ -232,7 +232,7 @@ Partial Public Class frmToolMarkEntry
                                             FROM    USAUserPowerFinalTool INNER JOIN
                                           USAUserPowerFinal ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId
                                             WHERE (USAUserPowerFinalTool.FinalId = " & finalId & ") AND (USAUserPowerFinalTool.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND 
-                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'T') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate) & "#"
+                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'T') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                             Dim tblFinalTool As DataTable = getDataTable(strCommand, conSchool, Nothing)
                             If tblFinalTool.Rows.Count > 0 Then
                                 Return True
@@ -241,7 +241,7 @@ Partial Public Class frmToolMarkEntry
                                 strCommand = "SELECT  USAUserPowerFinalOption.FinalOptionId
                                     FROM  USAUserPowerFinalOption INNER JOIN
                                     USAUserPowerFinal ON USAUserPowerFinalOption.FinalId = USAUserPowerFinal.FinalId
-                                    WHERE  (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & finalId & ") And (USAUserPowerFinalOption.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinalOption.Finalised = 'T') And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate) & "#"
+                                    WHERE  (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & finalId & ") And (USAUserPowerFinalOption.FinalOptionId = " & finalOptionId & ") AND (USAUserPowerFinalOption.Finalised = 'T') And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                                 tblFinalTool = getDataTable(strCommand, conSchool, Nothing)
                                 If tblFinalTool.Rows.Count > 0 Then
                                     Return True
@@ -261,7 +261,7 @@ Partial Public Class frmToolMarkEntry
                     strCommand = "Select   USAUserPowerFinalTool.FinalToolId
                                         FROM      USAUserPowerFinalTool INNER JOIN
                                         USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId
-                                        WHERE    (USAUserPowerFinalTool.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'T') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate) & "#"
+                                        WHERE    (USAUserPowerFinalTool.FinalId = " & finalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'T') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     Dim tblFinalTool As DataTable = getDataTable(strCommand, conSchool, Nothing)
                     If tblFinalTool.Rows.Count > 0 Then
                         Return True
@@ -269,7 +269,7 @@ Partial Public Class frmToolMarkEntry
                         '**** if no tool exist for that sub option & lock date then execute to check sub option lock date****
                         strCommand = "SELECT  FinalId
                          FROM   USAUserPowerFinal
-                         WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & finalId & ") AND (DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'T') And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate) & "#"
+                         WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & finalId & ") AND (DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'T') And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         comHnd = New OleDb.OleDbCommand(strCommand, conSchool)
                         If comHnd.ExecuteScalar IsNot Nothing Then
                             Return True

@@ -96,7 +96,7 @@ Partial Public Class frmToolMarkEntry
                             & "                                            WHERE (USAUserPowerFinalTool.FinalId = " & myfinalId & ") AND (USAUserPowerFinalTool.FinalOptionId = " & myfinalOptionId & ")" _
                             & " AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND " & vbCrLf _
                             & "                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")" _
-                            & "  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                            & "  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                                 If transObj Is Nothing Then
                                     dtFinalTool = getDataTable(strSQL, conSchool, Nothing)
                                 Else
@@ -112,7 +112,7 @@ Partial Public Class frmToolMarkEntry
                                         & "                                        USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId" & vbCrLf _
                                         & "                                        WHERE    (USAUserPowerFinalTool.FinalId = " & myfinalId & ") " _
                                         & " AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")" _
-                                        & "  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <=" & "#" & Convert.ToDateTime(getServerDate()) & "#"
+                                        & "  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <=" & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         If transObj Is Nothing Then
                             dtFinalTool = getDataTable(strSQL, conSchool, Nothing)
                         Else

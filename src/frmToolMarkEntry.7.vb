@@ -80,7 +80,7 @@ Partial Public Class frmToolMarkEntry
 										"                                            FROM    USAUserPowerFinalTool INNER JOIN" & vbCrLf & _
 										"                                            USAUserPowerFinal ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId" & vbCrLf & _
 										"                                            WHERE (USAUserPowerFinalTool.FinalId = " & UserPowerFinalId & ") AND (USAUserPowerFinalTool.FinalOptionId = " & UserPowerFinalOptionId & ") AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND " & vbCrLf & _
-										"                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()) & "#"
+										"                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 								If transObj Is Nothing Then
 									dtfinaltoollck = getDataTable(stSql, conSchool, Nothing)
 								Else
@@ -92,7 +92,7 @@ Partial Public Class frmToolMarkEntry
 						stSql = "Select   USAUserPowerFinalTool.FinalToolId,USAUserPowerFinalTool.ToolId" & vbCrLf & _
 								"                                        FROM      USAUserPowerFinalTool INNER JOIN" & vbCrLf & _
 								"                                        USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId" & vbCrLf & _
-								"                                        WHERE    (USAUserPowerFinalTool.FinalId = " & UserPowerFinalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <=" & "#" & Convert.ToDateTime(getServerDate()) & "#"
+								"                                        WHERE    (USAUserPowerFinalTool.FinalId = " & UserPowerFinalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <=" & "#" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 						If transObj Is Nothing Then
 							dtfinaltoollck = getDataTable(stSql, conSchool, Nothing)
 						Else

@@ -284,7 +284,7 @@ Partial Public Class frmTrialMarkEntry
                          " FROM    USAUserPowerFinalTool INNER JOIN" & _
                          " USAUserPowerFinal ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId" & _
                          " WHERE (USAUserPowerFinalTool.FinalId = " & sFinalId & ") AND (USAUserPowerFinalTool.FinalOptionId = " & sFinalOptionId & ") AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND " & _
-                         "(USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                         "(USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                             Dim dt1 As DataTable = getDataTable(sSqlString, conSchool)
                             If dt1.Rows.Count > 0 Then
@@ -306,7 +306,7 @@ Partial Public Class frmTrialMarkEntry
                                 sSqlString = "SELECT  USAUserPowerFinalOption.FinalOptionId" & _
                                     " FROM  USAUserPowerFinalOption INNER JOIN" & _
                                     " USAUserPowerFinal ON USAUserPowerFinalOption.FinalId = USAUserPowerFinal.FinalId" & _
-                                    " WHERE (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & sFinalId & ") And (USAUserPowerFinalOption.FinalOptionId = " & sFinalOptionId & ") AND (USAUserPowerFinalOption.Finalised = 'Y') And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                                    " WHERE (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & sFinalId & ") And (USAUserPowerFinalOption.FinalOptionId = " & sFinalOptionId & ") AND (USAUserPowerFinalOption.Finalised = 'Y') And USAUserPowerFinalOption.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                                 cmd = New OleDbCommand(sSqlString, conSchool)
 
                                 If cmd.ExecuteScalar() IsNot Nothing Then
@@ -328,7 +328,7 @@ Partial Public Class frmTrialMarkEntry
                                  " FROM      USAUserPowerFinalTool INNER JOIN" & _
                                  " USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId" & _
                                  " WHERE    (USAUserPowerFinalTool.FinalId = " & sFinalId & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") AND " & _
-                                 "(USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                                 "(USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'Y') And USAUserPowerFinalTool.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     Dim dt1 As DataTable = getDataTable(sSqlString, conSchool)
                     If dt1.Rows.Count > 0 Then
@@ -345,7 +345,7 @@ Partial Public Class frmTrialMarkEntry
 
                         sSqlString = "SELECT  FinalId" & _
                  " FROM   USAUserPowerFinal" & _
-                 " WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & sFinalId & ") AND (DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'Y') And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()) & "#"
+                 " WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & sFinalId & ") AND (DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'Y') And USAUserPowerFinal.LockDate <= #" & Convert.ToDateTime(getServerDate()).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         cmd = New OleDbCommand(sSqlString, conSchool)
 
                         If (cmd.ExecuteScalar() IsNot Nothing) Then

@@ -53,12 +53,12 @@ Partial Public Class frmTrialMarkEntry
                 ' Tools are finalised only for the selected option and only where the lock date
                 ' has passed on the server clock, not the local one.
                 q = "UPDATE (USAUserPowerFinal LEFT JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId) LEFT JOIN USAUserPowerFinalTool ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId SET USAUserPowerFinalTool.Finalised = 'Y'
-                         Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                         Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 cmd = New OleDb.OleDbCommand(q, conSchool, tranObj)
                 cmd.ExecuteNonQuery()
 
                 q = "UPDATE USAUserPowerFinal INNER JOIN USAUserPowerFinalOption ON USAUserPowerFinal.FinalId = USAUserPowerFinalOption.FinalId SET USAUserPowerFinalOption.Finalised = 'Y'
-                                Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.SubjectId = " & cboOption.SelectedValue & ") And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 cmd = New OleDb.OleDbCommand(q, conSchool, tranObj)
                 cmd.ExecuteNonQuery()
 
@@ -68,7 +68,7 @@ Partial Public Class frmTrialMarkEntry
                     If Not isExistingRecord("USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId", " (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") " & " AND (USAUserPowerFinalSubSubject.Finalised <> 'Y')", tranObj) Then
                         q = " UPDATE   USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                         cmd = New OleDb.OleDbCommand(q, conSchool, tranObj)
                         cmd.ExecuteNonQuery()
 
@@ -80,7 +80,7 @@ Partial Public Class frmTrialMarkEntry
                 ' and trial.
                 q = "  Update   USAUserPowerFinalTool INNER Join
                           USAUserPowerFinal On USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId   SET   USAUserPowerFinalTool.Finalised = 'Y'
-                        Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                        Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                 cmd = New OleDb.OleDbCommand(q, conSchool, tranObj)
                 cmd.ExecuteNonQuery()
 
@@ -89,7 +89,7 @@ Partial Public Class frmTrialMarkEntry
                 If Not isExistingRecord("USAUserPowerFinal INNER JOIN USAUserPowerFinalSubSubject ON USAUserPowerFinal.FinalId = USAUserPowerFinalSubSubject.FinalId", " (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") " & " AND (USAUserPowerFinalSubSubject.Finalised <> 'Y')", tranObj) Then
                     q = " UPDATE   USAUserPowerFinal
                                     SET   Finalised = 'Y' 
-                                    Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                    Where (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue & ") And (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
                     cmd = New OleDb.OleDbCommand(q, conSchool, tranObj)
                     cmd.ExecuteNonQuery()
                 End If
@@ -203,7 +203,7 @@ Partial Public Class frmTrialMarkEntry
                                           USAUserPowerFinal ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId
                                             WHERE (USAUserPowerFinalTool.FinalId = " & finalid & ") AND (USAUserPowerFinalTool.FinalOptionId = " & finaloptionId & ") AND (USAUserPowerFinal.DivisionId = " &
                              cboDivision.SelectedValue & ") AND 
-                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") " & " AND (USAUserPowerFinalTool.Finalised = 'T') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                           (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") " & " AND (USAUserPowerFinalTool.Finalised = 'T') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                             Dim dtTmp As DataTable = getDataTable(q, conSchool, Nothing)
 
@@ -220,7 +220,7 @@ Partial Public Class frmTrialMarkEntry
                                     FROM  USAUserPowerFinalOption INNER JOIN
                                     USAUserPowerFinal ON USAUserPowerFinalOption.FinalId = USAUserPowerFinal.FinalId
                                     WHERE  (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue &
-                                        ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & finalid & ") And (USAUserPowerFinalOption.FinalOptionId = " & finaloptionId & ") AND (USAUserPowerFinalOption.Finalised = 'T') And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                        ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & finalid & ") And (USAUserPowerFinalOption.FinalOptionId = " & finaloptionId & ") AND (USAUserPowerFinalOption.Finalised = 'T') And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                                     dtTmp = getDataTable(q, conSchool, Nothing)
 
@@ -235,7 +235,7 @@ Partial Public Class frmTrialMarkEntry
                                     FROM  USAUserPowerFinalOption INNER JOIN
                                     USAUserPowerFinal ON USAUserPowerFinalOption.FinalId = USAUserPowerFinal.FinalId
                                     WHERE  (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue &
-                                    ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & finalid & ") And (USAUserPowerFinalOption.FinalOptionId = " & finaloptionId & ") AND (USAUserPowerFinalOption.Finalised = 'T') And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                    ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ") And (USAUserPowerFinalOption.FinalId = " & finalid & ") And (USAUserPowerFinalOption.FinalOptionId = " & finaloptionId & ") AND (USAUserPowerFinalOption.Finalised = 'T') And USAUserPowerFinalOption.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                                 dtTmp = getDataTable(q, conSchool, Nothing)
 
@@ -256,7 +256,7 @@ Partial Public Class frmTrialMarkEntry
                                         FROM      USAUserPowerFinalTool INNER JOIN
                                         USAUserPowerFinal ON USAUserPowerFinalTool.FinalId = USAUserPowerFinal.FinalId
                                         WHERE    (USAUserPowerFinal.FinalId = " & finalid & ")  AND (USAUserPowerFinal.DivisionId = " & cboDivision.SelectedValue &
-                                        ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'T') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                                        ") AND (USAUserPowerFinal.CourseSubjectTrialId = " & courseSubjectTrialId & ")  AND (USAUserPowerFinalTool.Finalised = 'T') And USAUserPowerFinalTool.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     Dim dtTmp As DataTable = getDataTable(q, conSchool, Nothing)
 
@@ -266,7 +266,7 @@ Partial Public Class frmTrialMarkEntry
                         Else
                             q = "SELECT  FinalId
                          FROM   USAUserPowerFinal
-                         WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & finalid & ") AND (DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'T') And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                         WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & finalid & ") AND (DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'T') And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                             cmd = New OleDbCommand(q, conSchool)
                             If Not cmd.ExecuteScalar Is Nothing Then
@@ -278,7 +278,7 @@ Partial Public Class frmTrialMarkEntry
                     Else
                         q = "SELECT  FinalId
                          FROM   USAUserPowerFinal
-                         WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & finalid & ") AND (DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'T') And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate) & "#"
+                         WHERE (CourseSubjectTrialId = " & courseSubjectTrialId & ") AND (USAUserPowerFinal.FinalId = " & finalid & ") AND (DivisionId = " & cboDivision.SelectedValue & ") AND (USAUserPowerFinal.Finalised = 'T') And USAUserPowerFinal.LockDate <= " & "#" & Convert.ToDateTime(getServerDate).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                         cmd = New OleDbCommand(q, conSchool)
                         If Not cmd.ExecuteScalar Is Nothing Then
