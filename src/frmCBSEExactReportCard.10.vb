@@ -170,7 +170,7 @@ Partial Public Class frmCBSEExactReportCard
             setCellValues(shXL, "C" & xrow, innerBorderEnd & xrow, True, True, 11, True, txtReportCardName1.Text, False, rgbColor, False)
             ' The range covers two rows, so the 15-point height also applies to the row below.
             With shXL.Range("C" & xrow, innerBorderEnd & xrow + 1)
-                .Font.Color = Color.White
+                .Font.Color = ColorTranslator.ToOle(Color.White)
                 .RowHeight = 15
             End With
             xrow = xrow + 1
@@ -178,7 +178,7 @@ Partial Public Class frmCBSEExactReportCard
         setCellValues(shXL, "C" & xrow, innerBorderEnd & xrow, True, True, 11, True, "Report Card for Class " & currentClass, False, rgbColor, False)
 
         With shXL.Range("C" & xrow, innerBorderEnd & xrow + 1)
-            .Font.Color = Color.White
+            .Font.Color = ColorTranslator.ToOle(Color.White)
             .RowHeight = 15
         End With
         xrow = xrow + 1

@@ -208,7 +208,7 @@ Partial Public Class frmCoScholasticReportCard
             rgbColor = "100, 76, 128"
             setCellValues(ws2, "C" & xRow, "P" & xRow, True, True, 11, True, txtReportName.Text, False, rgbColor)
             With ws2.Range("C" & xRow, "Q" & xRow)
-                .Font.Color = Color.White
+                .Font.Color = ColorTranslator.ToOle(Color.White)
                 .RowHeight = 15
             End With
             xRow += 1

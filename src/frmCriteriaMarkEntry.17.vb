@@ -86,7 +86,7 @@ Partial Public Class frmCriteriaMarkEntry
                     If dtTools.Rows(i).Item("ToolName") <> .Cells(4, j).value.ToString Then
                         expVal = 1
                         If .Cells(4, j).value IsNot Nothing Then
-                            .Range(Alphabet(j - 1) + 4.ToString).Font.Color = Color.Red
+                            .Range(Alphabet(j - 1) + 4.ToString).Font.Color = ColorTranslator.ToOle(Color.Red)
                             'For Bold
                             .Cells(4, j).Font.Bold = True
                         Else
@@ -101,7 +101,7 @@ Partial Public Class frmCriteriaMarkEntry
                                 If drCriteria(k).Item("CriteriaName") <> .Cells(5, j).value.ToString Then
                                     expVal = 1
                                     If .Cells(5, j).value IsNot Nothing Then
-                                        .Range(Alphabet(j - 1) + 5.ToString).Font.Color = Color.Red
+                                        .Range(Alphabet(j - 1) + 5.ToString).Font.Color = ColorTranslator.ToOle(Color.Red)
                                         'For Bold
                                         .Cells(5, j).Font.Bold = True
                                     Else
@@ -150,7 +150,7 @@ ErrHandler:
                         .Range("B" & i + 4).Interior.ColorIndex = 3
                         .Range("B" & i + 4).Interior.Pattern = Excel.XlPattern.xlPatternChecker
                     Else
-                        .Range("B" & i + 4).Font.Color = Color.Red
+                        .Range("B" & i + 4).Font.Color = ColorTranslator.ToOle(Color.Red)
                         'For Bold
                         .Cells(i + 4, 2).Font.Bold = True
                     End If
@@ -172,7 +172,7 @@ ErrHandler:
                         If .Cells(i + 4, j).value IsNot Nothing Then
                             If IsNumeric(.Cells(i + 4, j).value) Then
                             Else
-                                .Range(Alphabet(j - 1) + (i + 4).ToString).Font.Color = Color.Red
+                                .Range(Alphabet(j - 1) + (i + 4).ToString).Font.Color = ColorTranslator.ToOle(Color.Red)
                                 'For Bold
                                 .Cells(i + 4, j).Font.Bold = True
                                 flgError = 1
@@ -200,7 +200,7 @@ ErrHandler:
                             vStrval = CStr(.Cells(i + 4, j).value).Split("."c)
                             If vStrval.Length = 2 Then
                                 If vStrval(1).Length > 2 Then
-                                    .Range(Alphabet(j - 1) + (i + 4).ToString).Font.Color = Color.Red
+                                    .Range(Alphabet(j - 1) + (i + 4).ToString).Font.Color = ColorTranslator.ToOle(Color.Red)
                                     'For Bold
                                     .Cells(i + 4, j).Font.Bold = True
                                     flgError = 1
@@ -232,7 +232,7 @@ ErrHandler:
                             ' at editColIndexList(2). Val reads a leading number, so text such as
                             ' "abc" counts as 0 and passes.
                             If Val(.Cells(i, j).value) > Val(dgvCriteriaMarkEntry.Rows(2).Cells(editColIndexList.Item(colIndex)).Value) Then
-                                .Range(Alphabet(j - 1) + (i).ToString).Font.Color = Color.Red
+                                .Range(Alphabet(j - 1) + (i).ToString).Font.Color = ColorTranslator.ToOle(Color.Red)
                                 'For Bold
                                 .Cells(i, j).Font.Bold = True
                                 flgError = 1
@@ -257,7 +257,7 @@ ErrHandler:
                         If .Cells(i, j).value IsNot Nothing Then
                             ' Val of non-numeric text is 0, so such text is never flagged here.
                             If Val(.Cells(i, j).value) < 0 Then
-                                .Range(Alphabet(j - 1) + (i).ToString).Font.Color = Color.Red
+                                .Range(Alphabet(j - 1) + (i).ToString).Font.Color = ColorTranslator.ToOle(Color.Red)
                                 'For Bold
                                 .Cells(i, j).Font.Bold = True
                                 flgError = 1

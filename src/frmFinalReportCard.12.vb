@@ -218,14 +218,14 @@ Partial Class frmFinalReportCard
 
         ' The range includes xrow + 1, so the next row also gets white text and height 15, even
         ' when no report name follows.
-        shXL.Range("C" & xrow, innerBorderEnd & xrow + 1).Font.Color = Color.White
+        shXL.Range("C" & xrow, innerBorderEnd & xrow + 1).Font.Color = ColorTranslator.ToOle(Color.White)
         shXL.Range("C" & xrow, innerBorderEnd & xrow + 1).RowHeight = 15
 
         xrow = xrow + 1
 
         If txtReportName.Text <> "" Then
             setCellValues(shXL, "C" & xrow, innerBorderEnd & (xrow), True, True, 11, True, txtReportName.Text, False, rgbColor, False)
-            shXL.Range("C" & xrow, innerBorderEnd & xrow + 1).Font.Color = Color.White
+            shXL.Range("C" & xrow, innerBorderEnd & xrow + 1).Font.Color = ColorTranslator.ToOle(Color.White)
             shXL.Range("C" & xrow, innerBorderEnd & xrow + 1).RowHeight = 15
             xrow = xrow + 1
         End If

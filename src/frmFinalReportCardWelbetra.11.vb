@@ -233,7 +233,7 @@ Partial Public Class frmFinalReportCardWelbetra
         ' Covers both the title row and the row below it, which holds the report name when one is
         ' given.
         With shXL.Range("C" & CStr(xrow), innerBorderEnd & CStr(xrow + 1))
-            .Font.Color = Color.White
+            .Font.Color = ColorTranslator.ToOle(Color.White)
             .RowHeight = 15
         End With
 
@@ -243,7 +243,7 @@ Partial Public Class frmFinalReportCardWelbetra
             setCellValues(shXL, "C" & CStr(xrow), innerBorderEnd & CStr(xrow), True, True, 11, True, txtReportName.Text, False, rgbColor, False)
 
             With shXL.Range("C" & CStr(xrow), innerBorderEnd & CStr(xrow + 1))
-                .Font.Color = Color.White
+                .Font.Color = ColorTranslator.ToOle(Color.White)
                 .RowHeight = 15
             End With
 

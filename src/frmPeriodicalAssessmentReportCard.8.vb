@@ -456,7 +456,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 rgbColor = "100, 76, 128"
                 setCellValues(xlWorkSheet, "C" & xRow, currencyColumn & xRow, True, True, 11, True, txtReportName.Text, , rgbColor)
                 With xlWorkSheet.Range("C" & xRow, currencyColumn & xRow)
-                    .Font.Color = Color.White
+                    .Font.Color = ColorTranslator.ToOle(Color.White)
                     .RowHeight = 15
                 End With
                 xRow += 1

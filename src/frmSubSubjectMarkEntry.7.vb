@@ -199,7 +199,7 @@ Partial Public Class frmSubSubjectMarkEntry
 
                 Else
 
-                    sheet.Range("B" & row + 5).Font.Color = Color.Red
+                    sheet.Range("B" & row + 5).Font.Color = ColorTranslator.ToOle(Color.Red)
                     sheet.Cells(row + 5, 2).Font.Bold = True
                 End If
             End If
@@ -227,7 +227,7 @@ Partial Public Class frmSubSubjectMarkEntry
                 If sheet.Cells(row + 5, 4).value IsNot Nothing Then
                     If Not IsNumeric(sheet.Cells(row + 5, 4).value) Then
 
-                        sheet.Range("D" & row + 5).Font.Color = Color.Red
+                        sheet.Range("D" & row + 5).Font.Color = ColorTranslator.ToOle(Color.Red)
                         sheet.Cells(row + 5, 4).Font.Bold = True
                         flg = 1
                     End If
@@ -239,7 +239,7 @@ Partial Public Class frmSubSubjectMarkEntry
                 If sheet.Cells(row + 5, 3).value IsNot Nothing Then
                     If Not IsNumeric(sheet.Cells(row + 5, 3).value) Then
 
-                        sheet.Range("C" & row + 5).Font.Color = Color.Red
+                        sheet.Range("C" & row + 5).Font.Color = ColorTranslator.ToOle(Color.Red)
                         sheet.Cells(row + 5, 3).Font.Bold = True
                         flg = 1
                     End If
@@ -269,7 +269,7 @@ Partial Public Class frmSubSubjectMarkEntry
                     If chars.Length = 2 Then
                         If chars(1).Length > 2 Then
 
-                            sheet.Range("D" & row + 5).Font.Color = Color.Red
+                            sheet.Range("D" & row + 5).Font.Color = ColorTranslator.ToOle(Color.Red)
                             sheet.Cells(row + 5, 4).Font.Bold = True
                             flg = 1
                         End If
@@ -283,7 +283,7 @@ Partial Public Class frmSubSubjectMarkEntry
                     If chars.Length = 2 Then
                         If chars(1).Length > 2 Then
 
-                            sheet.Range("C" & row + 5).Font.Color = Color.Red
+                            sheet.Range("C" & row + 5).Font.Color = ColorTranslator.ToOle(Color.Red)
                             sheet.Cells(row + 5, 3).Font.Bold = True
                             flg = 1
                         End If
@@ -316,7 +316,7 @@ Partial Public Class frmSubSubjectMarkEntry
                     ' Val reads the leading number, so "-3" is flagged. Text without a leading
                     ' number reads as 0 and passes.
                     If Val(sheet.Cells(row, 4).value) < 0 Then
-                        sheet.Range("D" & row).Font.Color = Color.Red
+                        sheet.Range("D" & row).Font.Color = ColorTranslator.ToOle(Color.Red)
                         sheet.Cells(row, 4).Font.Bold = True
                         flg = 1
 
@@ -331,7 +331,7 @@ Partial Public Class frmSubSubjectMarkEntry
                 If sheet.Cells(row, 3).value IsNot Nothing Then
 
                     If Val(sheet.Cells(row, 3).value) < 0 Then
-                        sheet.Range("C" & row).Font.Color = Color.Red
+                        sheet.Range("C" & row).Font.Color = ColorTranslator.ToOle(Color.Red)
                         sheet.Cells(row, 3).Font.Bold = True
                         flg = 1
 

@@ -21,7 +21,7 @@ Partial Public Class frmSubSubjectMarkEntry
                         Or xlSheet2.Cells(row, 3).value.ToString = "A" _
                         Or xlSheet2.Cells(row, 3).value.ToString = "a" _
                         Or xlSheet2.Cells(row, 3).value.ToString = "p") Then
-                        xlSheet2.Range("C" & row).Font.Color = Color.Red
+                        xlSheet2.Range("C" & row).Font.Color = ColorTranslator.ToOle(Color.Red)
                         xlSheet2.Cells(row, 3).Font.Bold = True
                         flag = 1
                     End If
@@ -50,7 +50,7 @@ Partial Public Class frmSubSubjectMarkEntry
             For row As Integer = 5 To xlSheet.UsedRange.Rows.Count
                 If (xlSheet2.Cells(row, 4).value IsNot Nothing) Then
                     If Val(xlSheet2.Cells(row, 4).value) > Val(txtMaxMark.Text) Then
-                        xlSheet2.Range("D" & row).Font.Color = Color.Red
+                        xlSheet2.Range("D" & row).Font.Color = ColorTranslator.ToOle(Color.Red)
                         xlSheet2.Cells(row, 4).Font.Bold = True
                         flag = 1
                     End If
@@ -61,7 +61,7 @@ Partial Public Class frmSubSubjectMarkEntry
                 For row As Integer = 5 To xlSheet.UsedRange.Rows.Count
                     If (xlSheet2.Cells(row, 3).value IsNot Nothing) Then
                         If Val(xlSheet2.Cells(row, 3).value) > Val(txtMaxMark.Text) Then
-                            xlSheet2.Range("C" & row).Font.Color = Color.Red
+                            xlSheet2.Range("C" & row).Font.Color = ColorTranslator.ToOle(Color.Red)
                             xlSheet2.Cells(row, 3).Font.Bold = True
                             flag = 1
                         End If

@@ -49,7 +49,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
             '15.Display Tools in assessment categories
             setCellValues(summarysheet, Alphabet(i + 3) & xRow + 4, Alphabet(i + 3) & xRow + 4, True, True, 11, True, dgvSubSubjectToolMarkEntry.Columns(5 + i).HeaderText, True, False)
             summarysheet.Range(Alphabet(i + 3) & xRow + 3).Orientation = 90
-            summarysheet.Range(Alphabet(i + 3) & xRow + 4).Font.Color = Color.Blue
+            summarysheet.Range(Alphabet(i + 3) & xRow + 4).Font.Color = ColorTranslator.ToOle(Color.Blue)
             ColWidths.Add(18)
         Next
 
@@ -341,7 +341,7 @@ lblerror:
                         xlsheet.range("B" & i + 4).Interior.ColorIndex = 3
                         xlsheet.range("B" & i + 4).Interior.Pattern = Excel.XlPattern.xlPatternChecker
                     Else
-                        xlsheet.range("B" & i + 4).Font.Color = Color.Red
+                        xlsheet.range("B" & i + 4).Font.Color = ColorTranslator.ToOle(Color.Red)
                         xlsheet.cells(i + 4, 2).Font.Bold = True
                     End If
                 End If
@@ -368,7 +368,7 @@ lblerror:
                         If IsNumeric(.cells(i + 4, c).value()) = False Then
                             ' Alphabet(c - 1) must give the letter of column c, the same offset
                             ' export uses for the tool columns.
-                            xlsheet.range(Alphabet(c - 1) & i + 4).Font.Color = Color.Red
+                            xlsheet.range(Alphabet(c - 1) & i + 4).Font.Color = ColorTranslator.ToOle(Color.Red)
                             xlsheet.cells(i + 4, c).Font.Bold = True
                             errorCount = 1
                         End If

@@ -201,7 +201,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                                 ' Alphabet is indexed from zero, so sheet column 4 is addressed
                                 ' with Alphabet(3). A column past the end of Alphabet raises an
                                 ' exception.
-                                xlSheet.Range(Alphabet(Col - 1) & row + 5).Font.Color = Drawing.Color.Red
+                                xlSheet.Range(Alphabet(Col - 1) & row + 5).Font.Color = ColorTranslator.ToOle(Drawing.Color.Red)
                                 .Cells(row + 5, Col).Font.Bold = True
                                 i = 1
                             End If
@@ -232,7 +232,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                         ' Val reads non-numeric text as 0, so such text passes whenever the
                         ' maximum is zero or more.
                         If Not Val(.Cells(row, Col).value) <= Val(dgvSubSubjectToolMarkEntry.Rows(1).Cells(colum).Value) Then
-                            xlSheet.Range(Alphabet(Col - 1) & row).Font.Color = Drawing.Color.Red
+                            xlSheet.Range(Alphabet(Col - 1) & row).Font.Color = ColorTranslator.ToOle(Drawing.Color.Red)
                             .Cells(row, Col).Font.Bold = True
                             count = 1
                         End If
@@ -262,7 +262,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 For Col As Integer = 4 To xlSheet.UsedRange.Columns.Count
                     If .Cells(row, Col).value IsNot Nothing Then
                         If Val(.Cells(row, Col).value) < 0 Then
-                            xlSheet.Range(Alphabet(Col - 1) & row).Font.Color = Drawing.Color.Red
+                            xlSheet.Range(Alphabet(Col - 1) & row).Font.Color = ColorTranslator.ToOle(Drawing.Color.Red)
                             .Cells(row, Col).Font.Bold = True
                             count = 1
                         End If
@@ -294,7 +294,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                     ' such as " P" or "Present" are flagged.
                     If .Cells(row, 3).value.ToString = "P" Or .Cells(row, 3).value.ToString = "A" Or .Cells(row, 3).value.ToString = "a" Or .Cells(row, 3).value.ToString = "p" Then
                     Else
-                        xlSheet.Range("C" & row).Font.Color = Drawing.Color.Red
+                        xlSheet.Range("C" & row).Font.Color = ColorTranslator.ToOle(Drawing.Color.Red)
                         .Cells(row, 3).Font.Bold = True
                         count = 1
                     End If
@@ -326,7 +326,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 If maxList(i).ToString <> xlSheet.Cells(4, Col).value.ToString Then
                     count = 1
                     If xlSheet.Cells(4, Col).value IsNot Nothing Then
-                        xlSheet.Range(Alphabet(Col - 1) & 4).Font.Color = Drawing.Color.Red
+                        xlSheet.Range(Alphabet(Col - 1) & 4).Font.Color = ColorTranslator.ToOle(Drawing.Color.Red)
                         xlSheet.Cells(4, Col).Font.Bold = True
                     Else
                         xlSheet.Range(Alphabet(Col - 1) & 4).Interior.ColorIndex = 3

@@ -247,7 +247,7 @@ Partial Public Class frmTermReportCard
                 ' The report title sits on a dark purple band with white text. The same colour
                 ' closes the card at the bottom.
                 setCellValues(chartSheet, "C" & xRow, EndColumn & xRow, True, True, 11, True, txtReportName.Text, False, rgbColor)
-                chartSheet.Range("C" & xRow, "R" & xRow).Font.Color = Color.White
+                chartSheet.Range("C" & xRow, "R" & xRow).Font.Color = ColorTranslator.ToOle(Color.White)
 
                 ' When both the graph and the co-scholastic part are off, this band and the last
                 ' subject, total and Max. Marks rows get fixed larger heights. Keep those checks

@@ -677,9 +677,9 @@ Partial Public Class frmTermReportCardAdvanced
                     .Borders(XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                     .Borders(XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                     .Borders(XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                    .Borders(XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     .Borders(XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                    .Borders(XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                 End With
                 ' The top edge is removed so the block joins the heading row above it.
                 shXl.Range(getExcelColumnChar(termEndCol + 1) & currentRow, strInnerBorder & xRow).Borders(XlBordersIndex.xlEdgeTop).LineStyle = XlLineStyle.xlLineStyleNone
@@ -717,9 +717,9 @@ Partial Public Class frmTermReportCardAdvanced
                         .Borders(XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                         .Borders(XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                         .Borders(XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                        .Borders(XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                         .Borders(XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                        .Borders(XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     End With
                     ' The bottom edge is removed so the scholastic block runs into the
                     ' co-scholastic block beneath it.
@@ -767,9 +767,9 @@ Partial Public Class frmTermReportCardAdvanced
                         .Borders(XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                         .Borders(XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                         .Borders(XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                        .Borders(XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                         .Borders(XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                        .Borders(XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     End With
                     currentRow = currentRow + 1
                 ElseIf rseNo = 1 Then
@@ -806,9 +806,9 @@ Partial Public Class frmTermReportCardAdvanced
                         .Borders(XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                         .Borders(XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                         .Borders(XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                        .Borders(XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                         .Borders(XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                        .Borders(XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     End With
                 End If
             End If

@@ -415,9 +415,9 @@ Partial Public Class frmTermReportCardAdvanced
                     .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = Forms.BorderStyle.None
                     .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = Forms.BorderStyle.None
                     .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = Forms.BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = Drawing.Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Drawing.Color.FromArgb(166, 166, 166))
                     .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = Forms.BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = Drawing.Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Drawing.Color.FromArgb(166, 166, 166))
                 End With
                 i = i + 1
                 shXl.Range("H" & i, strInnerBorder & xRow).Borders(Excel.XlBordersIndex.xlEdgeTop).LineStyle = Excel.XlLineStyle.xlLineStyleNone
@@ -456,9 +456,9 @@ Partial Public Class frmTermReportCardAdvanced
                     ' The bottom edge separates the scholastic block from the co-scholastic block
                     ' beneath it.
                     .Borders(Excel.XlBordersIndex.xlEdgeBottom).LineStyle = Forms.BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = Drawing.Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Drawing.Color.FromArgb(166, 166, 166))
                     .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = Forms.BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = Drawing.Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Drawing.Color.FromArgb(166, 166, 166))
                 End With
 
                 shXl.Range("H" & i, "O" & i + 2).Borders(Excel.XlBordersIndex.xlEdgeBottom).LineStyle = Excel.XlLineStyle.xlLineStyleNone
@@ -498,9 +498,9 @@ Partial Public Class frmTermReportCardAdvanced
                     .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = Forms.BorderStyle.None
                     .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = Forms.BorderStyle.None
                     .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = Forms.BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = Drawing.Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Drawing.Color.FromArgb(166, 166, 166))
                     .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = Forms.BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = Drawing.Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Drawing.Color.FromArgb(166, 166, 166))
                 End With
             ElseIf lineCountLeft = 1 Then
                 ' The one-row layout joins both texts with CRLF. The CRLF counts as two characters
@@ -536,9 +536,9 @@ Partial Public Class frmTermReportCardAdvanced
                     .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = Forms.BorderStyle.None
                     .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = Forms.BorderStyle.None
                     .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = Forms.BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = Drawing.Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Drawing.Color.FromArgb(166, 166, 166))
                     .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = Forms.BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = Drawing.Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Drawing.Color.FromArgb(166, 166, 166))
 
                 End With
                 i = i + modePref + 1

@@ -691,9 +691,9 @@ Partial Public Class frmTermReportCardAdvanced
                     ' FixedSingle has the value 1, the same as xlContinuous. After the clear
                     ' above, only the left and right edges are drawn, in grey.
                     .Borders(excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                    .Borders(excel.XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     .Borders(excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                    .Borders(excel.XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                 End With
 
             Else
@@ -728,9 +728,9 @@ Partial Public Class frmTermReportCardAdvanced
                     .Borders(excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                     .Borders(excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                     .Borders(excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                    .Borders(excel.XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     .Borders(excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                    .Borders(excel.XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     shXl.Range(getExcelColumnChar(termEndCol + 1) & displayGradeRange1, strInnerBorder & xRow).Borders(excel.XlBordersIndex.xlEdgeTop).LineStyle = excel.XlLineStyle.xlLineStyleNone
                 End With
 
@@ -780,9 +780,9 @@ Partial Public Class frmTermReportCardAdvanced
                     .Borders(excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                     .Borders(excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                     .Borders(excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                    .Borders(excel.XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     .Borders(excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                    .Borders(excel.XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                 End With
 
                 If chkShowFillColor.Checked = False Then
@@ -821,9 +821,9 @@ Partial Public Class frmTermReportCardAdvanced
                     .Borders(excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                     .Borders(excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                     .Borders(excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                    .Borders(excel.XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     .Borders(excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                    .Borders(excel.XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                 End With
 
                 displayGradeRange1 = displayGradeRange1 + 1
@@ -858,9 +858,9 @@ Partial Public Class frmTermReportCardAdvanced
                     .Borders(excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                     .Borders(excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                     .Borders(excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                    .Borders(excel.XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     .Borders(excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                    .Borders(excel.XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                 End With
             End If
         End If

@@ -557,9 +557,9 @@ Partial Public Class frmTermReportCardAdvanced
                     .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                     .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                     .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                 End With
                 shXl.Range("H" & borderEndVal1, strInnerBorder & xRow).Borders(Excel.XlBordersIndex.xlEdgeTop).LineStyle = Excel.XlLineStyle.xlLineStyleNone
                 borderEndVal1 = borderEndVal1 + 3
@@ -593,9 +593,9 @@ Partial Public Class frmTermReportCardAdvanced
                         .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                         .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                         .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                        .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                         .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                        .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     End With
                     shXl.Range("H" & borderEndVal1, "O" & borderEndVal1 + 2).Borders(Excel.XlBordersIndex.xlEdgeBottom).LineStyle = Excel.XlLineStyle.xlLineStyleNone
                     ' The co-scholastic block starts on the row right after the scholastic block.
@@ -635,9 +635,9 @@ Partial Public Class frmTermReportCardAdvanced
                         .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                         .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                         .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                        .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                         .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                        .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     End With
 
                     borderEndVal1 = borderEndVal1 + 1
@@ -673,9 +673,9 @@ Partial Public Class frmTermReportCardAdvanced
                         .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                         .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                         .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                        .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                         .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                        .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = Color.FromArgb(166, 166, 166)
+                        .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(Color.FromArgb(166, 166, 166))
                     End With
                     shXl.Range("H" & borderEndVal1, "O" & borderEndVal1 + 2).Borders(Excel.XlBordersIndex.xlEdgeBottom).LineStyle = Excel.XlLineStyle.xlLineStyleNone
                     borderEndVal1 = borderEndVal1 + (vPos + 1)

@@ -826,9 +826,9 @@ Partial Public Class frmTermReportCardAdvanced
                         .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.None
                         .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                         .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
-                        .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = System.Drawing.Color.FromArgb(166, 166, 166)
+                        .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(System.Drawing.Color.FromArgb(166, 166, 166))
                         .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                        .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = System.Drawing.Color.FromArgb(166, 166, 166)
+                        .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(System.Drawing.Color.FromArgb(166, 166, 166))
 
                     End With
 
@@ -869,9 +869,9 @@ Partial Public Class frmTermReportCardAdvanced
                         .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                         .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                         .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                        .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = System.Drawing.Color.FromArgb(166, 166, 166)
+                        .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(System.Drawing.Color.FromArgb(166, 166, 166))
                         .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                        .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = System.Drawing.Color.FromArgb(166, 166, 166)
+                        .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(System.Drawing.Color.FromArgb(166, 166, 166))
                     End With
                 Else
                     If newRowCount = 1 Then
@@ -913,9 +913,9 @@ Partial Public Class frmTermReportCardAdvanced
                             .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                             .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                             .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                            .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = System.Drawing.Color.FromArgb(166, 166, 166)
+                            .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(System.Drawing.Color.FromArgb(166, 166, 166))
                             .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                            .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = System.Drawing.Color.FromArgb(166, 166, 166)
+                            .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(System.Drawing.Color.FromArgb(166, 166, 166))
                         End With
                         part1EndingInner = part1EndingInner + (extraHeight + 1)
                     End If
@@ -957,9 +957,9 @@ Partial Public Class frmTermReportCardAdvanced
                     .Borders(Excel.XlBordersIndex.xlInsideHorizontal).LineStyle = BorderStyle.None
                     .Borders(Excel.XlBordersIndex.xlInsideVertical).LineStyle = BorderStyle.None
                     .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = System.Drawing.Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeLeft).Color = ColorTranslator.ToOle(System.Drawing.Color.FromArgb(166, 166, 166))
                     .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = BorderStyle.FixedSingle
-                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = System.Drawing.Color.FromArgb(166, 166, 166)
+                    .Borders(Excel.XlBordersIndex.xlEdgeRight).Color = ColorTranslator.ToOle(System.Drawing.Color.FromArgb(166, 166, 166))
                 End With
                 part1EndingInner = part1EndingInner + 1
 

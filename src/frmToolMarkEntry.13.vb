@@ -98,7 +98,7 @@ Partial Public Class frmToolMarkEntry
 
                 xlSheet.Range(Alphabet(CNT + 3) & xRow + 3).Orientation = 90
 
-                xlSheet.Range(Alphabet(CNT + 3) & xRow + 4).Font.Color = Color.Blue
+                xlSheet.Range(Alphabet(CNT + 3) & xRow + 4).Font.Color = ColorTranslator.ToOle(Color.Blue)
 
                 arrColWidth.Add(18)
 
@@ -118,7 +118,7 @@ Partial Public Class frmToolMarkEntry
                 setCellValues(xlSheet, (Alphabet(CNT + 2) & xRow + 4), (Alphabet(CNT + 2) & xRow + 4), True, True, 11, True, txtMaxMark.Text, True, False)
 
                 xlSheet.Range(Alphabet(CNT + 2) & xRow + 3).Orientation = 90
-                xlSheet.Range(Alphabet(CNT + 2) & xRow + 4).Font.Color = Color.Blue
+                xlSheet.Range(Alphabet(CNT + 2) & xRow + 4).Font.Color = ColorTranslator.ToOle(Color.Blue)
                 arrColWidth.Add(18)
 
             Next
@@ -283,7 +283,7 @@ Partial Public Class frmToolMarkEntry
                         .Range("B" & intRowcnt + 4).Interior.Pattern = Excel.XlPattern.xlPatternChecker
 
                     Else
-                        .Range("B" & intRowcnt + 4).Font.Color = Color.Red
+                        .Range("B" & intRowcnt + 4).Font.Color = ColorTranslator.ToOle(Color.Red)
                         .Cells(intRowcnt + 4, 2).Font.Bold = True
                     End If
 
@@ -310,7 +310,7 @@ Partial Public Class frmToolMarkEntry
                     For intColCnt As Integer = 4 To xlsheet.UsedRange.Columns.Count
                         If .Cells(intRowcnt + 4, intColCnt).value IsNot Nothing Then
                             If IsNumeric(.Cells(intRowcnt + 4, intColCnt).value) = False Then
-                                .Range(Alphabet(intColCnt - 1) & intRowcnt + 4).Font.Color = Color.Red
+                                .Range(Alphabet(intColCnt - 1) & intRowcnt + 4).Font.Color = ColorTranslator.ToOle(Color.Red)
                                 .Cells(intRowcnt + 4, intColCnt).Font.Bold = True
                                 intmismatchflag = 1
 
@@ -327,7 +327,7 @@ Partial Public Class frmToolMarkEntry
                     For intColCnt As Integer = 3 To xlsheet.UsedRange.Columns.Count
                         If .Cells(intRowcnt + 4, intColCnt).value IsNot Nothing Then
                             If IsNumeric(.Cells(intRowcnt + 4, intColCnt).value) = False Then
-                                .Range(Alphabet(intColCnt - 1) & intRowcnt + 4).Font.Color = Color.Red
+                                .Range(Alphabet(intColCnt - 1) & intRowcnt + 4).Font.Color = ColorTranslator.ToOle(Color.Red)
                                 .Cells(intRowcnt + 4, intColCnt).Font.Bold = True
                                 intmismatchflag = 1
 

@@ -31,7 +31,7 @@ Partial Public Class frmToolMarkEntry
                             ' Column letter is the character of Alphabet at zero-based index iCol
                             ' - 1, so the sheet column must lie within its length.
                             xlWorkSheet.Range(Alphabet(iCol - 1) & iRow + 5,
-                                              Missing.Value).Font.Color = Color.Red
+                                              Missing.Value).Font.Color = ColorTranslator.ToOle(Color.Red)
                             xlWorkSheet.Cells(iRow + 5, iCol).Font.Bold = True
                             k = 1
                         End If
@@ -51,7 +51,7 @@ Partial Public Class frmToolMarkEntry
                            xlList(1).Length > 2 Then
 
                             xlWorkSheet.Range(Alphabet(iCol - 1) & iRow + 5,
-                                              Missing.Value).Font.Color = Color.Red
+                                              Missing.Value).Font.Color = ColorTranslator.ToOle(Color.Red)
                             xlWorkSheet.Cells(iRow + 5, iCol).Font.Bold = True
                             k = 1
 
@@ -84,7 +84,7 @@ Partial Public Class frmToolMarkEntry
                     If xlWorkSheet.Cells(iRow, iCol).value IsNot Nothing AndAlso
                        Val(xlWorkSheet.Cells(iRow, iCol).value) > Val(dgvToolMarkEntry.Rows(1).Cells(ik).Value) Then
                         xlWorkSheet.Range(Alphabet(iCol - 1) & iRow,
-                                          Missing.Value).Font.Color = Color.Red
+                                          Missing.Value).Font.Color = ColorTranslator.ToOle(Color.Red)
                         xlWorkSheet.Cells(iRow, iCol).Font.Bold = True
 
 
@@ -103,7 +103,7 @@ Partial Public Class frmToolMarkEntry
                         Val(xlWorkSheet.Cells(iRow, iCol).value) > Val(dgvToolMarkEntry.Rows(1).Cells(ik).Value) Then
 
                         xlWorkSheet.Range(Alphabet(iCol - 1) & iRow,
-                                          Missing.Value).Font.Color = Color.Red
+                                          Missing.Value).Font.Color = ColorTranslator.ToOle(Color.Red)
                         xlWorkSheet.Cells(iRow, iCol).Font.Bold = True
 
 
@@ -136,7 +136,7 @@ Partial Public Class frmToolMarkEntry
                     If xlWorksheet.Cells(iRow, iCol).value IsNot Nothing Then
                         If Val(xlWorksheet.Cells(iRow, iCol).value) < 0 Then
                             xlWorksheet.Range(Alphabet(iCol - 1) & iRow,
-                                              Missing.Value).Font.Color = Color.Red
+                                              Missing.Value).Font.Color = ColorTranslator.ToOle(Color.Red)
                             xlWorksheet.Cells(iRow, iCol).Font.Bold = True
                             k = 1
                         End If
@@ -150,7 +150,7 @@ Partial Public Class frmToolMarkEntry
                     If xlWorksheet.Cells(iRow, iCol).value IsNot Nothing Then
                         If Val(xlWorksheet.Cells(iRow, iCol).value) < 0 Then
                             xlWorksheet.Range(Alphabet(iCol - 1) & iRow,
-                                              Missing.Value).Font.Color = Color.Red
+                                              Missing.Value).Font.Color = ColorTranslator.ToOle(Color.Red)
                             xlWorksheet.Cells(iRow, iCol).Font.Bold = True
                             k = 1
 
@@ -183,7 +183,7 @@ Partial Public Class frmToolMarkEntry
                     ' marked red.
                     If Not (xlWorksheet.Cells(iRow, 3).value.ToString = "P" Or xlWorksheet.Cells(iRow, 3).value.ToString = "A" Or xlWorksheet.Cells(iRow, 3).value.ToString = "a" Or xlWorksheet.Cells(iRow, 3).value.ToString = "p") Then
                         xlWorksheet.Range("C" & iRow,
-                                              Missing.Value).Font.Color = Color.Red
+                                              Missing.Value).Font.Color = ColorTranslator.ToOle(Color.Red)
                         xlWorksheet.Cells(iRow, 3).Font.Bold = True
                         k = 1
                     End If
@@ -333,7 +333,7 @@ Partial Public Class frmToolMarkEntry
                     If xlWorksheet.Cells(4, cno).value IsNot Nothing Then
 
                         xlWorksheet.Range(Alphabet(cno - 1) & 4,
-                                                   Missing.Value).Font.Color = Color.Red
+                                                   Missing.Value).Font.Color = ColorTranslator.ToOle(Color.Red)
                         xlWorksheet.Cells(4, cno).Font.Bold = True
                     Else
                         xlWorksheet.Range(Alphabet(cno - 1) & 4,
@@ -356,7 +356,7 @@ Partial Public Class frmToolMarkEntry
                     If xlWorksheet.Cells(4, cno).value IsNot Nothing Then
 
                         xlWorksheet.Range(Alphabet(cno - 1) & 4,
-                                                   Missing.Value).Font.Color = Color.Red
+                                                   Missing.Value).Font.Color = ColorTranslator.ToOle(Color.Red)
                         xlWorksheet.Cells(4, cno).Font.Bold = True
                     Else
                         xlWorksheet.Range(Alphabet(cno - 1) & 4,
@@ -378,7 +378,7 @@ Partial Public Class frmToolMarkEntry
                     If xlWorksheet.Cells(4, cno).value IsNot Nothing Then
 
                         xlWorksheet.Range(Alphabet(cno - 1) & 4,
-                                                   Missing.Value).Font.Color = Color.Red
+                                                   Missing.Value).Font.Color = ColorTranslator.ToOle(Color.Red)
                         xlWorksheet.Cells(4, cno).Font.Bold = True
                     Else
                         xlWorksheet.Range(Alphabet(cno - 1) & 4,

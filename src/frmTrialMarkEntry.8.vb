@@ -180,7 +180,7 @@ SaveFailed:
                         .Range("B" & i + 5).Interior.ColorIndex = 3
                         .Range("B" & i + 5).Interior.Pattern = Excel.XlPattern.xlPatternChecker
                     Else
-                        .Range("B" & CStr(i + 5)).Font.Color = Color.Red
+                        .Range("B" & CStr(i + 5)).Font.Color = ColorTranslator.ToOle(Color.Red)
                         .Cells(i + 5, 2).Font.Bold = True
                     End If
                 End If
@@ -203,7 +203,7 @@ SaveFailed:
                 For i As Integer = 0 To dgvTrialMarkEntry.Rows.Count - 1
                     If .Cells(i + 5, 4).value IsNot Nothing Then
                         If Not IsNumeric(.Cells(i + 5, 4).value) Then
-                            .Range("D" & CStr(i + 5)).Font.Color = Color.Red
+                            .Range("D" & CStr(i + 5)).Font.Color = ColorTranslator.ToOle(Color.Red)
                             .Cells(i + 5, 4).Font.Bold = True
                             count = 1
                         End If
@@ -213,7 +213,7 @@ SaveFailed:
                 For i As Integer = 0 To dgvTrialMarkEntry.Rows.Count - 1
                     If .Cells(i + 5, 3).value IsNot Nothing Then
                         If Not IsNumeric(.Cells(i + 5, 3).value) Then
-                            .Range("C" & CStr(i + 5)).Font.Color = Color.Red
+                            .Range("C" & CStr(i + 5)).Font.Color = ColorTranslator.ToOle(Color.Red)
                             .Cells(i + 5, 3).Font.Bold = True
                             count = 1
                         End If
@@ -240,7 +240,7 @@ SaveFailed:
                         s = CStr(.Cells(i + 5, 4).value).Split(".")
                         If s.Length = 2 Then
                             If s(1).Length > 2 Then
-                                .Range("D" & CStr(i + 5)).Font.Color = Color.Red
+                                .Range("D" & CStr(i + 5)).Font.Color = ColorTranslator.ToOle(Color.Red)
                                 .Cells(i + 5, 4).Font.Bold = True
                                 count = 1
                             End If
@@ -253,7 +253,7 @@ SaveFailed:
                         s = CStr(.Cells(i + 5, 3).value).Split(".")
                         If s.Length = 2 Then
                             If s(1).Length > 2 Then
-                                .Range("C" & CStr(i + 5)).Font.Color = Color.Red
+                                .Range("C" & CStr(i + 5)).Font.Color = ColorTranslator.ToOle(Color.Red)
                                 .Cells(i + 5, 3).Font.Bold = True
                                 count = 1
                             End If
@@ -278,7 +278,7 @@ SaveFailed:
                 For i As Integer = 5 To xlSheet.UsedRange.Rows.Count
                     If .Cells(i, 4).value IsNot Nothing Then
                         If Val(.Cells(i, 4).value) > Val(txtMaxMark.Text) Then
-                            .Range("D" & CStr(i)).Font.Color = Color.Red
+                            .Range("D" & CStr(i)).Font.Color = ColorTranslator.ToOle(Color.Red)
                             .Cells(i, 4).Font.Bold = True
                             count = 1
                         End If
@@ -288,7 +288,7 @@ SaveFailed:
                 For i As Integer = 5 To xlSheet.UsedRange.Rows.Count
                     If .Cells(i, 3).value IsNot Nothing Then
                         If Val(.Cells(i, 3).value) > Val(txtMaxMark.Text) Then
-                            .Range("C" & CStr(i)).Font.Color = Color.Red
+                            .Range("C" & CStr(i)).Font.Color = ColorTranslator.ToOle(Color.Red)
                             .Cells(i, 3).Font.Bold = True
                             count = 1
                         End If

@@ -17,7 +17,7 @@ Partial Public Class frmTrialMarkEntry
                         ' Val reads non-numeric text as 0, so such cells do not fail here. They
                         ' are caught by the numeric check instead.
                         If Val(.Cells(i, 4).value) < 0 Then
-                            .Range("D" & i).Font.Color = Color.Red
+                            .Range("D" & i).Font.Color = ColorTranslator.ToOle(Color.Red)
                             .Cells(i, 4).Font.Bold = True
                             fail = 1
                         End If
@@ -29,7 +29,7 @@ Partial Public Class frmTrialMarkEntry
                 For i = 5 To len
                     If Not .Cells(i, 3).value Is Nothing Then
                         If Val(.Cells(i, 3).value) < 0 Then
-                            .Range("C" & i).Font.Color = Color.Red
+                            .Range("C" & i).Font.Color = ColorTranslator.ToOle(Color.Red)
                             .Cells(i, 3).Font.Bold = True
                             fail = 1
                         End If
@@ -56,7 +56,7 @@ Partial Public Class frmTrialMarkEntry
                 For i = 5 To len
                     If Not .Cells(i, 3).value Is Nothing Then
                         If CStr(.Cells(i, 3).value) <> "P" And CStr(.Cells(i, 3).value) <> "A" And CStr(.Cells(i, 3).value) <> "a" And CStr(.Cells(i, 3).value) <> "p" Then
-                            .Range("C" & i).Font.Color = Color.Red
+                            .Range("C" & i).Font.Color = ColorTranslator.ToOle(Color.Red)
                             .Cells(i, 3).Font.Bold = True
                             fail = 1
                         End If

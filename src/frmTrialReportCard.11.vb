@@ -288,7 +288,7 @@ Partial Public Class frmTrialReportCard
                 ' The title row carries the academic session.
                 setCellValues(xlWorkSheet2, "C" & ur, "O" & ur, True, True, 11, True, "Assessment Report Card" & " - Session " & gAcademicYearDesc, False, "100, 76, 128")
                 With xlWorkSheet2.Range("C" & ur, "O" & ur)
-                    .Font.Color = Color.White
+                    .Font.Color = ColorTranslator.ToOle(Color.White)
                     .RowHeight = 15
                 End With
                 ur = ur + 1

@@ -292,7 +292,7 @@ Partial Public Class frmTrialReportCard
                 ' Report title in white on the dark band, from C to the table edge.
                 setCellValues(xlMarkSheet, "C" & PDFRowNo, tablelines & PDFRowNo, True, True, 11, True, txtReportName.Text, False, DefaultColor, False)
                 With xlMarkSheet.Range("C" & PDFRowNo, tablelines & PDFRowNo)
-                    .Font.Color = Color.White
+                    .Font.Color = ColorTranslator.ToOle(Color.White)
                     .RowHeight = 15
                 End With
                 PDFRowNo = PDFRowNo + 1

@@ -295,7 +295,7 @@ Partial Public Class frmTrialReportCard
                 textBackColor = "100, 76, 128"
                 setCellValues(wsXl2, "C" & xlrow, "M" & xlrow, True, True, 11, True, txtReportName.Text, , textBackColor)
                 With wsXl2.Range("C" & xlrow, "M" & xlrow)
-                    .Font.Color = Color.White
+                    .Font.Color = ColorTranslator.ToOle(Color.White)
                     .RowHeight = 15
                 End With
 
