@@ -612,7 +612,7 @@ Public Class frmAttendance
         Else
             rng.Value = val
         End If
-        If wrap Then rng.Style.WrapText = True
+        If wrap Then rng.WrapText = True
     End Sub
 
     Private Sub export()

@@ -349,7 +349,7 @@ Optional ByVal italics As Boolean = False)
             rng.Value = val
         End If
         If wrap Then
-            rng.Style.WrapText = True
+            rng.WrapText = True
         End If
         If rgbColors <> "" Then
             Dim rgbColor As String()

@@ -497,7 +497,7 @@ Public Class frmGenerateStudentDetailsls
         End If
 
         If wrap = True Then
-            rng.Style.WrapText = True
+            rng.WrapText = True
         End If
 
         If rgbColors <> "" Then

@@ -296,7 +296,7 @@ Partial Public Class frmMarkEntryUpload
         End If
 
         If wrap Then
-            rng.Style.WrapText = True
+            rng.WrapText = True
         End If
 
         rng = Nothing

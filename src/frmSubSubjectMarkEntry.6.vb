@@ -381,7 +381,7 @@ Partial Public Class frmSubSubjectMarkEntry
         End If
         ' WrapText is only ever switched on here. Passing False leaves the existing setting
         ' unchanged.
-        If wrap Then rng.Style.WrapText = wrap
+        If wrap Then rng.WrapText = wrap
         rng = Nothing
     End Sub
 

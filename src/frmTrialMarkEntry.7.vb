@@ -281,7 +281,7 @@ Partial Public Class frmTrialMarkEntry
             rng.Value = val
         End If
         If wrap Then
-            rng.Style.WrapText = True
+            rng.WrapText = True
         End If
         rng = Nothing
     End Sub
