@@ -283,7 +283,7 @@ Partial Public Class frmFinalReportCardWelbetra
                                             appXL.CentimetersToPoints(Val(txtPhotoWidth.Text)), appXL.CentimetersToPoints(Val(txtPhotoHeight.Text)))
                     imgNo += 1
                 Else
-                    ' The photo is counted before it is inserted, so imgNo - 1 below refers to it.
+                    ' The photo is counted before it is inserted, so Shapes(imgNo) below refers to it.
                     imgNo += 1
                     ' Pictures.Insert places the picture at the selected cell, so column N of the
                     ' heading row becomes its top-left corner.
@@ -291,13 +291,13 @@ Partial Public Class frmFinalReportCardWelbetra
                     shXL.Pictures.Insert(studentPhotoPath).Select()
                     ' Locking the aspect ratio lets the branch below set only the height or only
                     ' the width, and the other side scales with it. The photo is found by index
-                    ' imgNo - 1, so every shape added to this sheet must raise imgNo, or this line
+                    ' imgNo, so every shape added to this sheet must raise imgNo, or this line
                     ' resizes the wrong picture.
-                    shXL.Shapes(imgNo - 1).LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
+                    shXL.Shapes(imgNo).LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
                     If rdbStudentPhotoHeight.Checked Then
-                        shXL.Shapes(imgNo - 1).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                        shXL.Shapes(imgNo).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                     Else
-                        shXL.Shapes(imgNo - 1).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                        shXL.Shapes(imgNo).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                     End If
 
                 End If

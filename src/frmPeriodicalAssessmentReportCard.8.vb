@@ -412,11 +412,9 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                         xlWorkSheet.Range("C" & xRow, currencyColumn & (xRow + 1)).Cells.WrapText = True
                     End If
                     If chkLogo.Checked = True Then
-                        ' CDbl throws on blank or non-numeric text, while Val returns 0 for it and
-                        ' reads leading digits ("1.5 cm" gives 1.5). So an empty left or width box
-                        ' stops the export here, but an empty top or height box just places the
-                        ' logo with 0.
-                        xlWorksheet.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, xlWorksheet.Cells(xRow, 3).Left + appXL.CentimetersToPoints(CDbl(txtLogoLeft.Text)), xlWorksheet.Cells(xRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(CDbl(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                        ' Val returns 0 for blank or non-numeric text and reads leading digits
+                        ' ("1.5 cm" gives 1.5), so an empty box places the logo with 0.
+                        xlWorksheet.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, xlWorksheet.Cells(xRow, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)), xlWorksheet.Cells(xRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                         imgNo += 1
                     End If
                     If chkCBSELogo.Checked = True Then
@@ -440,7 +438,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                     If chkLogo.Checked = True Then
                         ' Here only the width box goes through CDbl; the other boxes fall back to
                         ' 0 when not numeric.
-                        xlWorksheet.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, xlWorksheet.Cells(xRow, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)), xlWorksheet.Cells(xRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(CDbl(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                        xlWorksheet.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, xlWorksheet.Cells(xRow, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)), xlWorksheet.Cells(xRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                         imgNo += 1
                     End If
                     If chkCBSELogo.Checked = True Then

@@ -202,10 +202,10 @@ Partial Public Class frmTermReportCard
 
                     If chkLogo.Checked = True Then
                         ' imgNo counts the shapes added to the sheet. The automatic-size photo is
-                        ' reached later through Shapes(imgNo - 1), so every shape added before it
+                        ' reached later through Shapes(imgNo), so every shape added before it
                         ' must also increment imgNo. In print mode imgNo is not reset between
                         ' students, because all cards share one sheet and one Shapes collection.
-                        chartSheet.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, MsoTriState.msoTrue, chartSheet.Cells(xRow, 3).Left + appXL.CentimetersToPoints(txtLogoLeft.Text), chartSheet.Cells(xRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(txtLogoWidth.Text), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                        chartSheet.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, MsoTriState.msoTrue, chartSheet.Cells(xRow, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)), chartSheet.Cells(xRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                         imgNo += 1
                     End If
                     If chkCBSELogo.Checked = True Then
@@ -227,7 +227,7 @@ Partial Public Class frmTermReportCard
                     chartSheet.Range("C" & xRow, EndColumn & (xRow + 1)).Cells.WrapText = True
 
                     If chkLogo.Checked = True Then
-                        chartSheet.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, MsoTriState.msoTrue, chartSheet.Cells(xRow, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)), chartSheet.Cells(xRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(txtLogoWidth.Text), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
+                        chartSheet.Shapes.AddPicture(schoolLogoPath, Microsoft.Office.Core.MsoTriState.msoFalse, MsoTriState.msoTrue, chartSheet.Cells(xRow, 3).Left + appXL.CentimetersToPoints(Val(txtLogoLeft.Text)), chartSheet.Cells(xRow, 3).Top + appXL.CentimetersToPoints(Val(txtLogoTop.Text)), appXL.CentimetersToPoints(Val(txtLogoWidth.Text)), appXL.CentimetersToPoints(Val(txtLogoHeight.Text)))
                         imgNo += 1
                     End If
                     If chkCBSELogo.Checked = True Then
@@ -292,11 +292,11 @@ Partial Public Class frmTermReportCard
                             imgNo += 1
                             chartSheet.Cells(xRow, 4).Select()
                             chartSheet.Pictures.Insert(studentPhotoPath).Select()
-                            chartSheet.Shapes(imgNo - 1).LockAspectRatio = MsoTriState.msoTrue
+                            chartSheet.Shapes(imgNo).LockAspectRatio = MsoTriState.msoTrue
                             If rdbStudentPhotoHeight.Checked = True Then
-                                chartSheet.Shapes(imgNo - 1).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                chartSheet.Shapes(imgNo).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             Else
-                                chartSheet.Shapes(imgNo - 1).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                chartSheet.Shapes(imgNo).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             End If
                         End If
                     End If
