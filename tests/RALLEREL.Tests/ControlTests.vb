@@ -373,6 +373,26 @@ Public Class ControlTests
     End Sub
 
     <Fact>
+    Public Sub DeleteSubjects_KeepsTheCoursesPeriodicSettingsWhileAnotherSubjectRemains()
+        Start()
+        AddCiniAndMaths()
+        Exec(conSchool, "INSERT INTO USAPeriodicAssessment (PeriodicAssessmentId, PeriodicAssessment, PromotionBased) VALUES (?,?,?)", 901, "Test Group", "Y")
+        Exec(conSchool, "INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (?,?,?,?,?,?)", 901, CourseId, TermId, 901, 1, 801)
+        Exec(conSchool, "INSERT INTO USACoursePeriodicAssessmentDet (CoursePeriodicDetId, CoursePeriodicId, TrialId, ConvertScore, ConvertFunction) VALUES (?,?,?,?,?)", 901, 901, TrialId, 25, "A")
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmDeleteSubjects)
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboPart, CInt(gcnstPart1Id))
+        Pick(frm, frm.cboSubject, CourseSubjectId)
+        frm.btnDelete.PerformClick()
+        frm.Close()
+        Assert.Contains("Deleted Successfully", Messages)
+        Assert.Equal(0, Count("SELECT COUNT(*) FROM USACourseSubject WHERE CourseSubjectId=" & CourseSubjectId))
+        ' Maths still uses the course's periodic settings.
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USACoursePeriodicAssessment WHERE CourseId=" & CourseId))
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USACoursePeriodicAssessmentDet WHERE CoursePeriodicId=901"))
+    End Sub
+
+    <Fact>
     Public Sub DeleteTransaction_RemovesTheCoursesMarksAndSettings()
         Start()
         AddTrialMarks()

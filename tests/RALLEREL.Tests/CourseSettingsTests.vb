@@ -112,6 +112,42 @@ Public Class CourseSettingsTests
     End Sub
 
     <Fact>
+    Public Sub CourseSubject_DeleteRemovesEveryAssessmentTypeOfTheLink()
+        TestData.StartPatched()
+        AddSettings(1)
+        Exec("INSERT INTO USAAssessmentMaster (AssessmentId, AssessmentName, AssessmentShort, AssessmentType) VALUES (802, 'Second Assessment', 'SA', 'I')")
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (803, 1, ?, 801, 'G')", CInt(gcnstPart2Id))
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (802, 803, ?, 1, 'Y')", SubjectId)
+        For Each a In {801, 802}
+            Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?, 802, ?, 50, 1, 'Y')", a + 10, a)
+            Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?, ?, ?, ?, 1, 25)", a + 10, a + 10, TermId, TrialId)
+        Next
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubject)
+        f.dgvCourseSubject.CurrentCell = f.dgvCourseSubject.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "802").Cells(6)
+        GetType(frmCourseSubject).GetMethod("dgvCourseSubject_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.dgvCourseSubject, New DataGridViewCellEventArgs(6, f.dgvCourseSubject.CurrentCell.RowIndex)})
+        f.btnDelete.PerformClick()
+        f.Close()
+        Assert.True(0 = MastersTests.Count("SELECT COUNT(*) FROM USACourseSubject WHERE CourseSubjectId=802"), NoErrors())
+        Assert.Equal(0, MastersTests.Count("SELECT COUNT(*) FROM USACourseSubjectAssessment WHERE CourseSubjectId=802"))
+    End Sub
+
+    <Fact>
+    Public Sub CoursePart_AllCoursesLinksACourseThatFollowsOneWithMarks()
+        TestData.StartPatched()
+        AddSettings(4)
+        Exec("INSERT INTO Courses (CourseID, Description, ConfirmCourse, CourseOrder, SectionID) VALUES (2, 'II', 'II', 2, 1)")
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (1, ?, ?, ?)", CstId, CourseSubjectId, TermId)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCoursePart)
+        PickValue(f.cboSection, 1)
+        PickValue(f.CboCourse, -9999)
+        PickValue(f.cboPart, gcnstPart1Id)
+        PickValue(f.cboGradingScale, 801)
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(1 = MastersTests.Count("SELECT COUNT(*) FROM USACoursePart WHERE CourseId=2 AND PartId=" & gcnstPart1Id), NoErrors())
+    End Sub
+
+    <Fact>
     Public Sub CourseSubjectAssessment_SetsAnAssessmentTypeWithItsWeightage()
         TestData.StartPatched()
         AddSettings(2)
