@@ -182,6 +182,28 @@ Public Class CourseSettingsTests
     End Sub
 
     <Fact>
+    Public Sub CourseSubjectTrial_AsksForTheMaxMarkOnPart2WithAnOrder()
+        TestData.StartPatched()
+        AddSettings(0)
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (803, 1, ?, 801, 'G')", CInt(gcnstPart2Id))
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (802, 803, ?, 1, 'Y')", SubjectId)
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (811, 802, ?, 100, 1, 'Y')", AssessmentId)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectTrial)
+        PickValue(f.cboSection, 1)
+        PickValue(f.cboCourse, 1)
+        PickValue(f.cboPart, gcnstPart2Id)
+        PickValue(f.cboSubject, SubjectId)
+        PickValue(f.cboAssessment, AssessmentId)
+        PickValue(f.cboTerm, TermId)
+        PickValue(f.cboTrial, TrialId)
+        f.txtOrder.Text = "1" : f.txtMaxMark.Text = ""
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.True(Saw("Enter Max.Mark"), NoErrors())
+        Assert.Equal(0, MastersTests.Count("SELECT COUNT(*) FROM USACourseSubjectTrial WHERE CourseSubjectAssessmentId=811"))
+    End Sub
+
+    <Fact>
     Public Sub SetAssessmentTypeOrder_SavesTheOrderForTheCourse()
         TestData.StartPatched()
         AddSettings(3)
