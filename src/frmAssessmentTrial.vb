@@ -384,7 +384,7 @@ Public Class frmAssessmentTrial
                     e.Graphics.FillRectangle(backColorBrush, e.CellBounds)
                     If e.RowIndex <> (gvAssessmentTrial.Rows.Count - 1) Then
                         If Not Me.gvAssessmentTrial.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value Is Nothing Then
-                            If e.RowIndex < (Me.gvAssessmentTrial.Rows.Count - 2) _
+                            If e.RowIndex < (Me.gvAssessmentTrial.Rows.Count - 1) _
                                 AndAlso Me.gvAssessmentTrial.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
                                 e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
                             End If
