@@ -1198,7 +1198,7 @@ Public Class frmSetAssessmentOrder
                             ' and right line are drawn).
                             If e.RowIndex <> gvCourseSubTrial.Rows.Count - 1 Then
                                 If gvCourseSubTrial.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing Then
-                                    If e.RowIndex < gvCourseSubTrial.Rows.Count - 2 Then
+                                    If e.RowIndex < gvCourseSubTrial.Rows.Count - 1 Then
                                         If gvCourseSubTrial.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString Then
                                             e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left,
                                                     e.CellBounds.Bottom - 1, e.CellBounds.Right - 1,
