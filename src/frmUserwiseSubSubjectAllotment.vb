@@ -1185,7 +1185,7 @@ Public Class frmUserwiseSubSubjectAllotment
                                     If e.RowIndex <> dgvUserPower.Rows.Count - 1 Then
                                         If Not dgvUserPower.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value Is Nothing Then
 
-                                            If e.RowIndex < dgvUserPower.Rows.Count - 2 Then
+                                            If e.RowIndex < dgvUserPower.Rows.Count - 1 Then
                                                 If dgvUserPower.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString <> e.Value.ToString Then
                                                     ' Draw the grid lines (only the bottom line).
                                                     e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, _
