@@ -359,12 +359,13 @@ Public Class frmFinalAssessmentSettings
 
     End Sub
     ''' <summary>
-    ''' Copies the ticked ids into strarray and their count into index. strarray has 51 slots, 0 to
-    ''' 50. The Clear first zeroes the ids from the previous pick.
+    ''' Copies the ticked ids into strarray and their count into index. strarray is grown to a slot
+    ''' for every list item. The Clear first zeroes the ids from the previous pick.
     ''' </summary>
     Private Sub customOKSave()
 
         Array.Clear(Me.strarray, 0, Me.strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For l As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(l).Checked = True Then
