@@ -234,10 +234,11 @@ Public Class frmPeriodicalAssessmentRpt
 
     ''' <summary>
     ''' Collects the ids of the checked list items into strarray and their count into index, both of
-    ''' which customAdd reads. strarray has 51 slots (0 to 50), so it holds at most 51 ids.
+    ''' which customAdd reads. strarray is grown to a slot for every list item.
     ''' </summary>
     Private Sub customOKSave()
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked Then
