@@ -487,12 +487,13 @@ Public Class frmRemarks
     Private Sub customOKk()
 
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i As Integer = 0 To lstCustom.Items.Count - 1
 
             If lstCustom.Items(i).Checked Then
-                ' strarray has 51 slots (0 to 50), so at most 51 checked items can be stored. The
-                ' Id text is converted to Integer on assignment.
+                ' strarray is grown above to a slot for every list item. The Id text is converted
+                ' to Integer on assignment.
                 strarray(index) = (lstCustom.Items(i).SubItems(1).Text)
                 index = index + 1
 
