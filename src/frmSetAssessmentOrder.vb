@@ -673,11 +673,12 @@ Public Class frmSetAssessmentOrder
 #Region "Custom methods"
     ''' <summary>
     ''' Copies the Id subitem of every checked entry into strarray and leaves the count in index.
-    ''' customAdd and btnCustomOK_Click read that count, not the array length. strarray has 51 slots
-    ''' (0 to 50).
+    ''' customAdd and btnCustomOK_Click read that count, not the array length. strarray is grown to a
+    ''' slot for every list item.
     ''' </summary>
     Private Sub customOKk()
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items.Item(i).Checked = True Then
