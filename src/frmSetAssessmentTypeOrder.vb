@@ -431,11 +431,12 @@ Public Class frmSetAssessmentTypeOrder
     End Sub
     Private Sub customOKk()
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
 
         index = 0
         For j As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(j).Checked Then
-                ' SubItems(1) is the hidden Id column. strarray holds at most 51 checked ids.
+                ' SubItems(1) is the hidden Id column. strarray is grown above to hold every checked id.
                 strarray(index) = CInt(lstCustom.Items(j).SubItems(1).Text)
                 index += 1
             End If
