@@ -106,6 +106,7 @@ Partial Public Class frmStudentPerformanceGraph
     ''' </summary>
     Private Sub customOKk()
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked = True Then
