@@ -52,8 +52,9 @@ Public Class frmSubSubjectMarkEntryReport
     End Sub
     Private Sub customOKk()
         ' Collects the Ids of checked items into strarray and leaves their count in index, which
-        ' customAdd reads. strarray has 51 slots, 0 to 50. SubItems(1) is the hidden Id column.
+        ' customAdd reads. strarray is grown to a slot for every list item. SubItems(1) is the hidden Id column.
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i = 0 To lstCustom.Items.Count - 1
             If (lstCustom.Items(i).Checked = True) Then
