@@ -684,6 +684,7 @@ Partial Public Class frmTermReportCard
     ''' </summary>
     Private Sub customOKk()
         System.Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For I As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(I).Checked Then
