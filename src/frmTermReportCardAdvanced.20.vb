@@ -586,6 +586,7 @@ Partial Public Class frmTermReportCardAdvanced
     ''' </summary>
     Private Sub customOKk()
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For idx As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(idx).Checked Then
