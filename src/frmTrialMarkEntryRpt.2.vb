@@ -19,6 +19,7 @@ Partial Public Class frmTrialMarkEntryRpt
     ''' </summary>
     Private Sub customOKk()
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items.Item(i).Checked = True Then
