@@ -29,6 +29,7 @@ Partial Public Class frmUploadToWeb
         ' ids 4 and 9 checked give strarray(0)=4, strarray(1)=9, index=2. strarray must hold at
         ' least as many slots as there are checked items.
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked = True Then
