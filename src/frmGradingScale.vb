@@ -260,6 +260,7 @@ Public Class frmGradingScale
             txtGradeType.Focus()
             Cursor = Cursors.Default
         Catch ex As Exception
+            Cursor = Cursors.Default
             errorTrap(ex.Message, "Item")
         End Try
     End Sub
