@@ -1522,6 +1522,7 @@ FROM Courses INNER JOIN ((USACoursePart INNER JOIN (USACourseSubject INNER JOIN 
             cboCourse.Focus()
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             errorTrap(ex.Message, "Item")
         End Try
     End Sub
