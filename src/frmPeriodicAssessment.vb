@@ -525,6 +525,7 @@ Public Class frmPeriodicAssessment
             txtPeriodicAssessment.Focus()
             Cursor = Cursors.Default
         Catch expError As Exception
+            Cursor = Cursors.Default
             mdlMsgBox.errorTrap(expError.Message, "Item")
         End Try
     End Sub
