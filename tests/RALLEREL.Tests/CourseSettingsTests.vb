@@ -164,6 +164,19 @@ Public Class CourseSettingsTests
     End Sub
 
     <Fact>
+    Public Sub CourseSubjectAssessment_EditShowsTheOrderOfATypeWithoutWeightage()
+        TestData.StartPatched()
+        AddSettings(3)
+        Exec("UPDATE USACourseSubjectAssessment SET Weightage=0, AssessmentOrder=3 WHERE CourseSubjectAssessmentId=?", CsaId)
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectAssessment)
+        f.dgvCourseSubjectAssmnt.CurrentCell = f.dgvCourseSubjectAssmnt.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = CStr(CsaId)).Cells(7)
+        GetType(frmCourseSubjectAssessment).GetMethod("dgvCourseSubjectAssmnt_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.dgvCourseSubjectAssmnt, New DataGridViewCellEventArgs(7, f.dgvCourseSubjectAssmnt.CurrentCell.RowIndex)})
+        Dim shown = f.txtOrder.Text
+        f.Close()
+        Assert.True("3" = shown, NoErrors())
+    End Sub
+
+    <Fact>
     Public Sub CourseSubjectTrial_AddsAnAssessmentOfATermWithItsMaxMark()
         TestData.StartPatched()
         AddSettings(3)
