@@ -103,10 +103,11 @@ Partial Public Class frmAssessmentToolMerge
     End Sub
     ''' <summary>
     ''' Copies the ids of the checked items from the hidden Id column into strarray. index ends as
-    ''' the number of ids stored, so strarray must have room for every checked item.
+    ''' the number of ids stored; strarray is first grown to hold every item.
     ''' </summary>
     Private Sub customOKk()
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked = True Then

@@ -199,9 +199,10 @@ Partial Public Class frmCoScholasticReportCard
     End Sub
     Private Sub customOKk()                                                                                 '18.11.2016
 
-        ' strarray must have at least as many slots as there are checked items, or the write below
-        ' throws. After the loop, index holds the count of checked items.
+        ' strarray is grown first to hold every item, so the write below has a slot for each
+        ' checked one. After the loop, index holds the count of checked items.
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked = True Then

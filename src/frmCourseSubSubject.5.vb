@@ -266,10 +266,11 @@ Partial Public Class frmCourseSubSubject
     End Sub
 #Region "Custom subject filtering"
     Private Sub customOKk()
-        ' Array.Clear zeroes the entries but keeps the length, so strarray must already be sized
-        ' for the most items that can be checked. index ends as the count of checked items, which
+        ' Array.Clear zeroes the entries but keeps the length, so strarray is grown to the list's
+        ' size when shorter. index ends as the count of checked items, which
         ' customAdd reads.
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked = True Then

@@ -94,8 +94,9 @@ Partial Public Class frmCourseSubjectCriteria
 
     Private Sub customOKSave()
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
-        ' strarray must have room for every checked item. After the loop, index holds the number
+        ' strarray is grown to hold every item. After the loop, index holds the number
         ' of checked items, which customAdd reads.
         For row As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(row).Checked Then

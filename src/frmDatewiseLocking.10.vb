@@ -255,9 +255,10 @@ Partial Public Class frmDatewiseLocking
         End If
     End Sub
     Private Sub customOKk()
-        ' strarray must already be allocated and at least as long as the number of checked items.
+        ' strarray is grown to the number of items when it is shorter.
         ' After the loop, index is that count, and entries beyond it stay 0.
         Array.Clear(strarray, 0, strarray.Length)
+        If lstCustom.Items.Count > strarray.Length Then ReDim strarray(lstCustom.Items.Count - 1)
         index = 0
         For i As Integer = 0 To lstCustom.Items.Count - 1
             If lstCustom.Items(i).Checked = True Then
