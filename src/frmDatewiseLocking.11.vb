@@ -426,7 +426,7 @@ Partial Public Class frmDatewiseLocking
                                     ' A next-row value of Nothing is treated as a change, so the
                                     ' bottom line is drawn.
                                     If dgvUserPower.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value IsNot Nothing Then
-                                        If e.RowIndex < dgvUserPower.Rows.Count - 2 _
+                                        If e.RowIndex < dgvUserPower.Rows.Count - 1 _
                                             AndAlso dgvUserPower.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value.ToString() <> e.Value.ToString() Then
                                             e.Graphics.DrawLine(gridLinePen, e.CellBounds.Left, e.CellBounds.Bottom - 1,
                                                 e.CellBounds.Right - 1, e.CellBounds.Bottom - 1)
