@@ -132,12 +132,12 @@ Partial Public Class frmPeriodicalAssessmentReportCard
           "Remarks",
           False, rgbColor)
         xRow += 1
-        ' An empty height falls back to 2 cm. Any other text must be numeric, or the conversion
-        ' throws.
-        If txtRemarksHeight.Text = "" Then
+        ' An empty or non-numeric height falls back to 2 cm.
+        Dim remarksHeight As Double
+        If txtRemarksHeight.Text = "" OrElse Not Double.TryParse(txtRemarksHeight.Text, remarksHeight) Then
             shXl.Range("C" & xRow, xlEndColum & xRow).RowHeight = appXL.CentimetersToPoints(2)
         Else
-            shXl.Range("C" & xRow, xlEndColum & xRow).RowHeight = appXL.CentimetersToPoints(txtRemarksHeight.Text)
+            shXl.Range("C" & xRow, xlEndColum & xRow).RowHeight = appXL.CentimetersToPoints(remarksHeight)
         End If
         rgbColor = "231,227,249"
         If chkRemarks.Checked = True Then

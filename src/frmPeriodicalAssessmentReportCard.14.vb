@@ -375,12 +375,12 @@ Partial Public Class frmPeriodicalAssessmentReportCard
         rgbColor = "177,160,199"
         setCellValues(shXl, "D" & xRow, stGradeDetail_CoScholasticCol & xRow, True, True, 11, False, "Remarks", False, rgbColor)
         xRow = xRow + 1
-        ' An empty box means 2 cm. Any other text goes through CDbl, which throws if the text is
-        ' not numeric.
-        If txtRemarksHeight.Text = "" Then
+        ' An empty or non-numeric box means 2 cm.
+        Dim remarksHeight As Double
+        If txtRemarksHeight.Text = "" OrElse Not Double.TryParse(txtRemarksHeight.Text, remarksHeight) Then
             shXl.Range("C" & xRow, stGradeDetail_CoScholasticCol & xRow).RowHeight = appXL.CentimetersToPoints(2)
         Else
-            shXl.Range("C" & xRow, stGradeDetail_CoScholasticCol & xRow).RowHeight = appXL.CentimetersToPoints(CDbl(txtRemarksHeight.Text))
+            shXl.Range("C" & xRow, stGradeDetail_CoScholasticCol & xRow).RowHeight = appXL.CentimetersToPoints(remarksHeight)
         End If
         rgbColor = "231,227,249"
         ' Remarks come from the first dtRemarks row for this student. The cell is left blank when

@@ -304,10 +304,11 @@ Partial Public Class frmTermReportCard
             Else
                 rgbColor = "231,227,249"
             End If
-            ' The text is read as centimetres and converted to points, so it must convert to a
-            ' number. A blank box gives 2 cm.
-            If Not txtRemarksHeight.Text = "" Then
-                shXl.Range("C" & xRow, part3Col3Data & xRow).RowHeight = appXL.CentimetersToPoints(txtRemarksHeight.Text)
+            ' The text is read as centimetres and converted to points. A blank or non-numeric
+            ' box gives 2 cm.
+            Dim remarksHeight As Double
+            If Double.TryParse(txtRemarksHeight.Text, remarksHeight) Then
+                shXl.Range("C" & xRow, part3Col3Data & xRow).RowHeight = appXL.CentimetersToPoints(remarksHeight)
             Else
                 shXl.Range("C" & xRow, part3Col3Data & xRow).RowHeight = appXL.CentimetersToPoints(2)
             End If

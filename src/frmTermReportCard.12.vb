@@ -506,10 +506,11 @@ Partial Public Class frmTermReportCard
                 rgbColor = "231,227,249"
             End If
 
-            ' txtRemarksHeight is read in centimetres and must hold a number. When it is empty,
-            ' the remarks row is 2 cm, about 56.7 points.
-            If txtRemarksHeight.Text <> "" Then
-                shXl.Range("C" & xRow, range1 & xRow).RowHeight = appXL.CentimetersToPoints(txtRemarksHeight.Text)
+            ' txtRemarksHeight is read in centimetres. When it is empty or not a number, the
+            ' remarks row is 2 cm, about 56.7 points.
+            Dim remarksHeight As Double
+            If Double.TryParse(txtRemarksHeight.Text, remarksHeight) Then
+                shXl.Range("C" & xRow, range1 & xRow).RowHeight = appXL.CentimetersToPoints(remarksHeight)
             Else
                 shXl.Range("C" & xRow, range1 & xRow).RowHeight = appXL.CentimetersToPoints(2)
             End If

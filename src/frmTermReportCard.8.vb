@@ -1884,9 +1884,10 @@ Partial Public Class frmTermReportCard
                         setCellValues(chartSheet, "D" & xRow, EndColumn & xRow, True, True, 11, False, "Remarks", False, rgbColor)
                         xRow += 1
                         ' The remarks row height is given in centimetres and defaults to 2 cm when
-                        ' left empty.
-                        If txtRemarksHeight.Text <> "" Then
-                            chartSheet.Range("C" & xRow, EndColumn & xRow).RowHeight = appXL.CentimetersToPoints(txtRemarksHeight.Text)
+                        ' left empty or not a number.
+                        Dim remarksHeight As Double
+                        If Double.TryParse(txtRemarksHeight.Text, remarksHeight) Then
+                            chartSheet.Range("C" & xRow, EndColumn & xRow).RowHeight = appXL.CentimetersToPoints(remarksHeight)
                         Else
                             chartSheet.Range("C" & xRow, EndColumn & xRow).RowHeight = appXL.CentimetersToPoints(2)
                         End If

@@ -988,10 +988,11 @@ Partial Public Class frmTermReportCardAdvanced
 
                 End If
 
-                ' txtRemarksHeight is in centimetres and goes through CDbl, so any text in it must
-                ' be a number. Empty text gives the 2 cm default, about 56.7 points.
-                If txtRemarksHeight.Text <> "" Then
-                    shXl.Range("C" & xRow, strInnerBorder & xRow).RowHeight = appXL.CentimetersToPoints(CDbl(txtRemarksHeight.Text))
+                ' txtRemarksHeight is in centimetres. Empty or non-numeric text gives the 2 cm
+                ' default, about 56.7 points.
+                Dim remarksHeight As Double
+                If Double.TryParse(txtRemarksHeight.Text, remarksHeight) Then
+                    shXl.Range("C" & xRow, strInnerBorder & xRow).RowHeight = appXL.CentimetersToPoints(remarksHeight)
                 Else
                     shXl.Range("C" & xRow, strInnerBorder & xRow).RowHeight = appXL.CentimetersToPoints(2)
 
