@@ -432,10 +432,13 @@ Partial Public Class frmToolMarkEntry
         decimalTextBox(sender, False, e, 2, False)
     End Sub
 
+    Private saveSucceeded As Boolean
+
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         Dim thisTransaction As OleDbTransaction
         Dim beginTrans As Boolean = False
         Dim msg As String
+        saveSucceeded = False
         Try
             ' Saving is allowed only when flagDelete is 1. The checks that follow must all pass
             ' before a transaction is opened.
@@ -455,6 +458,7 @@ Partial Public Class frmToolMarkEntry
                                     saveRefresh(thisTransaction) 'to support save refresh
                                     thisTransaction.Commit() 'commit changes
                                     beginTrans = False
+                                    saveSucceeded = True
                                     ' Settings and notifications run only after the commit
                                     ' succeeds and are outside the transaction.
                                     saveSystemSettings()

@@ -203,6 +203,7 @@ Partial Public Class frmToolMarkEntry
                 Dim result As DialogResult = MessageBox.Show("Do you want to save the changes you have made ?", cnstFormCaption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If result = Windows.Forms.DialogResult.Yes Then
                     btnSave.PerformClick()
+                    e.Cancel = Not saveSucceeded AndAlso isValidEntry(0)
                 ElseIf result = Windows.Forms.DialogResult.No Then
                     ' No lets the close go ahead and discards the edits. Cancel keeps the form
                     ' open.
