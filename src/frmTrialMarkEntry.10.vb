@@ -5,6 +5,7 @@ Partial Public Class frmTrialMarkEntry
 
 
 #Region "Variables"
+    Private saveSucceeded As Boolean
 #End Region
 
 #Region "Controls"
@@ -96,6 +97,7 @@ Partial Public Class frmTrialMarkEntry
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         Dim oleDbTransaction As OleDbTransaction
         Dim transBegun As Boolean = False
+        saveSucceeded = False
         Try
             ' Any flagDelete other than 1 is treated as no marks loaded, and nothing is saved.
             If flagDelete = 1 Then
@@ -117,6 +119,7 @@ Partial Public Class frmTrialMarkEntry
                     ' Cleared right after Commit so a later failure in settings or notify does not
                     ' call Rollback on a committed transaction.
                     transBegun = False
+                    saveSucceeded = True
 
                     ' Runs outside the transaction, so a failure here does not undo the saved
                     ' marks.

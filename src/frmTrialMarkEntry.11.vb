@@ -192,7 +192,8 @@ Partial Public Class frmTrialMarkEntry
 
     ''' <summary>
     ''' The save prompt appears only when a grid is loaded (flagDelete = 1) and something has
-    ''' changed. Yes runs Save and then lets the form close. Cancel keeps the form open.
+    ''' changed. Yes runs Save and lets the form close only if the save succeeds or there are no
+    ''' marks to lose. Cancel keeps the form open.
     ''' </summary>
     Private Sub frmTrialMarkEntry_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         Try
@@ -200,6 +201,7 @@ Partial Public Class frmTrialMarkEntry
                 Dim result As DialogResult = MessageBox.Show("Do you want to save the changes you have made ?", Me.cnstFormCaption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If result = DialogResult.Yes Then
                     Me.btnSave.PerformClick()
+                    e.Cancel = Not saveSucceeded AndAlso isValidEntry(0)
                 ElseIf result = DialogResult.No Then
                     e.Cancel = False
                 ElseIf result = DialogResult.Cancel Then
