@@ -369,11 +369,12 @@ L0:
     Private Sub frmSubSubjectMarkEntry_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
             ' The prompt appears only when flagDelete is 1 and something has changed. Choosing Yes
-            ' saves and lets the form close.
+            ' saves and lets the form close only if the save succeeds or no mark would be lost.
             If flagDelete = 1 And valueChanged Then
                 Dim Result As DialogResult = MessageBox.Show("Do you want to save the changes you have made ?", Me.cnstFormCaption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If Result = DialogResult.Yes Then
                     Me.btnSave.PerformClick()
+                    e.Cancel = Not saveSucceeded AndAlso isValidEntry(0)
                 ElseIf Result = DialogResult.No Then
                     e.Cancel = False
                 ElseIf Result = DialogResult.Cancel Then

@@ -437,9 +437,12 @@ Partial Public Class frmSubSubjectMarkEntry
         End Try
     End Sub
 
+    Private saveSucceeded As Boolean
+
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
         Dim trSave As OleDbTransaction
         Dim trFlag As Boolean = False
+        saveSucceeded = False
         Try
             If flagDelete = 1 Then
                 If isValidEntry(1) = True Then
@@ -462,6 +465,7 @@ Partial Public Class frmSubSubjectMarkEntry
                                     ' saveSystemSettings or the notifications below never calls
                                     ' Rollback on a committed transaction.
                                     trFlag = False
+                                    saveSucceeded = True
                                     saveSystemSettings()
                                     ' Other screens are notified only after the commit, so they
                                     ' never reload data that could still be rolled back.
