@@ -22,9 +22,12 @@ Partial Public Class frmSubSubjectToolMarkEntry
         End Try
     End Sub
 
+    Private saveSucceeded As Boolean
+
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Dim trans As OleDbTransaction = Nothing
         Dim transFlag As Boolean = False
+        saveSucceeded = False
         Try
             ' Save, export and import all need flagDelete = 1. Otherwise the user is told there is
             ' no data.
@@ -47,6 +50,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                                     ' saveSystemSettings or initSet is not followed by a Rollback
                                     ' on a transaction that has already been committed.
                                     transFlag = False
+                                    saveSucceeded = True
                                     saveSystemSettings()
                                     uMsgI("Saved Successfully")
                                     ' When userPowerLock is "T", the form is reset after a
@@ -205,7 +209,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
             If flagDelete = 1 And valueChanged Then
                 Dim response As DialogResult = MessageBox.Show("Do you want to save the changes you have made ?", cnstFormCaption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If response = Windows.Forms.DialogResult.Yes Then
-                    ' The form closes after the save attempt even if the save reported an error.
+                    ' Close runs after the save attempt; if the save failed, FormClosing asks again.
                     btnSave.PerformClick()
                     Me.Close()
                 ElseIf response = Windows.Forms.DialogResult.No Then

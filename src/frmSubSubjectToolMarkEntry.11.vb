@@ -148,12 +148,14 @@ Partial Public Class frmSubSubjectToolMarkEntry
     Private Sub frmSubSubjectToolMarkEntry_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
             ' The prompt appears only when flagDelete is 1 and a change was made. Yes saves and
-            ' lets the close go on, while Cancel keeps the form open.
+            ' lets the close go on only if the save succeeds or there are no marks to lose, while
+            ' Cancel keeps the form open.
             If flagDelete = 1 And valueChanged Then
 
                 Dim intReply As DialogResult = MessageBox.Show("Do you want to save the changes you have made ?", cnstFormCaption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If intReply = System.Windows.Forms.DialogResult.Yes Then
                     btnSave.PerformClick()
+                    e.Cancel = Not saveSucceeded AndAlso isValidEntry(0)
                 ElseIf intReply = System.Windows.Forms.DialogResult.No Then
                     e.Cancel = False
                 ElseIf intReply = System.Windows.Forms.DialogResult.Cancel Then
