@@ -111,13 +111,18 @@ Public Class CourseSettingsTests
         Assert.True(Saw("Subject already added to the Course"), NoErrors())
     End Sub
 
+    ''' <summary>Course I gets Part 2 (course part 803) with the subject linked as course subject 802.</summary>
+    Private Shared Sub AddPart2Subject()
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (803, 1, ?, 801, 'G')", CInt(gcnstPart2Id))
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (802, 803, ?, 1, 'Y')", SubjectId)
+    End Sub
+
     <Fact>
     Public Sub CourseSubject_DeleteRemovesEveryAssessmentTypeOfTheLink()
         TestData.StartPatched()
         AddSettings(1)
         Exec("INSERT INTO USAAssessmentMaster (AssessmentId, AssessmentName, AssessmentShort, AssessmentType) VALUES (802, 'Second Assessment', 'SA', 'I')")
-        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (803, 1, ?, 801, 'G')", CInt(gcnstPart2Id))
-        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (802, 803, ?, 1, 'Y')", SubjectId)
+        AddPart2Subject()
         For Each a In {801, 802}
             Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?, 802, ?, 50, 1, 'Y')", a + 10, a)
             Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?, ?, ?, ?, 1, 25)", a + 10, a + 10, TermId, TrialId)
@@ -198,8 +203,7 @@ Public Class CourseSettingsTests
     Public Sub CourseSubjectTrial_AsksForTheMaxMarkOnPart2WithAnOrder()
         TestData.StartPatched()
         AddSettings(0)
-        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (803, 1, ?, 801, 'G')", CInt(gcnstPart2Id))
-        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (802, 803, ?, 1, 'Y')", SubjectId)
+        AddPart2Subject()
         Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (811, 802, ?, 100, 1, 'Y')", AssessmentId)
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmCourseSubjectTrial)
         PickValue(f.cboSection, 1)
