@@ -6,6 +6,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                                            ByVal shXL2 As Excel.Worksheet, ByVal studName As String) As Integer
         Dim xStartRow, xEndRow2, i, j, k As Integer
         Dim studAssessmentMark As DataRow() = Nothing
+        Dim subjectMark As DataRow() = Nothing
         Dim studSubjectsOptional As DataRow()
         Dim studSubjectTotal As DataRow()
         Dim TotalPercentage As Decimal
@@ -90,6 +91,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             End If
             shXl.Range("C" & xRow, xEndRow & xRow).Interior.Color = RGB(204, 192, 218)
             tMar = 0
+            subjectMark = Nothing
             ' Column A of the chart row holds the short name, so marks start in column B.
             xGraphCol = 2
             '---------For PT 1,2,3,4
@@ -107,6 +109,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                         firstTime = True
                         setCellValues(shXl, getExcelColumnChar(k) & xRow, getExcelColumnChar(k) & xRow, False, False, 11, True, IIf(IsDBNull(studAssessmentMark(0)("Mark")), "", studAssessmentMark(0)("Mark")), False, rgbColor)
                         shXL2.Cells(xGraphRow, xGraphCol).Value = studAssessmentMark(0)("MarkInPer")
+                        subjectMark = studAssessmentMark
                         Exit For
                     Else
                         setCellValues(shXl, getExcelColumnChar(k) & xRow, getExcelColumnChar(k) & xRow, False, False, 11, True, "", False, rgbColor)
@@ -118,13 +121,13 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 ' take this branch too.
                 If firstTime Then
                     ' These three cells are rewritten for every assessment column, so the values
-                    ' left are from the last assessment's lookup. They are blank if that
-                    ' assessment has no row.
-                    If studAssessmentMark.Length > 0 Then
+                    ' left are from the last assessment found for the subject. They are blank if
+                    ' the subject has no row in any assessment.
+                    If subjectMark IsNot Nothing Then
                         'Total Mark 
-                        setCellValues(shXl, getExcelColumnChar(markTotalColCI) & xRow, getExcelColumnChar(markTotalColCI) & xRow, False, False, 11, True, IIf(IsDBNull(studAssessmentMark(0)("TotalMark")), "", studAssessmentMark(0)("TotalMark")), False, rgbColor)
-                        setCellValues(shXl, getExcelColumnChar(TotalPercentageCI) & xRow, getExcelColumnChar(TotalPercentageCI) & xRow, False, False, 11, True, IIf(IsDBNull(studAssessmentMark(0)("TotalMarkInPer")), "", studAssessmentMark(0)("TotalMarkInPer")), False, rgbColor)
-                        setCellValues(shXl, getExcelColumnChar(xSeColCI) & xRow, getExcelColumnChar(xSeColCI) & xRow, False, False, 11, True, IIf(IsDBNull(studAssessmentMark(0)("TotalGrade")), "", studAssessmentMark(0)("TotalGrade")), False, rgbColor)
+                        setCellValues(shXl, getExcelColumnChar(markTotalColCI) & xRow, getExcelColumnChar(markTotalColCI) & xRow, False, False, 11, True, IIf(IsDBNull(subjectMark(0)("TotalMark")), "", subjectMark(0)("TotalMark")), False, rgbColor)
+                        setCellValues(shXl, getExcelColumnChar(TotalPercentageCI) & xRow, getExcelColumnChar(TotalPercentageCI) & xRow, False, False, 11, True, IIf(IsDBNull(subjectMark(0)("TotalMarkInPer")), "", subjectMark(0)("TotalMarkInPer")), False, rgbColor)
+                        setCellValues(shXl, getExcelColumnChar(xSeColCI) & xRow, getExcelColumnChar(xSeColCI) & xRow, False, False, 11, True, IIf(IsDBNull(subjectMark(0)("TotalGrade")), "", subjectMark(0)("TotalGrade")), False, rgbColor)
                     Else
                         setCellValues(shXl, getExcelColumnChar(markTotalColCI) & xRow, getExcelColumnChar(markTotalColCI) & xRow, False, False, 11, True, "", False, rgbColor)
                         setCellValues(shXl, getExcelColumnChar(TotalPercentageCI) & xRow, getExcelColumnChar(TotalPercentageCI) & xRow, False, False, 11, True, "", False, rgbColor)
@@ -256,6 +259,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 xRow = xRow + 1
                 If studSubjectsOptional.Length > 0 Then
                     setCellValues(shXl, "C" & xRow, "F" & xRow, True, False, 11, False, studSubjectsOptional(0)("SubjectName"), False, rgbColor)
+                    xGraphRow += 1
                     shXL2.Cells(xGraphRow, 1).Value = studSubjectsOptional(0)("ShortName")
                 Else
                     setCellValues(shXl, "C" & xRow, "F" & xRow, True, False, 11, False, subjectOptionRows(j)("SubjectName"), False, rgbColor)
