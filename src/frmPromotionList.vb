@@ -712,7 +712,7 @@ Public Class frmPromotionList
                                     ' Perc arrives as text formatted with no decimals and is
                                     ' converted to Integer here. Only the first dtInfo row for the
                                     ' student is read.
-                                    per = dr(0)("Perc")
+                                    If IsDBNull(dr(0)("Perc")) Then per = 0 Else per = dr(0)("Perc")
                                 End If
                             Else
                                 'For seperate for internal and terminal
