@@ -106,7 +106,7 @@ Partial Public Class frmRankGeneration
                 For r As Integer = 0 To dtStud.Rows.Count - 1
                     If IsDBNull(dtStud.Rows(r)("InternalPlusTerminal")) Then
                         dtStud.Rows(r)("Failed") = "Y"
-                    ElseIf dtStud.Rows(r)("InternalPlusTerminal") = drSelect(0)("GradeId") Then
+                    ElseIf isFailingGrade(dtStud.Rows(r)("InternalPlusTerminal"), drSelect) Then
                         dtStud.Rows(r)("Failed") = "Y"
                     Else
                         dtStud.Rows(r)("Failed") = "N"
@@ -119,7 +119,7 @@ Partial Public Class frmRankGeneration
                 drSelect = dtGrade.Select("MinPercentage<" & schoolMinPer)
                 For r As Integer = 0 To dtStud.Rows.Count - 1
                     If Not IsDBNull(dtStud.Rows(r)("InternalSlashTerminal")) Then
-                        If dtStud.Rows(r)("InternalSlashTerminal") = drSelect(0)("GradeId") Then
+                        If isFailingGrade(dtStud.Rows(r)("InternalSlashTerminal"), drSelect) Then
                             dtStud.Rows(r)("Failed") = "Y"
                         Else
                             dtStud.Rows(r)("Failed") = "N"
@@ -132,6 +132,20 @@ Partial Public Class frmRankGeneration
             dtStudentFailed = dtStud
         End If
         Return dtStudentFailed
+    End Function
+
+    Private Function isFailingGrade(ByVal gradeId As Object, ByVal failGrades() As DataRow) As Boolean
+        For Each dr As DataRow In failGrades
+            If gradeId = dr("GradeId") Then Return True
+        Next
+        Return False
+    End Function
+
+    Private Function firstPassedMark(ByVal dt As DataTable, ByVal defaultMark As Decimal) As Decimal
+        For Each dr As DataRow In dt.Rows
+            If Not IsDBNull(dr("TotalMark")) AndAlso dr("Failed") = "N" Then Return dr("TotalMark")
+        Next
+        Return defaultMark
     End Function
 
     ''' <summary>
@@ -157,6 +171,8 @@ Partial Public Class frmRankGeneration
                     Dim opFilter() As DataRow = FinalMarksTable.Select("CourseSubjectId=" & dtCourseData2.Rows(j)("CourseSubjectId"))
                     If opFilter.Length > 0 Then
                         opTable = opFilter.CopyToDataTable()
+                    Else
+                        opTable = FinalMarksTable.Clone()
                     End If
 
                     For k = 0 To mainTable.Rows.Count - 1
@@ -213,7 +229,7 @@ Partial Public Class frmRankGeneration
             dtCourseSelect = dtCourseSelect.DefaultView.ToTable()
             If dtCourseSelect.Rows.Count > 0 Then
                 If (Not IsDBNull(dtCourseSelect.Rows(0)("TotalMark"))) Then
-                    dcCurrentTotMark = dtCourseSelect.Rows(0)("TotalMark")
+                    dcCurrentTotMark = firstPassedMark(dtCourseSelect, dcCurrentTotMark)
                 End If
             End If
             For k = 0 To dtCourseSelect.Rows.Count - 1
@@ -223,10 +239,10 @@ Partial Public Class frmRankGeneration
                             dtCourseSelect.Rows(k)("CourseRank") = iRankInteger
                         End If
                     Else
-                        dcCurrentTotMark = dtCourseSelect.Rows(k)("TotalMark")
                         If dtCourseSelect.Rows(k)("Failed") = "N" Then
+                            dcCurrentTotMark = dtCourseSelect.Rows(k)("TotalMark")
                             ' Ranks are dense and only passed rows get one. The rank goes up only
-                            ' when a passed student has a lower mark than the row before. Marks
+                            ' when a passed student has a lower mark than the last passed mark. Marks
                             ' 95, 95, 90 (failed), 88 give ranks 1, 1, none, 2.
                             iRankInteger = iRankInteger + 1
                             dtCourseSelect.Rows(k)("CourseRank") = iRankInteger
@@ -251,7 +267,7 @@ Partial Public Class frmRankGeneration
                     dtDivisionSelect = dtDivisionSelect.DefaultView.ToTable()
                     If dtDivisionSelect.Rows.Count > 0 Then
                         If (Not IsDBNull(dtDivisionSelect.Rows(0)("TotalMark"))) Then
-                            dcCurrentTotMark = dtDivisionSelect.Rows(0)("TotalMark")
+                            dcCurrentTotMark = firstPassedMark(dtDivisionSelect, dcCurrentTotMark)
                         End If
                     End If
                     For x = 0 To dtDivisionSelect.Rows.Count - 1
@@ -261,8 +277,8 @@ Partial Public Class frmRankGeneration
                                     dtDivisionSelect.Rows(x)("DivisionRank") = iRankInteger
                                 End If
                             Else
-                                dcCurrentTotMark = dtDivisionSelect.Rows(x)("TotalMark")
                                 If dtDivisionSelect.Rows(x)("Failed") = "N" Then
+                                    dcCurrentTotMark = dtDivisionSelect.Rows(x)("TotalMark")
                                     iRankInteger = iRankInteger + 1
                                     dtDivisionSelect.Rows(x)("DivisionRank") = iRankInteger
                                 End If
@@ -301,7 +317,7 @@ Partial Public Class frmRankGeneration
                         dtAllStudentOptionDivision.DefaultView.Sort = "TotalMark DESC"
                         dtAllStudentOptionDivision = dtAllStudentOptionDivision.DefaultView.ToTable()
                         If dtAllStudentOptionDivision.Rows.Count > 0 Then
-                            dcCurrentTotMark = dtAllStudentOptionDivision.Rows(0)("TotalMark")
+                            dcCurrentTotMark = firstPassedMark(dtAllStudentOptionDivision, dcCurrentTotMark)
                         End If
                         For q = 0 To dtAllStudentOptionDivision.Rows.Count - 1
                             If Not IsDBNull(dtAllStudentOptionDivision.Rows(q)("TotalMark")) Then
@@ -310,8 +326,8 @@ Partial Public Class frmRankGeneration
                                         dtAllStudentOptionDivision.Rows(q)("OptionCRank") = iRankInteger
                                     End If
                                 Else
-                                    dcCurrentTotMark = dtAllStudentOptionDivision.Rows(q)("TotalMark")
                                     If dtAllStudentOptionDivision.Rows(q)("Failed") = "N" Then
+                                        dcCurrentTotMark = dtAllStudentOptionDivision.Rows(q)("TotalMark")
                                         iRankInteger = iRankInteger + 1
                                         dtAllStudentOptionDivision.Rows(q)("OptionCRank") = iRankInteger
                                     End If
@@ -355,7 +371,7 @@ Partial Public Class frmRankGeneration
                                 dtAllStudentOptionDivision.DefaultView.Sort = "TotalMark DESC"
                                 dtAllStudentOptionDivision = dtAllStudentOptionDivision.DefaultView.ToTable()
                                 If dtDivisionSelect.Rows.Count > 0 Then
-                                    dcCurrentTotMark = dtAllStudentOptionDivision.Rows(0)("TotalMark")
+                                    dcCurrentTotMark = firstPassedMark(dtAllStudentOptionDivision, dcCurrentTotMark)
                                 End If
                                 For q = 0 To dtAllStudentOptionDivision.Rows.Count - 1
                                     If Not IsDBNull(dtAllStudentOptionDivision.Rows(q)("TotalMark")) Then
@@ -364,8 +380,8 @@ Partial Public Class frmRankGeneration
                                                 dtAllStudentOptionDivision.Rows(q)("OptionDRank") = iRankInteger
                                             End If
                                         Else
-                                            dcCurrentTotMark = dtAllStudentOptionDivision.Rows(q)("TotalMark")
                                             If dtAllStudentOptionDivision.Rows(q)("Failed") = "N" Then
+                                                dcCurrentTotMark = dtAllStudentOptionDivision.Rows(q)("TotalMark")
                                                 iRankInteger = iRankInteger + 1
                                                 dtAllStudentOptionDivision.Rows(q)("OptionDRank") = iRankInteger
                                             End If
