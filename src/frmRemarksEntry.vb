@@ -103,6 +103,7 @@ Public Class frmRemarksEntry
     ''' sets the positions the cx constants refer to.
     ''' </summary>
     Private Sub initGrid()
+        RemarkEntryId = 0
         With dgvCoursePeriodicAssessment
             .Enabled = False
             .Rows.Clear()
@@ -1083,7 +1084,7 @@ Public Class frmRemarksEntry
                     dgvCoursePeriodicAssessment.Rows(remarkGridRowIndex).Cells(cxRemarksId).Value = dgvRemarks.CurrentRow.Cells(cxPopToolId).Value
                     dgvCoursePeriodicAssessment.Rows(remarkGridRowIndex).Cells(cxRemarks).Value = dgvRemarks.CurrentRow.Cells(cxPopTool).Value
                     If dgvCoursePeriodicAssessment.CurrentCell.ColumnIndex = cxRemarks Then
-                        If dgvCoursePeriodicAssessment.CurrentRow.Index <> (dgvCoursePeriodicAssessment.Rows.Count - 1) Then
+                        If dgvCoursePeriodicAssessment.CurrentRow.Index = (dgvCoursePeriodicAssessment.Rows.Count - 1) Then
                             dgvCoursePeriodicAssessment.Rows.Add()
                         End If
                         dgvCoursePeriodicAssessment.CurrentRow.DefaultCellStyle.BackColor = Color.White
