@@ -209,7 +209,7 @@ Partial Public Class frmRemarksEntryMarkDetails
                         End If
 
                         ' GrandTotal sums the subject totals shown in the Total column.
-                        If IsDBNull(rowsMarkTotal(0)("TotalMark")) = False Then
+                        If IsDBNull(rowsMarkTotal(0)("TotalMark")) = False AndAlso rowsMarkTotal(0)("TotalMark").ToString() <> "" Then
                             GrandTotal = GrandTotal + rowsMarkTotal(0)("TotalMark")
                         End If
                         .Rows(iSub).Cells(numOfCol + 1).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
@@ -233,10 +233,9 @@ Partial Public Class frmRemarksEntryMarkDetails
             .Rows(rowIndex).Cells(numOfCol + 1).Style.Font = New Font(New FontFamily("Microsoft Sans Serif"), 10, FontStyle.Bold)
             ' Each subject counts for the full periodic total. For example, with a total of 50 and
             ' 6 subjects this is 300, and a GrandTotal of 240 gives 80%. If there are no subjects
-            ' or the ConvertScore values sum to 0, this is 0 and the Decimal division below
-            ' throws.
+            ' or the ConvertScore values sum to 0, this is 0 and the percentage stays at 0.
             totalMaxMark = PTOrNBorSE_Total_Mark * dtSubjectsPer.Rows.Count
-            GrandTotalInPer = (GrandTotal / totalMaxMark) * 100
+            If totalMaxMark <> 0 Then GrandTotalInPer = (GrandTotal / totalMaxMark) * 100
             .Rows(rowIndex).Cells(numOfCol + 2).Value = ourRound(GrandTotalInPer)
             .Rows(rowIndex).Cells(numOfCol + 2).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
             .Rows(rowIndex).Cells(numOfCol + 2).Style.Font = New Font(New FontFamily("Microsoft Sans Serif"), 10, FontStyle.Bold)
