@@ -212,6 +212,7 @@ Partial Class frmRemarksEntryMarkDetails
                     If drt.Length > 0 Then
                         terminalGrade = ""
                         considerTer = ""
+                        Dim terminalCounted As Boolean = False
                         For loopCount As Integer = 0 To drt.Length - 1
                             DrSubjectAdditional = dtSubjectaAndAssessments.Select("SubjectId=" & dtSubjectsTerm.Rows(mainLoop)("SubjectId") & " And " & "AssessmentId=" & drt(loopCount)("AssessmentId") & " And ConsiderPromotion='Y'")
                             If DrSubjectAdditional.Length > 0 Then
@@ -222,11 +223,10 @@ Partial Class frmRemarksEntryMarkDetails
                             ' start at column 1.
                             dr = dtStudentMarkDetails.Select("AssessmentId=" & drt(loopCount)("AssessmentId") & " AND SubjectId=" & dtSubjectsTerm.Rows(mainLoop)("SubjectId") & " AND AdmissionNo=" & AdmnNo & " And ConsiderPromotion='Y'")
                             If dr.Length > 0 Then
-                                ' terminalGrade works as the "already counted" flag for
-                                ' TerminalMark. It only becomes non-empty after a row with a
-                                ' TerminalGrade has been read, and until then each further
-                                ' terminal row adds its TerminalMark again.
-                                If terminalGrade = "" Then
+                                ' terminalCounted works as the "already counted" flag for
+                                ' TerminalMark, so only the first terminal row with marks adds it.
+                                If Not terminalCounted Then
+                                    terminalCounted = True
                                     If DectotalTer = "Y" Then
                                         If IsDBNull(dr(0)("TerminalMark")) Then
                                             totalTerminalMark = totalTerminalMark + 0
@@ -408,9 +408,9 @@ Partial Class frmRemarksEntryMarkDetails
                             ' subjectGrade is replaced here by the Boolean result of Contains,
                             ' stored as a string and then tested as a Boolean below (this needs
                             ' Option Strict Off). After this line it no longer holds the grade
-                            ' list. Contains matches substrings, so it finds a grade name that
-                            ' appears inside another grade name as well.
-                            subjectGrade = subjectGrade.Contains(dr(0)("gradename"))
+                            ' list. The search is made on whole comma-separated entries, so a
+                            ' grade name inside another grade name does not match.
+                            subjectGrade = ("," & subjectGrade).Contains("," & dr(0)("gradename") & ",")
                             dt = dr.CopyToDataTable
                             DrReport = dtStudentMarkDetails.Select("AdmissionNo=" & AdmnNo & " AND ConsiderPromotion='Y' AND TermGradeId=" & dr(0)("GradeId"))
                             If subjectWisePromotionMethod = True Then
