@@ -26,6 +26,7 @@ Partial Public Class frmRemarksEntryMarkDetails
         Dim Percent As Decimal
         Percent = ourRound(percentage)
         getGradeTypeCholastic()
+        If dtGradeDetails_Scholastic.Columns.Count = 0 Then Return ""
         Return dtGradeDetails_Scholastic.Select("MinPercentage<=" & Percent & " AND MaxPercentage>=" & Percent)(0)("GradeName")
     End Function
     Private Sub getGradeTypeCholastic()
