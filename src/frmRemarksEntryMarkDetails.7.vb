@@ -229,7 +229,7 @@ Partial Public Class frmRemarksEntryMarkDetails
                     .Rows(k).Cells(i).Style.Font = New Font(New FontFamily("Microsoft Sans Serif"), 10.0!, FontStyle.Bold)
                     ' Skips the Subject column and one column per assessment so the figures land
                     ' under Total, % and Gr. With 3 assessments the total goes in column 4.
-                    i = row.Length + 1
+                    i = If(IsNothing(row), 0, row.Length) + 1
 
                 If confirmCourse9Or10 = False Then
 
@@ -273,7 +273,7 @@ Partial Public Class frmRemarksEntryMarkDetails
                         ' From here subjectGrade holds "True" or "False", the result of searching
                         ' the comma list for the bottom grade's name, and no longer the list
                         ' itself.
-                        subjectGrade = (subjectGrade.Contains(zRow(0)("gradename")))
+                        subjectGrade = (("," & subjectGrade).Contains("," & zRow(0)("gradename") & ","))
                         dRow = dtStudentMarkDetails.Select("AdmissionNo=" & AdmnNo & " AND ConsiderPromotion='Y' AND TermGradeId=" & zRow(0)("GradeId") & " And TermId=" & cboTerm.SelectedValue)
 
                         'Subject Wise Promotion Method
