@@ -114,13 +114,13 @@ Partial Public Class frmRemarksEntryMarkDetails
                         .Rows(intRowLoop).Cells(TotalColCount - TotalColCount + 3).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                         .Rows(intRowLoop).Cells(TotalColCount - TotalColCount + 4).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                     Else
-                        If (Not IsDBNull(drMarks(0)("Mark"))) Or (drMarks(0)("Mark") = "") Then
+                        If Not IsDBNull(drMarks(0)("Mark")) Then
                             .Rows(intRowLoop).Cells(TotalColCount - TotalColCount + 1).Value = drMarks(0)("Mark") & "/" & drMarks(0)("MaxMark")
                         Else
                             .Rows(intRowLoop).Cells(TotalColCount - TotalColCount + 1).Value = ""
                         End If
 
-                        SubPercent = (Val(drMarks(0)("Mark")) / Val(drMarks(0)("MaxMark"))) * Val(ConversionMark)
+                        SubPercent = (Val(drMarks(0)("Mark").ToString()) / Val(drMarks(0)("MaxMark"))) * Val(ConversionMark)
                         Dim FinalPercentage As Decimal = Convert.ToDecimal(ourRound(CDec((SubPercent / Val(ConversionMark)) * 100)))
                         SubPercent = Convert.ToDecimal(twoDecimal(SubPercent))
                         .Rows(intRowLoop).Cells(TotalColCount - TotalColCount + 2).Value = SubPercent
@@ -221,7 +221,7 @@ Partial Public Class frmRemarksEntryMarkDetails
                             Else
                                 .Rows(RowCount + intRowLoop).Cells(TotalColCount - TotalColCount + 1).Value = ""
                             End If
-                            SubPercent = (Val(drOptionsCdts(0)("Mark")) / Val(drOptionsCdts(0)("MaxMark"))) * Val(ConversionMark)
+                            SubPercent = (Val(drOptionsCdts(0)("Mark").ToString()) / Val(drOptionsCdts(0)("MaxMark"))) * Val(ConversionMark)
                             Dim FinalPercentage As Decimal = Convert.ToDecimal(ourRound(CDec((SubPercent / Val(ConversionMark)) * 100)))
                             SubPercent = Convert.ToDecimal(twoDecimal(SubPercent))
                             .Rows(RowCount + intRowLoop).Cells(TotalColCount - TotalColCount + 2).Value = SubPercent
