@@ -275,7 +275,7 @@ Public Class frmRemarksEntryReport
         Try
             initForm()
         Catch ex As Exception
-
+            errorTrap(ex.Message, "Item")
         End Try
     End Sub
 
