@@ -688,7 +688,7 @@ Public Class frmSetAssessmentTypeOrder
 
     Private Sub txtWeightage_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtWeightage.KeyPress
         Try
-            decimalTextBox(txtOrder, True, e)
+            decimalTextBox(txtWeightage, True, e)
         Catch ex As Exception
             errorTrap(ex.Message)
         End Try
@@ -710,6 +710,7 @@ Public Class frmSetAssessmentTypeOrder
 
     Private Sub dgvCourseSubjectAssmntOrder_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvCourseSubjectAssmntOrder.CellDoubleClick
         ' Filler and placeholder rows have no id and do not start edit mode.
+        If dgvCourseSubjectAssmntOrder.CurrentRow Is Nothing Then Exit Sub
         If dgvCourseSubjectAssmntOrder.CurrentRow.Cells(cxAssessmentId).Value <> Nothing Then
             editMode = changeMode(Me, cnstformCaption, True)
             LoadGrid()
