@@ -396,8 +396,8 @@ Public Class frmStudentAnalysisGraph
                 If cboTerm.SelectedValue <> -99999L Then
                     rvSudWisePerGrph.Visible = False
                     cboTerm.Focus()
-                    FillOptionCombo()
                     fillSubject()
+                    FillOptionCombo()
                 Else
                     fillSubject()
                     FillOptionCombo()
