@@ -40,7 +40,7 @@ Partial Public Class frmStudentPerformanceGraph
                "ON USASubjectMaster.SubjectId = USACourseSubject.SubjectId " & _
                "WHERE Courses.CourseID=" & cboCourse.SelectedValue & " AND USACoursePart.PartId=1", cboSubject, conSchool, True, False, False, False, False, "2", "Asc", "USACourseSubject.SlOrder", Nothing)
 
-        ElseIf cboCourse.SelectedValue <> -9999L And cboStudent.SelectedValue <> -99999L And cboTerm.SelectedValue = -9999L Then
+        ElseIf cboCourse.SelectedValue <> -9999L And cboStudent.SelectedValue <> -99999L And cboTerm.SelectedValue = -99999L Then
             ' Students joins on CourseID and the WHERE clause never names an admission number, so
             ' every student in the course joins in; DISTINCT folds those repeats back to one row
             ' per subject.
