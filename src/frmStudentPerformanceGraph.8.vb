@@ -88,7 +88,7 @@ Partial Public Class frmStudentPerformanceGraph
                 cboStudent.Focus()
             End If
             isValidView()
-            fillSubject()
+            If gSelectReturnId <> -1 Then fillSubject()
             Me.Cursor = Cursors.Default
         Catch ex As Exception
             ' The cursor is reset on failure too, so it does not stay as a wait cursor.
