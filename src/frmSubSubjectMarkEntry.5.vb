@@ -27,7 +27,7 @@ Partial Public Class frmSubSubjectMarkEntry
                         GoTo returnZ
                     ElseIf dr = MsgBoxResult.No Then
                         .ClearSelection()
-                        .Rows(i).Cells(columnIndex).Selected = True
+                        .CurrentCell = .Rows(i).Cells(columnIndex)
                         .CurrentCell.Selected = True
                         .Focus()
                         SetRowDefaultColor(rowIndex)
