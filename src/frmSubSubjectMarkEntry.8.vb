@@ -247,10 +247,10 @@ Partial Public Class frmSubSubjectMarkEntry
                         wsXl.SaveAs(ofdImportTest.FileName, misValue, misValue, misValue, misValue, misValue, misValue, misValue, misValue, misValue)
                         clearExcelObjects(appXL, wbXl, wsXl, Nothing, misValue, Nothing)
 ' A successful save also arrives here, with Err.Number 0, and leaves the sub after the Excel
-' objects were already released. Only error 1004 goes on to the message and the cleanup below.
+' objects were already released. Error 1004 shows the message, and every error goes on to the cleanup below.
 L0:
-                        If Err.Number <> 1004 Then Exit Sub
-                        uMsgE("To list invalid data, close and import file again.")
+                        If Err.Number = 0 Then Exit Sub
+                        If Err.Number = 1004 Then uMsgE("To list invalid data, close and import file again.")
                     End If
                 End If
                 Dim misValue2 As Object = Missing.Value
