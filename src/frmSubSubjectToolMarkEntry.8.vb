@@ -71,8 +71,8 @@ Partial Public Class frmSubSubjectToolMarkEntry
                     For c = 5 To colIndex
                         If dgvSubSubjectToolMarkEntry.Rows(r).Cells(c).Value Is Nothing = False Then
                             setCellValues(summarysheet, Alphabet(categoryIndex) & xRow + r, Alphabet(categoryIndex) & xRow + r, False, False, 11, True, dgvSubSubjectToolMarkEntry.Rows(r).Cells(c).Value.ToString, True, False)
-                            categoryIndex = categoryIndex + 1
                         End If
+                        categoryIndex = categoryIndex + 1
                     Next
                 Else
                     ' A blank report marks everyone present and leaves all mark cells empty.
@@ -221,7 +221,7 @@ lblerror:
                         ' cleanup, because the objects were already cleared on the line above.
                         If Err.Number = 1004 Then
                             uMsgE("To list invalid data, close and import file again.")
-                        Else
+                        ElseIf Err.Number = 0 Then
                             Exit Sub
                         End If
                     End If
