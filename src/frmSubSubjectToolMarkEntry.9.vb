@@ -91,7 +91,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
         Try
 
             If Not IsNothing(Me.ActiveControl) AndAlso Me.ActiveControl.Name = "cboSubSubject" Then
-                If cboSubject.SelectedValue <> Nothing Then
+                If cboSubSubject.SelectedValue <> Nothing Then
                     Call uTxtClear(txtMaxMark)
                     Call existAssessmentId()
                     Call initSet()
@@ -185,9 +185,9 @@ Partial Public Class frmSubSubjectToolMarkEntry
         Dim i = 0
 
         With xlSheet
-            ' Grid row r is checked against sheet row r + 5. Grid row 2 is sheet row 7. The two
-            ' header rows of the grid are skipped.
-            For row As Integer = 2 To dgvSubSubjectToolMarkEntry.Rows.Count - 1
+            ' Loop index r is checked against sheet row r + 5, so index 1 is sheet row 6, the
+            ' first student row. One pass is made for each grid row after the two header rows.
+            For row As Integer = 1 To dgvSubSubjectToolMarkEntry.Rows.Count - 2
 
                 'Checking the Decimal Place
                 For Col As Integer = 4 To xlSheet.UsedRange.Columns.Count
