@@ -106,7 +106,9 @@ Public Class frmSystemSettings
         If IO.File.Exists(path & "\" & "USALogo") Then
             strloadSchoolpath = path & "\" & "USALogo"
             Dim fs As New IO.FileStream(path & "\" & "USALogo", IO.FileMode.Open, IO.FileAccess.Read)
-            pbxSchoolLogo.Image = Image.FromStream(fs)
+            Using img As Image = Image.FromStream(fs)
+                pbxSchoolLogo.Image = New Bitmap(img)
+            End Using
             pbxSchoolLogo.SizeMode = PictureBoxSizeMode.Zoom
             fs.Close()
 
@@ -118,7 +120,9 @@ Public Class frmSystemSettings
         If IO.File.Exists(path & "\" & "USACBSELogo") Then
             strloadCBSEpath = path & "\" & "USACBSELogo"
             Dim fs As New IO.FileStream(path & "\" & "USACBSELogo", IO.FileMode.Open, IO.FileAccess.Read)
-            pbxCBSELogo.Image = Image.FromStream(fs)
+            Using img As Image = Image.FromStream(fs)
+                pbxCBSELogo.Image = New Bitmap(img)
+            End Using
             pbxCBSELogo.SizeMode = PictureBoxSizeMode.Zoom
             fs.Close()
         Else
@@ -127,7 +131,9 @@ Public Class frmSystemSettings
         If IO.File.Exists(path & "\" & "Signature") Then
             strloadSignaturepath = path & "\" & "Signature"
             Dim fs As New IO.FileStream(path & "\" & "Signature", IO.FileMode.Open, IO.FileAccess.Read)
-            pbxSignature.Image = Image.FromStream(fs)
+            Using img As Image = Image.FromStream(fs)
+                pbxSignature.Image = New Bitmap(img)
+            End Using
             pbxSignature.SizeMode = PictureBoxSizeMode.Zoom
             fs.Close()
         Else
