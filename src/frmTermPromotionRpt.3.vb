@@ -252,7 +252,7 @@ Partial Public Class frmTermPromotionRpt
                                 strCol += 2
                                 colnoforpaint += 2
                             Else
-                                HeaderList.Add("Total (" & dtSubjAssessId.Rows(j)("InternalMaxMark") & ")")
+                                HeaderList.Add("Total (" & dtSubjAssessId.Rows(j - 1)("InternalMaxMark") & ")")
 
                                 ColumnWidth.Add(50)
 
