@@ -390,15 +390,15 @@ Partial Public Class frmTermReportCard
 
                     If hasTrm1Grd.Length = 0 Then
                         drt1 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(m)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm1Id)
-                        If drt1.Length > 0 Then Trm1Grd = drt1(0)("OverAllGrade")
+                        If drt1.Length > 0 AndAlso Not IsDBNull(drt1(0)("OverAllGrade")) Then Trm1Grd = drt1(0)("OverAllGrade")
                     End If
                     If hasTrm2Grd.Length = 0 Then
                         drt2 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(m)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm2Id)
-                        If drt2.Length > 0 Then Trm2Grd = drt2(0)("OverAllGrade")
+                        If drt2.Length > 0 AndAlso Not IsDBNull(drt2(0)("OverAllGrade")) Then Trm2Grd = drt2(0)("OverAllGrade")
                     End If
                     If hasTrm3Grd.Length = 0 Then
                         drt3 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(m)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm3Id)
-                        If drt3.Length > 0 Then Trm3Grd = drt3(0)("OverAllGrade")
+                        If drt3.Length > 0 AndAlso Not IsDBNull(drt3(0)("OverAllGrade")) Then Trm3Grd = drt3(0)("OverAllGrade")
                     End If
 
                     For ll As Integer = 0 To drTools.Length - 1
