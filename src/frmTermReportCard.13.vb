@@ -304,7 +304,7 @@ Partial Public Class frmTermReportCard
             If newTabulation = False Then
                 txtGraphHeight.Text = 6.8
             Else
-                txtGraphWidth.Text = 19.35
+                txtGraphHeight.Text = 19.35
             End If
             txtGraphHeightPholder.Text = 5
 
