@@ -28,7 +28,7 @@ Partial Public Class frmTermReportCard
        " LEFT JOIN USAStudentOptions ON  (USAStudentOptions.AdmissionNo = USACourseFinalOverAll.AdmissionNo) AND  (USAStudentOptions.CourseSubjectId =  USACourseFinalOverAll.CourseSubjectId ))" &
        " INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId=USACourseFinalTerm.FinalId )" &
        " INNER JOIN USACourseFinalAssessment ON USACourseFinalTerm.FinalTermId=USACourseFinalAssessment.FinalTermId )" &
-       " INNER JOIN Students ON USACourseFinalOverAll.AdmissionNo=Students.AdmissionNo" &
+       " INNER JOIN Students ON USACourseFinalOverAll.AdmissionNo=Students.AdmissionNo WHERE Students.DivisionID=" & cboDivision.SelectedValue & " " &
        " GROUP BY  USACourseFinalOverAll.CourseSubjectId,USAStudentOptions.SubjectId,TermId HAVING TermId =" & cboTerm.SelectedValue & " " &
        " )A " &
        " INNER JOIN USASubjectMaster ON A.SubjectId=USASubjectMaster.SubjectId;"
@@ -159,29 +159,30 @@ Partial Public Class frmTermReportCard
         Dim strAns, strGradeName As String
         strGradeName = ""
         Dim gradeMinPer As Integer = 0
-        Dim pendingdr(), overAllGrade() As DataRow
+        Dim pendingdr() As DataRow = New DataRow() {}
+        Dim overAllGrade() As DataRow = New DataRow() {}
         Dim dtSchoolMinMarks As New DataTable
         ' Each call re-reads the grade table and runs a second grade query, and it overwrites the
         ' dtGrade field.
         dtGrade = getGrade()
         If dtGrade.Rows.Count > 0 Then
-            ' The first grade whose MinPercentage is below schoolMinPer supplies the GradeId that
-            ' marks a subject as pending. The query has no ORDER BY, so if several grades fall
-            ' below the minimum, which one is used depends on row order.
+            ' Every grade whose MinPercentage is below schoolMinPer supplies a GradeId that
+            ' marks a subject as pending.
             overAllGrade = dtGrade.Select("MinPercentage<" & schoolMinPer)
 
         End If
 
         If overAllGrade.Length > 0 Then
+            Dim failGradeIds As String = String.Join(",", overAllGrade.Select(Function(g) g.Item("GradeId").ToString()).ToArray())
             If subjectWisePromotionMethod = True Then
                 If promotionMethod = "Internal/Terminal" Then
                     ' Internal/Terminal judges each subject on PromotionGradeId, and
                     ' Internal+Terminal judges it on TermGradeId. A subject with no grade at all
                     ' also counts as pending, so a missing grade blocks promotion the same way a
                     ' low grade does.
-                    pendingdr = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND ConsiderPromotion='Y'" & " AND (PromotionGradeId=" & overAllGrade(0).Item("GradeId") & " or PromotionGradeId IS NULL)")
+                    pendingdr = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND ConsiderPromotion='Y'" & " AND (PromotionGradeId IN (" & failGradeIds & ") or PromotionGradeId IS NULL)")
                 Else
-                    pendingdr = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND ConsiderPromotion='Y'" & " AND (TermGradeId=" & overAllGrade(0).Item("GradeId") & " or TermGradeId IS NULL)")
+                    pendingdr = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND ConsiderPromotion='Y'" & " AND (TermGradeId IN (" & failGradeIds & ") or TermGradeId IS NULL)")
                 End If
             End If
         End If
