@@ -220,7 +220,7 @@ Partial Public Class frmTermReportCardAdvanced
                     ' When no tool marks exist for the co-scholastic term, Overall Discipline
                     ' falls back to the trial's OverAllGrade. Otherwise each tool that has a mark
                     ' row overwrites it, so the last such tool's OverAllGrade is shown.
-                    If dtPart3ToolMarks.Select("TermId=" & cbocoScholasticTerm.Tag).Length = 0 Then
+                    If dtPart3ToolMarks.Select("TermId IN (" & cbocoScholasticTerm.Tag & ")").Length = 0 Then
                         dRowsAll = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(x)("TrialId") & " And AdmissionNo=" & admNo)
                         If dRowsAll.Length > 0 Then
                             strOverAllDisc = IIf(IsDBNull(dRowsAll(0)("OverAllGrade")) = True, "", dRowsAll(0)("OverAllGrade"))
