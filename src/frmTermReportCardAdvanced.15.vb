@@ -250,7 +250,7 @@ Partial Public Class frmTermReportCardAdvanced
                     overallPart3Grade = ""
                     ' When no tool marks exist for the selected term, the overall discipline grade
                     ' comes from the trial marks. Otherwise it comes from the tool marks below.
-                    If dtPart3ToolMarks.Select("TermId=" & cbocoScholasticTerm.Tag).Length = 0 Then
+                    If dtPart3ToolMarks.Select("TermId IN (" & cbocoScholasticTerm.Tag & ")").Length = 0 Then
                         relatedMarkRow = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i)("TrialId") & " And AdmissionNo=" & admNo)
                         If relatedMarkRow.Length > 0 Then
                             overallPart3Grade = IIf(IsDBNull(relatedMarkRow(0)("OverAllGrade")), "", relatedMarkRow(0)("OverAllGrade"))
