@@ -404,6 +404,7 @@ Partial Public Class frmTermReportCardAdvanced
             End If
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             errorTrap(Err.Description, "Item")
         End Try
     End Sub
@@ -626,6 +627,7 @@ Partial Public Class frmTermReportCardAdvanced
             End If
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             errorTrap(Err.Description, "Item")
         End Try
     End Sub
