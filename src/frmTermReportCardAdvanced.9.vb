@@ -66,10 +66,10 @@ Partial Public Class frmTermReportCardAdvanced
                 ' Grades with a null or empty remark are left out of the remark line.
                 If (Not dtGradeDetails_Co_Scholastic.Rows(i).IsNull("GradeRemarks")) Then
                     If (Not String.IsNullOrEmpty(dtGradeDetails_Co_Scholastic.Rows(i)("GradeRemarks").ToString)) Then
-                        gradeRemarks_Co_Scholastic += dtGradeDetails_Co_Scholastic.Rows(i)("GradeName") & " : " & dtGradeDetails_Co_Scholastic.Rows(i)("GradeRemarks")
-                        If i <> dtGradeDetails_Co_Scholastic.Rows.Count - 1 Then
+                        If gradeRemarks_Co_Scholastic <> "" Then
                             gradeRemarks_Co_Scholastic += ", "
                         End If
+                        gradeRemarks_Co_Scholastic += dtGradeDetails_Co_Scholastic.Rows(i)("GradeName") & " : " & dtGradeDetails_Co_Scholastic.Rows(i)("GradeRemarks")
                     End If
                 End If
             Next
@@ -238,8 +238,8 @@ Partial Public Class frmTermReportCardAdvanced
     Private Function getPromotionalRemarks(admNo As String) As String
         Dim GrdRemark As String = ""
         Dim minPercentage As Integer = 0
-        Dim drS() As DataRow = Nothing
-        Dim drF() As DataRow
+        Dim drS() As DataRow = New DataRow() {}
+        Dim drF() As DataRow = New DataRow() {}
         Dim dt As New DataTable
         ' The grade table is queried again on every call, which means once per student.
         dtGrade = getGrade()
