@@ -79,7 +79,7 @@ Partial Public Class frmToolMarkEntry
                     ElseIf msgBxResult = vbNo Then
                         .ClearSelection()
                         .Rows(r).Cells(tcIndex).Selected = True
-                        .CurrentCell.Selected = True
+                        .CurrentCell = .Rows(r).Cells(tcIndex)
                         .Focus()
                         SetRowDefaultColor(trRowIndex)
                         SetSelectionColor(r)
@@ -161,7 +161,10 @@ Partial Public Class frmToolMarkEntry
     ''' </summary>
     Private Function checkMarkEntryDone(Optional isImport As Integer = 0) As Boolean
         ' Rank generation is checked before the later mark entries, and any hit stops here.
-        If IsRankGeneratedSave() = True Then btnSave.Focus() : Return False
+        If IsRankGeneratedSave(If(isImport = 0, 0, If(isImport = 1, 2, 1))) = True Then
+            If isImport = 1 Then uMsgE("Can't Export; Rank is already Generated")
+            btnSave.Focus() : Return False
+        End If
         If trialMarkEntryDone() Then
             If isImport = 0 Then
                 uMsgE("Cannot Save; Assessment Mark entry already done")
