@@ -11,11 +11,11 @@ Partial Public Class frmToolMarkEntry
         Dim misValue As Object = System.Reflection.Missing.Value
         ' A new Excel instance and workbook are opened on every export; they are handed to xlSave
         ' and clearExcelObjects at the end.
-        appXL = CreateObject("Excel.Application")
-        wbXl = appXL.Workbooks.Add
-
         Dim xlsheets As Excel.Sheets
         Dim xlSheet, xlsheet1 As Excel.Worksheet
+        appXL = CreateObject("Excel.Application")
+        Try
+        wbXl = appXL.Workbooks.Add
 
         xlsheets = wbXl.Worksheets
         xlSheet = xlsheets.Add(xlsheets(1), , , )
@@ -170,15 +170,14 @@ Partial Public Class frmToolMarkEntry
                     If cboPart.Tag = gcnstPart1Id Then
 
                         columncnt = 3
-                        ' Only non-empty cells are written, and columncnt moves on only when a
-                        ' cell is written. So one empty grid cell shifts the later marks one
-                        ' column to the left.
+                        ' Only non-empty cells are written, and columncnt moves on for every
+                        ' grid column, so an empty grid cell leaves its sheet cell empty.
                         For C As Integer = 5 To colIndex
                             If dgvToolMarkEntry.Rows(ROWCNT).Cells(C).Value IsNot Nothing Then
 
                                 setCellValues(xlSheet, (Alphabet(columncnt) & xRow + ROWCNT), (Alphabet(columncnt) & xRow + ROWCNT), False, False, 11, True, dgvToolMarkEntry.Rows(ROWCNT).Cells(C).Value.ToString, True, False)
-                                columncnt = columncnt + 1
                             End If
+                            columncnt = columncnt + 1
 
 
                         Next
@@ -192,8 +191,8 @@ Partial Public Class frmToolMarkEntry
                             If dgvToolMarkEntry.Rows(ROWCNT).Cells(C).Value IsNot Nothing Then
 
                                 setCellValues(xlSheet, (Alphabet(columncnt) & xRow + ROWCNT), (Alphabet(columncnt) & xRow + ROWCNT), False, False, 11, True, dgvToolMarkEntry.Rows(ROWCNT).Cells(C).Value.ToString, True, False)
-                                columncnt = columncnt + 1
                             End If
+                            columncnt = columncnt + 1
 
 
                         Next
@@ -240,7 +239,9 @@ Partial Public Class frmToolMarkEntry
 
         xlSave(appXL, wbXl, xlSheet, False, "Print Preview", False)
 
-        clearExcelObjects(appXL, wbXl, xlSheet, xlsheet1, misValue, Nothing)
+        Finally
+            clearExcelObjects(appXL, wbXl, xlSheet, xlsheet1, misValue, Nothing)
+        End Try
 
     End Sub
 #End Region
