@@ -13,8 +13,8 @@ Partial Public Class frmToolMarkEntry
         Dim xlList As String()
         If cboPart.Tag = gcnstPart1Id Then
 
-            ' Grid row i is checked at sheet row i + 5, so grid row 2 maps to sheet row 7.
-            For iRow = 2 To dgvToolMarkEntry.Rows.Count - 1
+            ' Index i is checked at sheet row i + 5, so index 1 maps to the first student row 6.
+            For iRow = 1 To dgvToolMarkEntry.Rows.Count - 1
                 ' Part 1 marks start at column D because column C holds attendance; other entry
                 ' methods start at column C.
                 For iCol = 4 To xlSheet.UsedRange.Columns.Count
@@ -41,7 +41,7 @@ Partial Public Class frmToolMarkEntry
             Next
         ElseIf entryMethod = "M" Then
 
-            For iRow = 2 To dgvToolMarkEntry.Rows.Count - 1
+            For iRow = 1 To dgvToolMarkEntry.Rows.Count - 1
                 For iCol = 3 To xlSheet.UsedRange.Columns.Count
                     If xlWorkSheet.Cells(iRow + 5, iCol).value IsNot Nothing Then
                         xlList = CStr(xlWorkSheet.Cells(iRow + 5,
