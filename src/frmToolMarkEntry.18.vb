@@ -16,6 +16,7 @@ Partial Public Class frmToolMarkEntry
                     btnSave.PerformClick()
                     Me.Close()
                 ElseIf result = Windows.Forms.DialogResult.No Then
+                    valueChanged = False
                     Me.Close()
                 End If
             Else
@@ -335,7 +336,9 @@ Partial Public Class frmToolMarkEntry
                 ' the paste menu.
                 If .Rows(e.RowIndex).Cells(2).Value IsNot Nothing Then
                     If .Rows(e.RowIndex).Cells(2).Value = 0 Then
-                        .ContextMenuStrip.Hide()
+                        If .ContextMenuStrip IsNot Nothing Then
+                            .ContextMenuStrip.Hide()
+                        End If
                         Exit Sub
                     End If
 
