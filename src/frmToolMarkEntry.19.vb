@@ -416,11 +416,12 @@ Partial Public Class frmToolMarkEntry
                                 e.Graphics.DrawLine(p, r1.X, r1.Bottom, r1.Right, r1.Bottom)
                             End Using
 
-                            Dim format As StringFormat = New StringFormat
-                            format.Alignment = StringAlignment.Center
-                            format.LineAlignment = StringAlignment.Center
+                            Using format As StringFormat = New StringFormat, textBrush As New SolidBrush(dgvToolMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor)
+                                format.Alignment = StringAlignment.Center
+                                format.LineAlignment = StringAlignment.Center
 
-                            e.Graphics.DrawString(maxList.Item(count), dgvToolMarkEntry.ColumnHeadersDefaultCellStyle.Font, New SolidBrush(dgvToolMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor), r1, format)
+                                e.Graphics.DrawString(maxList.Item(count), dgvToolMarkEntry.ColumnHeadersDefaultCellStyle.Font, textBrush, r1, format)
+                            End Using
 
                             count += 1
                             i += 1
@@ -442,12 +443,15 @@ Partial Public Class frmToolMarkEntry
                             End Using
                             ' The fill covers rows Y to Bottom-1, so the border line just drawn at
                             ' Bottom stays visible.
-                            e.Graphics.FillRectangle(New SolidBrush(dgvToolMarkEntry.ColumnHeadersDefaultCellStyle.BackColor), r1)
-                            Dim format As StringFormat = New StringFormat
-                            format.Alignment = StringAlignment.Center
-                            format.LineAlignment = StringAlignment.Center
+                            Using backBrush As New SolidBrush(dgvToolMarkEntry.ColumnHeadersDefaultCellStyle.BackColor)
+                                e.Graphics.FillRectangle(backBrush, r1)
+                            End Using
+                            Using format As StringFormat = New StringFormat, textBrush As New SolidBrush(dgvToolMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor)
+                                format.Alignment = StringAlignment.Center
+                                format.LineAlignment = StringAlignment.Center
 
-                            e.Graphics.DrawString(maxList.Item(count), dgvToolMarkEntry.ColumnHeadersDefaultCellStyle.Font, New SolidBrush(dgvToolMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor), r1, format)
+                                e.Graphics.DrawString(maxList.Item(count), dgvToolMarkEntry.ColumnHeadersDefaultCellStyle.Font, textBrush, r1, format)
+                            End Using
                             count += 1
                             i += 3
                         Loop
