@@ -307,7 +307,7 @@ Partial Public Class frmToolMarkEntry
 
                     dt = getDataTable(str, conSchool, Nothing)
 
-                    If dt.Rows.Count > 0 Then
+                    If dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0)(0)) Then
                         txtMaxMark.Text = dt.Rows(0)(0)
                     Else
                         uTxtClear(txtMaxMark)
