@@ -105,7 +105,7 @@ Partial Public Class frmToolRpt
         gradeTypeId = -1
         entryMethod = String.Empty
         dt = New DataTable
-        Dim sql As String = "SELECT PartId,GradeTypeId,EntryMethod FROM USACoursePart WHERE CoursePartId=" & cboPart.SelectedValue
+        Dim sql As String = "SELECT PartId,GradeTypeId,EntryMethod FROM USACoursePart WHERE CourseId=" & cboCourse.SelectedValue & " AND PartId=" & cboPart.SelectedValue
         dt = mdlDatabase.getDataTable(sql, conSchool, tranObj)
         If dt.Rows.Count > 0 Then
             cboPart.Tag = dt.Rows(0)("PartId")
