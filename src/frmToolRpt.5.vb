@@ -7,7 +7,7 @@ Partial Public Class frmToolRpt
         Dim strQuery As String = ""
         flagDelete = 0
         MarkEntryMax = 0
-        strQuery = "SELECT GradeTypeId FROM USACoursePart WHERE PartId=" & cboPart.SelectedValue & "AND CourseID = " & cboCourse.SelectedValue
+        strQuery = "SELECT GradeTypeId FROM USACoursePart WHERE PartId=" & cboPart.SelectedValue & " AND CourseID = " & cboCourse.SelectedValue
         ' This local dt hides the public dt field, so the grade-type lookup leaves the grade table
         ' stored by getGrade untouched.
         Dim dt As New DataTable
