@@ -431,7 +431,7 @@ Partial Public Class frmToolRpt
                                     ScoreSheet &= maxMarkList(rc) & ", "
                                 End If
                             Next
-                            ScoreSheet = ScoreSheet.TrimEnd(",")
+                            ScoreSheet = ScoreSheet.TrimEnd(" "c, ","c)
                             ScoreSheet &= ")"
                         Else
                             ' With entry method "M", each tool takes three grid columns starting
@@ -446,14 +446,14 @@ Partial Public Class frmToolRpt
                                     t = t + 3
 
                                 Next
-                                ScoreSheet = ScoreSheet.TrimEnd(",")
+                                ScoreSheet = ScoreSheet.TrimEnd(" "c, ","c)
                                 ScoreSheet &= ")"
                             Else
                                 For rc = 0 To dtTool.Rows.Count - 1
                                     ScoreSheet &= maxList(rc) & ": "
                                     ScoreSheet &= dgvToolMarkEntryRpt.Item(countRow + rc, idx).Value & ", "
                                 Next
-                                ScoreSheet = ScoreSheet.TrimEnd(",")
+                                ScoreSheet = ScoreSheet.TrimEnd(" "c, ","c)
                                 ScoreSheet &= ")"
                             End If
                         End If
