@@ -229,7 +229,7 @@ Partial Public Class frmToolRpt
                 Else
                     mobileValid = False ' NOt generating SMS
                     msg = "Invalid Mobile No"
-                    setTextTOFile(w, IIf(Not IsDBNull(dtSMS.Rows(P).Item("MobNo")), dtSMS.Rows(P).Item("MobNo"), ""), dtSMS.Rows(P).Item("Name"), msg, dtSMS.Rows(P).Item("SMS"))
+                    setTextTOFile(w, IIf(Not IsDBNull(dtSMS.Rows(P).Item("MobNo")), dtSMS.Rows(P).Item("MobNo"), ""), dtSMS.Rows(P).Item("Name"), msg, IIf(Not IsDBNull(dtSMS.Rows(P).Item("SMS")), dtSMS.Rows(P).Item("SMS"), ""))
                 End If
             Next
         End If
@@ -519,11 +519,14 @@ Partial Public Class frmToolRpt
 
                             End Using
 
-                            Dim format1 As StringFormat = New StringFormat()
-                            format1.Alignment = StringAlignment.Center
-                            format1.LineAlignment = StringAlignment.Center
+                            Using format1 As StringFormat = New StringFormat()
+                                format1.Alignment = StringAlignment.Center
+                                format1.LineAlignment = StringAlignment.Center
 
-                            e.Graphics.DrawString(maxList(m), dgvToolMarkEntryRpt.ColumnHeadersDefaultCellStyle.Font, New SolidBrush(dgvToolMarkEntryRpt.ColumnHeadersDefaultCellStyle.ForeColor), r1, format1)
+                                Using br1 As New SolidBrush(dgvToolMarkEntryRpt.ColumnHeadersDefaultCellStyle.ForeColor)
+                                    e.Graphics.DrawString(maxList(m), dgvToolMarkEntryRpt.ColumnHeadersDefaultCellStyle.Font, br1, r1, format1)
+                                End Using
+                            End Using
                             m = m + 1
                             indx = indx + 1
 
@@ -547,13 +550,18 @@ Partial Public Class frmToolRpt
                             ' The header back colour is filled in so the spanning label is not
                             ' mixed with the two headers' own text. The fill stops short of the
                             ' line drawn at Bottom.
-                            e.Graphics.FillRectangle(New SolidBrush(dgvToolMarkEntryRpt.ColumnHeadersDefaultCellStyle.BackColor), r2)
+                            Using bgBr As New SolidBrush(dgvToolMarkEntryRpt.ColumnHeadersDefaultCellStyle.BackColor)
+                                e.Graphics.FillRectangle(bgBr, r2)
+                            End Using
 
-                            Dim format11 As StringFormat = New StringFormat()
-                            format11.Alignment = StringAlignment.Center
-                            format11.LineAlignment = StringAlignment.Center
+                            Using format11 As StringFormat = New StringFormat()
+                                format11.Alignment = StringAlignment.Center
+                                format11.LineAlignment = StringAlignment.Center
 
-                            e.Graphics.DrawString(maxList(m), dgvToolMarkEntryRpt.ColumnHeadersDefaultCellStyle.Font, New SolidBrush(dgvToolMarkEntryRpt.ColumnHeadersDefaultCellStyle.ForeColor), r2, format11)
+                                Using br2 As New SolidBrush(dgvToolMarkEntryRpt.ColumnHeadersDefaultCellStyle.ForeColor)
+                                    e.Graphics.DrawString(maxList(m), dgvToolMarkEntryRpt.ColumnHeadersDefaultCellStyle.Font, br2, r2, format11)
+                                End Using
+                            End Using
                             m = m + 1
                             indx = indx + 3
 
@@ -570,9 +578,10 @@ Partial Public Class frmToolRpt
                             Using mr As Pen = New Pen(SystemColors.ActiveBorder)
                                 e.Graphics.DrawLine(mr, r3.X, r3.Bottom, r3.Right, r3.Bottom)
                             End Using
-                            Dim format11 As StringFormat = New StringFormat()
-                            format11.Alignment = StringAlignment.Center
-                            format11.LineAlignment = StringAlignment.Center
+                            Using format11 As StringFormat = New StringFormat()
+                                format11.Alignment = StringAlignment.Center
+                                format11.LineAlignment = StringAlignment.Center
+                            End Using
                             m = m + 1
                             indx = indx + 1
                         Loop
