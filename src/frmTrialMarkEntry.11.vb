@@ -220,7 +220,7 @@ Partial Public Class frmTrialMarkEntry
     ''' </summary>
     Private Sub dgvTrialMarkEntry_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvTrialMarkEntry.CellDoubleClick
         Try
-            If e.ColumnIndex = 4 Then
+            If e.ColumnIndex = 4 And e.RowIndex >= 0 Then
                 Me.valueChanged = True
                 With Me.dgvTrialMarkEntry
                     If .CurrentRow.Cells(2).Value IsNot Nothing Then
