@@ -404,7 +404,7 @@ Partial Public Class frmTrialMarkEntry
                     Return True
                 ElseIf answer = vbNo Then
                     dgv.ClearSelection()
-                    dgv.Rows(selRow).Cells(intCol).Selected = True
+                    dgv.CurrentCell = dgv.Rows(selRow).Cells(intCol)
                     dgv.CurrentCell.Selected = True
                     dgv.Focus()
                     ' Reset the previous current row's colours before highlighting the row with
@@ -430,7 +430,7 @@ Partial Public Class frmTrialMarkEntry
                 If entryMethod = "M" Then
                     If Not String.IsNullOrWhiteSpace(.Rows(row).Cells(5).Value) Then Return True
                 Else
-                    If Not .Rows(row).Cells(7).Value = -99999L Then Return True
+                    If .Rows(row).Cells(7).Value IsNot Nothing AndAlso Not .Rows(row).Cells(7).Value = -99999L Then Return True
                 End If
             Next
             ' The "No data to save" message is shown only when dataExistCheck is 1. Otherwise
