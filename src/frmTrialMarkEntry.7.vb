@@ -186,7 +186,7 @@ Partial Public Class frmTrialMarkEntry
                                 setCellValues(xlSheet, "D" & xRow + lnCtr, "D" & xRow + lnCtr, False, False, 11, True, .Rows(lnCtr).Cells(5).Value.ToString, True)
                             End If
                         ElseIf entryMethod = "M" Then
-                            setCellValues(xlSheet, "C" & xRow + lnCtr, "C" & xRow + lnCtr, False, False, 11, True, .Rows(lnCtr).Cells(5).Value.ToString, True)
+                            setCellValues(xlSheet, "C" & xRow + lnCtr, "C" & xRow + lnCtr, False, False, 11, True, Convert.ToString(.Rows(lnCtr).Cells(5).Value), True)
                         Else
                             Dim dgvccTempComboBoxCell As New DataGridViewComboBoxCell
                             dgvccTempComboBoxCell = CType(.Rows(lnCtr).Cells(8), DataGridViewComboBoxCell)
