@@ -137,9 +137,10 @@ Partial Public Class frmTrialMarkEntry
                     clearExcelObjects(appXL, wbXl, wsXl, w, System.Reflection.Missing.Value, Nothing)
 SaveFailed:
                     ' After a successful save Err.Number is 0, so the sub exits here. The message
-                    ' appears only when SaveAs raises error 1004; any other error also exits
-                    ' silently.
+                    ' appears only when SaveAs raises error 1004; any other error releases the
+                    ' Excel objects and exits silently.
                     If Err.Number <> 1004 Then
+                        If Err.Number <> 0 Then clearExcelObjects(appXL, wbXl, wsXl, y, System.Reflection.Missing.Value, Nothing)
                         Exit Sub
                     End If
                     uMsgE("To list invalid data, close and import file again.")
