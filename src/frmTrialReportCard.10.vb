@@ -50,6 +50,7 @@ Partial Public Class frmTrialReportCard
         xlSetColumnWidth(shtXL, 1, {1, 0.42, 1.86, 0.08, 1.14, 13.57, 4.57, 2.14, 0.42, 1.86, 17.86, 9.43, 0.09, 9.57, 6.57, 0.42, 1})
         Dim pdfPath As String = ""
         If str = "U" Or str = "Pdf" Or str = "eSSOnline" Then
+            clearExcelObjects(appXL, wbXl, shtXL, shtXL1, missing)
             ' The Excel temp folder is emptied on every PDF run, so only this run's temp workbooks
             ' remain in it.
             If FileIO.FileSystem.DirectoryExists("C:\SCPRN\AssessmentReportCard\Excel") = False Then
@@ -280,11 +281,11 @@ Partial Public Class frmTrialReportCard
                             shtXL.Pictures.Insert(studentPhotoPath).Select()
                             ' With the aspect ratio locked, setting only the height or only the
                             ' width scales the other side to match.
-                            shtXL.Shapes(shapeCount - 1).LockAspectRatio = -1
+                            shtXL.Shapes(shapeCount).LockAspectRatio = -1
                             If rdbStudentPhotoHeight.Checked = True Then
-                                shtXL.Shapes(shapeCount - 1).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                shtXL.Shapes(shapeCount).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             Else
-                                shtXL.Shapes(shapeCount - 1).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                shtXL.Shapes(shapeCount).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             End If
                         End If
                     End If
@@ -586,9 +587,11 @@ Partial Public Class frmTrialReportCard
                                             Else
                                                 setCellValues(shtXL, "M" & j2, "M" & j2, False, False, 11, True, "", False, imgName)
                                             End If
-                                        Else
+                                        ElseIf Not IsDBNull(foundRows(ik).Item("Mark")) Then
                                             setCellValues(shtXL, "M" & j2, "O" & j2, True, False, 11, True, foundRows(ik).Item("Mark"), False, imgName)
                                             maxcourseMark = maxcourseMark + foundRows(ik).Item("Mark")
+                                        Else
+                                            setCellValues(shtXL, "M" & j2, "O" & j2, True, False, 11, True, "", False, imgName)
                                         End If
                                         If chkShowMarkOnly.Checked = False Then
                                             Dim mark As Decimal
@@ -1164,11 +1167,12 @@ Partial Public Class frmTrialReportCard
                     i = i + 2
                     If chkPrinciSignature.Checked = True Then
                         shtXL.Shapes.AddPicture(signaturePath, 0, -1, shtXL.Cells(i, 13).Left, shtXL.Cells(i, 13).Top, 100, 30)
+                        shapeCount = shapeCount + 1
                     End If
                     If chkClassTeacherSignature.Checked = True Then
                         shtXL.Shapes.AddPicture(classTeacherSignaturePath, 0, -1, shtXL.Cells(i, 4).Left, shtXL.Cells(i, 4).Top, 100, 30)
+                        shapeCount = shapeCount + 1
                     End If
-                    shapeCount = shapeCount + 1
                     i = i + 2
                 Else
                     i = i + 4

@@ -203,6 +203,22 @@ Public Class ReportCardsATests
     End Sub
 
     <Fact>
+    Public Sub TrialReportCard_ExportMarksOnly_LeavesAMarklessEntryBlank()
+        dialogs = MakeClass()
+        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "trial.xlsx")
+        Dim f = OpenTrialCard()
+        ' Binu present in Mathematics with a grade and no mark, as grade entry saves it.
+        Exec("UPDATE USATrialMarkEntryDet SET Mark = NULL WHERE TrialEntryDetId = 21")
+        f.chkShowMarkOnly.Checked = True
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Dim cells As String = String.Join("|", SavedCells(dialogs.SaveAs))
+        Assert.Contains("English|50|30|Language 2|50|Language 3|50|Mathematics|50|Science|", cells)
+        Assert.Contains("A1002|TOTAL|300|30|", cells)
+    End Sub
+
+    <Fact>
     Public Sub TrialReportCard_Pdf_WritesEachStudentsCardIntoTheChosenFolder()
         dialogs = MakeClass()
         dialogs.SaveAs = Path.Combine(TestData.RunFolder, "AssessmentReportCard.pdf")
