@@ -352,12 +352,12 @@ Partial Public Class frmTrialReportCard
                             ' added counts the shapes placed on wsXl2 since it was created or last
                             ' reset, and the inserted photo is reached through that count. Any
                             ' shape added before this point must also bump added.
-                            wsXl2.Shapes(added - 1).LockAspectRatio = MsoTriState.msoTrue
+                            wsXl2.Shapes(added).LockAspectRatio = MsoTriState.msoTrue
 
                             If (rdbStudentPhotoHeight.Checked) Then
-                                wsXl2.Shapes(added - 1).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                wsXl2.Shapes(added).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             Else
-                                wsXl2.Shapes(added - 1).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                wsXl2.Shapes(added).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             End If
                         End If
                     End If
@@ -959,11 +959,12 @@ Partial Public Class frmTrialReportCard
                         ' Signature images are fixed at 100 by 30 points. The principal's sits at
                         ' column L, the class teacher's at column D.
                         wsXl2.Shapes.AddPicture(signaturePath, MsoTriState.msoFalse, MsoTriState.msoTrue, wsXl2.Cells(xlrow, 12).Left, wsXl2.Cells(xlrow, 14).Top, 100, 30)
+                        added = added + 1
                     End If
                     If chkClassTeacherSignature.Checked = True Then
                         wsXl2.Shapes.AddPicture(classTeacherSignaturePath, MsoTriState.msoFalse, MsoTriState.msoTrue, wsXl2.Cells(xlrow, 4).Left, wsXl2.Cells(xlrow, 4).Top, 100, 30)
+                        added = added + 1
                     End If
-                    added = added + 1
                     xlrow = xlrow + 2
                 Else
                     xlrow = xlrow + 4
