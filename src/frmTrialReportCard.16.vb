@@ -202,8 +202,8 @@ Partial Public Class frmTrialReportCard
         decimalTextBox(txtCbseLogoWidth, False, e, 2, False)
     End Sub
 
-    Private Sub txtLogoTop_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtLogoLeft.KeyPress
-        decimalTextBox(txtLogoLeft, False, e, 2, False)
+    Private Sub txtLogoTop_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtLogoTop.KeyPress
+        decimalTextBox(txtLogoTop, False, e, 2, False)
     End Sub
 
     Private Sub txtLogoLeft_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtLogoLeft.KeyPress
@@ -563,7 +563,7 @@ Partial Public Class frmTrialReportCard
     End Sub
 
     Private Sub txtRemarksHeight_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtRemarksHeight.KeyPress
-        decimalTextBox(txtCbseLogoTop, False, e, 2, False)
+        decimalTextBox(txtRemarksHeight, False, e, 2, False)
     End Sub
 
     ''' <summary>
@@ -608,21 +608,21 @@ Partial Public Class frmTrialReportCard
     ''' </summary>
     Private Sub rdbStudentPhotoWidth_CheckedChanged(sender As Object, e As EventArgs) Handles rdbStudentPhotoWidth.CheckedChanged
         If rdbStudentPhotoHeight.Checked = True Then
-            txtPhotoHeightWidth.Text = getFormSettings(Me.Name, "STUD_PHOTO_HEIGHT", conReg, Nothing)
-            If IsDBNull(txtPhotoHeightWidth.Text) Then txtPhotoHeightWidth.Text = 3
+            txtPhotoHeightWidth.Text = getFormSettings(Me.Name, "STUD_PHOTO_HEIGHT", conReg, Nothing) & ""
+            If txtPhotoHeightWidth.Text = "" Then txtPhotoHeightWidth.Text = 3
         Else
-            txtPhotoHeightWidth.Text = getFormSettings(Me.Name, "STUD_PHOTO_WIDTH", conReg, Nothing)
-            If IsDBNull(txtPhotoHeightWidth.Text) Then txtPhotoHeightWidth.Text = 2.5
+            txtPhotoHeightWidth.Text = getFormSettings(Me.Name, "STUD_PHOTO_WIDTH", conReg, Nothing) & ""
+            If txtPhotoHeightWidth.Text = "" Then txtPhotoHeightWidth.Text = 2.5
         End If
     End Sub
 
     Private Sub rdbStudentPhotoHeight_CheckedChanged(sender As Object, e As EventArgs) Handles rdbStudentPhotoHeight.CheckedChanged
         If rdbStudentPhotoHeight.Checked = True Then
-            txtPhotoHeightWidth.Text = getFormSettings(Me.Name, "STUD_PHOTO_HEIGHT", conReg, Nothing)
-            If IsDBNull(txtPhotoHeightWidth.Text) Then txtPhotoHeightWidth.Text = 3
+            txtPhotoHeightWidth.Text = getFormSettings(Me.Name, "STUD_PHOTO_HEIGHT", conReg, Nothing) & ""
+            If txtPhotoHeightWidth.Text = "" Then txtPhotoHeightWidth.Text = 3
         Else
-            txtPhotoHeightWidth.Text = getFormSettings(Me.Name, "STUD_PHOTO_WIDTH", conReg, Nothing)
-            If IsDBNull(txtPhotoHeightWidth.Text) Then txtPhotoHeightWidth.Text = 2.5
+            txtPhotoHeightWidth.Text = getFormSettings(Me.Name, "STUD_PHOTO_WIDTH", conReg, Nothing) & ""
+            If txtPhotoHeightWidth.Text = "" Then txtPhotoHeightWidth.Text = 2.5
         End If
     End Sub
 
