@@ -109,7 +109,13 @@ Partial Public Class frmUploadToWeb
         Dim cellView As DataGridViewCheckBoxCell
         cellView = dgvUploadToWeb.CurrentCell
         Dim Count As Long
-        Count = dgvUploadToWeb.Rows.Count
+        For iRow As Integer = 0 To dgvUploadToWeb.Rows.Count - 1
+            With dgvUploadToWeb.Item(cellView.ColumnIndex, iRow)
+                If .Value = True Or .Value = CheckState.Checked Or .Value = 1 Then
+                    Count += 1
+                End If
+            End With
+        Next
         ' EditingCellFormattedValue holds the pending check state, since the cell's Value is not
         ' yet committed during the click.
         If cellView.EditingCellValueChanged Then
