@@ -37,6 +37,7 @@ Partial Public Class frmUploadToWeb
         ' OpenMode.Output creates the file, or truncates one of the same name. The installation's
         ' upload folder must already exist, or FileOpen fails.
         FileOpen(fileNum, filePath & strJsonFileName, OpenMode.Output)
+        Try
         ' Print adds no line break, so the whole file is a single line of JSON.
         Print(fileNum, "[")
         Call getTrialId()
@@ -289,10 +290,9 @@ Partial Public Class frmUploadToWeb
                             For vSg As Integer = 0 To dtAssWise.Rows.Count - 1
                                 ' Totals are only stamped on rows whose CourseSubjectId matches
                                 ' the gradeTable row at the same index. This relies on both tables
-                                ' listing subjects in the same SlOrder sequence. dtAssWise must
-                                ' not have more rows than gradeTable, or the index runs past
-                                ' gradeTable's last row.
-                                If dtAssWise.Rows(vSg).Item("CourseSubjectId") = gradeTable.Rows(vSg).Item("CourseSubjectId") Then
+                                ' listing subjects in the same SlOrder sequence. Rows of dtAssWise
+                                ' past gradeTable's last row get no totals.
+                                If vSg < gradeTable.Rows.Count AndAlso dtAssWise.Rows(vSg).Item("CourseSubjectId") = gradeTable.Rows(vSg).Item("CourseSubjectId") Then
                                     dtAssWise.Rows(vSg).Item("con_TotalMark") = grandTotalMark
                                     dtAssWise.Rows(vSg).Item("con_TotalPerc") = GrandmarkInPer
                                     dtAssWise.Rows(vSg).Item("con_TotalGrade") = GrandGrade
@@ -326,7 +326,7 @@ Partial Public Class frmUploadToWeb
                             End If
 
                             For ta As Integer = 0 To dtAssWise.Rows.Count - 1
-                                If dtAssWise.Rows(ta).Item("CourseSubjectId") = gradeTable.Rows(ta).Item("CourseSubjectId") Then
+                                If ta < gradeTable.Rows.Count AndAlso dtAssWise.Rows(ta).Item("CourseSubjectId") = gradeTable.Rows(ta).Item("CourseSubjectId") Then
 
                                     dtAssWise.Rows(ta).Item("A_Total") = TermTotal
                                     dtAssWise.Rows(ta).Item("A_Perc") = TermmarkInPer
@@ -360,7 +360,7 @@ Partial Public Class frmUploadToWeb
 
                                 ' tmark starts from the top row's total, so the first ranked row
                                 ' always gets rank 1.
-                                Dim tmark As Decimal
+                                Dim tmark As Double
                                 Dim lrank As Integer = 1
 
                                 If dt_RnkDiv.Rows.Count() > 0 Then
@@ -445,7 +445,7 @@ Partial Public Class frmUploadToWeb
                                     dt_RnkDiv = getDataTable(qryPart2, conSchool, Nothing)
                                     dt_RnkDiv.Columns.Add("Rank")
 
-                                    Dim tmark As Decimal
+                                    Dim tmark As Double
                                     Dim lrank As Integer = 1
 
                                     If dt_RnkDiv.Rows.Count() > 0 Then
@@ -750,7 +750,7 @@ Partial Public Class frmUploadToWeb
                                         Print(fileNum, """ConvertedScore"":" & dtAssWise.Rows(s).Item("con_Mark") & ",")
                                         Print(fileNum, """Percentage"":" & dtAssWise.Rows(s).Item("con_Perc") & ",")
                                         Print(fileNum, """Grade"":" & """" & replaceJson(dtAssWise.Rows(s).Item("con_Grade").ToString()) & """" & ",")
-                                        Print(fileNum, """SubjectRank"":" & dtAssWise.Rows(s).Item("SubjectTotalRank"))
+                                        Print(fileNum, """SubjectRank"":" & If(IsDBNull(dtAssWise.Rows(s).Item("SubjectTotalRank")), "null", dtAssWise.Rows(s).Item("SubjectTotalRank").ToString()))
                                     Else ' Condition added for UASAR6-24
                                         Print(fileNum, """MaxScore"":" & dtAssWise.Rows(s).Item("MaxMark") & ",")
                                         Print(fileNum, """Attendance"":" & """" & replaceJson(dtAssWise.Rows(s).Item("Attendance").ToString()) & """" & ",")
@@ -758,7 +758,7 @@ Partial Public Class frmUploadToWeb
                                         Print(fileNum, """ConvertedScore"":" & " null,")
                                         Print(fileNum, """Percentage"":" & dtAssWise.Rows(s).Item("MarkInPer") & ",")
                                         Print(fileNum, """Grade"":" & """" & replaceJson(dtAssWise.Rows(s).Item("GradeName").ToString()) & """" & ",")
-                                        Print(fileNum, """SubjectRank"":" & dtAssWise.Rows(s).Item("SubjectTotalRank"))
+                                        Print(fileNum, """SubjectRank"":" & If(IsDBNull(dtAssWise.Rows(s).Item("SubjectTotalRank")), "null", dtAssWise.Rows(s).Item("SubjectTotalRank").ToString()))
                                     End If
                                 Else ' Condition added for UASAR6-24
                                     Print(fileNum, """MaxScore"": null,")
@@ -814,6 +814,8 @@ Partial Public Class frmUploadToWeb
         ' empty array and IsjsonGenerated stays 0.
         Print(fileNum, "]")
 
-        FileClose(fileNum)
+        Finally
+            FileClose(fileNum)
+        End Try
     End Sub
 End Class
