@@ -181,6 +181,7 @@ Public Class frmUserPower
             Next
         End If
         strData = strData.TrimEnd(",")
+        If strData = String.Empty Then Return False
         strQuery &= " AND AppObjects.ParentId IN ( " & strData & ")"
         cmd = New OleDbCommand(strQuery, conReg)
         Dim dr As OleDbDataReader = cmd.ExecuteReader()
