@@ -441,6 +441,7 @@ Public Class frmUserwiseSubSubjectAllotmentReport
                     If cboDivision.SelectedValue <> Nothing Then
                         Call fillSubject()
                         Call fillSubSubject()
+                        Call fillUser()
                         cboDivision.Focus()
                     End If
                 End If
