@@ -86,6 +86,7 @@ Module mdlCombo
         dval = New DataSet
         adapter.Fill(dval)
 
+        cbo.DataSource = Nothing
         cbo.Items.Clear()
         cbo.DataSource = dval.Tables(0)
         cbo.DisplayMember = "DDD"
