@@ -137,10 +137,12 @@ Module mdlConnection
                     ' For example, server "SRV" and path "Data\School" give "\\SRV\Data\School".
                     getPath = "\\" + Decrypt(dt.Rows(0).Item("SERVERNAME")) + "\" + strDBPath
                 Else
-                    ' The last 12 characters are cut without checking, so the stored path must end
-                    ' in the suffix. The drive colon is then removed, so "D:\Data\OLD VERSION_"
+                    ' The suffix is cut when the stored path ends in it. The drive colon is then
+                    ' removed, so "D:\Data\OLD VERSION_"
                     ' gives "\\SRV\D\Data\".
-                    strDBPath = Microsoft.VisualBasic.Left(Decrypt(uNullStr(dt.Rows(0).Item("DataBasePath"))), Len(Decrypt(uNullStr(dt.Rows(0).Item("DataBasePath")))) - vBackFolder)
+                    If Microsoft.VisualBasic.Right(strDBPath, vBackFolder) = "OLD VERSION_" Then
+                        strDBPath = Microsoft.VisualBasic.Left(Decrypt(uNullStr(dt.Rows(0).Item("DataBasePath"))), Len(Decrypt(uNullStr(dt.Rows(0).Item("DataBasePath")))) - vBackFolder)
+                    End If
                     getPath = "\\" + Decrypt(dt.Rows(0).Item("SERVERNAME")) + "\" + Replace(Trim(strDBPath), ":", "")
                 End If
             End If
