@@ -84,8 +84,8 @@ Module mdlExcel
         ' rgbColor must hold at least three comma-separated numbers from 0 to 255. Fewer parts
         ' make the index below fail.
         strColor = Split(rgbColor, ",", , vbBinaryCompare)
-        ' The colour is set on the whole Borders collection of the range, not only on xlDrawType.
-        xlsheet.Range(StartColChar & CStr(StartRow) & ":" & EndcolChar & CStr(endRow)).Borders.Color = RGB(strColor(0), strColor(1), strColor(2))
+        ' The colour is set only on the xlDrawType border of the range.
+        xlsheet.Range(StartColChar & CStr(StartRow) & ":" & EndcolChar & CStr(endRow)).Borders(xlDrawType).Color = RGB(strColor(0), strColor(1), strColor(2))
     End Sub
 
 #Region "Functions Setting Alignment"
@@ -245,10 +245,9 @@ L0:
     Public Sub clearExcelObjects(ByVal xlApp As Excel.Application, ByVal xlBook As Excel.Workbook, ByVal xlsheet1 As Excel.Worksheet, ByVal xlsheet2 As Excel.Worksheet, misValue As Object, Optional ByVal xlsheet3 As Excel.Worksheet = Nothing)
         ' Alerts are turned off so the overwrite of Temp.xlsx and the close do not prompt.
         xlApp.DisplayAlerts = False
-        ' On any error the code jumps past the releases, so no COM object is released in that
-        ' case.
-        On Error GoTo L0
-        xlBook.SaveAs(prnDir & "Temp.xlsx", FileFormat:=XlFileFormat.xlWorkbookNormal,
+        ' On any error the code goes on with the next statement, so the releases still run.
+        On Error Resume Next
+        xlBook.SaveAs(prnDir & "Temp.xlsx", FileFormat:=XlFileFormat.xlOpenXMLWorkbook,
                           Password:=misValue, WriteResPassword:=misValue,
                           ReadOnlyRecommended:=misValue, CreateBackup:=misValue,
                           AccessMode:=XlSaveAsAccessMode.xlNoChange, ConflictResolution:=misValue,
