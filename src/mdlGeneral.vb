@@ -698,6 +698,7 @@ Module mdlGeneral
                 If result.Contains("Deleted successfully") Then
                     frmMarkEntryUpload.CancelStatus = 1
                 End If
+                cancelClient.Dispose()
                 client.Dispose()
             ElseIf strWebService = "Assessment Mark Entry Upload" Then
                 If FileIO.FileSystem.DirectoryExists("C:\LORRATRA\TOWEB".Replace("\"c, IO.Path.DirectorySeparatorChar)) Then
