@@ -213,8 +213,9 @@ Module mdlDatabase
             cmd.ExecuteNonQuery()
         Catch ex As Exception
 
-            da.Dispose()
+            If da IsNot Nothing Then da.Dispose()
             cmd.Dispose()
+            Throw
         End Try
 
     End Function
@@ -247,10 +248,10 @@ Module mdlDatabase
             MessageBox.Show(Err.Description, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
 
-            If data.IsClosed = False Then
+            If data IsNot Nothing AndAlso data.IsClosed = False Then
                 data.Close()
             End If
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
     End Sub
     Public Sub registryNewEntry(ByVal VariableName As String, ByVal value As String, ByVal Description As String, ByVal UserType As String)
@@ -279,10 +280,10 @@ Module mdlDatabase
             MessageBox.Show(Err.Description, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
 
-            If data.IsClosed = False Then
+            If data IsNot Nothing AndAlso data.IsClosed = False Then
                 data.Close()
             End If
-            cmd.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
     End Sub
 
@@ -401,10 +402,10 @@ Module mdlDatabase
 
     Public Function getValue(ByVal tableName As String, ByVal fieldName As String, Optional ByVal whereClause As String = "", Optional ByRef conVal As OleDbConnection = Nothing, Optional ByVal sqlTran As OleDbTransaction = Nothing) As Object
         Dim sqlQry As String
-        sqlQry = " SELECT  " & fieldName & " FROM " & tableName & " WHERE 1=1 AND "
+        sqlQry = " SELECT  " & fieldName & " FROM " & tableName & " WHERE 1=1 "
 
         If Not String.IsNullOrEmpty(whereClause) Then 'not null then attach to the sql stack
-            sqlQry = sqlQry & whereClause
+            sqlQry = sqlQry & " AND " & whereClause
         End If
         Dim cmd As OleDbCommand
         cmd = New OleDbCommand
@@ -590,7 +591,8 @@ Module mdlDatabase
                 getFormOptions = defaultValue
             End If
         Catch ex As Exception
-            da.Dispose()
+            getFormOptions = defaultValue
+            If da IsNot Nothing Then da.Dispose()
             cmd.Dispose()
         End Try
     End Function
