@@ -235,10 +235,10 @@ Partial Public Class frmTermReportCard
                     End If
                 Else
                     Dim strTermName As String = ""
-                    ' The whole cbocoScholasticTerm.Tag is used as the TermId value. When no
+                    ' The term ids of cbocoScholasticTerm.Tag filter the tool marks. When no
                     ' tool marks match it, the overall grade comes from the subject's trial
                     ' marks instead.
-                    drToolMarks = dtPart3ToolMarks.Select("TermId=" & cbocoScholasticTerm.Tag)
+                    drToolMarks = dtPart3ToolMarks.Select("TermId IN (" & cbocoScholasticTerm.Tag & ")")
                     If (drToolMarks.Length = 0) Then
                         drTrialMarks = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(xSbj)("TrialId") & " And AdmissionNo=" & admNo)
                         If drTrialMarks.Length > 0 Then
