@@ -24,8 +24,9 @@ Public Class ReportCardTests
     End Function
 
     ''' <summary>The class and the screen, with course, division and Term-1 chosen as the user does.</summary>
-    Private Function OpenWithClass(ByVal withMarks As Boolean) As frmTermReportCardAdvanced
+    Private Function OpenWithClass(ByVal withMarks As Boolean, Optional ByVal schoolMinimum As String = Nothing) As frmTermReportCardAdvanced
         StartPatched()
+        If schoolMinimum IsNot Nothing Then setParams("USA_INTERNAL_PROMOTION_MINPER", schoolMinimum, conReg, Nothing)
         CardClass.Make(withMarks)
         dialogs = New CardDialogs
         Dim f As frmTermReportCardAdvanced = Open(Global.RALLEREL.My.MyProject.Forms.frmTermReportCardAdvanced)
@@ -69,6 +70,36 @@ Public Class ReportCardTests
         Assert.Contains("Attendance : 40/50 (80%)", card)
         ' The promotion rule: a subject graded below the school's minimum (B in Maths) needs improvement.
         Assert.Equal(2, card.Where(Function(c) c = "Result :    Needs Improvement").Count)
+    End Sub
+
+    <Fact>
+    Public Sub Advanced_Export_NoGradeBelowTheSchoolMinimum_SaysQualified()
+        Dim f = OpenWithClass(True, "0")
+        CardClass.Choose(f, f.cboAttendanceTerm, gcnstTerm1Id)
+        f.btnSelStudents.PerformClick()
+        dialogs.SaveAs = IO.Path.Combine(RunFolder, "TermCard.xlsx")
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        ' A school minimum of 0%: no grade lies below it, so no subject holds a student back.
+        Assert.Equal(2, CardClass.ReadBack(dialogs.SaveAs).Where(Function(c) c = "Result :    Qualified for Promotion to Higher Class").Count)
+    End Sub
+
+    <Fact>
+    Public Sub Advanced_CoScholasticRemarkLegend_EndsWithTheLastGradeThatHasARemark()
+        Dim f = OpenWithClass(False)
+        ' A Part-2 subject of Term-1 graded on scale 902: A "Good", B without a remark.
+        Exec("INSERT INTO USAGradeTypeMaster (GradeTypeId, GradeTypeName) VALUES (?,?)", 902, "Co Scale")
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, GradeRemarks) VALUES (?,?,?,?,?,?)", 9021, 1, "A", 902, 2, "Good")
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint) VALUES (?,?,?,?,?)", 9022, 2, "B", 902, 1)
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?,?,?,?,?)", 902, CardClass.CourseId, CInt(gcnstPart2Id), 902, "G")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 903, "Art", "ART", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 903, 902, 903, 3, "Y")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 903, 903, 4, 100, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", 903, 903, CInt(gcnstTerm1Id), 110, 1, 80)
+        Run(f, "getGradeType_Co_scholastic")
+        Assert.Equal("A : Good", CStr(f.GetType().GetField("gradeRemarks_Co_Scholastic", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+        f.Close()
     End Sub
 
     <Fact>
