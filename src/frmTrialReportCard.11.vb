@@ -50,6 +50,7 @@ Partial Public Class frmTrialReportCard
         ' then recreated, so files from a previous run are lost. The eSSOnline folder is only
         ' created if missing and keeps its contents.
         If str = "U" Or str = "Pdf" Or str = "eSSOnline" Then
+            clearExcelObjects(appXL, wbXl, xlWorkSheet2, xlWorkSheet1, miss)
             If Not DirectoryExists("C:\SCPRN\AssessmentReportCard\Excel") Then
                 CreateDirectory("C:\SCPRN\AssessmentReportCard\Excel")
             Else
@@ -341,12 +342,12 @@ Partial Public Class frmTrialReportCard
                             ' logoCount must move in step with the shapes added above it on this
                             ' sheet. Adding or removing a logo increment earlier changes which
                             ' shape gets locked and resized here.
-                            xlWorkSheet2.Shapes(logoCount - 1).LockAspectRatio = True
+                            xlWorkSheet2.Shapes(logoCount).LockAspectRatio = True
 
                             If rdbStudentPhotoHeight.Checked = True Then
-                                xlWorkSheet2.Shapes(logoCount - 1).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                xlWorkSheet2.Shapes(logoCount).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             Else
-                                xlWorkSheet2.Shapes(logoCount - 1).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                xlWorkSheet2.Shapes(logoCount).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             End If
                         End If
                     End If
@@ -1198,14 +1199,14 @@ Partial Public Class frmTrialReportCard
                         xlWorkSheet2.Shapes.AddPicture(signaturePath, MsoTriState.msoFalse, MsoTriState.msoTrue, _
                                                           xlWorkSheet2.Cells(ur, 13).Left, xlWorkSheet2.Cells(ur, 13).Top, _
                                                            100, 30)
+                        logoCount = logoCount + 1
                     End If
                     If chkClassTeacherSignature.Checked = True Then
                         xlWorkSheet2.Shapes.AddPicture(classTeacherSignaturePath, MsoTriState.msoFalse, MsoTriState.msoTrue, _
                                                               xlWorkSheet2.Cells(ur, 4).Left, xlWorkSheet2.Cells(ur, 4).Top, _
                                                                100, 30)
+                        logoCount = logoCount + 1
                     End If
-
-                    logoCount = logoCount + 1
 
                     ur = ur + 2
                 Else
