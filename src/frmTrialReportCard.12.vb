@@ -70,6 +70,7 @@ Partial Public Class frmTrialReportCard
         ' In the per-file modes the Excel working folder is emptied and recreated on every run, so
         ' it holds only this run's temporary workbooks.
         If str = "U" Or str = "Pdf" Or str = "eSSOnline" Then
+            clearExcelObjects(appXL, wbXl, xlMarkSheet, xlModel, misValue, Nothing)
             If FileIO.FileSystem.DirectoryExists("C:\LORRATRA\AssessmentReportCard\Excel") = False Then
                 FileIO.FileSystem.CreateDirectory("C:\LORRATRA\AssessmentReportCard\Excel")
             Else
@@ -330,7 +331,7 @@ Partial Public Class frmTrialReportCard
                         Else
                             ' Otherwise the photo is inserted at the selected cell in column
                             ' studPhotoColNo and resized afterwards. The shape is reached by index
-                            ' pictureCount - 1, so pictureCount must stay in step with the shapes
+                            ' pictureCount, so pictureCount must stay in step with the shapes
                             ' already on the sheet.
                             pictureCount = pictureCount + 1
                             xlMarkSheet.Cells(DateRow, studPhotoColNo).Select()
@@ -338,11 +339,11 @@ Partial Public Class frmTrialReportCard
 
                             ' -1 is msoTrue, so setting the height or the width below scales the
                             ' other side with it.
-                            xlMarkSheet.Shapes(pictureCount - 1).LockAspectRatio = -1
+                            xlMarkSheet.Shapes(pictureCount).LockAspectRatio = -1
                             If rdbStudentPhotoHeight.Checked = True Then
-                                xlMarkSheet.Shapes(pictureCount - 1).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                xlMarkSheet.Shapes(pictureCount).Height = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             Else
-                                xlMarkSheet.Shapes(pictureCount - 1).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
+                                xlMarkSheet.Shapes(pictureCount).Width = appXL.CentimetersToPoints(Val(txtPhotoHeightWidth.Text))
                             End If
                         End If
                     End If
@@ -1523,11 +1524,12 @@ Partial Public Class frmTrialReportCard
                     ' signing by hand.
                     If chkPrinciSignature.Checked = True Then
                         xlMarkSheet.Shapes.AddPicture(signaturePath, MsoTriState.msoFalse, MsoTriState.msoTrue, xlMarkSheet.Cells(PDFRowNo, 20).Left, xlMarkSheet.Cells(PDFRowNo, 20).Top, 100, 30)
+                        pictureCount = pictureCount + 1
                     End If
                     If chkClassTeacherSignature.Checked = True Then
                         xlMarkSheet.Shapes.AddPicture(classTeacherSignaturePath, MsoTriState.msoFalse, MsoTriState.msoTrue, xlMarkSheet.Cells(PDFRowNo, 4).Left, xlMarkSheet.Cells(PDFRowNo, 240).Top, 100, 30)
+                        pictureCount = pictureCount + 1
                     End If
-                    pictureCount = pictureCount + 1
                     PDFRowNo = PDFRowNo + 2
                 Else
                     PDFRowNo = PDFRowNo + 4
