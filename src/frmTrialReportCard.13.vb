@@ -73,6 +73,7 @@ Partial Public Class frmTrialReportCard
         ' The Excel folder is emptied on every run in the PDF modes, so temporary workbooks from
         ' an earlier run never clash with this one.
         If str = "U" Or str = "Pdf" Or str = "eSSOnline" Then
+            clearExcelObjects(appXL, wbXl, wsXl2, wsXl, Misval, Nothing)
             If Not FileIO.FileSystem.DirectoryExists("C:\LORRATRA\AssessmentReportCard\Excel") Then
                 FileIO.FileSystem.CreateDirectory("C:\LORRATRA\AssessmentReportCard\Excel")
             Else
