@@ -30,4 +30,18 @@ Public Class ReportCards1Tests
         f.Close()
         Assert.Equal({"Mark Entry not done for specified criteria"}, Messages.ToArray())
     End Sub
+
+    <Fact>
+    Public Sub TrialReportCard_PhotoWidthNeverSaved_ShowsTheDefaultWidth()
+        dialogs = MakeClass()
+        Dim cmd = conReg.CreateCommand()
+        cmd.CommandText = "DELETE FROM SystemSettings WHERE FormName = 'frmTrialReportCard' AND Settings = 'STUD_PHOTO_WIDTH'"
+        cmd.ExecuteNonQuery()
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmTrialReportCard)
+        f.rdbStudentPhotoHeight.Checked = True
+        f.rdbStudentPhotoWidth.Checked = True
+        Dim shown As String = f.txtPhotoHeightWidth.Text
+        f.Close()
+        Assert.Equal("2.5", shown)
+    End Sub
 End Class
