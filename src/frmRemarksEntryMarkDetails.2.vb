@@ -254,8 +254,9 @@ Partial Public Class frmRemarksEntryMarkDetails
 
             If rowsGrade.Length > 0 And subjectGrade <> "" Then
                 ' The comma list is replaced by the text "True" or "False". That text is then
-                ' tested as a Boolean below, so this step must stay before the check.
-                subjectGrade = subjectGrade.Contains(rowsGrade(0)("gradename"))
+                ' tested as a Boolean below, so this step must stay before the check. Whole
+                ' comma-separated entries are matched, so a grade name inside another does not.
+                subjectGrade = ("," & subjectGrade).Contains("," & rowsGrade(0)("gradename") & ",")
                 ' Under subject-wise promotion, one subject carrying the lowest grade forces that
                 ' grade overall, whatever the percentage. For example, 80% overall with one
                 ' subject graded at the lowest band still shows the lowest grade.
