@@ -327,7 +327,7 @@ Partial Public Class frmRemarksEntryMarkDetails
                     If zRow.Length > 0 Then
                         dRow = dtStudentMarkDetails.Select("AdmissionNo=" & AdmnNo & " AND ConsiderPromotion='Y' AND TermGradeId=" & zRow(0)("GradeId") & " And TermId=" & cboTerm.SelectedValue)
                         If (subjectWisePromotionMethod And subjectGrade <> "") Then
-                            subjectGrade = (subjectGrade.Contains(zRow(0)("gradename")))
+                            subjectGrade = (("," & subjectGrade).Contains("," & zRow(0)("gradename") & ","))
                             If subjectGrade Then
                                 .Rows(k).Cells(i).Value = zRow(0)("gradename")
 
@@ -378,7 +378,7 @@ Partial Public Class frmRemarksEntryMarkDetails
                             If zRow.Length > 0 Then
                             dRow = dtStudentMarkDetails.Select("AdmissionNo=" & AdmnNo & " AND ConsiderPromotion='Y' AND TermGradeId=" & zRow(0)("GradeId") & " And TermId=" & cboTerm.SelectedValue)
                             If (subjectWisePromotionMethod And subjectGrade <> "") Then
-                                subjectGrade = (subjectGrade.Contains(zRow(0)("gradename")))
+                                subjectGrade = (("," & subjectGrade).Contains("," & zRow(0)("gradename") & ","))
                                 If subjectGrade Then
                                     .Rows(k).Cells(i).Value = zRow(0)("gradename")
                                 Else
@@ -420,7 +420,7 @@ Partial Public Class frmRemarksEntryMarkDetails
                             If zRow.Length > 0 Then
                             dRow = dtStudentMarkDetails.Select("AdmissionNo=" & AdmnNo & " AND ConsiderPromotion='Y' AND TermGradeId=" & zRow(0)("GradeId") & " And TermId=" & cboTerm.SelectedValue)
                             If (subjectWisePromotionMethod And subjectGrade <> "") Then
-                                subjectGrade = (subjectGrade.Contains(zRow(0)("gradename")))
+                                subjectGrade = (("," & subjectGrade).Contains("," & zRow(0)("gradename") & ","))
                                 If subjectGrade Then
                                     .Rows(k).Cells(i).Value = zRow(0)("gradename")
                                 Else
