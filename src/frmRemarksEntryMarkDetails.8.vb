@@ -13,6 +13,7 @@ Partial Public Class frmRemarksEntryMarkDetails
         ' The grade table is reloaded on every call, for whatever term cboTerm holds at that
         ' moment.
         Call getGradeTypeCholasticTerm1()
+        If Not dtGradeDetails_ScholasticFinal.Columns.Contains("MinPercentage") Then Return ""
         ' The band lookup uses the rounded value, not the raw percentage. Taking (0) requires at
         ' least one band whose Min/Max range covers it; otherwise this raises an error.
         getGradeFinal = dtGradeDetails_ScholasticFinal.Select("MinPercentage<=" & a & " AND MaxPercentage>=" & a)(0).Item("GradeName")
@@ -36,7 +37,7 @@ Partial Public Class frmRemarksEntryMarkDetails
                          " And ((USACoursePart.PartId)=" & gcnstPart1Id & "));"
         dtGradeDetails_ScholasticFinal = getDataTable(StrQry, conSchool)
         ' If the term has no trial rows, the table stays the empty first result, which has no
-        ' grade columns, so the lookup in getGradeFinal fails.
+        ' grade columns, and getGradeFinal gives no grade.
         If dtGradeDetails_ScholasticFinal.Rows.Count > 0 Then
             ' Only the first row's GradeTypeId is used, even if several trials are returned.
             StrQry = "Select USAGradeMaster.MinPercentage, USAGradeMaster.MaxPercentage, USAGradeMaster.GradeName, USAGradeMaster.GradeTypeId
