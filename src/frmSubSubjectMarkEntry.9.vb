@@ -376,13 +376,13 @@ Partial Public Class frmSubSubjectMarkEntry
 #Region "Button Events"
     Private Sub btnRefresh_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRefresh.Click
         Try
-            ' Yes saves and then refreshes; Cancel leaves the form and its unsaved changes as they
-            ' are.
+            ' Yes saves and then refreshes, unless the save failed with marks on screen; Cancel
+            ' leaves the form and its unsaved changes as they are.
             If flagDelete = 1 And valueChanged = True Then
                 Dim disp As DialogResult = MessageBox.Show("Do you want to save the changes you have made ?", cnstFormCaption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If disp = Windows.Forms.DialogResult.Yes Then
                     btnSave.PerformClick()
-                    refreshForm()
+                    If saveSucceeded OrElse Not isValidEntry(0) Then refreshForm()
                 ElseIf disp = Windows.Forms.DialogResult.No Then
                     refreshForm()
                 End If
