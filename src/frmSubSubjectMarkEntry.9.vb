@@ -186,7 +186,7 @@ Partial Public Class frmSubSubjectMarkEntry
 
     Private Sub dgvTrialMarkEntry_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgvTrialMarkEntry.CellDoubleClick
         Try
-            If e.ColumnIndex = 4 Then
+            If e.ColumnIndex = 4 And e.RowIndex >= 0 Then
                 valueChanged = True
                 With dgvTrialMarkEntry
                     ' Rows without an admission number are not student rows and can't be toggled.
