@@ -450,12 +450,13 @@ Partial Public Class frmSubSubjectToolMarkEntry
                                 markMaxMarkCellRect.X, markMaxMarkCellRect.Bottom, _
                                 markMaxMarkCellRect.Right, markMaxMarkCellRect.Bottom)
                             End Using
-                            Dim sf As New StringFormat() ' StringFormat
-                            sf.Alignment = StringAlignment.Center
-                            sf.LineAlignment = StringAlignment.Center
-                            e.Graphics.DrawString(maxList(gradeIndex), Me.dgvSubSubjectToolMarkEntry.ColumnHeadersDefaultCellStyle.Font, _
-                                   New SolidBrush(Me.dgvSubSubjectToolMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor), _
-                                   markMaxMarkCellRect, sf)
+                            Using sf As New StringFormat(), textBrush As New SolidBrush(Me.dgvSubSubjectToolMarkEntry.ColumnHeadersDefaultCellStyle.ForeColor) ' StringFormat
+                                sf.Alignment = StringAlignment.Center
+                                sf.LineAlignment = StringAlignment.Center
+                                e.Graphics.DrawString(maxList(gradeIndex), Me.dgvSubSubjectToolMarkEntry.ColumnHeadersDefaultCellStyle.Font, _
+                                       textBrush, _
+                                       markMaxMarkCellRect, sf)
+                            End Using
                             gradeIndex = gradeIndex + 1
                             markIndex = markIndex + 1
                         End While
@@ -479,7 +480,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
     Private Sub dgvSubSubjectToolMarkEntry_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvSubSubjectToolMarkEntry.CellDoubleClick
         Try
             Dim i, colCount As Integer
-            If e.ColumnIndex = 4 Then
+            If e.ColumnIndex = 4 And e.RowIndex >= 0 Then
                 valueChanged = True
                 With dgvSubSubjectToolMarkEntry
                     i = 0
@@ -569,6 +570,15 @@ Partial Public Class frmSubSubjectToolMarkEntry
                     AddHandler txt.Leave, AddressOf dgvTxbx_CheckDot
                     ' Marks are limited to 6 characters.
                     txt.MaxLength = 6
+                Else
+                    ' The editor reused from the attendance column is freed of its settings.
+                    Dim editTextbox As TextBox = TryCast(e.Control, TextBox)
+                    If editTextbox IsNot Nothing Then
+                        RemoveHandler editTextbox.DoubleClick, AddressOf dgvTxbx_Alphabet
+                        RemoveHandler editTextbox.KeyDown, AddressOf dgvTxbx_AllowKeys
+                        editTextbox.ReadOnly = False
+                        editTextbox.MaxLength = CType(dgvSubSubjectToolMarkEntry.CurrentCell, DataGridViewTextBoxCell).MaxInputLength
+                    End If
                 End If
             End If
         Catch ex As Exception
