@@ -182,14 +182,14 @@ Partial Public Class frmSubSubjectToolMarkEntry
     Private Sub btnRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRefresh.Click
         Try
             If flagDelete = 1 And valueChanged Then
-                ' Yes saves and then refreshes, whatever the save outcome, because btnSave_Click
-                ' reports its own errors. No discards the changes. Cancel leaves the form as it
-                ' is.
+                ' Yes saves and then refreshes, unless the save failed with marks on screen
+                ' (btnSave_Click reports its own errors). No discards the changes. Cancel leaves
+                ' the form as it is.
                 Dim response As DialogResult = MessageBox.Show("Do you want to save the changes you have made ?", cnstFormCaption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If response = Windows.Forms.DialogResult.Yes Then
                     btnSave.PerformClick()
                     btnDelete.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.DeleteAction)
-                    refreshForm()
+                    If saveSucceeded OrElse Not isValidEntry(0) Then refreshForm()
                 ElseIf response = Windows.Forms.DialogResult.No Then
                     btnDelete.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.DeleteAction)
                     refreshForm()
