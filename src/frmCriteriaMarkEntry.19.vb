@@ -287,7 +287,7 @@ Partial Public Class frmCriteriaMarkEntry
                     ' PerformClick runs the save handler synchronously, so the refresh follows
                     ' once it returns.
                     btnSave.PerformClick()
-                    refreshForm()
+                    If saveSucceeded OrElse Not isValidEntry(0) Then refreshForm()
                 ElseIf intRslt = System.Windows.Forms.DialogResult.No Then
                     refreshForm()
                 End If
