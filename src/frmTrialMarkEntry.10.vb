@@ -199,7 +199,7 @@ Partial Public Class frmTrialMarkEntry
                 result = MessageBox.Show("Do you want to save the changes you have made ?", cnstFormCaption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If result = System.Windows.Forms.DialogResult.Yes Then
                     btnSave.PerformClick()
-                    refreshForm()
+                    If saveSucceeded OrElse Not isValidEntry(0) Then refreshForm()
                 ElseIf result = System.Windows.Forms.DialogResult.No Then
                     refreshForm()
                 End If
