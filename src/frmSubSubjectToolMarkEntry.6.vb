@@ -131,7 +131,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                         Return True
                     ElseIf result = MsgBoxResult.No Then
                         .ClearSelection()
-                        .Rows(RowIndex).Cells(indexCol).Selected = True
+                        .CurrentCell = .Rows(RowIndex).Cells(indexCol)
                         .CurrentCell.Selected = True
                         .Focus()
                         Call SetRowDefaultColor(indexRow)
