@@ -145,7 +145,7 @@ Partial Public Class frmCriteriaMarkEntry
                     If msgResult = MsgBoxResult.Yes Then Return True
                     If msgResult = MsgBoxResult.No Then
                         grid.ClearSelection()
-                        grid.Rows(r).Cells(ColNo).Selected = True
+                        grid.CurrentCell = grid.Rows(r).Cells(ColNo)
                         grid.CurrentCell.Selected = True
                         grid.Focus()
                         ' Restore the colour of the row that was current, then highlight the row
