@@ -100,6 +100,62 @@ Public Class MarkEntry3Tests
         f.Close()
     End Sub
 
+    ''' <summary>Course 901 with division 902 holding Biju alone, so each division's picker selects one student.</summary>
+    Private Shared Sub OneStudentPerDivision()
+        MarkEntryTests.AddCourseSettings()
+        Exec("UPDATE Courses SET ConfirmCourse='I' WHERE CourseID=901")
+        Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (902, 901, 'B', 2)")
+        Exec("UPDATE Students SET DivisionID=902 WHERE AdmissionNo=9002")
+    End Sub
+
+    <Fact>
+    Public Sub RemarksEntry_AnotherStudentSavedAfterAViewKeepsTheViewedStudentsRemarks()
+        StartPatched()
+        OneStudentPerDivision()
+        Exec("INSERT INTO USATrialRemarksEntry (RemarksEntryId, AdmissionNo, TrialRemarks, CategoryId, TermId) VALUES (901, 9001, 'Good work.', ?, 901)", CInt(genumRemarksCategory.RmCatTerm))
+        dialogs = New CardDialogs()
+        Dim f = OpenRemarks()
+        Assert.Equal("Good work.", f.txtRemarks.Text)
+        ' Biju is picked from the other division and given his own remark without a View.
+        Choose(f, f.cboDivision, 902)
+        f.btnSelStudents.PerformClick()
+        f.txtRemarks.Text = "Neat."
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.Equal("Good work.", CStr(Exec("SELECT TrialRemarks FROM USATrialRemarksEntry WHERE AdmissionNo=9001")))
+        Assert.Equal("Neat.", CStr(Exec("SELECT TrialRemarks FROM USATrialRemarksEntry WHERE AdmissionNo=9002")))
+    End Sub
+
+    ''' <summary>The trial mark details of Anu's single-student trial remarks view, through the link.</summary>
+    Private Shared Function TrialMarkDetails(ByVal f As frmRemarksEntry) As DataGridView
+        GetType(frmRemarksEntry).GetMethod("linklblShowMarks_LinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.linklblShowMarks, New LinkLabelLinkClickedEventArgs(Nothing)})
+        Return Global.RALLEREL.My.MyProject.Forms.frmRemarksEntryMarkDetails.dgvRemarksMarkDetails
+    End Function
+
+    <Fact>
+    Public Sub RemarksEntry_TrialMarkDetailsShowAMarkLeftBlankAndAnEnteredMark()
+        StartPatched()
+        OneStudentPerDivision()
+        Exec("INSERT INTO USATrialMarkEntry (TrialEntryId, CourseSubjectTrialId, CourseSubjectId, TermId) VALUES (901, 901, 901, 901)")
+        Exec("INSERT INTO USATrialMarkEntryDet (TrialEntryDetId, TrialEntryId, AdmissionNo, Mark, Attendance) VALUES (9011, 901, 9001, NULL, 'P')")
+        dialogs = New CardDialogs()
+        Dim f = Open(New frmRemarksEntry)
+        Choose(f, f.cboCategory, CInt(genumRemarksCategory.RmCatTrial))
+        Choose(f, f.cboCourse, 901)
+        Choose(f, f.cboDivision, 901)
+        Choose(f, f.cboTerm, 901)
+        Choose(f, f.cboTrial, 901)
+        f.btnSelStudents.PerformClick()
+        f.btnView.PerformClick()
+        Dim g = TrialMarkDetails(f)
+        Assert.True(g.Rows.Count > 1 AndAlso "Total" = CStr(g.Rows(1).Cells(0).Value), String.Join(" | ", Messages))
+        Assert.Equal("", CStr(g.Rows(0).Cells(1).Value))
+        Exec("UPDATE USATrialMarkEntryDet SET Mark=20 WHERE TrialEntryDetId=9011")
+        g = TrialMarkDetails(f)
+        Assert.True("20/25" = CStr(g.Rows(0).Cells(1).Value), String.Join(" | ", Messages))
+        f.Close()
+    End Sub
+
     Private WithEvents descTimer As Timer
 
     ''' <summary>Answers the mark description dialog with a remark and OK.</summary>
