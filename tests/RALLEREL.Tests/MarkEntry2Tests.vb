@@ -308,7 +308,7 @@ Public Class MarkEntry2Tests
     End Sub
 
     ''' <summary>Cancels the file dialogs (save/open) a screen shows while it lives.</summary>
-    Private Class DialogCanceller
+    Friend Class DialogCanceller
         Implements IDisposable
         Private WithEvents tmr As New Timer With {.Interval = 100, .Enabled = True}
         Private Sub tmr_Tick(sender As Object, e As EventArgs) Handles tmr.Tick

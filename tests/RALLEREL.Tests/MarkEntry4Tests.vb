@@ -78,6 +78,30 @@ Public Class MarkEntry4Tests
         f.Close()
     End Sub
 
+    <Fact>
+    Public Sub SubSubjectToolMarksAreExportedUnderTheirOwnTools()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        MarkEntry2Tests.AddSubSubjects()
+        AddSubSubjectTools()
+        ' Anu has 5 in Written and no Oral mark.
+        Dim f = OpenSubSubjectToolMarkEntry()
+        MarkEntry2Tests.Type(f.dgvSubSubjectToolMarkEntry, 2, 6, "5")
+        f.btnSave.PerformClick()
+        f.Close()
+        ' As for a tool added after the marks were saved, Anu has no Oral row.
+        Exec("DELETE FROM USASubSubjectToolMarkEntryDet WHERE CourseSubSubjectTrialToolId=901")
+        f = OpenSubSubjectToolMarkEntry()
+        Using New MarkEntry2Tests.DialogCanceller()
+            f.btnExport.PerformClick()
+        End Using
+        f.Close()
+        ' The summary sheet is the workbook's second; Anu is on sheet row 6, Oral in D and Written in E.
+        Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = New Microsoft.Office.Interop.Excel.Application().Workbooks.Open((prnDir & "Temp.xlsx").Replace("\"c, "/"c)).Worksheets(2)
+        Assert.True(sheet.Range("D6").Value Is Nothing, String.Join("|", Messages))
+        Assert.Equal(5D, CDec(sheet.Range("E6").Value))
+    End Sub
+
     ''' <summary>
     ''' Tool and criteria entry check a mark against its own tool's or criterion's maximum (each
     ''' screen's findGrandMarks), take the absent key (the tool screen's own handler), and refuse a teacher the marks once every tool of the trial is
