@@ -538,7 +538,7 @@ Partial Public Class frmUploadToWeb
                                     dt_RnkSub = getDataTable(qryPart2, conSchool, Nothing)
                                     dt_RnkSub.Columns.Add("SubRank")
 
-                                    Dim Sub_tmark As Decimal
+                                    Dim Sub_tmark As Double
                                     Dim Sub_lrank As Integer = 1
 
                                     If dt_RnkSub.Rows.Count() > 0 Then
@@ -628,7 +628,7 @@ Partial Public Class frmUploadToWeb
                                         dt_RnkSub = getDataTable(qryPart2, conSchool, Nothing)
                                         dt_RnkSub.Columns.Add("SubRank")
 
-                                        Dim Sub_tmark As Decimal
+                                        Dim Sub_tmark As Double
                                         Dim Sub_lrank As Integer = 1
 
                                         If dt_RnkSub.Rows.Count() > 0 Then
