@@ -181,6 +181,33 @@ Public Class WebTests
     End Sub
 
     <Fact>
+    Public Sub UploadToWeb_RanksTheTopStudentFirstWhenThePercentagesRepeat()
+        Start()
+        AddMarks()
+        Exec("UPDATE USACourseSubjectTrial SET MaxMark=? WHERE CourseSubjectTrialId=?", 30, CourseSubjectTrialId)
+        web.AddPortalAccount("1", "secret")
+        Dim frm = OpenUploadToWeb()
+        loginPasswords.Enqueue("secret")
+        loginTimer = New Timer With {.Interval = 100}
+        loginTimer.Start()
+
+        frm.btnUpload.PerformClick()
+
+        Dim done As String = Messages.Last()
+        stopTimer()
+        Global.RALLEREL.My.MyProject.Forms.frmUserLogin.Dispose()
+        frm.Close()
+        Assert.StartsWith("Mark Sheet Uploaded Successfully, Batch Id ", done)
+        Dim batchId As String = done.Substring(done.LastIndexOf(" "c) + 1)
+        Dim sent As String = File.ReadAllText(Directory.GetFiles(Path.Combine(web.Store, "portal", "1"), batchId & "_*").Single())
+        ' 20.5 of 30 (68.33...%) is the top mark of the division and of the subject.
+        Dim top As String = sent.Substring(sent.IndexOf("""StudentOfflineId"":17002"))
+        top = top.Substring(0, If(top.IndexOf("""StudentOfflineId""", 1) > 0, top.IndexOf("""StudentOfflineId""", 1), top.Length))
+        Assert.Contains("""ExamRank"":1,", top)
+        Assert.Contains("""SubjectRank"":1}", top)
+    End Sub
+
+    <Fact>
     Public Sub PortalSignIn_RefusesAWrongPasswordAndKeepsTheSignInForTenHours()
         Start()
         web.AddPortalAccount("1", "secret")
