@@ -103,6 +103,46 @@ Public Class ReportCardTests
     End Sub
 
     <Fact>
+    Public Sub Advanced_AllCoScholasticTermsWithDisciplineTools_ExportsTheOverallDiscipline()
+        StartPatched()
+        CardClass.Make(True)
+        ' Term-2 marks of both subjects, so that "All" terms reads 1,2.
+        For Each id In {901, 902}
+            Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", id + 10, id, CInt(gcnstTerm2Id), 110, 1, 80)
+            Exec("INSERT INTO USACourseFinalSetting (FinalSettingId, CourseSubjectAssessmentId, TermId, AvgBestSum, AvgBestCount, SumBestCount) VALUES (?,?,?,?,?,?)", id + 10, id, CInt(gcnstTerm2Id), "A", 1, 1)
+        Next
+        For finalId As Integer = 900 To 903
+            Exec("INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TerminalMark, TerminalMaxMark, TerminalMarkInPer, TermMark, TermMaxMark, TermMarkInPer, TermGradeId, PromotionGradeId) VALUES (?,?,?,?,?,?,?,?,?,?,?)",
+                 finalId + 10, finalId, CInt(gcnstTerm2Id), 40, 80, 50, 40, 80, 50, 9011, 9011)
+            Exec("INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, Mark, MaxMark, AssessmentGradeId) VALUES (?,?,?,?,?,?)", finalId + 10, finalId + 10, 4, 40, 80, 9011)
+        Next
+        ' Part 3: Discipline, Term-1, with one tool shown on the card.
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?,?,?,?,?)", 903, CardClass.CourseId, CInt(gcnstPart3Id), 901, "G")
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 903, "Discipline", "DIS", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 903, 903, 903, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 903, 903, 4, 100, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", 903, 903, CInt(gcnstTerm1Id), 110, 1, 10)
+        Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 901, "Regularity")
+        Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder, ShowToolInReportCard) VALUES (?,?,?,?,?,?)", 901, 903, 901, 10, 1, "Y")
+        dialogs = New CardDialogs
+        Dim f As frmTermReportCardAdvanced = Open(Global.RALLEREL.My.MyProject.Forms.frmTermReportCardAdvanced)
+        CardClass.Choose(f, f.cboCourse, CardClass.CourseId)
+        CardClass.Choose(f, f.cboDivision, CardClass.DivisionId)
+        CardClass.Choose(f, f.cboTerm, -9999)
+        f.chkShowCo_Scholastic_Subjects.Checked = True
+        f.chkShowTools.Checked = True
+        CardClass.Choose(f, f.cbocoScholasticTerm, -9999)
+        CardClass.Choose(f, f.cboAttendanceTerm, gcnstTerm1Id)
+        f.btnSelStudents.PerformClick()
+        dialogs.SaveAs = IO.Path.Combine(RunFolder, "TermCardAll.xlsx")
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Dim card As List(Of String) = CardClass.ReadBack(dialogs.SaveAs)
+        Assert.Equal(2, card.Where(Function(c) c = "Overall Discipline").Count)
+    End Sub
+
+    <Fact>
     Public Sub Advanced_ClassWithoutConvertedMarks_SaysMarkEntryNotGenerated()
         Dim f = OpenWithClass(False)
         f.btnSelStudents.PerformClick()
