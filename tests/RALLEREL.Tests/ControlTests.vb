@@ -545,4 +545,22 @@ Public Class ControlTests
         frm.Close()
         Assert.Equal({"Anu:Needs Improvement", "Biju:Passed"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("Name") & ":" & r("Status")).OrderBy(Function(x) x))
     End Sub
+
+    <Fact>
+    Public Sub PromotionList_OverAllListsStudentsWithEmptyMarks()
+        Start()
+        Exec(conSchool, "INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", 1, CourseSubjectId, 8001)
+        Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermGradeId) VALUES (?,?,?,?)", 1, 1, TermId, 8012)
+        Exec(conSchool, "INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, MaxMark) VALUES (?,?,?,?)", 1, 1, 801, 25)
+        Exec(conSchool, "UPDATE Courses SET ConfirmCourse=? WHERE CourseID=?", "6", CourseId)
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmPromotionList)
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboTerm, TermId)
+        frm.rbnOveralli.Checked = True
+        frm.btnView.PerformClick()
+        Assert.Empty(Messages)
+        Dim dt = CType(frm.rvPromotionList.LocalReport.DataSources(0).Value, DataTable)
+        frm.Close()
+        Assert.Equal({"Anu:Needs Improvement", "Biju:"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("Name") & ":" & r("Status")).OrderBy(Function(x) x))
+    End Sub
 End Class
