@@ -193,13 +193,11 @@ Partial Public Class frmRankGeneration
             ' fall out of getCourseDivisionRank, which keeps only 'Y' and 'N' rows.
             If dtGrade.Rows.Count > 0 Then
                 Dim drGrade() As DataRow
-                ' The first grade whose MinPercentage is below schoolMinPer is taken as the
-                ' failing grade. At least one such grade must exist, otherwise drGrade(0) is out
-                ' of range.
+                ' Every grade whose MinPercentage is below schoolMinPer is a failing grade.
                 drGrade = dtGrade.Select("MinPercentage<" & schoolMinPer)
                 For I As Integer = 0 To dtStud.Rows.Count - 1
                     If IsDBNull(dtStud.Rows(I)("TotalGrade")) = False Then
-                        If dtStud.Rows(I)("TotalGrade") = drGrade(0)("GradeId") Then
+                        If isFailingGrade(dtStud.Rows(I)("TotalGrade"), drGrade) Then
                             dtStud.Rows(I)("Failed") = "Y"
                         Else
                             dtStud.Rows(I)("Failed") = "N"
@@ -230,7 +228,7 @@ Partial Public Class frmRankGeneration
                         ' Zero rows reach this test only when dtSubject is empty, and such a
                         ' student is failed.
                         If dr.Length > 0 Then
-                            If dtTemp.Select("AdmissionNo=" & dtStud.Rows(I)("AdmissionNo") & " and (InternalPlusTerminal =" & drGrade(0)("GradeId") & " OR InternalPlusTerminal IS NULL)").Length > 0 Then
+                            If dr.Any(Function(x) IsDBNull(x("InternalPlusTerminal")) OrElse isFailingGrade(x("InternalPlusTerminal"), drGrade)) Then
                                 dtStud.Rows(I)("Failed") = "Y"
                             Else
                                 dtStud.Rows(I)("Failed") = "N"
@@ -259,7 +257,7 @@ Partial Public Class frmRankGeneration
                     ' InternalSlashTerminal instead of InternalPlusTerminal.
                     If dr.Length = dtSubject.Rows.Count Then
                         If dr.Length > 0 Then
-                            If dtTemp.Select("AdmissionNo=" & dtStud.Rows(I)("AdmissionNo") & " and (InternalSlashTerminal =" & drGrade(0)("GradeId") & " OR InternalSlashTerminal is null)").Length > 0 Then
+                            If dr.Any(Function(x) IsDBNull(x("InternalSlashTerminal")) OrElse isFailingGrade(x("InternalSlashTerminal"), drGrade)) Then
                                 dtStud.Rows(I)("Failed") = "Y"
                             Else
                                 dtStud.Rows(I)("Failed") = "N"
