@@ -284,8 +284,8 @@ Partial Public Class frmCBSEExactReportCard
         dtGrade = getGrade()
         Dim drowA() As DataRow
         If dtGrade.Rows.Count > 0 Then
-            ' Grades whose MinPercentage is below schoolMinPer count as failing. Only the first of
-            ' them, in the order getGrade returns them, is used in the filters below.
+            ' Grades whose MinPercentage is below schoolMinPer count as failing. Every such
+            ' row's GradeId is used in the filters below.
             drowA = dtGrade.Select("MinPercentage<" & schoolMinPer)
         End If
 
@@ -293,6 +293,7 @@ Partial Public Class frmCBSEExactReportCard
         ' If there are no grades or no failing grade, drowst stays Nothing, and a checked
         ' chkShowPromotionGrade then always gives a qualifying remark.
         If drowA IsNot Nothing AndAlso drowA.Length > 0 Then
+            Dim failGradeIds As String = String.Join(",", drowA.Select(Function(g) g.Item("GradeId").ToString()).ToArray())
             If confirmCourse9Or10 Then
                 If chkShowPromotionGrade.Checked Then
                     If rdbPromotionGrade.Checked Then
@@ -300,18 +301,18 @@ Partial Public Class frmCBSEExactReportCard
                         ' a failing or missing grade stops qualification. rdbPromotionGrade
                         ' selects the promotion grade column, and otherwise the term grade column
                         ' is used.
-                        drowst = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (PromotionGradeId IS NULL OR PromotionGradeId=" & drowA(0)("GradeId") & ")" & " AND ConsiderPromotion='Y'" & " AND TermId=" & cboTerm.SelectedValue)
+                        drowst = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (PromotionGradeId IS NULL OR PromotionGradeId IN (" & failGradeIds & "))" & " AND ConsiderPromotion='Y'" & " AND TermId=" & cboTerm.SelectedValue)
                     Else
-                        drowst = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (TermGradeId IS NULL OR TermGradeId=" & drowA(0)("GradeId") & ")" & " AND ConsiderPromotion='Y'" & " AND TermId=" & cboTerm.SelectedValue)
+                        drowst = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (TermGradeId IS NULL OR TermGradeId IN (" & failGradeIds & "))" & " AND ConsiderPromotion='Y'" & " AND TermId=" & cboTerm.SelectedValue)
                     End If
                 End If
             Else
                 If chkShowPromotionGrade.Checked Then
                     If rdbPromotionGrade.Checked Then
                         ' Outside the confirmCourse9Or10 case the check always uses Term 2.
-                        drowst = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (PromotionGradeId IS NULL OR PromotionGradeId=" & drowA(0)("GradeId") & ")" & " AND ConsiderPromotion='Y'" & " AND TermId=" & gcnstTerm2Id)
+                        drowst = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (PromotionGradeId IS NULL OR PromotionGradeId IN (" & failGradeIds & "))" & " AND ConsiderPromotion='Y'" & " AND TermId=" & gcnstTerm2Id)
                     Else
-                        drowst = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (TermGradeId IS NULL OR TermGradeId=" & drowA(0)("GradeId") & ")" & " AND ConsiderPromotion='Y'" & " AND TermId=" & gcnstTerm2Id)
+                        drowst = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND (TermGradeId IS NULL OR TermGradeId IN (" & failGradeIds & "))" & " AND ConsiderPromotion='Y'" & " AND TermId=" & gcnstTerm2Id)
                     End If
                 End If
             End If
