@@ -459,6 +459,41 @@ Public Class ControlTests
         Assert.Equal({8001, 8003, 8002}, dt.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("AdmissionNo"))).ToArray())
     End Sub
 
+    ''' <summary>Term rank run on the fixture's subject alone: marks out of 50 with the given term grades.</summary>
+    Private Shared Function RankTerm(ByVal ParamArray marks()() As Integer) As DataTable
+        Exec(conSchool, "INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (?,?,?)", 801, CourseId, 1)
+        For Each m In marks
+            Exec(conSchool, "INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", m(0), CourseSubjectId, m(0))
+            Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermMark, TermMaxMark, TermGradeId) VALUES (?,?,?,?,?,?)", m(0), m(0), TermId, m(1), 50, m(2))
+        Next
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmRankGeneration)
+        frm.rbnTerm.Checked = True
+        Pick(frm, frm.cboCourse, CourseId)
+        Pick(frm, frm.cboTerm, TermId)
+        frm.btnGenerate.PerformClick()
+        frm.Close()
+        Assert.Equal({"Successfully generated"}, Messages.ToArray())
+        Return getDataTable("SELECT R.AdmissionNo, R.CourseRank, D.CourseRank AS SubjectRank FROM USATermRankList AS R INNER JOIN USATermRankListDet AS D ON R.RankListId = D.RankListId ORDER BY R.AdmissionNo", conSchool)
+    End Function
+
+    <Fact>
+    Public Sub RankGeneration_SubjectRankStartsAtOneBelowAFailedTopper()
+        Start()
+        ' Anu has the top term mark but the failing grade B in the subject; Biju passes it.
+        Dim dt = RankTerm({8001, 45, 8012}, {8002, 40, 8011})
+        Assert.Equal({"8001:", "8002:1"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("AdmissionNo") & ":" & Convert.ToString(r("SubjectRank"))))
+    End Sub
+
+    <Fact>
+    Public Sub RankGeneration_EveryGradeBelowTheMinimumFails()
+        Start()
+        ' Two grades below the school minimum (33): B 30-49 and C 0-29. Anu's 20 of 50 is a B.
+        Exec(conSchool, "UPDATE USAGradeMaster SET MinPercentage=? WHERE GradeId=?", 30, 8012)
+        Exec(conSchool, "INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (?,?,?,?,?,?,?)", 8013, 3, "C", 801, 0, 0, 29)
+        Dim dt = RankTerm({8001, 20, 8012}, {8002, 40, 8011})
+        Assert.Equal({"8001::", "8002:1:1"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("AdmissionNo") & ":" & Convert.ToString(r("CourseRank")) & ":" & Convert.ToString(r("SubjectRank"))))
+    End Sub
+
     <Fact>
     Public Sub GenerateStudentDetails_WritesTheClassNineSheet()
         Start()
