@@ -149,6 +149,24 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
+    Public Sub TermPromotionReport_HeadsEachSubjectTotalWithItsOwnMaximum()
+        Start()
+        AddTermFigures(genumPromotionMethod.proMtOverAll)
+        ' A second subject whose internal maximum is 50.
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 902, "Maths", "MAT", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 902, CoursePartId, 902, 2, "Y")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 902, 902, AssessmentId, 100, 1, "Y")
+        Exec("INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", 9901, 902, 9001)
+        Exec("INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, InternalMark, InternalMaxMark, TermMark, TermMaxMark) VALUES (?,?,?,?,?,?,?)", 9901, 9901, TermId, 40, 50, 40, 50)
+        Exec("INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, Attendance, Mark, MaxMark) VALUES (?,?,?,?,?,?)", 9901, 9901, AssessmentId, "P", 40, 50)
+        Dim f = Open(New frmTermPromotionRpt)
+        ChooseAndView(f, f.btnView, f.cboCourse, CourseId, f.CboDivison, DivisionId, f.cboTerm, TermId)
+        Dim totals = f.dgvTrialMarkEntryRpt.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText).Where(Function(h) h.StartsWith("Total (")).ToArray()
+        f.Close()
+        Assert.Equal({"Total (25)", "Total (50)"}, totals)
+    End Sub
+
+    <Fact>
     Public Sub TermPromotionReport_GradesByTheCoursesPromotionMethod()
         Start()
         AddTermFigures(genumPromotionMethod.proMtOverAll)
