@@ -244,20 +244,19 @@ Partial Public Class frmTermReportCardAdvanced
         ' The grade table is queried again on every call, which means once per student.
         dtGrade = getGrade()
         If dtGrade.Rows.Count > 0 Then
-            ' drS(0) below is whichever sub-minimum grade the unordered getGrade query returns
-            ' first. Only that GradeId is matched, so other grades below the minimum are not
-            ' picked up by these filters.
+            ' Every grade below the minimum is matched by the filters below.
             drS = dtGrade.Select("MinPercentage<" & schoolMinPer)
         End If
 
         If drS.Length > 0 AndAlso chkShowPromotionGrade.Checked Then
+            Dim failGradeIds As String = String.Join(",", drS.Select(Function(g) g.Item("GradeId").ToString()).ToArray())
             If rdbPromotionGrade.Checked Then
                 ' drF holds the subjects that count against promotion. A subject is included when
-                ' its grade equals the first grade below the school minimum, or when no grade is
+                ' its grade is below the school minimum, or when no grade is
                 ' recorded for it at all.
-                drF = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND ConsiderPromotion='Y' AND (PromotionGradeId=" & drS(0)("GradeId") & " or PromotionGradeId IS NULL)")
+                drF = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND ConsiderPromotion='Y' AND (PromotionGradeId IN (" & failGradeIds & ") or PromotionGradeId IS NULL)")
             Else
-                drF = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND ConsiderPromotion='Y' AND (TermGradeId=" & drS(0)("GradeId") & " or TermGradeId IS NULL)")
+                drF = dtStudentMarkDetails.Select("AdmissionNo=" & admNo & " AND ConsiderPromotion='Y' AND (TermGradeId IN (" & failGradeIds & ") or TermGradeId IS NULL)")
             End If
         End If
 
