@@ -100,7 +100,8 @@ Partial Public Class frmCriteriaMarkEntry
     ''' initSet runs only on the existing-marks path.
     ''' </summary>
     Private Function checkMarkEntryDone(Optional ByVal isImport As Integer = 0) As Boolean
-        If IsRankGeneratedSave(0) = True Then
+        If IsRankGeneratedSave(If(isImport = 0, 0, If(isImport = 1, 2, 1))) = True Then
+            If isImport = 1 Then uMsgE("Can't Export; Rank is already Generated")
             btnSave.Focus()
             Return False
         ElseIf trialMarkEntryDone(isImport) = True Then
