@@ -112,6 +112,7 @@ Partial Public Class frmTrialMarkEntry
         Dim oMissing As Object = System.Reflection.Missing.Value
 
         appXL = CreateObject("Excel.Application")
+        Try
         wbXl = appXL.Workbooks.Add()
         With wbXl.Worksheets
             xlSheet = .Add(.Item(1))
@@ -247,8 +248,10 @@ Partial Public Class frmTrialMarkEntry
         xlSave(appXL, wbXl, xlSheet, False, "Print Preview", False)
 
         ' The Excel objects, including the second added sheet, are handed to clearExcelObjects
-        ' once the workbook has been saved for preview.
-        clearExcelObjects(appXL, wbXl, xlSheet, xlSheetD, oMissing, Nothing)
+        ' once the workbook has been saved for preview, or when the export fails.
+        Finally
+            clearExcelObjects(appXL, wbXl, xlSheet, xlSheetD, oMissing, Nothing)
+        End Try
     End Sub
 
     ''' <summary>
