@@ -7,12 +7,13 @@ Partial Public Class frmSubSubjectMarkEntry
         rowcount = 0
 
         appXL = CreateObject("Excel.Application")
+        Dim xlWorkSheet1, xlWorkSheet2 As Microsoft.Office.Interop.Excel.Worksheet
+        Dim oMissing As Object = System.Reflection.Missing.Value
+        Try
         wbXl = appXL.Workbooks.Add
         Dim wsheets As Microsoft.Office.Interop.Excel.Sheets = wbXl.Worksheets
-        Dim xlWorkSheet1 As Microsoft.Office.Interop.Excel.Worksheet =
-            wsheets.Add(wsheets.Item(1))
-        Dim xlWorkSheet2 As Microsoft.Office.Interop.Excel.Worksheet = wsheets.Add(wsheets.Item(1))
-        Dim oMissing As Object = System.Reflection.Missing.Value
+        xlWorkSheet1 = wsheets.Add(wsheets.Item(1))
+        xlWorkSheet2 = wsheets.Add(wsheets.Item(1))
 
         Dim tmppath As String = My.Application.Info.DirectoryPath
         xlWorkSheet1.Cells.Font.Name = "Cambria"
@@ -104,7 +105,9 @@ Partial Public Class frmSubSubjectMarkEntry
 
 
 
-        clearExcelObjects(appXL, wbXl, xlWorkSheet1, xlWorkSheet2, oMissing)
+        Finally
+            clearExcelObjects(appXL, wbXl, xlWorkSheet1, xlWorkSheet2, oMissing)
+        End Try
 
 
     End Sub
