@@ -222,6 +222,7 @@ Partial Public Class frmTrialMarkEntry
                     btnSave.PerformClick()
                     Me.Close()
                 ElseIf result = System.Windows.Forms.DialogResult.No Then
+                    valueChanged = False
                     Me.Close()
                 End If
             Else
