@@ -313,6 +313,7 @@ Partial Public Class frmCriteriaMarkEntry
                     btnSave.PerformClick()
                     Me.Close()
                 ElseIf intRslt = System.Windows.Forms.DialogResult.No Then
+                    valueChanged = False
                     Me.Close()
                 End If
             Else
