@@ -93,7 +93,7 @@ Partial Public Class frmTrialMarkEntry
                     uVisibleControls(True, txtMaxMark, lblMaxMark)
                     sSqlString = "Select MAX(GradePoint) FROM USAGradeMaster WHERE GradeTypeId =" & gradeTypeId
                     dt = getDataTable(sSqlString, conSchool)
-                    If dt.Rows.Count > 0 Then
+                    If dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0).Item(0)) Then
                         txtMaxMark.Text = dt.Rows(0).Item(0)
                     Else
                         uTxtClear(txtMaxMark)
