@@ -47,7 +47,7 @@ Partial Public Class frmSubSubjectMarkEntry
                     uVisibleControls(True, txtMaxMark, lblMaxMark)
                     sqlStr = "Select MAX(GradePoint) FROM USAGradeMaster WHERE GradeTypeId =" & gradeTypeId
                     dt = getDataTable(sqlStr, conSchool)
-                    If dt.Rows.Count > 0 Then
+                    If dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0).Item(0)) Then
                         txtMaxMark.Text = dt.Rows(0).Item(0)
                     Else
                         uTxtClear(txtMaxMark)
