@@ -260,7 +260,7 @@ Partial Public Class frmCriteriaMarkEntry
                 ' 7 and 10 give 10.
                 strSql = "Select MAX(GradePoint) FROM USAGradeMaster WHERE GradeTypeId =" & gradeTypeId
                 dt = getDataTable(strSql, conSchool, Nothing)
-                If dt.Rows.Count > 0 Then
+                If dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0)(0)) Then
                     txtMaxMark.Text = dt.Rows(0)(0)
                 End If
             Else
