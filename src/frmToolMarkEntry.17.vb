@@ -136,7 +136,7 @@ Partial Public Class frmToolMarkEntry
             ' Column 4 toggles between present and absent. This logic is repeated in
             ' dgvTxbx_Alphabet and dgvTxbx_AllowKeys, so keep all three in step. Only rows with a
             ' value in cell 2 can toggle.
-            If e.ColumnIndex = 4 Then
+            If e.ColumnIndex = 4 And e.RowIndex >= 0 Then
                 valueChanged = True
                 With dgvToolMarkEntry
                     Dim iCtr As Integer = 0
