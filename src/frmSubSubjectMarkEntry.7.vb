@@ -65,7 +65,7 @@ Partial Public Class frmSubSubjectMarkEntry
                         End If
 
                     ElseIf entryMethod = "M" Then
-                        setCellValues(xlWorkSheet1, "C" & xRow + i, "C" & xRow + i, False, False, 11, True, dgvTrialMarkEntry.Rows(i).Cells(5).Value.ToString)
+                        setCellValues(xlWorkSheet1, "C" & xRow + i, "C" & xRow + i, False, False, 11, True, Convert.ToString(dgvTrialMarkEntry.Rows(i).Cells(5).Value))
 
                     Else
                         Dim cell As New DataGridViewComboBoxCell
