@@ -685,6 +685,7 @@ Partial Public Class frmToolMarkEntry
                 clearExcelObjects(appXL, wbXl, wsXl, Nothing, fName, Nothing)
 winError:
                 If Err.Number <> 1004 Then
+                    If Err.Number <> 0 Then clearExcelObjects(appXL, wbXl, wsXl, Nothing, fName, Nothing)
                     Exit Sub
                 End If
                 uMsgE("To list invalid data, close and import file again.")
