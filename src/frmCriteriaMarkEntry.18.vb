@@ -943,9 +943,10 @@ L0:
                         ' Only error 1004 from SaveAs reaches the message below. When SaveAs
                         ' succeeds, Err.Number is 0, so the method exits here; the workbook was
                         ' already released on the line above, which keeps it from being released
-                        ' twice at 834. Any other error also exits here. After a 1004, control
+                        ' twice at 834. Other errors release it and exit. After a 1004, control
                         ' falls through to the message and then to the release at 834.
                         If Err.Number <> 1004 Then
+                            If Err.Number <> 0 Then Call clearExcelObjects(appXL, wbXl, wsXl, Nothing, System.Reflection.Missing.Value, Nothing)
                             Exit Sub
                         End If
                         uMsgE("To list invalid data, close and import file again.")
