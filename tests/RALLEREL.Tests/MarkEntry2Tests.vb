@@ -75,6 +75,30 @@ Public Class MarkEntry2Tests
         f.Close()
     End Sub
 
+    <Fact>
+    Public Sub ToolMarkExportKeepsEachMarkUnderItsTool()
+        StartPatched()
+        MarkEntryTests.AddCourseSettings()
+        AddTools()
+        Dim f = OpenToolMarkEntry()
+        Type(f.dgvToolMarkEntry, 2, 6, "12")
+        Type(f.dgvToolMarkEntry, 3, 5, "5") : Type(f.dgvToolMarkEntry, 3, 6, "10")
+        f.btnSave.PerformClick()
+        f.Close()
+        ' Anu has no Oral row at all, only her Written mark.
+        Exec("DELETE FROM USAToolMarkEntryDet WHERE CourseSubjectTrialToolId=901 AND Mark IS NULL")
+        f = OpenToolMarkEntry()
+        Using New DialogCanceller()
+            f.btnExport.PerformClick()
+        End Using
+        f.Close()
+        Dim book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Open((prnDir & "Temp.xlsx").Replace("\"c, "/"c))
+        Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = book.Worksheets(2)
+        Assert.Equal("Anu", CStr(sheet.Range("B6").Value))
+        Assert.True(String.IsNullOrEmpty(CStr(sheet.Range("D6").Value)), String.Join("|", Messages))
+        Assert.Equal(12D, CDec(sheet.Range("E6").Value))
+        Assert.Equal(5D, CDec(sheet.Range("D7").Value))
+    End Sub
 
     ''' <summary>Criteria of tool Oral (901): Fluency (max 6) and Content (max 4).</summary>
     Friend Shared Sub AddCriteria()
