@@ -41,14 +41,14 @@ Public Class MarkEntryTests
     End Sub
 
     ''' <summary>Opens the screen as its menu handler does and picks the test course's assessment.</summary>
-    Private Shared Function OpenAndView() As frmTrialMarkEntry
+    Private Shared Function OpenAndView(Optional part As Integer = CoursePartId, Optional subject As Integer = CourseSubjectId, Optional assessment As Integer = CourseSubjectAssessmentId) As frmTrialMarkEntry
         Dim frm As New frmTrialMarkEntry
         frm.Show()
         Choose(frm, frm.cboCourse, CourseId)
         Choose(frm, frm.cboDivision, DivisionId)
-        Choose(frm, frm.cboPart, CoursePartId)
-        Choose(frm, frm.cboSubject, CourseSubjectId)
-        Choose(frm, frm.cboAssessment, CourseSubjectAssessmentId)
+        Choose(frm, frm.cboPart, part)
+        Choose(frm, frm.cboSubject, subject)
+        Choose(frm, frm.cboAssessment, assessment)
         Choose(frm, frm.cboTerm, TermId)
         Choose(frm, frm.cboTrial, TrialId)
         frm.btnView.PerformClick()
@@ -143,5 +143,48 @@ Public Class MarkEntryTests
         Assert.DoesNotContain(Messages, Function(m) m.Contains("no power"))
         Assert.Equal(9001, CInt(frm.dgvTrialMarkEntry.Rows(0).Cells(2).Value))
         frm.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Subject Art (902) of Part 2 (course part 902, the same grade scale) with the given entry
+    ''' method, assessment 902 and trial 901 in term 901.
+    ''' </summary>
+    Private Shared Sub AddPart2Subject(entryMethod As String)
+        Exec("INSERT INTO USACoursePart (CoursePartId, CourseId, PartId, GradeTypeId, EntryMethod) VALUES (?,?,?,?,?)", 902, CourseId, CInt(gcnstPart2Id), 901, entryMethod)
+        Exec("INSERT INTO USASubjectMaster (SubjectId, SubjectName, ShortName, SubjectStatus) VALUES (?,?,?,?)", 902, "Art", "ART", "N")
+        Exec("INSERT INTO USACourseSubject (CourseSubjectId, CoursePartId, SubjectId, SlOrder, ReportCardSubject) VALUES (?,?,?,?,?)", 902, 902, 902, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?,?,?,?,?,?)", 902, 902, 901, 100, 1, "Y")
+        Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", 902, 902, TermId, TrialId, 1, 2)
+    End Sub
+
+    <Fact>
+    Public Sub Part2MarkExportListsStudentsWithoutMarks()
+        StartPatched()
+        AddCourseSettings()
+        AddPart2Subject("M")
+        Dim frm = OpenAndView(902, 902, 902)
+        ' Delete on Anu's mark cell, which holds no mark yet.
+        frm.dgvTrialMarkEntry.CurrentCell = frm.dgvTrialMarkEntry.Rows(0).Cells(5)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.dgvTrialMarkEntry, {New KeyEventArgs(Keys.Delete)})
+        Using New MarkEntry2Tests.DialogCanceller()
+            frm.btnExport.PerformClick()
+        End Using
+        frm.Close()
+        Dim book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Open((prnDir & "Temp.xlsx").Replace("\"c, "/"c))
+        Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = book.Worksheets(2)
+        Assert.Equal("Biju", CStr(sheet.Range("B6").Value))
+        Assert.DoesNotContain(Messages, Function(m) m.Contains("Object reference"))
+    End Sub
+
+    <Fact>
+    Public Sub Part2GradeSaveWithNoGradeChosenSaysNoDataToSave()
+        StartPatched()
+        AddCourseSettings()
+        AddPart2Subject("G")
+        Dim frm = OpenAndView(902, 902, 902)
+        frm.btnSave.PerformClick()
+        frm.Close()
+        Assert.Contains(Messages, Function(m) m.Contains("No data to save"))
+        Assert.Equal(0, CInt(Exec("SELECT COUNT(*) FROM USATrialMarkEntry")))
     End Sub
 End Class
