@@ -90,10 +90,19 @@ Partial Public Class frmPeriodicalAssessmentReportCard
             End If
         ElseIf chkShowMarkOnly.Checked = True Then
             If newTabulation = True Then
-                ' With chkSeperatePass checked and rdbPPTorMAorPForSE unchecked no branch here
-                ' runs, so no widths are set and currencyColumn, f2 and the counts stay Nothing or
-                ' 0.
+                ' With chkSeperatePass checked and rdbPPTorMAorPForSE unchecked the Else branch
+                ' uses the same layout.
                 If chkSeperatePass.Checked = False Or rdbPPTorMAorPForSE.Checked = True Then
+                    xlSetColumnWidth(xlWorkSheet, 1, 1, 0.42, 1.86, 5.86, 0.92, 7.5, 11.5, 11.5, 11.5, 11.5, 11.5, 11.5, 0.42, 1)
+                    currencyColumn = "L"
+                    f2 = "N"
+                    secondColumnFrom = 4
+                    secondColumnTo = 6
+                    thirdColumnFrom = 9
+                    thirdColumnTo = 9
+                    lastColumnCount = 11
+                    lastrowcount = 12
+                Else
                     xlSetColumnWidth(xlWorkSheet, 1, 1, 0.42, 1.86, 5.86, 0.92, 7.5, 11.5, 11.5, 11.5, 11.5, 11.5, 11.5, 0.42, 1)
                     currencyColumn = "L"
                     f2 = "N"
@@ -307,9 +316,29 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                                 thirdColumnTo = 9
                                 lastColumnCount = 11
                                 lastrowcount = 12
+                            Else
+                                xlSetColumnWidth(xlWorkSheet, 1, 1, 0.42, 1.86, 5.86, 0.92, 7.5, 11.5, 11.5, 11.5, 11.5, 11.5, 11.5, 0.42, 1)
+                                currencyColumn = "L"
+                                f2 = "N"
+                                secondColumnFrom = 4
+                                secondColumnTo = 6
+                                thirdColumnFrom = 9
+                                thirdColumnTo = 9
+                                lastColumnCount = 11
+                                lastrowcount = 12
                             End If
                         Else
                             If chkSeperatePass.Checked = False Or rdbPPTorMAorPForSE.Checked = True Then
+                                xlSetColumnWidth(xlWorkSheet, 1, 1, 0.42, 1.86, 5.86, 0.92, 7.5, 14.43, 14.43, 14.43, 14.43, 14.43, 0.42, 1)
+                                currencyColumn = "K"
+                                f2 = "M"
+                                secondColumnFrom = 4
+                                secondColumnTo = 6
+                                thirdColumnFrom = 8
+                                thirdColumnTo = 8
+                                lastColumnCount = 10
+                                lastrowcount = 10
+                            Else
                                 xlSetColumnWidth(xlWorkSheet, 1, 1, 0.42, 1.86, 5.86, 0.92, 7.5, 14.43, 14.43, 14.43, 14.43, 14.43, 0.42, 1)
                                 currencyColumn = "K"
                                 f2 = "M"
@@ -333,7 +362,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                                 thirdColumnFrom = 8
                                 thirdColumnTo = 9
                                 lastColumnCount = 11
-                                lastrowcount = 11
+                                lastrowcount = 12
                             Else
                                 xlSetColumnWidth(xlWorkSheet, 1, 1, 0.42, 1.86, 5.86, 0.92, 5.14, 7, 7, 7, 7, 7, 7, 7, 7, 7, 7, 0.42, 1)
                                 currencyColumn = "P"
@@ -356,7 +385,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                                 thirdColumnFrom = 8
                                 thirdColumnTo = 9
                                 lastColumnCount = 12
-                                lastrowcount = 12
+                                lastrowcount = 13
                             Else
                                 xlSetColumnWidth(xlWorkSheet, 1, 1, 0.42, 1.86, 5.86, 0.92, 7, 7, 7, 7, 7, 7, 7, 7, 7, 7, 7, 0.42, 1)
                                 currencyColumn = "P"
