@@ -108,6 +108,9 @@ Partial Public Class frmTermReportCard
                 My.Computer.FileSystem.CreateDirectory(uploadfolder)
             End If
         End If
+        If str = "U" Or str = "eSSOnline" Then
+            clearExcelObjects(appXL, wbXl, chartSheet, xsheet, missing)
+        End If
 
         ' A card is made only for students with at least one mark row, yet the skipped students
         ' still advance the progress text below. The filter inserts AdmissionNo without quotes, so
@@ -856,6 +859,7 @@ Partial Public Class frmTermReportCard
                                 rgbColor = "255,242,204"
                             End If
                             sx_ETq1 = ""
+                            Dim sx_ETAdded As Boolean = False
 
                             For xi As Integer = 0 To drE.Length - 1
                                 Dim sx_drEPromot() As DataRow = dtSubjectaAndAssessments.Select("SubjectId=" & dtSubjects.Rows(sx_j)("SubjectId") & " And " & "AssessmentId=" & drE(xi)("AssessmentId") & " And ConsiderPromotion='Y'")
@@ -865,15 +869,15 @@ Partial Public Class frmTermReportCard
                                 Dim sx_drEMark() As DataRow = dtStudentMarkDetails.Select("AssessmentId=" & drE(xi)("AssessmentId") & " AND SubjectId=" & dtSubjects.Rows(sx_j)("SubjectId") & " AND AdmissionNo=" & dtStudentPersonalDetails.Rows(as_i)("AdmissionNo") & " And ConsiderPromotion='Y'")
                                 If sx_drEMark.Length > 0 Then
                                     ' This is the same once-per-subject guard for the terminal
-                                    ' total, but it is keyed on TerminalGrade. While the grade is
-                                    ' null the guard stays open, so the next assessment row's
-                                    ' TerminalMark is added too.
+                                    ' total, keyed on TerminalGrade. sx_ETAdded makes sure the
+                                    ' subject's TerminalMark is added only once.
                                     If sx_ETq1 = "" Then
-                                        If sx_EConsider = "Y" Then
+                                        If sx_EConsider = "Y" And Not sx_ETAdded Then
                                             If IsDBNull(sx_drEMark(0)("TerminalMark")) Then
                                                 sx_ETotalMark += 0
                                             Else
                                                 sx_ETotalMark = CDec(sx_ETotalMark) + Val(sx_drEMark(0)("TerminalMark"))
+                                                sx_ETAdded = True
                                             End If
                                         End If
                                         If IsDBNull(sx_drEMark(0)("TerminalGrade")) Then
@@ -1971,6 +1975,7 @@ Partial Public Class frmTermReportCard
                         End If
                     End If
                     imgNo += 1
+                    If chkPrinciSignature.Checked = True And chkClassTeacherSignature.Checked = True Then imgNo += 1
                     xRow += 2
 
                 Else
