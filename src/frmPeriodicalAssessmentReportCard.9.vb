@@ -266,6 +266,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 End If
                 shXl.Range("C" & xRow, xEndRow & xRow).Interior.Color = RGB(204, 192, 218)
                 tMar = 0
+                subjectMark = Nothing
                 xGraphCol = 2
                 rgbColor = "242,220,219"
                 'PT ,NB & SE Assessment Marks
@@ -277,6 +278,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                         If studAssessmentMark.Length > 0 Then
                             firstTime = True
                             setCellValues(shXl, getExcelColumnChar(k) & xRow, getExcelColumnChar(k) & xRow, False, False, 11, True, IIf(IsDBNull(studAssessmentMark(0)("Mark")), "", studAssessmentMark(0)("Mark")), False, rgbColor)
+                            subjectMark = studAssessmentMark
                             Exit For
                         Else
                             setCellValues(shXl, getExcelColumnChar(k) & xRow, getExcelColumnChar(k) & xRow, False, False, 11, True, "", False, rgbColor)
@@ -284,11 +286,11 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                         End If
                     Next
                     If firstTime Then
-                        If studAssessmentMark.Length > 0 Then
+                        If subjectMark IsNot Nothing Then
                             'Total Mark 
-                            setCellValues(shXl, getExcelColumnChar(markTotalColCI) & xRow, getExcelColumnChar(markTotalColCI) & xRow, False, False, 11, True, IIf(IsDBNull(studAssessmentMark(0)("TotalMark")), "", studAssessmentMark(0)("TotalMark")), False, rgbColor)
-                            setCellValues(shXl, getExcelColumnChar(TotalPercentageCI) & xRow, getExcelColumnChar(TotalPercentageCI) & xRow, False, False, 11, True, IIf(IsDBNull(studAssessmentMark(0)("TotalMarkInPer")), "", studAssessmentMark(0)("TotalMarkInPer")), False, rgbColor)
-                            setCellValues(shXl, getExcelColumnChar(xSeColCI) & xRow, getExcelColumnChar(xSeColCI) & xRow, False, False, 11, True, IIf(IsDBNull(studAssessmentMark(0)("TotalGrade")), "", studAssessmentMark(0)("TotalGrade")), False, rgbColor)
+                            setCellValues(shXl, getExcelColumnChar(markTotalColCI) & xRow, getExcelColumnChar(markTotalColCI) & xRow, False, False, 11, True, IIf(IsDBNull(subjectMark(0)("TotalMark")), "", subjectMark(0)("TotalMark")), False, rgbColor)
+                            setCellValues(shXl, getExcelColumnChar(TotalPercentageCI) & xRow, getExcelColumnChar(TotalPercentageCI) & xRow, False, False, 11, True, IIf(IsDBNull(subjectMark(0)("TotalMarkInPer")), "", subjectMark(0)("TotalMarkInPer")), False, rgbColor)
+                            setCellValues(shXl, getExcelColumnChar(xSeColCI) & xRow, getExcelColumnChar(xSeColCI) & xRow, False, False, 11, True, IIf(IsDBNull(subjectMark(0)("TotalGrade")), "", subjectMark(0)("TotalGrade")), False, rgbColor)
                         Else
                             setCellValues(shXl, getExcelColumnChar(markTotalColCI) & xRow, getExcelColumnChar(markTotalColCI) & xRow, False, False, 11, True, "", False, rgbColor)
                             setCellValues(shXl, getExcelColumnChar(TotalPercentageCI) & xRow, getExcelColumnChar(TotalPercentageCI) & xRow, False, False, 11, True, "", False, rgbColor)
