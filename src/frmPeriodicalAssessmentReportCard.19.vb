@@ -11,7 +11,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
     ''' </summary>
     Private Function PTOrNBOrSE_Mark_Only_Table(ByVal shXl As Excel.Worksheet, ByVal xRow As Integer, ByVal xEndRow As String,
                                         ByVal admNo As String, ByVal shXL2 As Excel.Worksheet, ByVal studName As String) As Integer
-        Dim dr() As DataRow, drSO() As DataRow, r() As DataRow, r1() As DataRow
+        Dim dr() As DataRow, drT() As DataRow, drSO() As DataRow, r() As DataRow, r1() As DataRow
         Dim gr1, total1, k, t1, t2 As Integer, t, t_q, tPer As Decimal
         rgbColor = "204,192,218"
         Dim xStartRow As Integer = xRow
@@ -80,6 +80,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
 
             shXl.Range("C" & xRow, xEndRow & xRow).Interior.Color = RGB(204, 192, 218)
             xVal = 0
+            drT = Nothing
             xGraphCol = 2
             rgbColor = "242,220,219"
             ' The inner loop always exits on its first pass, so column j is paired with assessment
@@ -94,6 +95,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                         setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, IIf(IsDBNull(dr(0)("Mark")), "", dr(0)("Mark")), False, rgbColor)
 
                         shXL2.Cells(xGraphRow, xGraphCol).Value = dr(0)("MarkInPer")
+                        drT = dr
                         Exit For
                     Else
                         setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
@@ -104,9 +106,9 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 Next
                 'Total
                 If xCheckStudentMark Then
-                    If dr.Length > 0 Then
-                        setCellValues(shXl, getExcelColumnChar(p) & xRow, getExcelColumnChar(p) & xRow, False, False, 11, True, IIf(IsDBNull(dr(0)("TotalMark")), "", dr(0)("TotalMark")), False, rgbColor)
-                        setCellValues(shXl, getExcelColumnChar(t_e) & xRow, getExcelColumnChar(t_e) & xRow, False, False, 11, True, IIf(IsDBNull(dr(0)("TotalMarkInPer")), "", dr(0)("TotalMarkInPer")), False, rgbColor)
+                    If drT IsNot Nothing Then
+                        setCellValues(shXl, getExcelColumnChar(p) & xRow, getExcelColumnChar(p) & xRow, False, False, 11, True, IIf(IsDBNull(drT(0)("TotalMark")), "", drT(0)("TotalMark")), False, rgbColor)
+                        setCellValues(shXl, getExcelColumnChar(t_e) & xRow, getExcelColumnChar(t_e) & xRow, False, False, 11, True, IIf(IsDBNull(drT(0)("TotalMarkInPer")), "", drT(0)("TotalMarkInPer")), False, rgbColor)
                     Else
                         setCellValues(shXl, getExcelColumnChar(p) & xRow, getExcelColumnChar(p) & xRow, False, False, 11, True, "", False, rgbColor)
                         setCellValues(shXl, getExcelColumnChar(t_e) & xRow, getExcelColumnChar(t_e) & xRow, False, False, 11, True, "", False, rgbColor)
@@ -223,6 +225,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                 End If
                 shXl.Range("C" & xRow, xEndRow & xRow).Interior.Color = RGB(204, 192, 218)
                 xVal = 0
+                drT = Nothing
                 xGraphCol = 2
                 rgbColor = "242,220,219"
                 ' The columns and Total/% cells are the same as for promotion subjects. None of
@@ -235,7 +238,7 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                         If dr.Length > 0 Then
                             xCheckStudentMark = True
                             setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, IIf(IsDBNull(dr(0)("Mark")), "", dr(0)("Mark")), False, rgbColor)
-
+                            drT = dr
                             Exit For
                         Else
                             setCellValues(shXl, getExcelColumnChar(j) & xRow, getExcelColumnChar(j) & xRow, False, False, 11, True, "", False, rgbColor)
@@ -245,9 +248,9 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                     Next
                     'Total
                     If xCheckStudentMark Then
-                        If dr.Length > 0 Then
-                            setCellValues(shXl, getExcelColumnChar(p) & xRow, getExcelColumnChar(p) & xRow, False, False, 11, True, IIf(IsDBNull(dr(0)("TotalMark")), "", dr(0)("TotalMark")), False, rgbColor)
-                            setCellValues(shXl, getExcelColumnChar(t_e) & xRow, getExcelColumnChar(t_e) & xRow, False, False, 11, True, IIf(IsDBNull(dr(0)("TotalMarkInPer")), "", dr(0)("TotalMarkInPer")), False, rgbColor)
+                        If drT IsNot Nothing Then
+                            setCellValues(shXl, getExcelColumnChar(p) & xRow, getExcelColumnChar(p) & xRow, False, False, 11, True, IIf(IsDBNull(drT(0)("TotalMark")), "", drT(0)("TotalMark")), False, rgbColor)
+                            setCellValues(shXl, getExcelColumnChar(t_e) & xRow, getExcelColumnChar(t_e) & xRow, False, False, 11, True, IIf(IsDBNull(drT(0)("TotalMarkInPer")), "", drT(0)("TotalMarkInPer")), False, rgbColor)
                         Else
                             setCellValues(shXl, getExcelColumnChar(p) & xRow, getExcelColumnChar(p) & xRow, False, False, 11, True, "", False, rgbColor)
                             setCellValues(shXl, getExcelColumnChar(t_e) & xRow, getExcelColumnChar(t_e) & xRow, False, False, 11, True, "", False, rgbColor)
