@@ -438,21 +438,21 @@ Partial Public Class frmTermReportCard
 
                     If toolMarkRow1Term1.Length = 0 Then
                         trialMarkRow1 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm1Id)
-                        If trialMarkRow1.Length > 0 Then
+                        If trialMarkRow1.Length > 0 AndAlso Not IsDBNull(trialMarkRow1(0).Item("OverAllGrade")) Then
                             overallGrade1 = trialMarkRow1(0).Item("OverAllGrade")
                         End If
                     End If
 
                     If toolMarkRow1Term2.Length = 0 Then
                         trialMarkRow2 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm2Id)
-                        If trialMarkRow2.Length > 0 Then
+                        If trialMarkRow2.Length > 0 AndAlso Not IsDBNull(trialMarkRow2(0).Item("OverAllGrade")) Then
                             overallGrade2 = trialMarkRow2(0).Item("OverAllGrade")
                         End If
                     End If
 
                     If toolMarkRow1Term3.Length = 0 Then
                         trialMarkRow3 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm3Id)
-                        If trialMarkRow3.Length > 0 Then
+                        If trialMarkRow3.Length > 0 AndAlso Not IsDBNull(trialMarkRow3(0).Item("OverAllGrade")) Then
                             overallGrade3 = trialMarkRow3(0).Item("OverAllGrade")
                         End If
                     End If

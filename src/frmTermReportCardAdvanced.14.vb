@@ -501,7 +501,7 @@ Partial Public Class frmTermReportCardAdvanced
 
                     If drToolTerm1.Length = 0 Then
                         drTrialTerm1Marks = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(rws)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm1Id)
-                        If drTrialTerm1Marks.Length > 0 Then
+                        If drTrialTerm1Marks.Length > 0 AndAlso Not IsDBNull(drTrialTerm1Marks(0)("OverAllGrade")) Then
                             displayTerm1Grade = drTrialTerm1Marks(0)("OverAllGrade")
                         End If
                     End If
@@ -509,7 +509,7 @@ Partial Public Class frmTermReportCardAdvanced
 
                     If drToolTerm2.Length = 0 Then
                         drTrialTerm2Marks = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(rws)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm2Id)
-                        If drTrialTerm2Marks.Length > 0 Then
+                        If drTrialTerm2Marks.Length > 0 AndAlso Not IsDBNull(drTrialTerm2Marks(0)("OverAllGrade")) Then
                             displayTerm2Grade = drTrialTerm2Marks(0)("OverAllGrade")
                         End If
                     End If
@@ -517,7 +517,7 @@ Partial Public Class frmTermReportCardAdvanced
 
                     If drToolTerm3.Length = 0 Then
                         drTrialTerm3Marks = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(rws)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm3Id)
-                        If drTrialTerm3Marks.Length > 0 Then
+                        If drTrialTerm3Marks.Length > 0 AndAlso Not IsDBNull(drTrialTerm3Marks(0)("OverAllGrade")) Then
                             displayTerm3Grade = drTrialTerm3Marks(0)("OverAllGrade")
                         End If
                     End If

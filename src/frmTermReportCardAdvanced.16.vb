@@ -498,21 +498,21 @@ Partial Public Class frmTermReportCardAdvanced
                     Dim drTempT3() As DataRow = dtPart3ToolMarks.Select("TermId=" & gcnstTerm3Id)
                     If drTempT1.Length = 0 Then
                         Dim drPart3OverAllTrialClass() As DataRow = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(sCount).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm1Id)
-                        If drPart3OverAllTrialClass.Length > 0 Then
+                        If drPart3OverAllTrialClass.Length > 0 AndAlso Not IsDBNull(drPart3OverAllTrialClass(0).Item("OverAllGrade")) Then
                             part3OverAllTerm1 = drPart3OverAllTrialClass(0).Item("OverAllGrade")
                         End If
                     End If
 
                     If drTempT2.Length = 0 Then
                         Dim drPart3OverAllTrialClassTerm2() As DataRow = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(sCount).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm2Id)
-                        If drPart3OverAllTrialClassTerm2.Length > 0 Then
+                        If drPart3OverAllTrialClassTerm2.Length > 0 AndAlso Not IsDBNull(drPart3OverAllTrialClassTerm2(0).Item("OverAllGrade")) Then
                             part3OverAllTerm2 = drPart3OverAllTrialClassTerm2(0).Item("OverAllGrade")
                         End If
                     End If
 
                     If drTempT3.Length = 0 Then
                         Dim drPart3OverAllTrialClassTerm3() As DataRow = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(sCount).Item("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm3Id)
-                        If drPart3OverAllTrialClassTerm3.Length > 0 Then
+                        If drPart3OverAllTrialClassTerm3.Length > 0 AndAlso Not IsDBNull(drPart3OverAllTrialClassTerm3(0).Item("OverAllGrade")) Then
                             part3OverAllTerm3 = drPart3OverAllTrialClassTerm3(0).Item("OverAllGrade")
                         End If
                     End If

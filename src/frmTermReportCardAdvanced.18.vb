@@ -478,21 +478,21 @@ Partial Public Class frmTermReportCardAdvanced
                     ' subject's trial-level OverAllGrade.
                     If toolMarkT1.Length = 0 Then
                         dRowsPart3TrialTotTerm1 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm1Id)
-                        If dRowsPart3TrialTotTerm1.Length > 0 Then
+                        If dRowsPart3TrialTotTerm1.Length > 0 AndAlso Not IsDBNull(dRowsPart3TrialTotTerm1(0)("OverAllGrade")) Then
                             tOverallGradeT1 = dRowsPart3TrialTotTerm1(0)("OverAllGrade")
                         End If
                     End If
 
                     If toolMarkT2.Length = 0 Then
                         dRowsPart3TrialTotTerm2 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm2Id)
-                        If dRowsPart3TrialTotTerm2.Length > 0 Then
+                        If dRowsPart3TrialTotTerm2.Length > 0 AndAlso Not IsDBNull(dRowsPart3TrialTotTerm2(0)("OverAllGrade")) Then
                             tOverallGradeT2 = dRowsPart3TrialTotTerm2(0)("OverAllGrade")
                         End If
                     End If
 
                     If toolMarkT3.Length = 0 Then
                         dRowsPart3TrialTotTerm3 = dtPart3TrialMarks.Select("TrialId=" & dtPart3Subjects.Rows(i)("TrialId") & " And AdmissionNo=" & admNo & " And TermId=" & gcnstTerm3Id)
-                        If dRowsPart3TrialTotTerm3.Length > 0 Then
+                        If dRowsPart3TrialTotTerm3.Length > 0 AndAlso Not IsDBNull(dRowsPart3TrialTotTerm3(0)("OverAllGrade")) Then
                             tOverallGradeT3 = dRowsPart3TrialTotTerm3(0)("OverAllGrade")
                         End If
                     End If
