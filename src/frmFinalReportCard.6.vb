@@ -70,7 +70,7 @@ Partial Public Class frmFinalReportCard
                 " (USAStudentOptions.CourseSubjectId =  USACourseFinalOverAll.CourseSubjectId ))" &
                 " INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId=USACourseFinalTerm.FinalId )" &
                 " INNER JOIN USACourseFinalAssessment ON USACourseFinalTerm.FinalTermId=USACourseFinalAssessment.FinalTermId )" &
-                " INNER JOIN Students ON USACourseFinalOverAll.AdmissionNo=Students.AdmissionNo" &
+                " INNER JOIN Students ON USACourseFinalOverAll.AdmissionNo=Students.AdmissionNo WHERE Students.DivisionID=" & cboDivision.SelectedValue & " " &
                 " GROUP BY  USACourseFinalOverAll.CourseSubjectId,USAStudentOptions.SubjectId,TermId HAVING TermId =" & gcnstTerm1Id & " " &
                 " )A " &
                 " INNER JOIN USASubjectMaster ON A.SubjectId=USASubjectMaster.SubjectId;"
@@ -94,7 +94,7 @@ Partial Public Class frmFinalReportCard
                 " (USAStudentOptions.CourseSubjectId =  USACourseFinalOverAll.CourseSubjectId ))" &
                 " INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId=USACourseFinalTerm.FinalId )" &
                 " INNER JOIN USACourseFinalAssessment ON USACourseFinalTerm.FinalTermId=USACourseFinalAssessment.FinalTermId )" &
-                " INNER JOIN Students ON USACourseFinalOverAll.AdmissionNo=Students.AdmissionNo" &
+                " INNER JOIN Students ON USACourseFinalOverAll.AdmissionNo=Students.AdmissionNo WHERE Students.DivisionID=" & cboDivision.SelectedValue & " " &
                 " GROUP BY  USACourseFinalOverAll.CourseSubjectId,USAStudentOptions.SubjectId,TermId HAVING TermId =" & gcnstTerm2Id & " " &
                 " )A " &
                 " INNER JOIN USASubjectMaster ON A.SubjectId=USASubjectMaster.SubjectId;"

@@ -67,7 +67,7 @@ Partial Public Class frmFinalReportCardWelbetra
                 " LEFT JOIN USAStudentOptions ON  (USAStudentOptions.AdmissionNo = USACourseFinalOverAll.AdmissionNo) AND  (USAStudentOptions.CourseSubjectId =  USACourseFinalOverAll.CourseSubjectId ))" & _
                 " INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId=USACourseFinalTerm.FinalId )" & _
                 " INNER JOIN USACourseFinalAssessment ON USACourseFinalTerm.FinalTermId=USACourseFinalAssessment.FinalTermId )" & _
-                " INNER JOIN Students ON USACourseFinalOverAll.AdmissionNo=Students.AdmissionNo" & _
+                " INNER JOIN Students ON USACourseFinalOverAll.AdmissionNo=Students.AdmissionNo WHERE Students.DivisionID=" & cboDivision.SelectedValue & " " & _
                 " GROUP BY  USACourseFinalOverAll.CourseSubjectId,USAStudentOptions.SubjectId,TermId HAVING TermId =" & gcnstTerm1Id & " " & _
                 " )A " & _
                 " INNER JOIN USASubjectMaster ON A.SubjectId=USASubjectMaster.SubjectId;"
@@ -97,7 +97,7 @@ Partial Public Class frmFinalReportCardWelbetra
                 " LEFT JOIN USAStudentOptions ON  (USAStudentOptions.AdmissionNo = USACourseFinalOverAll.AdmissionNo) AND  (USAStudentOptions.CourseSubjectId =  USACourseFinalOverAll.CourseSubjectId ))" & _
                 " INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId=USACourseFinalTerm.FinalId )" & _
                 " INNER JOIN USACourseFinalAssessment ON USACourseFinalTerm.FinalTermId=USACourseFinalAssessment.FinalTermId )" & _
-                " INNER JOIN Students ON USACourseFinalOverAll.AdmissionNo=Students.AdmissionNo" & _
+                " INNER JOIN Students ON USACourseFinalOverAll.AdmissionNo=Students.AdmissionNo WHERE Students.DivisionID=" & cboDivision.SelectedValue & " " & _
                 " GROUP BY  USACourseFinalOverAll.CourseSubjectId,USAStudentOptions.SubjectId,TermId HAVING TermId =" & gcnstTerm2Id & " " & _
                 " )A " & _
                 " INNER JOIN USASubjectMaster ON A.SubjectId=USASubjectMaster.SubjectId;"
