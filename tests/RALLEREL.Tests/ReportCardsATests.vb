@@ -280,6 +280,37 @@ Public Class ReportCardsATests
     End Sub
 
     <Fact>
+    Public Sub PeriodicalAssessmentReportCard_Export_ShowsTheSubjectTotalWhenTheLastAssessmentHasNoMark()
+        dialogs = MakeClass()
+        ' Periodic Assessment 1 of Term-1 made of the Periodical Test and the Note Book Submission;
+        ' English has only its Periodical Test figure (8 of 10 and 6 of 10), no Note Book row.
+        Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (1, 6, 1, 101, 1, 1)")
+        Exec("INSERT INTO USACoursePeriodicAssessmentDet (CoursePeriodicDetId, CoursePeriodicId, TrialId, ConvertScore, ConvertFunction) VALUES (1, 1, 105, 10, 'C')")
+        Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (2, 6, 1, 101, 2, ?)", CInt(gcnstNoteBookSubmissionId))
+        Exec("INSERT INTO USACoursePeriodicAssessmentDet (CoursePeriodicDetId, CoursePeriodicId, TrialId, ConvertScore, ConvertFunction) VALUES (2, 2, 105, 5, 'C')")
+        Exec("INSERT INTO USAPeriodicAssessmentFinal (PAFinalId, CourseSubjectId, TermId, PeriodicAssessmentId) VALUES (1, 101, 1, 101)")
+        For i As Integer = 0 To 1
+            Dim m As Decimal = {8D, 6D}(i)
+            Exec("INSERT INTO USAPeriodicAssessmentFinalMark (PAFinalMarkId, PAFinalId, AdmissionNo, TotalMark, TotalMarkInPer, TotalMaxMark) VALUES (?, 1, ?, ?, ?, 15)", 10 + i, 1001 + i, m, m * 10)
+            Exec("INSERT INTO USAPeriodicAssessmentFinalMarkDet (PAFinalMarkDetId, PAFinalMarkId, AssessmentId, Mark, MarkInPer, MaxMark) VALUES (?, ?, 1, ?, ?, 10)", 10 + i, 10 + i, m, m * 10)
+        Next
+        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "periodic.xlsx")
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentReportCard)
+        PickValue(f.cboCourse, 6)
+        PickValue(f.cboDivision, 61)
+        PickValue(f.cboTerm, 1)
+        PickValue(f.cboPeriodicalAssessment, 101)
+        f.btnSelStudents.PerformClick()
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Dim cells As String = String.Join("|", SavedCells(dialogs.SaveAs))
+        ' English's PT mark, then its total and per cent though the Note Book column is blank.
+        Assert.Contains("English|8|8|80|Language 2", cells)
+        Assert.Contains("English|6|6|60|Language 2", cells)
+    End Sub
+
+    <Fact>
     Public Sub CoScholasticReportCard_ExportAndPrint_SaveEachStudentsGrades()
         dialogs = MakeClass()
         ' Term-1 grades (3-point scale of Part-2, A=1, B=2) of Work Education (course subject 129,
