@@ -356,6 +356,29 @@ Public Class ReportCardsATests
     End Sub
 
     <Fact>
+    Public Sub TermReportCard_PromotionRemarks_CountEveryGradeBelowTheSchoolMinimum()
+        dialogs = MakeClass()
+        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "term.xlsx")
+        ' Subject-wise promotion on the term grade, with the 8-point scale's E split into E1
+        ' (21-32) and E2 (0-20), both below the school minimum of 33.
+        Exec("UPDATE USACoursePromotionSetting SET PromotionMethod=?", CInt(genumPromotionMethod.proMtInternalandTerminal))
+        Exec("UPDATE USAGradeMaster SET GradeName='E1', MinPercentage=21 WHERE GradeId=16")
+        Exec("INSERT INTO USAGradeMaster (GradeId, GradeSlNo, GradeName, GradeTypeId, GradePoint, MinPercentage, MaxPercentage) VALUES (17, 9, 'E2', 3, 0, 0, 20)")
+        Dim f = OpenTermCard()
+        ' Mathematics is B1 for both; English is E1 for Anu and E2 for Binu, so each failing
+        ' grade is held by one of them whichever the grade table lists first.
+        Exec("UPDATE USACourseFinalTerm SET TermGradeId=11")
+        Exec("UPDATE USACourseFinalTerm SET TermGradeId=16 WHERE FinalId=1")
+        Exec("UPDATE USACourseFinalTerm SET TermGradeId=17 WHERE FinalId=2")
+        f.chkPromotionalRemarks.Checked = True
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Dim cells As String = String.Join("|", SavedCells(dialogs.SaveAs))
+        Assert.Matches("(?s)A1001.*Needs Improvement.*A1002.*Needs Improvement", cells)
+    End Sub
+
+    <Fact>
     Public Sub TermReportCard_UploadToeSSOnline_PutsEachStudentsCardInTheBucketAndSendsTheList()
         dialogs = MakeClass()
         web.PointParams()
