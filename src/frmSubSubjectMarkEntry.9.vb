@@ -403,6 +403,7 @@ Partial Public Class frmSubSubjectMarkEntry
                     btnSave.PerformClick()
                     Me.Close()
                 ElseIf disp = Windows.Forms.DialogResult.No Then
+                    valueChanged = False
                     Me.Close()
                 End If
             Else

@@ -213,6 +213,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                     btnSave.PerformClick()
                     Me.Close()
                 ElseIf response = Windows.Forms.DialogResult.No Then
+                    valueChanged = False
                     Me.Close()
                 End If
             Else
