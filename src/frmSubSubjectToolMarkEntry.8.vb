@@ -11,11 +11,12 @@ Partial Public Class frmSubSubjectToolMarkEntry
     Private Sub export()
         Dim misValue As Object = System.Reflection.Missing.Value
         appXL = CreateObject("Excel.Application")
+        Dim summarysheet, wsXl As Worksheet
+        Try
         wbXl = appXL.Workbooks.Add
         ' Each Add inserts before the first sheet, so the later empty sheet ends up first and the
         ' summary sheet ends up second. Import reads the second sheet for this reason. This local
         ' wsXl hides the form's field of the same name.
-        Dim summarysheet, wsXl As Worksheet
         With wbXl.Worksheets
             summarysheet = .Add(.Item(1))
             wsXl = .Add(.Item(1))
@@ -82,7 +83,9 @@ Partial Public Class frmSubSubjectToolMarkEntry
         Next
         xlDrawLines(summarysheet, xRow, xRow + dgvSubSubjectToolMarkEntry.Rows.Count - 1, 1, maxList.Count + 2, 1, True, True, True, True, True, True, True, 2, "0, 0, 0")
         xlSave(appXL, wbXl, summarysheet, False, "Print Preview", False)
-        clearExcelObjects(appXL, wbXl, summarysheet, wsXl, misValue, Nothing)
+        Finally
+            clearExcelObjects(appXL, wbXl, summarysheet, wsXl, misValue, Nothing)
+        End Try
     End Sub
 
 
