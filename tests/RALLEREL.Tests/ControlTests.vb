@@ -448,6 +448,13 @@ Public Class ControlTests
                 Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermMark, TermMaxMark, TermGradeId) VALUES (?,?,?,?,?,?)", id, id, TermId, m(s + 1), 50, 8011)
             Next
         Next
+        GenerateTermRanks()
+        Dim dt = getDataTable("SELECT AdmissionNo FROM USATermRankList WHERE TermId=" & TermId & " ORDER BY CourseRank", conSchool)
+        Assert.Equal({8001, 8003, 8002}, dt.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("AdmissionNo"))).ToArray())
+    End Sub
+
+    ''' <summary>Generates the term's rank list of the fixture's course as the user does.</summary>
+    Private Shared Sub GenerateTermRanks()
         Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmRankGeneration)
         frm.rbnTerm.Checked = True
         Pick(frm, frm.cboCourse, CourseId)
@@ -455,8 +462,6 @@ Public Class ControlTests
         frm.btnGenerate.PerformClick()
         frm.Close()
         Assert.Equal({"Successfully generated"}, Messages.ToArray())
-        Dim dt = getDataTable("SELECT AdmissionNo FROM USATermRankList WHERE TermId=" & TermId & " ORDER BY CourseRank", conSchool)
-        Assert.Equal({8001, 8003, 8002}, dt.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("AdmissionNo"))).ToArray())
     End Sub
 
     ''' <summary>Term rank run on the fixture's subject alone: marks out of 50 with the given term grades.</summary>
@@ -466,13 +471,7 @@ Public Class ControlTests
             Exec(conSchool, "INSERT INTO USACourseFinalOverAll (FinalId, CourseSubjectId, AdmissionNo) VALUES (?,?,?)", m(0), CourseSubjectId, m(0))
             Exec(conSchool, "INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TermMark, TermMaxMark, TermGradeId) VALUES (?,?,?,?,?,?)", m(0), m(0), TermId, m(1), 50, m(2))
         Next
-        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmRankGeneration)
-        frm.rbnTerm.Checked = True
-        Pick(frm, frm.cboCourse, CourseId)
-        Pick(frm, frm.cboTerm, TermId)
-        frm.btnGenerate.PerformClick()
-        frm.Close()
-        Assert.Equal({"Successfully generated"}, Messages.ToArray())
+        GenerateTermRanks()
         Return getDataTable("SELECT R.AdmissionNo, R.CourseRank, D.CourseRank AS SubjectRank FROM USATermRankList AS R INNER JOIN USATermRankListDet AS D ON R.RankListId = D.RankListId ORDER BY R.AdmissionNo", conSchool)
     End Function
 

@@ -88,12 +88,7 @@ Public Class MarkEntry2Tests
         ' Anu has no Oral row at all, only her Written mark.
         Exec("DELETE FROM USAToolMarkEntryDet WHERE CourseSubjectTrialToolId=901 AND Mark IS NULL")
         f = OpenToolMarkEntry()
-        Using New DialogCanceller()
-            f.btnExport.PerformClick()
-        End Using
-        f.Close()
-        Dim book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Open((prnDir & "Temp.xlsx").Replace("\"c, "/"c))
-        Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = book.Worksheets(2)
+        Dim sheet = ExportedSheet(f, f.btnExport, 2)
         Assert.Equal("Anu", CStr(sheet.Range("B6").Value))
         Assert.True(String.IsNullOrEmpty(CStr(sheet.Range("D6").Value)), String.Join("|", Messages))
         Assert.Equal(12D, CDec(sheet.Range("E6").Value))
@@ -249,14 +244,8 @@ Public Class MarkEntry2Tests
         Assert.Equal(81D, CDec(rows.Rows(1)("AttPercentage")))
 
         ' Export: the sheet goes to prnDir's Temp.xlsx; the dialog asking where else to save it is cancelled.
-        ' (Mono's File.Exists takes no "\", so the stand-in is given the path with "/".)
         f = OpenAttendance()
-        Using New DialogCanceller()
-            f.btnExport.PerformClick()
-        End Using
-        f.Close()
-        Dim book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Open((prnDir & "Temp.xlsx").Replace("\"c, "/"c))
-        Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = book.Worksheets(1)
+        Dim sheet = ExportedSheet(f, f.btnExport, 1)
         Assert.Equal("Anu", CStr(sheet.Range("B12").Value))
         Assert.Equal(90D, CDec(sheet.Range("D12").Value))
         Assert.Equal(40.5D, CDec(sheet.Range("C13").Value))
@@ -330,6 +319,16 @@ Public Class MarkEntry2Tests
         Assert.True(Saw("Imported Successfully"), String.Join("|", Messages))
         Assert.Equal(2D, CDec(Exec("SELECT MaxDays FROM USAAttendanceMaster WHERE TrialId=901")))
     End Sub
+
+    ''' <summary>Exports the screen's marks (the dialog asking where else to save cancelled), closes it and opens the given sheet of prnDir's Temp.xlsx.</summary>
+    Friend Shared Function ExportedSheet(ByVal f As Form, ByVal btnExport As Button, ByVal sheetNo As Integer) As Microsoft.Office.Interop.Excel.Worksheet
+        Using New DialogCanceller()
+            btnExport.PerformClick()
+        End Using
+        f.Close()
+        ' Mono's File.Exists takes no "\", so the stand-in is given the path with "/".
+        Return New Microsoft.Office.Interop.Excel.Application().Workbooks.Open((prnDir & "Temp.xlsx").Replace("\"c, "/"c)).Worksheets(sheetNo)
+    End Function
 
     ''' <summary>Cancels the file dialogs (save/open) a screen shows while it lives.</summary>
     Friend Class DialogCanceller

@@ -92,12 +92,8 @@ Public Class MarkEntry4Tests
         ' As for a tool added after the marks were saved, Anu has no Oral row.
         Exec("DELETE FROM USASubSubjectToolMarkEntryDet WHERE CourseSubSubjectTrialToolId=901")
         f = OpenSubSubjectToolMarkEntry()
-        Using New MarkEntry2Tests.DialogCanceller()
-            f.btnExport.PerformClick()
-        End Using
-        f.Close()
         ' The summary sheet is the workbook's second; Anu is on sheet row 6, Oral in D and Written in E.
-        Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = New Microsoft.Office.Interop.Excel.Application().Workbooks.Open((prnDir & "Temp.xlsx").Replace("\"c, "/"c)).Worksheets(2)
+        Dim sheet = MarkEntry2Tests.ExportedSheet(f, f.btnExport, 2)
         Assert.True(sheet.Range("D6").Value Is Nothing, String.Join("|", Messages))
         Assert.Equal(5D, CDec(sheet.Range("E6").Value))
     End Sub

@@ -166,12 +166,7 @@ Public Class MarkEntryTests
         ' Delete on Anu's mark cell, which holds no mark yet.
         frm.dgvTrialMarkEntry.CurrentCell = frm.dgvTrialMarkEntry.Rows(0).Cells(5)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.dgvTrialMarkEntry, {New KeyEventArgs(Keys.Delete)})
-        Using New MarkEntry2Tests.DialogCanceller()
-            frm.btnExport.PerformClick()
-        End Using
-        frm.Close()
-        Dim book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Open((prnDir & "Temp.xlsx").Replace("\"c, "/"c))
-        Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = book.Worksheets(2)
+        Dim sheet = MarkEntry2Tests.ExportedSheet(frm, frm.btnExport, 2)
         Assert.Equal("Biju", CStr(sheet.Range("B6").Value))
         Assert.DoesNotContain(Messages, Function(m) m.Contains("Object reference"))
     End Sub

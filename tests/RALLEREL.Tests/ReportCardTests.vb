@@ -36,6 +36,16 @@ Public Class ReportCardTests
         Return f
     End Function
 
+    ''' <summary>Selects the students, exports their cards to the named workbook as the user does, and reads it back.</summary>
+    Private Function ExportCards(ByVal f As frmTermReportCardAdvanced, ByVal fileName As String) As List(Of String)
+        f.btnSelStudents.PerformClick()
+        dialogs.SaveAs = IO.Path.Combine(RunFolder, fileName)
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Return CardClass.ReadBack(dialogs.SaveAs)
+    End Function
+
     <Fact>
     Public Sub Advanced_GradingScaleLookup_GivesTheGradeWhoseBandHoldsTheRoundedPercentage()
         Dim f = OpenWithClass(False)
@@ -52,12 +62,7 @@ Public Class ReportCardTests
     Public Sub Advanced_Export_SavesEachStudentsCardWithMarksTotalsAndGrade()
         Dim f = OpenWithClass(True)
         CardClass.Choose(f, f.cboAttendanceTerm, gcnstTerm1Id)
-        f.btnSelStudents.PerformClick()
-        dialogs.SaveAs = IO.Path.Combine(RunFolder, "TermCard.xlsx")
-        f.btnExport.PerformClick()
-        f.Close()
-        Assert.Empty(Messages)
-        Dim card As List(Of String) = CardClass.ReadBack(dialogs.SaveAs)
+        Dim card As List(Of String) = ExportCards(f, "TermCard.xlsx")
         Assert.Contains("Name : Anu", card)
         Assert.Contains("Name : Binu", card)
         ' Anu: Test Subject 60/80 (A), Maths 36/80 (B): 96/160, 60%, A.
@@ -76,13 +81,8 @@ Public Class ReportCardTests
     Public Sub Advanced_Export_NoGradeBelowTheSchoolMinimum_SaysQualified()
         Dim f = OpenWithClass(True, "0")
         CardClass.Choose(f, f.cboAttendanceTerm, gcnstTerm1Id)
-        f.btnSelStudents.PerformClick()
-        dialogs.SaveAs = IO.Path.Combine(RunFolder, "TermCard.xlsx")
-        f.btnExport.PerformClick()
-        f.Close()
-        Assert.Empty(Messages)
         ' A school minimum of 0%: no grade lies below it, so no subject holds a student back.
-        Assert.Equal(2, CardClass.ReadBack(dialogs.SaveAs).Where(Function(c) c = "Result :    Qualified for Promotion to Higher Class").Count)
+        Assert.Equal(2, ExportCards(f, "TermCard.xlsx").Where(Function(c) c = "Result :    Qualified for Promotion to Higher Class").Count)
     End Sub
 
     <Fact>
@@ -133,12 +133,7 @@ Public Class ReportCardTests
         f.chkShowTools.Checked = True
         CardClass.Choose(f, f.cbocoScholasticTerm, -9999)
         CardClass.Choose(f, f.cboAttendanceTerm, gcnstTerm1Id)
-        f.btnSelStudents.PerformClick()
-        dialogs.SaveAs = IO.Path.Combine(RunFolder, "TermCardAll.xlsx")
-        f.btnExport.PerformClick()
-        f.Close()
-        Assert.Empty(Messages)
-        Dim card As List(Of String) = CardClass.ReadBack(dialogs.SaveAs)
+        Dim card As List(Of String) = ExportCards(f, "TermCardAll.xlsx")
         Assert.Equal(2, card.Where(Function(c) c = "Overall Discipline").Count)
     End Sub
 

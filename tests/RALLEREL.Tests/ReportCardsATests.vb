@@ -263,12 +263,7 @@ Public Class ReportCardsATests
             Next
         Next
         dialogs.SaveAs = Path.Combine(TestData.RunFolder, "periodic.xlsx")
-        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentReportCard)
-        PickValue(f.cboCourse, 6)
-        PickValue(f.cboDivision, 61)
-        PickValue(f.cboTerm, 1)
-        PickValue(f.cboPeriodicalAssessment, 101)
-        f.btnSelStudents.PerformClick()
+        Dim f = OpenPeriodicCard()
         f.btnExport.PerformClick()
         f.Close()
         Assert.Empty(Messages)
@@ -295,12 +290,7 @@ Public Class ReportCardsATests
             Exec("INSERT INTO USAPeriodicAssessmentFinalMarkDet (PAFinalMarkDetId, PAFinalMarkId, AssessmentId, Mark, MarkInPer, MaxMark) VALUES (?, ?, 1, ?, ?, 10)", 10 + i, 10 + i, m, m * 10)
         Next
         dialogs.SaveAs = Path.Combine(TestData.RunFolder, "periodic.xlsx")
-        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentReportCard)
-        PickValue(f.cboCourse, 6)
-        PickValue(f.cboDivision, 61)
-        PickValue(f.cboTerm, 1)
-        PickValue(f.cboPeriodicalAssessment, 101)
-        f.btnSelStudents.PerformClick()
+        Dim f = OpenPeriodicCard()
         f.btnExport.PerformClick()
         f.Close()
         Assert.Empty(Messages)
@@ -418,18 +408,24 @@ Public Class ReportCardsATests
         Return f
     End Function
 
-    <Fact>
-    Public Sub PeriodicalAssessmentReportCard_PromotionRule_RefusesCourseWithoutSettingOrGroupLackingInternals()
-        dialogs = MakeClass()
-        ' Periodic Assessment 1 holds only the Periodical Test (no note book submission or subject enrichment).
-        Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (1, 6, 1, 101, 1, 1)")
-        Exec("DELETE FROM USACoursePromotionSetting")
+    ''' <summary>The card of Periodic Assessment 1 of Term-1, class and students chosen as the user does.</summary>
+    Private Function OpenPeriodicCard() As frmPeriodicalAssessmentReportCard
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentReportCard)
         PickValue(f.cboCourse, 6)
         PickValue(f.cboDivision, 61)
         PickValue(f.cboTerm, 1)
         PickValue(f.cboPeriodicalAssessment, 101)
         f.btnSelStudents.PerformClick()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub PeriodicalAssessmentReportCard_PromotionRule_RefusesCourseWithoutSettingOrGroupLackingInternals()
+        dialogs = MakeClass()
+        ' Periodic Assessment 1 holds only the Periodical Test (no note book submission or subject enrichment).
+        Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (1, 6, 1, 101, 1, 1)")
+        Exec("DELETE FROM USACoursePromotionSetting")
+        Dim f = OpenPeriodicCard()
         f.btnExport.PerformClick()
         ' Promotion by internal or terminal needs PT, NB and SE in the group.
         Exec("INSERT INTO USACoursePromotionSetting (PromotionSettingId, CourseId, PromotionMethod) VALUES (1, 6, ?)", CInt(genumPromotionMethod.proMtInternalorTerminal))
