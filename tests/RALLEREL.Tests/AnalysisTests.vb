@@ -2,7 +2,7 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Reports: analysis (issue 16) and Graphs (issue 17): one short test a job, through the form's own
+''' Reports: analysis and Graphs: one short test a job, through the form's own
 ''' buttons, behind the licence check (TestData.StartBehindLicenceCheck, then frmPatch.runPatch for
 ''' the USA* tables). Each test adds its own course settings and marks with plain SQL: one course and
 ''' division, two students, one Part-1 subject with one assessment (maximum 25) in one term, and the

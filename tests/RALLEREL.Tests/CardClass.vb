@@ -1,7 +1,7 @@
 Imports RALLEREL
 
 ''' <summary>
-''' The class the report-card tests (ReportCardTests, ReportCards3Tests) print cards for, as their own
+''' The class the report-card tests (TermReportCardAdvancedTests, FinalAndCBSEReportCardsTests) print cards for, as their own
 ''' input: course 901 with division 901 and two students, Part-1 subjects "Test Subject" and "Maths"
 ''' graded on scale 901 (A 50-100, B 0-49), each with the Half Yearly Exam of Term-1 (maximum 80),
 ''' the course's promotion setting and, when asked, the termly conversion of the marks

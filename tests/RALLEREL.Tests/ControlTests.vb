@@ -2,7 +2,7 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Control, utilities, exchange (issue 14): each job through its form's own buttons, behind the
+''' Control, utilities, exchange: each job through its form's own buttons, behind the
 ''' licence check (TestData.StartBehindLicenceCheck, then the patch for the USA* tables). Each test
 ''' adds its own course, division, two students, a teacher and one subject with an assessment.
 ''' </summary>

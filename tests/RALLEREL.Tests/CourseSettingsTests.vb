@@ -2,7 +2,7 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Course settings (issue 12): tests through the form's own buttons, behind the licence check
+''' Course settings: tests through the form's own buttons, behind the licence check
 ''' (TestData.StartBehindLicenceCheck, TestData.Messages as in MastersTests). Each test adds its own
 ''' section and course with plain SQL on conSchool.
 ''' </summary>

@@ -2,12 +2,12 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Course settings, second part: tools, criteria, sub-subjects, promotion and termly conversion
+''' Course settings of tools, criteria, sub-subjects, promotion and termly conversion
 ''' settings, optional subjects and orders, through each form's own buttons behind the licence
 ''' check. The course chain is CourseSettingsTests.AddSettings (course 1, subject 801, assessment
 ''' type 801, term 801, assessment 801 of max. mark 25).
 ''' </summary>
-Public Class CourseSettings2Tests
+Public Class CourseToolsPromotionAndOrderSettingsTests
     Implements IDisposable
 
     ''' <summary>Answers the student picker (frmSelectPanel1) by ticking every student.</summary>

@@ -1,17 +1,17 @@
 Imports Xunit
 
 ''' <summary>
-''' Report cards 3 (issue 20): the final, Welbetra and CBSE exact report cards, opened as their menu
+''' The final, Welbetra and CBSE exact report cards, opened as their menu
 ''' handlers open them (mnuFinalReportCard, mnuFinalReportCardExactFormat; Welbetra has no caller and
 ''' is opened directly), behind the licence check with the USA* tables made by frmPatch. The cards
 ''' read the termly conversion (USACourseFinalOverAll/Term/Assessment), which CardClass inserts as
 ''' the test's own input; the picker and the Save As dialog are answered from a WinForms Timer. The
-''' final card's eSS Online upload goes to the stand-in server (issue 25).
+''' final card's eSS Online upload goes to the stand-in server.
 ''' </summary>
-Public Class ReportCards3Tests
+Public Class FinalAndCBSEReportCardsTests
     Implements IClassFixture(Of WebServerFixture), IDisposable
 
-    ''' <summary>Answers the picker, the Save As dialog and the portal sign-in (ReportCardsATests).</summary>
+    ''' <summary>Answers the picker, the Save As dialog and the portal sign-in (ReportCardsWithMarksTests).</summary>
     Private dialogs As CardDialogs
     Private ReadOnly web As WebServerFixture
 

@@ -2,7 +2,7 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Masters (issue 11): one short test a job, through the form's own buttons, behind the licence
+''' Masters: one short test a job, through the form's own buttons, behind the licence
 ''' check. Assumes the shared helper TestData.StartBehindLicenceCheck (fresh data with the USA*
 ''' tables and predefined rows frmPatch makes, globals set as frmLogin sets them) and
 ''' TestData.Messages (texts of the message boxes it closed).

@@ -3,7 +3,7 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Input and answers the report card tests share (ReportCardsATests, ReportCards1Tests): course VI,
+''' Input and answers the report card tests share (ReportCardsWithMarksTests, TrialReportCardWithoutMarksTests): course VI,
 ''' division VI A, two students, Term-1 trial PT1, marks as mark entry saves them; the pickers
 ''' (frmSelectPanel1) answered by ticking every row, the save dialog with a file of the run folder and
 ''' the portal sign-in with the password given.
@@ -53,7 +53,7 @@ Friend Class CardDialogs
     End Sub
 End Class
 
-Friend Module ReportCardsA
+Friend Module CourseSixClass
     ''' <summary>
     ''' Course VI (course settings from the patch's predefined rows) with division VI A, two
     ''' students with their register rows and overall promotion. Among the patch's assessments of
@@ -150,12 +150,12 @@ Friend Module ReportCardsA
 End Module
 
 ''' <summary>
-''' Report cards A (issues 18 and 19): the trial, periodical assessment, co-scholastic and term
+''' The trial, periodical assessment, co-scholastic and term
 ''' report cards built from entered marks and saved through the Excel stand-in, read back with its
 ''' Workbooks.Open; the trial card's student-wise PDFs, and the trial and term cards' eSS Online
-''' uploads to the stand-in server (issue 25).
+''' uploads to the stand-in server.
 ''' </summary>
-Public Class ReportCardsATests
+Public Class ReportCardsWithMarksTests
     Implements IClassFixture(Of WebServerFixture), IDisposable
 
     Private dialogs As CardDialogs

@@ -2,7 +2,7 @@ Imports Microsoft.Reporting.WinForms
 Imports Xunit
 
 ''' <summary>
-''' Reports on settings and mark entry (issue 15). Each test starts behind the licence check, runs the
+''' Reports on settings and mark entry. Each test starts behind the licence check, runs the
 ''' patch (USA* tables), adds one course with division A, two students, a Part-1 subject with one
 ''' assessment (maximum 25) and the marks 18 and 20.5 entered for it, then opens the report the way
 ''' its menu handler does, refuses the empty selection and views the chosen one.

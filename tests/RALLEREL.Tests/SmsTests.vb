@@ -2,7 +2,7 @@ Imports System.IO
 Imports Xunit
 
 ''' <summary>
-''' SMS jobs (issue 10) against the stand-in SMS provider (stubs/WebServer on port 80 for the
+''' SMS jobs against the stand-in SMS provider (stubs/WebServer on port 80 for the
 ''' provider names that test.sh maps to 127.0.0.1). Each test starts behind the licence check with
 ''' the patch and sets the SMS option itself; the seeded active SMS pack is provider MOB
 ''' (user.gjsms.net) with the password 2468. The report tests press the report's own SMS button, answer

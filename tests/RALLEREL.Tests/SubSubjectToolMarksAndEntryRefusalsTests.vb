@@ -2,15 +2,15 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Mark entry, fourth part: sub-subject tool marks, and the refusals of the tool, criteria and
+''' Mark entry of sub-subject tool marks, and the refusals of the tool, criteria and
 ''' sub-subject entry screens where they take their own code (the trial screen's are in
-''' MarkEntryTests). Course settings as in MarkEntryTests.AddCourseSettings, sub-subjects, tools and
-''' criteria as in MarkEntry2Tests.
+''' TrialMarkEntryTests). Course settings as in TrialMarkEntryTests.AddCourseSettings, sub-subjects, tools and
+''' criteria as in ToolCriteriaSubSubjectAndAttendanceTests.
 ''' </summary>
 
-Public Class MarkEntry4Tests
+Public Class SubSubjectToolMarksAndEntryRefusalsTests
     Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
-        MarkEntryTests.Choose(frm, cbo, value)
+        TrialMarkEntryTests.Choose(frm, cbo, value)
     End Sub
 
     ''' <summary>Tools of sub-subject Grammar (course sub-subject trial 901, max 10): Oral (max 4) and Written (max 6).</summary>
@@ -55,12 +55,12 @@ Public Class MarkEntry4Tests
     <Fact>
     Public Sub SubSubjectToolMarksAreSavedWithTheAbsenteeAndFoundOnReopen()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
-        MarkEntry2Tests.AddSubSubjects()
+        TrialMarkEntryTests.AddCourseSettings()
+        ToolCriteriaSubSubjectAndAttendanceTests.AddSubSubjects()
         AddSubSubjectTools()
         Dim f = OpenSubSubjectToolMarkEntry()
         Dim g = f.dgvSubSubjectToolMarkEntry
-        MarkEntry2Tests.Type(g, 2, 5, "3") : MarkEntry2Tests.Type(g, 2, 6, "5.5")
+        ToolCriteriaSubSubjectAndAttendanceTests.Type(g, 2, 5, "3") : ToolCriteriaSubSubjectAndAttendanceTests.Type(g, 2, 6, "5.5")
         PressKey(g, 3, 4, Keys.A)
         Assert.Equal(8.5D, CDec(g.Rows(2).Cells(7).Value))
         f.btnSave.PerformClick()
@@ -81,19 +81,19 @@ Public Class MarkEntry4Tests
     <Fact>
     Public Sub SubSubjectToolMarksAreExportedUnderTheirOwnTools()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
-        MarkEntry2Tests.AddSubSubjects()
+        TrialMarkEntryTests.AddCourseSettings()
+        ToolCriteriaSubSubjectAndAttendanceTests.AddSubSubjects()
         AddSubSubjectTools()
         ' Anu has 5 in Written and no Oral mark.
         Dim f = OpenSubSubjectToolMarkEntry()
-        MarkEntry2Tests.Type(f.dgvSubSubjectToolMarkEntry, 2, 6, "5")
+        ToolCriteriaSubSubjectAndAttendanceTests.Type(f.dgvSubSubjectToolMarkEntry, 2, 6, "5")
         f.btnSave.PerformClick()
         f.Close()
         ' As for a tool added after the marks were saved, Anu has no Oral row.
         Exec("DELETE FROM USASubSubjectToolMarkEntryDet WHERE CourseSubSubjectTrialToolId=901")
         f = OpenSubSubjectToolMarkEntry()
         ' The summary sheet is the workbook's second; Anu is on sheet row 6, Oral in D and Written in E.
-        Dim sheet = MarkEntry2Tests.ExportedSheet(f, f.btnExport, 2)
+        Dim sheet = ToolCriteriaSubSubjectAndAttendanceTests.ExportedSheet(f, f.btnExport, 2)
         Assert.True(sheet.Range("D6").Value Is Nothing, String.Join("|", Messages))
         Assert.Equal(5D, CDec(sheet.Range("E6").Value))
     End Sub
@@ -106,17 +106,17 @@ Public Class MarkEntry4Tests
     <Fact>
     Public Sub ToolAndCriteriaEntryRefuseAMarkAboveItsMaximumAndLockedTools()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
-        MarkEntry2Tests.AddTools()
-        MarkEntry2Tests.AddCriteria()
-        Dim tool = MarkEntry2Tests.OpenToolMarkEntry()
-        MarkEntry2Tests.Type(tool.dgvToolMarkEntry, 2, 5, "11")
+        TrialMarkEntryTests.AddCourseSettings()
+        ToolCriteriaSubSubjectAndAttendanceTests.AddTools()
+        ToolCriteriaSubSubjectAndAttendanceTests.AddCriteria()
+        Dim tool = ToolCriteriaSubSubjectAndAttendanceTests.OpenToolMarkEntry()
+        ToolCriteriaSubSubjectAndAttendanceTests.Type(tool.dgvToolMarkEntry, 2, 5, "11")
         Assert.Contains(Messages, Function(m) m = "Check Mark")
         Assert.True(String.IsNullOrEmpty(CStr(tool.dgvToolMarkEntry.Rows(2).Cells(5).Value)))
         tool.Close()
         Messages.Clear()
-        Dim criteria = MarkEntry2Tests.OpenCriteriaMarkEntry()
-        MarkEntry2Tests.Type(criteria.dgvCriteriaMarkEntry, 3, 4, "7")
+        Dim criteria = ToolCriteriaSubSubjectAndAttendanceTests.OpenCriteriaMarkEntry()
+        ToolCriteriaSubSubjectAndAttendanceTests.Type(criteria.dgvCriteriaMarkEntry, 3, 4, "7")
         Assert.Contains(Messages, Function(m) m = "Check Mark")
         Assert.True(String.IsNullOrEmpty(CStr(criteria.dgvCriteriaMarkEntry.Rows(3).Cells(4).Value)))
         criteria.Close()
@@ -128,19 +128,19 @@ Public Class MarkEntry4Tests
             Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId, ToolId) VALUES (?,?,?,?,?)", t, gLoginUserId, 901, 901, t)
             Exec("INSERT INTO USAUserPowerFinalTool (FinalToolId, FinalId, ToolId, Finalised, LockDate) VALUES (?,?,?,?,?)", t, 901, t, "Y", Date.Today.AddDays(-1))
         Next
-        tool = MarkEntry2Tests.OpenToolMarkEntry()
+        tool = ToolCriteriaSubSubjectAndAttendanceTests.OpenToolMarkEntry()
         Assert.Equal(1, Refusals())
         Assert.False(ShowsStudents(tool.dgvToolMarkEntry))
         tool.Close()
-        criteria = MarkEntry2Tests.OpenCriteriaMarkEntry()
+        criteria = ToolCriteriaSubSubjectAndAttendanceTests.OpenCriteriaMarkEntry()
         Assert.Equal(2, Refusals())
         Assert.False(ShowsStudents(criteria.dgvCriteriaMarkEntry))
         criteria.Close()
 
         ' To the administrator the screen is open, and takes the absent key: Biju is saved absent.
         gLoginUserPowerId = 1
-        tool = MarkEntry2Tests.OpenToolMarkEntry()
-        MarkEntry2Tests.Type(tool.dgvToolMarkEntry, 2, 5, "8") : MarkEntry2Tests.Type(tool.dgvToolMarkEntry, 2, 6, "12")
+        tool = ToolCriteriaSubSubjectAndAttendanceTests.OpenToolMarkEntry()
+        ToolCriteriaSubSubjectAndAttendanceTests.Type(tool.dgvToolMarkEntry, 2, 5, "8") : ToolCriteriaSubSubjectAndAttendanceTests.Type(tool.dgvToolMarkEntry, 2, 6, "12")
         PressKey(tool.dgvToolMarkEntry, 3, 4, Keys.A)
         tool.btnSave.PerformClick()
         tool.Close()
@@ -156,17 +156,17 @@ Public Class MarkEntry4Tests
     <Fact>
     Public Sub SubSubjectEntryRefusesAMarkAboveItsMaximumAndALockedSubSubject()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
-        MarkEntry2Tests.AddSubSubjects()
+        TrialMarkEntryTests.AddCourseSettings()
+        ToolCriteriaSubSubjectAndAttendanceTests.AddSubSubjects()
         AddSubSubjectTools()
-        Dim subject = MarkEntry2Tests.OpenSubSubjectMarkEntry(902)
-        MarkEntry2Tests.Type(subject.dgvTrialMarkEntry, 0, 5, "11")
+        Dim subject = ToolCriteriaSubSubjectAndAttendanceTests.OpenSubSubjectMarkEntry(902)
+        ToolCriteriaSubSubjectAndAttendanceTests.Type(subject.dgvTrialMarkEntry, 0, 5, "11")
         Assert.Contains(Messages, Function(m) m = "Check Mark")
         Assert.True(String.IsNullOrEmpty(CStr(subject.dgvTrialMarkEntry.Rows(0).Cells(5).Value)))
         subject.Close()
         Messages.Clear()
         Dim tool = OpenSubSubjectToolMarkEntry()
-        MarkEntry2Tests.Type(tool.dgvSubSubjectToolMarkEntry, 2, 5, "5")
+        ToolCriteriaSubSubjectAndAttendanceTests.Type(tool.dgvSubSubjectToolMarkEntry, 2, 5, "5")
         Assert.Contains(Messages, Function(m) m = "Check Mark")
         Assert.True(String.IsNullOrEmpty(CStr(tool.dgvSubSubjectToolMarkEntry.Rows(2).Cells(5).Value)))
         tool.Close()
@@ -175,7 +175,7 @@ Public Class MarkEntry4Tests
         gLoginUserPowerId = 2
         Exec("INSERT INTO USAUserPowerFinal (FinalId, CourseSubjectId, DivisionId, CourseSubjectTrialId, Finalised) VALUES (?,?,?,?,?)", 901, 901, 901, 901, "N")
         Exec("INSERT INTO USAUserPowerFinalSubSubject (FinalSubSubjectId, FinalId, SubSubjectId, Finalised, LockDate) VALUES (?,?,?,?,?)", 901, 901, 902, "Y", Date.Today.AddDays(-1))
-        subject = MarkEntry2Tests.OpenSubSubjectMarkEntry(902)
+        subject = ToolCriteriaSubSubjectAndAttendanceTests.OpenSubSubjectMarkEntry(902)
         Assert.Equal(1, Refusals())
         Assert.False(ShowsStudents(subject.dgvTrialMarkEntry))
         subject.Close()

@@ -3,15 +3,15 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Term report card, multiple terms (issue 19: frmTermReportCardAdvanced), opened as
+''' Term report card, multiple terms (frmTermReportCardAdvanced), opened as
 ''' mnuTermReportCardMultiple opens it, behind the licence check with the USA* tables made by
 ''' frmPatch (TestData.StartPatched). Each test adds its own class (CardClass), its grading scale and
 ''' the termly-conversion rows the card reads. Pickers and the Save As dialog are answered by Answer.
 ''' </summary>
-Public Class ReportCardTests
+Public Class TermReportCardAdvancedTests
     Implements IDisposable
 
-    ''' <summary>Answers the picker and the Save As dialog (ReportCardsATests).</summary>
+    ''' <summary>Answers the picker and the Save As dialog (ReportCardsWithMarksTests).</summary>
     Private dialogs As CardDialogs
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -3,11 +3,11 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Mark entry jobs, third part: termly conversion (frmFinalAssessment), remarks entry with its mark
+''' Mark entry jobs: termly conversion (frmFinalAssessment), remarks entry with its mark
 ''' details and the mark description dialog, through each screen's own buttons. The course
-''' settings are those of MarkEntryTests.AddCourseSettings (course 901, trial 901 of term 901).
+''' settings are those of TrialMarkEntryTests.AddCourseSettings (course 901, trial 901 of term 901).
 ''' </summary>
-Public Class MarkEntry3Tests
+Public Class TermlyConversionAndRemarksEntryTests
     Implements IDisposable
 
     ''' <summary>Answers the student picker (frmSelectPanel1) by ticking every student.</summary>
@@ -17,7 +17,7 @@ Public Class MarkEntry3Tests
         If dialogs IsNot Nothing Then dialogs.Dispose()
     End Sub
     Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
-        MarkEntryTests.Choose(frm, cbo, value)
+        TrialMarkEntryTests.Choose(frm, cbo, value)
     End Sub
 
     ''' <summary>Trial marks of the two students of course 901 for trial 901 (max. mark 25).</summary>
@@ -30,7 +30,7 @@ Public Class MarkEntry3Tests
     ''' <summary>Course 901 in section 901, a termly conversion setting of trial 901 and its trial marks, then Generate.</summary>
     Private Shared Sub GenerateTermlyConversion()
         Exec("INSERT INTO Sections (SectionID, Description, SlOrder) VALUES (901, 'Primary', 1)")
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         Exec("UPDATE Courses SET SectionID=901, ConfirmCourse='I' WHERE CourseID=901")
         Exec("INSERT INTO USACourseFinalSetting (FinalSettingId, CourseSubjectAssessmentId, TermId, AvgBestSum, IsDirectSum) VALUES (901, 901, 901, 'A', 'N')")
         Exec("INSERT INTO USACourseFinalSettingDet (FinalSettingDetId, FinalSettingId, TrialId) VALUES (901, 901, 901)")
@@ -102,7 +102,7 @@ Public Class MarkEntry3Tests
 
     ''' <summary>Course 901 with division 902 holding Biju alone, so each division's picker selects one student.</summary>
     Private Shared Sub OneStudentPerDivision()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         Exec("UPDATE Courses SET ConfirmCourse='I' WHERE CourseID=901")
         Exec("INSERT INTO Divisions (DivisionID, CourseID, Description, SlOrder) VALUES (902, 901, 'B', 2)")
         Exec("UPDATE Students SET DivisionID=902 WHERE AdmissionNo=9002")
@@ -171,7 +171,7 @@ Public Class MarkEntry3Tests
     <Fact>
     Public Sub MarkDescription_IsSavedWithTheTrialMark()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         ' Part-1 marks carry no description; the subject is moved to Part-2 (grade points up to 2).
         Exec("UPDATE USACoursePart SET PartId=? WHERE CoursePartId=901", CInt(gcnstPart2Id))
         Dim frm As New frmTrialMarkEntry

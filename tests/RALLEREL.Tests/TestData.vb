@@ -1,4 +1,4 @@
-' Shared test helper (data part): fresh data made by the setup command (src/Data/SetupData) and the
+' Shared test helper: fresh data made by the setup command (src/Data/SetupData) and the
 ' start behind the licence check, set the way frmLogin sets it after its check. Message boxes the
 ' program shows during a test are recorded in Messages and answered Yes (OK), so a test runs without a person.
 Imports System.IO

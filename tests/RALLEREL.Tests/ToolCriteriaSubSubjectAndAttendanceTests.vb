@@ -3,20 +3,20 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Mark entry jobs beyond the trial mark entry (issue 13): tool and criteria marks, sub-subjects,
+''' Mark entry jobs beyond the trial mark entry: tool and criteria marks, sub-subjects,
 ''' remarks, attendance, merges and conversions, each screen opened as its MainMenu handler opens
 ''' it and driven through its own buttons. Each test starts behind the licence check
-''' (TestData.StartPatched) on the course settings of MarkEntryTests.AddCourseSettings: one course and
+''' (TestData.StartPatched) on the course settings of TrialMarkEntryTests.AddCourseSettings: one course and
 ''' division with students 9001 and 9002, a Part-1 subject 901 with assessment 901 whose trial 901
 ''' in term 901 has maximum mark 25.
 ''' </summary>
-Public Class MarkEntry2Tests
+Public Class ToolCriteriaSubSubjectAndAttendanceTests
     Const Course As Integer = 901, Division As Integer = 901, CoursePart As Integer = 901
     Const CourseSubject As Integer = 901, CourseSubjectAssessment As Integer = 901
     Const Term As Integer = 901, Trial As Integer = 901, CourseSubjectTrial As Integer = 901
 
     Private Shared Sub Choose(frm As Form, cbo As ComboBox, value As Object)
-        MarkEntryTests.Choose(frm, cbo, value)
+        TrialMarkEntryTests.Choose(frm, cbo, value)
     End Sub
 
     ''' <summary>Two tools of trial 901: Oral (max 10) and Written (max 15).</summary>
@@ -55,7 +55,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub ToolMarksAreSavedWithTheirTotalAndFoundOnReopen()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         AddTools()
         Dim f = OpenToolMarkEntry()
         Dim g = f.dgvToolMarkEntry
@@ -78,7 +78,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub ToolMarkExportKeepsEachMarkUnderItsTool()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         AddTools()
         Dim f = OpenToolMarkEntry()
         Type(f.dgvToolMarkEntry, 2, 6, "12")
@@ -120,7 +120,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub CriteriaMarksAreSavedWithToolAndTrialTotals()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         AddTools()
         AddCriteria()
         Dim f = OpenCriteriaMarkEntry()
@@ -164,7 +164,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub SubSubjectMarksAreSavedAndFoundOnReopen()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         AddSubSubjects()
         Dim f = OpenSubSubjectMarkEntry(902)
         Dim g = f.dgvTrialMarkEntry
@@ -195,7 +195,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub SubSubjectConversionWritesTheSumAsTheSubjectMark()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         AddSubSubjects()
         AddSubSubjectMarks()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmSubSubjectConversion)
@@ -228,7 +228,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub AttendanceIsSavedWithItsPercentageAndExported()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         Dim f = OpenAttendance()
         f.txtMaxMark.Text = "50"
         Dim g = f.dgvAttendance
@@ -254,7 +254,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub AttendanceDeleteAfterChangingTheSelectionKeepsTheViewedAttendance()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         Exec("INSERT INTO USAAttendanceMaster (AttendanceId, DivisionId, MaxDays, TermId, TrialId) VALUES (?,?,?,?,?)", 1, Division, 50, Term, Trial)
         Exec("INSERT INTO USAAttendanceDet (AttendanceDetId, AttendanceId, AdmissionNo, NoofDays, AttPercentage) VALUES (?,?,?,?,?)", 1, 1, 9001, 45, 90)
         Dim f = OpenAttendance()
@@ -268,7 +268,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub StudentAttendanceIsImportedFromTheDailyRegister()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         ' Four school days; Anu is absent on the first forenoon, Biju on no session.
         For d = 1 To 4
             Exec("INSERT INTO StudentAttendanceMaster (AttendanceId, DivisionId, AttDate) VALUES (?,?,?)", d, Division, New Date(2019, 7, d))
@@ -296,7 +296,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub StudentAttendanceImportReadsTheRangeDayFirst()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         For d = 1 To 4
             Exec("INSERT INTO StudentAttendanceMaster (AttendanceId, DivisionId, AttDate) VALUES (?,?,?)", d, Division, New Date(2019, 7, d))
         Next
@@ -376,7 +376,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub TrialMergeWritesTheBestOfTheTrialsScaledToTheTarget()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         AddPeriodicTests()
         AddTrialMarks(902, 40, 20)
         AddTrialMarks(903, 30, 50)
@@ -402,7 +402,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub ToolMergeWritesTheBestToolMarkToTheTargetTool()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         AddTools()
         AddPeriodicTests()
         ' Oral (tool 901, max 10) in both periodic tests: Anu 8 and 6, Biju 4 and 10.
@@ -437,7 +437,7 @@ Public Class MarkEntry2Tests
     <Fact>
     Public Sub PeriodicConversionWritesTheBestTestConvertedToItsScore()
         StartPatched()
-        MarkEntryTests.AddCourseSettings()
+        TrialMarkEntryTests.AddCourseSettings()
         AddPeriodicTests()
         AddTrialMarks(902, 40, 20)
         AddTrialMarks(903, 30, 50)

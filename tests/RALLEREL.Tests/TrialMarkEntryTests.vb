@@ -9,7 +9,7 @@ Imports Xunit
 ''' conReg/conSchool open, administrator logged in) and inserts its own course settings: one course
 ''' and division with two students, a Part-1 subject with one assessment of maximum mark 25.
 ''' </summary>
-Public Class MarkEntryTests
+Public Class TrialMarkEntryTests
     Const CourseId As Integer = 901, DivisionId As Integer = 901, CoursePartId As Integer = 901
     Const CourseSubjectId As Integer = 901, CourseSubjectAssessmentId As Integer = 901
     Const TermId As Integer = 901, TrialId As Integer = 901, CourseSubjectTrialId As Integer = 901
@@ -166,7 +166,7 @@ Public Class MarkEntryTests
         ' Delete on Anu's mark cell, which holds no mark yet.
         frm.dgvTrialMarkEntry.CurrentCell = frm.dgvTrialMarkEntry.Rows(0).Cells(5)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.dgvTrialMarkEntry, {New KeyEventArgs(Keys.Delete)})
-        Dim sheet = MarkEntry2Tests.ExportedSheet(frm, frm.btnExport, 2)
+        Dim sheet = ToolCriteriaSubSubjectAndAttendanceTests.ExportedSheet(frm, frm.btnExport, 2)
         Assert.Equal("Biju", CStr(sheet.Range("B6").Value))
         Assert.DoesNotContain(Messages, Function(m) m.Contains("Object reference"))
     End Sub

@@ -2,13 +2,13 @@ Imports RALLEREL
 Imports Xunit
 
 ''' <summary>
-''' Report cards (issue 18): frmTrialReportCard of a class with no marks entered, behind the licence
-''' check. The class (ReportCardsA.MakeClass) is course 6 ("VI"), added before frmPatch runs, so the
+''' Report cards: frmTrialReportCard of a class with no marks entered, behind the licence
+''' check. The class (CourseSixClass.MakeClass) is course 6 ("VI"), added before frmPatch runs, so the
 ''' patch gives it its parts, subjects and assessments as it does for a school's course VI; the test
 ''' adds the Term-1 trial the term list is filled from. Pickers (frmSelectPanel1) are answered by
 ''' ticking every row.
 ''' </summary>
-Public Class ReportCards1Tests
+Public Class TrialReportCardWithoutMarksTests
     Implements IDisposable
 
     Private dialogs As CardDialogs

@@ -57,7 +57,7 @@ Public Class WebServerFixture
 End Class
 
 ''' <summary>
-''' Web jobs (issue 9): Upload to Web with the portal sign-in and the website's mark entry exchange
+''' Web jobs: Upload to Web with the portal sign-in and the website's mark entry exchange
 ''' (toWeb), against the stand-in server (the report card uploads are tested with their cards). Each test
 ''' starts behind the licence check with the patch; the web connectivity option is set by the test.
 ''' </summary>
