@@ -1,5 +1,5 @@
-' Written for issue 20 from the one caller (printGradeDescription's error part in .17): the two
-' helpers it calls were missing. They close the card's workbook and give the form back to the user.
+' Helpers for printGradeDescription's error path: they close the card's workbook and give the form
+' back to the user.
 Partial Public Class frmCBSEExactReportCard
     Inherits System.Windows.Forms.Form
 
