@@ -744,7 +744,7 @@ Public Class frmSetAssessmentOrder
         dsCustom.Tables(0).Rows.Add()
         dsCustom.Tables(0).Rows(i)("Name") = Name
         dsCustom.Tables(0).Rows(i)("Condition") = str
-        dsCustom.Tables(0).Rows(i)("Id") = CStr(customCourseId)
+        dsCustom.Tables(0).Rows(i)("Id") = customCourseId
     End Sub
 
 
