@@ -326,7 +326,7 @@ Public Class frmCoursePromotionSettings
                     For i As Integer = 0 To multipleEntries.Length - 1
                         htCourseIns = New Hashtable
                         courseRow = dtCourse.Select("CourseId=" & multipleEntries(i))
-                        htCourseIns.Add("CourseId", CStr(multipleEntries(i)))
+                        htCourseIns.Add("CourseId", multipleEntries(i))
 
                         ' Only one radio button can be checked, so "PromotionMethod" is added
                         ' once. Hashtable.Add would throw on a second add of the same key.
