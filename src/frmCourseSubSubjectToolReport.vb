@@ -231,19 +231,19 @@ Public Class frmCourseSubSubjectToolReport
         If cboCourse.SelectedValue = -99999 Then
             cboCourse.Select()
             uMsgE("Select Course")
-            Return CBool(False)
+            Return False
         End If
         If cboTerm.SelectedValue = -99999 Then
             cboTerm.Select()
             uMsgE("Select Term")
-            Return CBool(False)
+            Return False
         End If
         If cboSubject.SelectedValue = -99999 Then
             cboSubject.Select()
             uMsgE("Select Subject")
-            Return CBool(False)
+            Return False
         End If
-        Return CBool(True)
+        Return True
     End Function
 
     Private Sub viewReport()
