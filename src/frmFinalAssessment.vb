@@ -162,7 +162,7 @@ Public Class frmFinalAssessment
         udgdColumnAlign(gvAssessment, DataGridViewContentAlignment.MiddleCenter, New Integer() {2})
         udgdColumnNotSortable(gvAssessment, New Integer() {1, 2, 0})
         With gvAssessment
-            .Columns(1).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            .Columns(cxAssessment).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             .RowHeadersVisible = False
             .AllowUserToResizeColumns = False
             .AllowUserToOrderColumns = False
@@ -172,9 +172,9 @@ Public Class frmFinalAssessment
             .MultiSelect = False
             .TabStop = False
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect
-            .Columns(1).ReadOnly = True
-            .Columns(2).ReadOnly = True
-            .Columns(0).ReadOnly = True
+            .Columns(cxAssessment).ReadOnly = True
+            .Columns(cxWeightage).ReadOnly = True
+            .Columns(cxSubject).ReadOnly = True
             ' The grid starts with cnstGridMinRows empty rows so its size doesn't change when data
             ' arrives.
             .Rows.Add(cnstGridMinRows)
