@@ -44,7 +44,7 @@ Public Class frmGradingScale
         udgdColumnAlign(dgvGradeType, DataGridViewContentAlignment.MiddleCenter, 1)
         udgdColumnNotSortable(dgvGradeType, 1, 2)
         With dgvGradeType
-            .Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            .Columns(cxGrandType).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             .RowHeadersVisible = False
             .AllowUserToResizeColumns = False
             .AllowUserToOrderColumns = False
@@ -54,10 +54,10 @@ Public Class frmGradingScale
             .MultiSelect = False
             .TabStop = False
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect
-            .Columns(0).ReadOnly = True
-            .Columns(2).ReadOnly = True
+            .Columns(cxGrandTypeId).ReadOnly = True
+            .Columns(cxGrandType).ReadOnly = True
             ' Every column is read-only. Names are edited only through txtGradeType.
-            .Columns(1).ReadOnly = True
+            .Columns(cxSlNo).ReadOnly = True
         End With
     End Sub
     Private Sub fillGrid()
@@ -161,7 +161,7 @@ Public Class frmGradingScale
         editMode = changeMode(Me, cnstformCaption, True)
         ' Filler rows have an empty serial cell, which compares equal to 0. Double-clicking them
         ' switches the mode but loads no record.
-        If dgvGradeType.CurrentRow.Cells(1).Value <> 0 Then
+        If dgvGradeType.CurrentRow.Cells(cxSlNo).Value <> 0 Then
             gradetypeId = dgvGradeType.CurrentRow.Cells(cxGrandTypeId).Value
             txtGradeType.Text = dgvGradeType.CurrentRow.Cells(cxGrandType).Value
             btnSave.Enabled = isActionAvailable(cnstformCaption, gEnumAction.EditAction)
