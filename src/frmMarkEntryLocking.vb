@@ -260,12 +260,12 @@ Public Class frmMarkEntryLocking
 
             ' Cell indexes follow the header order in initGrid: FinalId 0, Division 1, Assessment
             ' (TrialName) 2, Subject 3, Status 4. This matches the cx constants.
-            dgvMarkEntryLocking.Rows(wRow).Cells(0).Value = dt.Rows(wRow)("FinalId")
-            dgvMarkEntryLocking.Rows(wRow).Cells(1).Value = dt.Rows(wRow)("Description").ToString
-            dgvMarkEntryLocking.Rows(wRow).Cells(3).Value = dt.Rows(wRow)("SubjectName").ToString
+            dgvMarkEntryLocking.Rows(wRow).Cells(cxFinalId).Value = dt.Rows(wRow)("FinalId")
+            dgvMarkEntryLocking.Rows(wRow).Cells(cxDivision).Value = dt.Rows(wRow)("Description").ToString
+            dgvMarkEntryLocking.Rows(wRow).Cells(cxSubject).Value = dt.Rows(wRow)("SubjectName").ToString
 
-            dgvMarkEntryLocking.Rows(wRow).Cells(4).Value = dt.Rows(wRow)("Finalised").ToString
-            dgvMarkEntryLocking.Rows(wRow).Cells(2).Value = dt.Rows(wRow)("TrialName").ToString
+            dgvMarkEntryLocking.Rows(wRow).Cells(cxStatus).Value = dt.Rows(wRow)("Finalised").ToString
+            dgvMarkEntryLocking.Rows(wRow).Cells(cxTrial).Value = dt.Rows(wRow)("TrialName").ToString
         Next
 
     End Sub
