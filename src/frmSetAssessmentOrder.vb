@@ -22,7 +22,7 @@ Public Class frmSetAssessmentOrder
 #Region "Grid Column Index"
     ''' <summary>
     ''' Column positions must match the header order given to udgdfillHeader in initGrid.
-    ''' CellPainting, CellFormatting and getFocusonTrialId use the raw numbers 0 to 4.
+    ''' CellPainting and CellFormatting use the raw numbers 0, 1 and 4.
     ''' </summary>
     Private Const cxSlNo As Byte = 0
     Private Const cxAssessment As Byte = 1
@@ -617,16 +617,15 @@ Public Class frmSetAssessmentOrder
     End Sub
 
     ''' <summary>
-    ''' Rows with an empty first cell are filler rows and are skipped. Columns 2 and 3 are
-    ''' cxAssessmentId and cxTrialId.
+    ''' Rows with an empty first cell are filler rows and are skipped.
     ''' </summary>
     Private Sub getFocusonTrialId(TrialId As Integer, AssId As Integer)
         Dim rowIndex As Integer = -1
 
         For Each dgvr As DataGridViewRow In gvCourseSubTrial.Rows
-            If dgvr.Cells(0).Value IsNot Nothing Then
-                Dim AssessmentId As Integer = CInt(dgvr.Cells(2).Value)
-                Dim rowTrialId As Integer = CInt(dgvr.Cells(3).Value)
+            If dgvr.Cells(cxSlNo).Value IsNot Nothing Then
+                Dim AssessmentId As Integer = CInt(dgvr.Cells(cxAssessmentId).Value)
+                Dim rowTrialId As Integer = CInt(dgvr.Cells(cxTrialId).Value)
 
                 If AssessmentId.Equals(AssId) And rowTrialId.Equals(TrialId) Then
                     rowIndex = dgvr.Index
