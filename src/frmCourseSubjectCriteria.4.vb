@@ -38,11 +38,11 @@ Partial Public Class frmCourseSubjectCriteria
 
             .Rows.Add(25)
             .DefaultCellStyle.BackColor = gInactiveRowColor
-            .Rows(0).Cells(3).Value = 1
+            .Rows(0).Cells(cxSlno).Value = 1
             .CurrentRow.DefaultCellStyle.BackColor = Color.White
             .CurrentRow.ReadOnly = False
             ' Serial numbers are generated, never typed.
-            .Columns(3).ReadOnly = True
+            .Columns(cxSlno).ReadOnly = True
             Call updateGridStatus(dgvCourseSubjectCriteria)
         End With
     End Sub
@@ -58,9 +58,9 @@ Partial Public Class frmCourseSubjectCriteria
             ' opened for a new entry.
             If cboTerm.SelectedValue = -9999 Or cboTrial.SelectedValue = -9999 Or cboTrial.SelectedValue = -9998 Then
                 .Rows(0).DefaultCellStyle.BackColor = Color.White
-                dgvCourseSubjectCriteria.Rows(0).Cells(3).Value = 1
+                dgvCourseSubjectCriteria.Rows(0).Cells(cxSlno).Value = 1
                 dgvCourseSubjectCriteria.ClearSelection()
-                dgvCourseSubjectCriteria.Rows(0).Cells(4).Selected = True
+                dgvCourseSubjectCriteria.Rows(0).Cells(cxAssessmentCriteria).Selected = True
                 dgvCourseSubjectCriteria.Focus()
             Else
                 If dtSubCriteria.Rows.Count > 0 Then
@@ -76,26 +76,26 @@ Partial Public Class frmCourseSubjectCriteria
                         ' ExistCriteria is stored as the string "True" or "False";
                         ' updateGridStatus compares against the string.
                         If dtCriteriaId.Select("CourseSubjectToolCriteriaId=" & courseSubjectToolCriteriaId).Length > 0 Then
-                            .Rows(i1).Cells(7).Value = "True"
+                            .Rows(i1).Cells(cxExistCriteria).Value = "True"
                         Else
-                            .Rows(i1).Cells(7).Value = "False"
+                            .Rows(i1).Cells(cxExistCriteria).Value = "False"
                         End If
 
-                        .Rows(i1).Cells(0).Value = dtSubCriteria.Rows(i1)("CourseSubjectToolCriteriaId")
-                        .Rows(i1).Cells(3).Value = i1 + 1
+                        .Rows(i1).Cells(cxCourseSubjectToolCriteriaId).Value = dtSubCriteria.Rows(i1)("CourseSubjectToolCriteriaId")
+                        .Rows(i1).Cells(cxSlno).Value = i1 + 1
                         courseSubjectTrialToolId = dtSubCriteria.Rows(i1)("CourseSubjectTrialToolId")
-                        .Rows(i1).Cells(1).Value = dtSubCriteria.Rows(i1)("CourseSubjectTrialToolId")
-                        .Rows(i1).Cells(2).Value = dtSubCriteria.Rows(i1)("CriteriaId")
-                        .Rows(i1).Cells(4).Value = dtSubCriteria.Rows(i1)("CriteriaName")
-                        .Rows(i1).Cells(5).Value = dtSubCriteria.Rows(i1)("MaxMark")
-                        .Rows(i1).Cells(6).Value = dtSubCriteria.Rows(i1)("CriteriaOrder")
+                        .Rows(i1).Cells(cxCourseSubjectTrialToolId).Value = dtSubCriteria.Rows(i1)("CourseSubjectTrialToolId")
+                        .Rows(i1).Cells(cxAssessmentCriteriaId).Value = dtSubCriteria.Rows(i1)("CriteriaId")
+                        .Rows(i1).Cells(cxAssessmentCriteria).Value = dtSubCriteria.Rows(i1)("CriteriaName")
+                        .Rows(i1).Cells(cxMaxScore).Value = dtSubCriteria.Rows(i1)("MaxMark")
+                        .Rows(i1).Cells(cxCriteriaOrder).Value = dtSubCriteria.Rows(i1)("CriteriaOrder")
 
                     Next
                 Else
                     dgvCourseSubjectCriteria.Rows(0).DefaultCellStyle.BackColor = Color.White
-                    dgvCourseSubjectCriteria.Rows(0).Cells(3).Value = 1
+                    dgvCourseSubjectCriteria.Rows(0).Cells(cxSlno).Value = 1
                     dgvCourseSubjectCriteria.ClearSelection()
-                    dgvCourseSubjectCriteria.Rows(0).Cells(4).Selected = True
+                    dgvCourseSubjectCriteria.Rows(0).Cells(cxAssessmentCriteria).Selected = True
                     dgvCourseSubjectCriteria.Focus()
                 End If
             End If
@@ -106,10 +106,10 @@ Partial Public Class frmCourseSubjectCriteria
 
         ' Hiding the column alone would leave its width share; the weight is set to 0 as well.
         If maxScoreVisible = False Then
-            dgvCourseSubjectCriteria.Columns(5).Visible = False
+            dgvCourseSubjectCriteria.Columns(cxMaxScore).Visible = False
             Call mdlDataGridView.uDgdSetColumnWidthAuto(dgvCourseSubjectCriteria, {0, 0, 0, 0.75, 5, 0, 1.2, 0})
         Else
-            dgvCourseSubjectCriteria.Columns(5).Visible = True
+            dgvCourseSubjectCriteria.Columns(cxMaxScore).Visible = True
             Call mdlDataGridView.uDgdSetColumnWidthAuto(dgvCourseSubjectCriteria, {0, 0, 0, 0.75, 5, 1, 1.2, 0})
         End If
 
@@ -123,31 +123,31 @@ Partial Public Class frmCourseSubjectCriteria
         For Each r As DataGridViewRow In grid.Rows
             ' A row counts as filled only when its serial cell has a value; others are blanked and
             ' locked.
-            If r.Cells(3).Value IsNot Nothing Then
-                If r.Cells(7).Value = "True" Then
+            If r.Cells(cxSlno).Value IsNot Nothing Then
+                If r.Cells(cxExistCriteria).Value = "True" Then
                     existCriteria = True
                     ' Criteria with marks get the inactive colour; only their order stays
                     ' editable, as in CellEnter.
                     r.DefaultCellStyle.BackColor = gInactiveRowColor
-                    r.Cells(6).ReadOnly = False ' make it editable
-                    r.Cells(5).ReadOnly = True
-                    r.Cells(4).ReadOnly = True
+                    r.Cells(cxCriteriaOrder).ReadOnly = False ' make it editable
+                    r.Cells(cxMaxScore).ReadOnly = True
+                    r.Cells(cxAssessmentCriteria).ReadOnly = True
                 Else
                     r.DefaultCellStyle.BackColor = Color.White
-                    r.Cells(6).ReadOnly = False
-                    r.Cells(5).ReadOnly = False
-                    r.Cells(4).ReadOnly = False
+                    r.Cells(cxCriteriaOrder).ReadOnly = False
+                    r.Cells(cxMaxScore).ReadOnly = False
+                    r.Cells(cxAssessmentCriteria).ReadOnly = False
                 End If
                 ' Rno advances on every row, so the serial equals row position, not a count of
                 ' filled rows.
-                r.Cells(3).Value = Rno
+                r.Cells(cxSlno).Value = Rno
             Else
-                r.Cells(0).Value = Nothing
-                r.Cells(3).Value = Nothing
-                r.Cells(2).Value = Nothing
-                r.Cells(4).Value = Nothing
-                r.Cells(5).Value = Nothing
-                r.Cells(6).Value = Nothing
+                r.Cells(cxCourseSubjectToolCriteriaId).Value = Nothing
+                r.Cells(cxSlno).Value = Nothing
+                r.Cells(cxAssessmentCriteriaId).Value = Nothing
+                r.Cells(cxAssessmentCriteria).Value = Nothing
+                r.Cells(cxMaxScore).Value = Nothing
+                r.Cells(cxCriteriaOrder).Value = Nothing
                 r.DefaultCellStyle.BackColor = gInactiveRowColor
                 r.ReadOnly = True ' make it non-editable
             End If
@@ -155,9 +155,9 @@ Partial Public Class frmCourseSubjectCriteria
         Next
         ' With no existing criteria, row 0 is kept editable even when empty so entry can start.
         If existCriteria = False Then
-            dgvCourseSubjectCriteria.Rows(0).Cells(4).ReadOnly = False
-            dgvCourseSubjectCriteria.Rows(0).Cells(5).ReadOnly = False
-            dgvCourseSubjectCriteria.Rows(0).Cells(6).ReadOnly = False
+            dgvCourseSubjectCriteria.Rows(0).Cells(cxAssessmentCriteria).ReadOnly = False
+            dgvCourseSubjectCriteria.Rows(0).Cells(cxMaxScore).ReadOnly = False
+            dgvCourseSubjectCriteria.Rows(0).Cells(cxCriteriaOrder).ReadOnly = False
         End If
         ' firstRowStyle also resets row 0 to white with serial 1 and clears its selection.
         firstRowStyle()
@@ -166,12 +166,12 @@ Partial Public Class frmCourseSubjectCriteria
     Private Sub firstRowStyle()
         If existCriteria = False Then
             dgvCourseSubjectCriteria.Rows(0).DefaultCellStyle.BackColor = Color.White
-            dgvCourseSubjectCriteria.Rows(0).Cells(4).ReadOnly = False
-            dgvCourseSubjectCriteria.Rows(0).Cells(5).ReadOnly = False
-            dgvCourseSubjectCriteria.Rows(0).Cells(6).ReadOnly = False
-            dgvCourseSubjectCriteria.Rows(0).Cells(3).Value = 1
-            dgvCourseSubjectCriteria.Rows(0).Cells(3).Selected = False
-            dgvCourseSubjectCriteria.Rows(0).Cells(4).Selected = False
+            dgvCourseSubjectCriteria.Rows(0).Cells(cxAssessmentCriteria).ReadOnly = False
+            dgvCourseSubjectCriteria.Rows(0).Cells(cxMaxScore).ReadOnly = False
+            dgvCourseSubjectCriteria.Rows(0).Cells(cxCriteriaOrder).ReadOnly = False
+            dgvCourseSubjectCriteria.Rows(0).Cells(cxSlno).Value = 1
+            dgvCourseSubjectCriteria.Rows(0).Cells(cxSlno).Selected = False
+            dgvCourseSubjectCriteria.Rows(0).Cells(cxAssessmentCriteria).Selected = False
         End If
     End Sub
     ''' <summary>
@@ -203,8 +203,8 @@ Partial Public Class frmCourseSubjectCriteria
         Else
             For Each r As DataGridViewRow In dgvCourseSubjectCriteria.Rows
                 ' Only rows with a stored criteria id are renumbered, from their position.
-                If Not IsNothing(r.Cells(0).Value) Then
-                    r.Cells(3).Value = r.Index + 1
+                If Not IsNothing(r.Cells(cxCourseSubjectToolCriteriaId).Value) Then
+                    r.Cells(cxSlno).Value = r.Index + 1
                 End If
             Next
         End If

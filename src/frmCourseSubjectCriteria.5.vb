@@ -8,40 +8,40 @@ Partial Public Class frmCourseSubjectCriteria
             If maxScoreVisible = True Then
                 ' A row is checked only once one of these cells holds a value, so wholly blank
                 ' rows are ignored.
-                If (myRows.Cells(2).Value <> Nothing Or myRows.Cells(5).Value <> Nothing Or myRows.Cells(6).Value <> Nothing Or myRows.Cells(0).Value <> Nothing) Then
+                If (myRows.Cells(cxAssessmentCriteriaId).Value <> Nothing Or myRows.Cells(cxMaxScore).Value <> Nothing Or myRows.Cells(cxCriteriaOrder).Value <> Nothing Or myRows.Cells(cxCourseSubjectToolCriteriaId).Value <> Nothing) Then
                     ' The check is on cell 2, but cell 4 is the one selected for the user.
-                    If myRows.Cells(2).Value Is Nothing Then
+                    If myRows.Cells(cxAssessmentCriteriaId).Value Is Nothing Then
                         uMsgE("Select Criteria")
                         dgvCourseSubjectCriteria.ClearSelection()
-                        myRows.Cells(4).Selected = True
+                        myRows.Cells(cxAssessmentCriteria).Selected = True
                         dgvCourseSubjectCriteria.Focus()
                         Return True
-                    ElseIf myRows.Cells(5).Value Is Nothing Or Val(myRows.Cells(5).Value) <= 0 Then
+                    ElseIf myRows.Cells(cxMaxScore).Value Is Nothing Or Val(myRows.Cells(cxMaxScore).Value) <= 0 Then
                         uMsgE("Enter Max.Mark")
                         dgvCourseSubjectCriteria.ClearSelection()
-                        myRows.Cells(5).Selected = True
+                        myRows.Cells(cxMaxScore).Selected = True
                         dgvCourseSubjectCriteria.Focus()
                         Return True
-                    ElseIf myRows.Cells(6).Value Is Nothing Or Val(myRows.Cells(6).Value) <= 0 Then
+                    ElseIf myRows.Cells(cxCriteriaOrder).Value Is Nothing Or Val(myRows.Cells(cxCriteriaOrder).Value) <= 0 Then
                         uMsgE("Enter Criteria Order")
                         dgvCourseSubjectCriteria.ClearSelection()
-                        myRows.Cells(6).Selected = True
+                        myRows.Cells(cxCriteriaOrder).Selected = True
                         dgvCourseSubjectCriteria.Focus()
                         Return True
                     End If
                 End If
             Else
-                If (myRows.Cells(2).Value <> Nothing Or myRows.Cells(6).Value <> Nothing Or myRows.Cells(0).Value <> Nothing) Then
-                    If myRows.Cells(2).Value Is Nothing Then
+                If (myRows.Cells(cxAssessmentCriteriaId).Value <> Nothing Or myRows.Cells(cxCriteriaOrder).Value <> Nothing Or myRows.Cells(cxCourseSubjectToolCriteriaId).Value <> Nothing) Then
+                    If myRows.Cells(cxAssessmentCriteriaId).Value Is Nothing Then
                         uMsgE("Select Criteria")
                         dgvCourseSubjectCriteria.ClearSelection()
-                        myRows.Cells(4).Selected = True
+                        myRows.Cells(cxAssessmentCriteria).Selected = True
                         dgvCourseSubjectCriteria.Focus()
                         Return True
-                    ElseIf myRows.Cells(6).Value Is Nothing Or Val(myRows.Cells(6).Value) <= 0 Then
+                    ElseIf myRows.Cells(cxCriteriaOrder).Value Is Nothing Or Val(myRows.Cells(cxCriteriaOrder).Value) <= 0 Then
                         uMsgE("Enter Criteria Order")
                         dgvCourseSubjectCriteria.ClearSelection()
-                        myRows.Cells(6).Selected = True
+                        myRows.Cells(cxCriteriaOrder).Selected = True
                         dgvCourseSubjectCriteria.Focus()
                         Return True
                     End If
@@ -56,7 +56,7 @@ Partial Public Class frmCourseSubjectCriteria
         ' The loop stops at the first row with a value in cell 4. If the grid has no rows,
         ' gridEmpty stays False and the function returns False.
         For i As Integer = 0 To dgvCourseSubjectCriteria.RowCount - 1
-            If dgvCourseSubjectCriteria.Rows(i).Cells(4).Value <> Nothing Then
+            If dgvCourseSubjectCriteria.Rows(i).Cells(cxAssessmentCriteria).Value <> Nothing Then
                 gridEmpty = False
                 Exit For
             Else
@@ -77,9 +77,9 @@ Partial Public Class frmCourseSubjectCriteria
     ''' </summary>
     Private Function isExistCriteria(ByVal criteriaId As Integer, ByVal index As Integer) As Boolean
         For jx As Integer = 0 To dgvCourseSubjectCriteria.RowCount - 1
-            If Not dgvCourseSubjectCriteria.Rows(jx).Cells(2).Value = Nothing Then
+            If Not dgvCourseSubjectCriteria.Rows(jx).Cells(cxAssessmentCriteriaId).Value = Nothing Then
                 If Not jx = index Then
-                    If criteriaId = dgvCourseSubjectCriteria.Rows(jx).Cells(2).Value Then
+                    If criteriaId = dgvCourseSubjectCriteria.Rows(jx).Cells(cxAssessmentCriteriaId).Value Then
                         Return True
                     End If
                 End If
@@ -174,7 +174,7 @@ WHERE  (((USACoursePart.CourseId)=?) AND ((USACoursePart.CoursePartId)=?) AND ((
             dgvCourseSubjectCriteria.ClearSelection()
             ' Rows(0) exists here, because gridNoData only returns True when the grid has at least
             ' one row.
-            dgvCourseSubjectCriteria.Rows(0).Cells(4).Selected = True
+            dgvCourseSubjectCriteria.Rows(0).Cells(cxAssessmentCriteria).Selected = True
             dgvCourseSubjectCriteria.Focus()
             Return False
         End If

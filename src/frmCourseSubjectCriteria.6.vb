@@ -21,22 +21,22 @@ Partial Public Class frmCourseSubjectCriteria
             ' a blank criterion are never saved.
             For i = 0 To dgvCourseSubjectCriteria.Rows.Count - 1
                 h = New Hashtable
-                If Not IsDBNull(dgvCourseSubjectCriteria.Rows(i).Cells(2).Value) And Not IsNothing(dgvCourseSubjectCriteria.Rows(i).Cells(2).Value) Then
+                If Not IsDBNull(dgvCourseSubjectCriteria.Rows(i).Cells(cxAssessmentCriteriaId).Value) And Not IsNothing(dgvCourseSubjectCriteria.Rows(i).Cells(cxAssessmentCriteriaId).Value) Then
                     h.Add("CourseSubjectTrialToolId", courseSubjectToolId)
-                    h.Add("CriteriaId", dgvCourseSubjectCriteria.Rows(i).Cells(2).Value)
+                    h.Add("CriteriaId", dgvCourseSubjectCriteria.Rows(i).Cells(cxAssessmentCriteriaId).Value)
 
                     If maxScoreVisible = True Then
-                        h.Add("MaxMark", dgvCourseSubjectCriteria.Rows(i).Cells(5).Value)
+                        h.Add("MaxMark", dgvCourseSubjectCriteria.Rows(i).Cells(cxMaxScore).Value)
                     Else : h.Add("MaxMark", 0)
                     End If
 
-                    h.Add("CriteriaOrder", dgvCourseSubjectCriteria.Rows(i).Cells(6).Value)
+                    h.Add("CriteriaOrder", dgvCourseSubjectCriteria.Rows(i).Cells(cxCriteriaOrder).Value)
 
-                    courseSubjectToolCriteriaId = dgvCourseSubjectCriteria.Rows(i).Cells(0).Value
+                    courseSubjectToolCriteriaId = dgvCourseSubjectCriteria.Rows(i).Cells(cxCourseSubjectToolCriteriaId).Value
 
                     ' A row id in Cells(0) means an update by that id. Otherwise a new id is drawn
                     ' inside the transaction and the row is inserted.
-                    If Not IsDBNull(dgvCourseSubjectCriteria.Rows(i).Cells(0).Value) And Not IsNothing(dgvCourseSubjectCriteria.Rows(i).Cells(0).Value) Then
+                    If Not IsDBNull(dgvCourseSubjectCriteria.Rows(i).Cells(cxCourseSubjectToolCriteriaId).Value) And Not IsNothing(dgvCourseSubjectCriteria.Rows(i).Cells(cxCourseSubjectToolCriteriaId).Value) Then
 
                         strQry = "Select 1 from USACriteriaMarkEntryDet Where CourseSubjectToolCriteriaId=" & courseSubjectToolCriteriaId
                         omd = New OleDbCommand(strQry, conSchool, transObj)
@@ -108,10 +108,10 @@ FROM USACourseSubjectTrial INNER JOIN USACourseSubjectTrialTool ON USACourseSubj
                     ' Existing rows are matched by trial-tool and criteria id, not by the grid's
                     ' row id, because the grid's ids belong to a single trial-tool.
                     For j = 0 To dgvCourseSubjectCriteria.Rows.Count - 1
-                        If Not IsDBNull(dgvCourseSubjectCriteria.Rows(j).Cells(2).Value) And Not IsNothing(dgvCourseSubjectCriteria.Rows(j).Cells(2).Value) Then
+                        If Not IsDBNull(dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value) And Not IsNothing(dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value) Then
 
                             strQry = "SELECT CourseSubjectToolCriteriaId FROM USACourseSubjectToolCriteria WHERE CourseSubjectTrialToolId=" & _
-                                      courseSubjectToolId & " AND CriteriaId =" & dgvCourseSubjectCriteria.Rows(j).Cells(2).Value
+                                      courseSubjectToolId & " AND CriteriaId =" & dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value
 
                             Cmd = New OleDbCommand(strQry, conSchool, transObj)
 
@@ -119,30 +119,30 @@ FROM USACourseSubjectTrial INNER JOIN USACourseSubjectTrialTool ON USACourseSubj
                             ' Nothing to 0 for a Long. That 0 is what sends an unmatched criterion
                             ' to the insert branch below.
                             courseSubjectToolCriteriaId = Cmd.ExecuteScalar
-                            courseAssessmentCriteriaId = dgvCourseSubjectCriteria.Rows(j).Cells(2).Value
+                            courseAssessmentCriteriaId = dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value
 
                             If courseSubjectToolCriteriaId = 0 Then
                                 h = New Hashtable
                                 courseSubjectToolCriteriaId = getNewUnreservedId("CourseSubjectToolCriteriaId", "USACourseSubjectToolCriteria", conSchool, transObj)
                                 h.Add("CourseSubjectToolCriteriaId", courseSubjectToolCriteriaId)
                                 h.Add("CourseSubjectTrialToolId", courseSubjectToolId)
-                                h.Add("CriteriaId", dgvCourseSubjectCriteria.Rows(j).Cells(2).Value)
+                                h.Add("CriteriaId", dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value)
                                 If maxScoreVisible = True Then
-                                    h.Add("MaxMark", dgvCourseSubjectCriteria.Rows(j).Cells(5).Value)
+                                    h.Add("MaxMark", dgvCourseSubjectCriteria.Rows(j).Cells(cxMaxScore).Value)
                                 Else : h.Add("MaxMark", 0)
                                 End If
-                                h.Add("CriteriaOrder", dgvCourseSubjectCriteria.Rows(j).Cells(6).Value)
+                                h.Add("CriteriaOrder", dgvCourseSubjectCriteria.Rows(j).Cells(cxCriteriaOrder).Value)
 
                                 saveRecords("USACourseSubjectToolCriteria", h, "", conSchool, transObj)
                             Else
                                 h = New Hashtable
                                 h.Add("CourseSubjectTrialToolId", courseSubjectToolId)
-                                h.Add("CriteriaId", dgvCourseSubjectCriteria.Rows(j).Cells(2).Value)
+                                h.Add("CriteriaId", dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value)
                                 If maxScoreVisible = True Then
-                                    h.Add("MaxMark", dgvCourseSubjectCriteria.Rows(j).Cells(5).Value)
+                                    h.Add("MaxMark", dgvCourseSubjectCriteria.Rows(j).Cells(cxMaxScore).Value)
                                 Else : h.Add("MaxMark", 0)
                                 End If
-                                h.Add("CriteriaOrder", dgvCourseSubjectCriteria.Rows(j).Cells(6).Value)
+                                h.Add("CriteriaOrder", dgvCourseSubjectCriteria.Rows(j).Cells(cxCriteriaOrder).Value)
 
                                 strQry = "Select 1 from USACriteriaMarkEntryDet Where CourseSubjectToolCriteriaId=" & courseSubjectToolCriteriaId
                                 omd = New OleDbCommand(strQry, conSchool, transObj)
@@ -209,38 +209,38 @@ FROM USACourseSubjectTrial INNER JOIN USACourseSubjectTrialTool ON USACourseSubj
                     courseSubjectToolId = dt.Rows(i).Item("CourseSubjectTrialToolId")
 
                     For j = 0 To dgvCourseSubjectCriteria.Rows.Count - 1
-                        If Not IsDBNull(dgvCourseSubjectCriteria.Rows(j).Cells(2).Value) And Not IsNothing(dgvCourseSubjectCriteria.Rows(j).Cells(2).Value) Then
+                        If Not IsDBNull(dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value) And Not IsNothing(dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value) Then
 
                             strQry = "SELECT CourseSubjectToolCriteriaId FROM USACourseSubjectToolCriteria WHERE CourseSubjectTrialToolId=" & _
-                                      courseSubjectToolId & " AND CriteriaId =" & dgvCourseSubjectCriteria.Rows(j).Cells(2).Value
+                                      courseSubjectToolId & " AND CriteriaId =" & dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value
 
                             Cmd = New OleDbCommand(strQry, conSchool, transObj)
 
                             courseSubjectToolCriteriaId = Cmd.ExecuteScalar
-                            courseAssessmentCriteriaId = dgvCourseSubjectCriteria.Rows(j).Cells(2).Value
+                            courseAssessmentCriteriaId = dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value
 
                             If courseSubjectToolCriteriaId = 0 Then
                                 h = New Hashtable
                                 courseSubjectToolCriteriaId = getNewUnreservedId("CourseSubjectToolCriteriaId", "USACourseSubjectToolCriteria", conSchool, transObj)
                                 h.Add("CourseSubjectToolCriteriaId", courseSubjectToolCriteriaId)
                                 h.Add("CourseSubjectTrialToolId", courseSubjectToolId)
-                                h.Add("CriteriaId", dgvCourseSubjectCriteria.Rows(j).Cells(2).Value)
+                                h.Add("CriteriaId", dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value)
                                 If maxScoreVisible = True Then
-                                    h.Add("MaxMark", dgvCourseSubjectCriteria.Rows(j).Cells(5).Value)
+                                    h.Add("MaxMark", dgvCourseSubjectCriteria.Rows(j).Cells(cxMaxScore).Value)
                                 Else : h.Add("MaxMark", 0)
                                 End If
-                                h.Add("CriteriaOrder", dgvCourseSubjectCriteria.Rows(j).Cells(6).Value)
+                                h.Add("CriteriaOrder", dgvCourseSubjectCriteria.Rows(j).Cells(cxCriteriaOrder).Value)
 
                                 saveRecords("USACourseSubjectToolCriteria", h, "", conSchool, transObj)
                             Else
                                 h = New Hashtable
                                 h.Add("CourseSubjectTrialToolId", courseSubjectToolId)
-                                h.Add("CriteriaId", dgvCourseSubjectCriteria.Rows(j).Cells(2).Value)
+                                h.Add("CriteriaId", dgvCourseSubjectCriteria.Rows(j).Cells(cxAssessmentCriteriaId).Value)
                                 If maxScoreVisible = True Then
-                                    h.Add("MaxMark", dgvCourseSubjectCriteria.Rows(j).Cells(5).Value)
+                                    h.Add("MaxMark", dgvCourseSubjectCriteria.Rows(j).Cells(cxMaxScore).Value)
                                 Else : h.Add("MaxMark", 0)
                                 End If
-                                h.Add("CriteriaOrder", dgvCourseSubjectCriteria.Rows(j).Cells(6).Value)
+                                h.Add("CriteriaOrder", dgvCourseSubjectCriteria.Rows(j).Cells(cxCriteriaOrder).Value)
 
                                 strQry = "Select 1 from USACriteriaMarkEntryDet Where CourseSubjectToolCriteriaId=" & courseSubjectToolCriteriaId
                                 omd = New OleDbCommand(strQry, conSchool, transObj)

@@ -371,7 +371,7 @@ Partial Public Class frmCourseSubjectCriteria
                 dgvCourseSubjectCriteria.ClearSelection()
                 ' This needs the grid to have at least one row with a fifth column. Otherwise the
                 ' exception goes to errorTrap.
-                dgvCourseSubjectCriteria.Rows(0).Cells(4).Selected = True
+                dgvCourseSubjectCriteria.Rows(0).Cells(cxAssessmentCriteria).Selected = True
                 dgvCourseSubjectCriteria.Focus()
             End If
         Catch ex As Exception

@@ -124,8 +124,8 @@ Partial Public Class frmCourseSubjectCriteria
         For Each row As DataGridViewRow In dgvCourseSubjectCriteria.Rows
             ' Only rows with a criteria id in cell 2 count. Val turns a blank or non-numeric mark
             ' into 0, so rows marked 10, 15 and blank give 25.
-            If row.Cells(2).Value <> Nothing Then
-                AnotherPoints = AnotherPoints + Val(row.Cells(5).Value)
+            If row.Cells(cxAssessmentCriteriaId).Value <> Nothing Then
+                AnotherPoints = AnotherPoints + Val(row.Cells(cxMaxScore).Value)
             End If
         Next
         txtCriteriaMaxmark.Text = CStr(AnotherPoints)
@@ -152,12 +152,12 @@ Partial Public Class frmCourseSubjectCriteria
 
             RemoveHandler slOrder.KeyPress, AddressOf dgvTxbxSlOrder_KeyPress
 
-            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
                 AddHandler i.TextChanged, AddressOf dgvTxbxCriteria_TextChanged
                 AddHandler i.KeyDown, AddressOf dgvTxbxCriteria_KeyDown
                 AddHandler i.Leave, AddressOf dgvTxbxCriteria_Leave
 
-            ElseIf dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 5 Then
+            ElseIf dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxMaxScore Then
                 score.ReadOnly = False
                 ' Three characters keep a typed maximum mark at 999 or less; the order column
                 ' below allows two, so 99 or less.
@@ -166,7 +166,7 @@ Partial Public Class frmCourseSubjectCriteria
                 AddHandler score.KeyPress, AddressOf dgvTxbxMaxScore_KeyPress
                 AddHandler score.Leave, AddressOf dgvTxbxMaxScore_Leave
 
-            ElseIf dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 6 Then
+            ElseIf dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxCriteriaOrder Then
                 score.ReadOnly = False
                 slOrder.MaxLength = 2
                 AddHandler slOrder.KeyPress, AddressOf dgvTxbxSlOrder_KeyPress
@@ -188,11 +188,11 @@ Partial Public Class frmCourseSubjectCriteria
                     dgvList.Focus()
                     dgvList.Rows(0).Selected = True
                 Else
-                    If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 6 Then
+                    If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxCriteriaOrder Then
                         If dgvCourseSubjectCriteria.CurrentRow.Index = dgvCourseSubjectCriteria.Rows.Count - 1 Then
                             dgvCourseSubjectCriteria.Rows.Add()
                         Else
-                            dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index + 1).Cells(4).Selected = True
+                            dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index + 1).Cells(cxAssessmentCriteria).Selected = True
                         End If
                     Else
                         If dgvCourseSubjectCriteria.Columns(dgvCourseSubjectCriteria.CurrentCell.ColumnIndex + 1).Visible = True Then
@@ -211,19 +211,19 @@ Partial Public Class frmCourseSubjectCriteria
                 MyBase.OnKeyDown(e)
             ElseIf e.KeyCode = Keys.Delete Then
 
-                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
+                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
 
                     ' A row with no id in cell 0 has no stored record and is only removed from the
                     ' grid. A row with an id is deleted from USACourseSubjectToolCriteria by that
                     ' id after isValidDelete and the user's confirmation.
-                    If IsDBNull(dgvCourseSubjectCriteria.CurrentRow.Cells(0).Value) OrElse dgvCourseSubjectCriteria.CurrentRow.Cells(0).Value = Nothing Then
+                    If IsDBNull(dgvCourseSubjectCriteria.CurrentRow.Cells(cxCourseSubjectToolCriteriaId).Value) OrElse dgvCourseSubjectCriteria.CurrentRow.Cells(cxCourseSubjectToolCriteriaId).Value = Nothing Then
                         dgvCourseSubjectCriteria.Rows.Remove(dgvCourseSubjectCriteria.CurrentRow)
                         ' A blank row is added after each removal so the grid keeps the same
                         ' number of rows.
                         dgvCourseSubjectCriteria.Rows.Add()
                         updateGridStatus(dgvCourseSubjectCriteria)
                         If Not dgvCourseSubjectCriteria.CurrentRow.Index = 0 Then
-                            If dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(2).Value <> Nothing And dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(6).Value <> Nothing Then
+                            If dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(cxAssessmentCriteriaId).Value <> Nothing And dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(cxCriteriaOrder).Value <> Nothing Then
                                 For Each cel As DataGridViewCell In dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index).Cells
                                     cel.Style.BackColor = Color.White
                                 Next
@@ -233,12 +233,12 @@ Partial Public Class frmCourseSubjectCriteria
                     Else
                         If isValidDelete() Then
                             If uMsgBoxDelete(cnstformCaption, " Course Subject Criteria") Then
-                                deleteRecords("USACourseSubjectToolCriteria", "CourseSubjectToolCriteriaId=" & CLng(dgvCourseSubjectCriteria.CurrentRow.Cells(0).Value), conSchool, Nothing)
+                                deleteRecords("USACourseSubjectToolCriteria", "CourseSubjectToolCriteriaId=" & CLng(dgvCourseSubjectCriteria.CurrentRow.Cells(cxCourseSubjectToolCriteriaId).Value), conSchool, Nothing)
                                 dgvCourseSubjectCriteria.Rows.Remove(dgvCourseSubjectCriteria.CurrentRow)
                                 dgvCourseSubjectCriteria.Rows.Add()
                                 updateGridStatus(dgvCourseSubjectCriteria)
                                 If Not dgvCourseSubjectCriteria.CurrentRow.Index = 0 Then
-                                    If dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(2).Value <> Nothing And dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(6).Value <> Nothing Then
+                                    If dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(cxAssessmentCriteriaId).Value <> Nothing And dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(cxCriteriaOrder).Value <> Nothing Then
                                         For Each cel As DataGridViewCell In dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index).Cells
                                             cel.Style.BackColor = Color.White
                                         Next
@@ -249,28 +249,28 @@ Partial Public Class frmCourseSubjectCriteria
                         End If
                     End If
 
-                ElseIf dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 5 Then
+                ElseIf dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxMaxScore Then
                     ' Rows whose cell 7 is "True" keep their maximum mark. CellEnter makes columns
                     ' 4 and 5 read-only for those rows but leaves the order in column 6 editable.
-                    If dgvCourseSubjectCriteria.CurrentRow.Cells(7).Value <> "True" Then
+                    If dgvCourseSubjectCriteria.CurrentRow.Cells(cxExistCriteria).Value <> "True" Then
                         dgvCourseSubjectCriteria.CurrentCell.Value = Nothing
                     End If
 
-                ElseIf dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 6 Then
+                ElseIf dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxCriteriaOrder Then
                     dgvCourseSubjectCriteria.CurrentCell.Value = Nothing
                 End If
 
             ElseIf e.KeyCode = Keys.F12 Then
-                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
-                    If dgvCourseSubjectCriteria.CurrentRow.Cells(3).Value <> Nothing Then
+                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
+                    If dgvCourseSubjectCriteria.CurrentRow.Cells(cxSlno).Value <> Nothing Then
                         frmAssessmentCriteria.MdiParent = MainMenu
                         frmAssessmentCriteria.Show()
                         frmAssessmentCriteria.BringToFront()
                     End If
                 End If
             ElseIf e.KeyCode = Keys.F11 Then
-                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
-                    If dgvCourseSubjectCriteria.CurrentRow.Cells(3).Value <> Nothing Then
+                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
+                    If dgvCourseSubjectCriteria.CurrentRow.Cells(cxSlno).Value <> Nothing Then
                         Dim rec As Rectangle
                         With dgvCourseSubjectCriteria
                             rec = .GetCellDisplayRectangle(.CurrentCell.ColumnIndex, .CurrentRow.Index, True)
@@ -310,44 +310,44 @@ Partial Public Class frmCourseSubjectCriteria
             ' handling uses the saved row index rather than CurrentRow.
             dgvItemRowIndex = dgvCourseSubjectCriteria.CurrentRow.Index
             dgvItemColIndex = dgvCourseSubjectCriteria.CurrentCell.ColumnIndex
-            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
-                If dgvCourseSubjectCriteria.CurrentRow.Cells(2).Value Is Nothing Or dgvCourseSubjectCriteria.CurrentRow.Cells(2).Value Is DBNull.Value Then
-                    dgvCourseSubjectCriteria.CurrentRow.Cells(4).Value = Nothing
-                    dgvCourseSubjectCriteria.CurrentRow.Cells(6).Value = Nothing
+            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
+                If dgvCourseSubjectCriteria.CurrentRow.Cells(cxAssessmentCriteriaId).Value Is Nothing Or dgvCourseSubjectCriteria.CurrentRow.Cells(cxAssessmentCriteriaId).Value Is DBNull.Value Then
+                    dgvCourseSubjectCriteria.CurrentRow.Cells(cxAssessmentCriteria).Value = Nothing
+                    dgvCourseSubjectCriteria.CurrentRow.Cells(cxCriteriaOrder).Value = Nothing
                 Else
                     strQry = "Select CriteriaName from USACriteriaMaster Where CriteriaId=?"
                     omd = New OleDb.OleDbCommand(strQry, conSchool)
                     ' OleDb binds "?" placeholders by position, so the parameter name is ignored
                     ' and only the order of AddWithValue calls matters.
-                    omd.Parameters.AddWithValue("@CriteriaId", dgvCourseSubjectCriteria.CurrentRow.Cells(2).Value)
-                    dgvCourseSubjectCriteria.CurrentRow.Cells(4).Value = omd.ExecuteScalar
+                    omd.Parameters.AddWithValue("@CriteriaId", dgvCourseSubjectCriteria.CurrentRow.Cells(cxAssessmentCriteriaId).Value)
+                    dgvCourseSubjectCriteria.CurrentRow.Cells(cxAssessmentCriteria).Value = omd.ExecuteScalar
 
-                    If dgvCourseSubjectCriteria.CurrentRow.Cells(6).Value = Nothing Then
+                    If dgvCourseSubjectCriteria.CurrentRow.Cells(cxCriteriaOrder).Value = Nothing Then
                         Try
                             ' New order = highest non-blank order in the grid + 1, e.g. orders 1,
                             ' 2 and 5 give 6. The current row's order is blank here, so it is left
                             ' out. If no row has an order, Max on an empty sequence throws, cnt
                             ' stays "0" and the order becomes 1.
                             cnt = (From row As DataGridViewRow In dgvCourseSubjectCriteria.Rows
-                                   Where row.Cells(6).FormattedValue.ToString() <> String.Empty
-                                   Select Convert.ToInt32(row.Cells(6).FormattedValue)).Max.ToString()
+                                   Where row.Cells(cxCriteriaOrder).FormattedValue.ToString() <> String.Empty
+                                   Select Convert.ToInt32(row.Cells(cxCriteriaOrder).FormattedValue)).Max.ToString()
 
-                            dgvCourseSubjectCriteria.CurrentRow.Cells(6).Value = CDbl(cnt) + 1
+                            dgvCourseSubjectCriteria.CurrentRow.Cells(cxCriteriaOrder).Value = CDbl(cnt) + 1
                         Catch ctd As Exception
-                            dgvCourseSubjectCriteria.CurrentRow.Cells(6).Value = CDbl(cnt) + 1
+                            dgvCourseSubjectCriteria.CurrentRow.Cells(cxCriteriaOrder).Value = CDbl(cnt) + 1
                         End Try
                     End If
 
                     ' On a duplicate criteria id, cells 2, 4 and 6 of the saved row are cleared
                     ' and column 4 is selected again so a different criteria can be entered.
-                    If isExistCriteria(dgvCourseSubjectCriteria.CurrentRow.Cells(2).Value, dgvCourseSubjectCriteria.CurrentRow.Index) = True Then
+                    If isExistCriteria(dgvCourseSubjectCriteria.CurrentRow.Cells(cxAssessmentCriteriaId).Value, dgvCourseSubjectCriteria.CurrentRow.Index) = True Then
                         uMsgE("Criteria already added")
 
                         dgvCourseSubjectCriteria.ClearSelection()
-                        dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(4).Selected = True
-                        dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(4).Value = Nothing
-                        dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(2).Value = Nothing
-                        dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(6).Value = Nothing
+                        dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxAssessmentCriteria).Selected = True
+                        dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxAssessmentCriteria).Value = Nothing
+                        dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxAssessmentCriteriaId).Value = Nothing
+                        dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxCriteriaOrder).Value = Nothing
                         dgvCourseSubjectCriteria.Focus()
                     End If
                 End If
@@ -361,27 +361,27 @@ Partial Public Class frmCourseSubjectCriteria
 
         Try
             If dgvCourseSubjectCriteria.CurrentRow.Index <> 0 Then
-                If dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(2).Value <> Nothing Then
-                    If dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index).Cells(7).Value <> "True" Then
+                If dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(cxAssessmentCriteriaId).Value <> Nothing Then
+                    If dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index).Cells(cxExistCriteria).Value <> "True" Then
                         dgvCourseSubjectCriteria.CurrentRow.DefaultCellStyle.BackColor = Color.White
                         ' Serial number = previous row's serial + 1, e.g. 4 above gives 5. Val
                         ' treats a blank cell as 0.
-                        dgvCourseSubjectCriteria.CurrentRow.Cells(3).Value = Val(dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(3).Value) + 1
-                        dgvCourseSubjectCriteria.CurrentRow.Cells(4).ReadOnly = False
-                        dgvCourseSubjectCriteria.CurrentRow.Cells(5).ReadOnly = False
-                        dgvCourseSubjectCriteria.CurrentRow.Cells(6).ReadOnly = False
+                        dgvCourseSubjectCriteria.CurrentRow.Cells(cxSlno).Value = Val(dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(cxSlno).Value) + 1
+                        dgvCourseSubjectCriteria.CurrentRow.Cells(cxAssessmentCriteria).ReadOnly = False
+                        dgvCourseSubjectCriteria.CurrentRow.Cells(cxMaxScore).ReadOnly = False
+                        dgvCourseSubjectCriteria.CurrentRow.Cells(cxCriteriaOrder).ReadOnly = False
                     Else
                         dgvCourseSubjectCriteria.CurrentRow.DefaultCellStyle.BackColor = gInactiveRowColor
-                        dgvCourseSubjectCriteria.CurrentRow.Cells(4).ReadOnly = True
-                        dgvCourseSubjectCriteria.CurrentRow.Cells(5).ReadOnly = True
-                        dgvCourseSubjectCriteria.CurrentRow.Cells(6).ReadOnly = False
-                        dgvCourseSubjectCriteria.CurrentRow.Cells(3).Value = Val(dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(3).Value) + 1
+                        dgvCourseSubjectCriteria.CurrentRow.Cells(cxAssessmentCriteria).ReadOnly = True
+                        dgvCourseSubjectCriteria.CurrentRow.Cells(cxMaxScore).ReadOnly = True
+                        dgvCourseSubjectCriteria.CurrentRow.Cells(cxCriteriaOrder).ReadOnly = False
+                        dgvCourseSubjectCriteria.CurrentRow.Cells(cxSlno).Value = Val(dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index - 1).Cells(cxSlno).Value) + 1
                     End If
                 End If
             End If
 
             If dgvCourseSubjectCriteria.CurrentRow.Index <> (dgvCourseSubjectCriteria.RowCount - 1) Then
-                If dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index + 1).Cells(2).Value = Nothing Then
+                If dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index + 1).Cells(cxAssessmentCriteriaId).Value = Nothing Then
                     ' The row after the current one stays read-only and greyed until it has a
                     ' criteria id, so entries are filled in top to bottom without gaps.
                     dgvCourseSubjectCriteria.Rows(dgvCourseSubjectCriteria.CurrentRow.Index + 1).ReadOnly = True
@@ -390,9 +390,9 @@ Partial Public Class frmCourseSubjectCriteria
             End If
 
             ' Also covers the first row, which the block above skips.
-            If dgvCourseSubjectCriteria.CurrentRow.Cells(7).Value = "True" Then
+            If dgvCourseSubjectCriteria.CurrentRow.Cells(cxExistCriteria).Value = "True" Then
                 dgvCourseSubjectCriteria.CurrentRow.ReadOnly = True
-                dgvCourseSubjectCriteria.CurrentRow.Cells(6).ReadOnly = False
+                dgvCourseSubjectCriteria.CurrentRow.Cells(cxCriteriaOrder).ReadOnly = False
             End If
 
             ' Moving up a row or to another column closes the lookup list opened for the saved
@@ -435,7 +435,7 @@ Partial Public Class frmCourseSubjectCriteria
                 ' Otherwise it goes one column right, or two when the next column is hidden.
                 If dgvItemColIndex = 6 Then
                     If dgvItemRowIndex < dgvCourseSubjectCriteria.Rows.Count - 1 Then
-                        dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex + 1).Cells(4)
+                        dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex + 1).Cells(cxAssessmentCriteria)
                         dgvCourseSubjectCriteria.CurrentCell.Selected = True
                     End If
                 ElseIf dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(dgvItemColIndex + 1).Visible = True Then

@@ -16,8 +16,8 @@ Partial Public Class frmCourseSubjectCriteria
                 If indexRow = 0 Or indexRow = -1 Or indexRow = dgvCourseSubjectCriteria.Rows.Count Then Exit Sub
 
                 'EnableRow
-                If dgvCourseSubjectCriteria.Rows(indexRow - 1).Cells(2).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow - 1).Cells(6).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow - 1).Cells(5).Value <> Nothing And
-                        dgvCourseSubjectCriteria.Rows(indexRow).Cells(7).Value <> "True" Then
+                If dgvCourseSubjectCriteria.Rows(indexRow - 1).Cells(cxAssessmentCriteriaId).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow - 1).Cells(cxCriteriaOrder).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow - 1).Cells(cxMaxScore).Value <> Nothing And
+                        dgvCourseSubjectCriteria.Rows(indexRow).Cells(cxExistCriteria).Value <> "True" Then
                     ' The row below unlocks only when this row has cells 2, 6 and 5 filled and the
                     ' row below does not hold "True" in cell 7.
                     dgvCourseSubjectCriteria.Rows(indexRow).ReadOnly = False
@@ -25,7 +25,7 @@ Partial Public Class frmCourseSubjectCriteria
                 Else
                     ' A row that already has a criteria name in cell 4 stays editable even when
                     ' the row above is incomplete.
-                    If dgvCourseSubjectCriteria.Rows(indexRow).Cells(4).Value <> Nothing Then
+                    If dgvCourseSubjectCriteria.Rows(indexRow).Cells(cxAssessmentCriteria).Value <> Nothing Then
                         dgvCourseSubjectCriteria.Rows(indexRow).ReadOnly = False
                         dgvCourseSubjectCriteria.Rows(indexRow).DefaultCellStyle.BackColor = Color.White
                     Else
@@ -48,8 +48,8 @@ Partial Public Class frmCourseSubjectCriteria
                 Dim indexRow As Integer = dgvCourseSubjectCriteria.Rows.IndexOf(currentRow)
                 ' The last row has no row below it, so its neighbour is never touched.
                 If indexRow <> dgvCourseSubjectCriteria.Rows.Count - 1 Then
-                    If dgvCourseSubjectCriteria.Rows(indexRow).Cells(2).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow).Cells(6).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow).Cells(5).Value <> Nothing And
-                     dgvCourseSubjectCriteria.Rows(indexRow + 1).Cells(7).Value <> "True" Then
+                    If dgvCourseSubjectCriteria.Rows(indexRow).Cells(cxAssessmentCriteriaId).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow).Cells(cxCriteriaOrder).Value <> Nothing And dgvCourseSubjectCriteria.Rows(indexRow).Cells(cxMaxScore).Value <> Nothing And
+                     dgvCourseSubjectCriteria.Rows(indexRow + 1).Cells(cxExistCriteria).Value <> "True" Then
 
                         dgvCourseSubjectCriteria.Rows(indexRow + 1).ReadOnly = False
                         dgvCourseSubjectCriteria.Rows(indexRow + 1).DefaultCellStyle.BackColor = Color.White
@@ -87,11 +87,11 @@ Partial Public Class frmCourseSubjectCriteria
             ' criteria already chosen. The current row is skipped so its own criteria can still be
             ' found again.
             For i As Integer = 0 To dgvCourseSubjectCriteria.Rows.Count - 1 Step 1
-                If i <> currentRowIndex AndAlso dgvCourseSubjectCriteria.Rows(i).Cells(2).Value <> Nothing Then
+                If i <> currentRowIndex AndAlso dgvCourseSubjectCriteria.Rows(i).Cells(cxAssessmentCriteriaId).Value <> Nothing Then
                     If strDeclaredCriteria = "" Then
-                        strDeclaredCriteria = strDeclaredCriteria & strSQL(dgvCourseSubjectCriteria.Rows(i).Cells(2).Value.ToString)
+                        strDeclaredCriteria = strDeclaredCriteria & strSQL(dgvCourseSubjectCriteria.Rows(i).Cells(cxAssessmentCriteriaId).Value.ToString)
                     Else
-                        strDeclaredCriteria = strDeclaredCriteria & "," & strSQL(dgvCourseSubjectCriteria.Rows(i).Cells(2).Value.ToString)
+                        strDeclaredCriteria = strDeclaredCriteria & "," & strSQL(dgvCourseSubjectCriteria.Rows(i).Cells(cxAssessmentCriteriaId).Value.ToString)
                     End If
                 End If
             Next
@@ -142,16 +142,16 @@ Partial Public Class frmCourseSubjectCriteria
             End If
         ElseIf e.KeyValue = Keys.F12 Then
             ' F12 opens the criteria master form only from the criteria column.
-            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
                 frmAssessmentCriteria.MdiParent = MainMenu
                 frmAssessmentCriteria.Show()
                 frmAssessmentCriteria.BringToFront()
             End If
         ElseIf e.KeyCode = Keys.F11 Then
-            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
                 ' F11 shows the list again without querying, using whatever it last held, and only
                 ' when cell 3 has a value.
-                If dgvCourseSubjectCriteria.CurrentRow.Cells(3).Value <> Nothing Then
+                If dgvCourseSubjectCriteria.CurrentRow.Cells(cxSlno).Value <> Nothing Then
 
                     With dgvCourseSubjectCriteria
                         Dim dr As Rectangle = .GetCellDisplayRectangle(.CurrentCell.ColumnIndex, .CurrentRow.Index, True)
@@ -177,9 +177,9 @@ Partial Public Class frmCourseSubjectCriteria
         Try
             'clear Original value if no lookup value
             If String.IsNullOrWhiteSpace(sender.text) Then
-                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
-                    dgvCourseSubjectCriteria.CurrentRow.Cells(4).Value = Nothing
-                    dgvCourseSubjectCriteria.CurrentRow.Cells(2).Value = Nothing
+                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
+                    dgvCourseSubjectCriteria.CurrentRow.Cells(cxAssessmentCriteria).Value = Nothing
+                    dgvCourseSubjectCriteria.CurrentRow.Cells(cxAssessmentCriteriaId).Value = Nothing
                 End If
             End If
         Catch ex As Exception
@@ -189,14 +189,14 @@ Partial Public Class frmCourseSubjectCriteria
     Private Sub dgvTxbxMaxScore_KeyPress(sender As Object, e As KeyPressEventArgs)
         ' The grid reuses one text box editor across its text columns, so this handler checks
         ' which column is being edited.
-        If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 5 Then
+        If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxMaxScore Then
             decimalTextBox(sender, True, e, 2, False)
         End If
     End Sub
 
     Private Sub dgvTxbxMaxScore_TextChanged(sender As Object, e As EventArgs)
         Try
-            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 5 Then
+            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxMaxScore Then
                 ' The total follows each keystroke in the max score cell, not only the leave.
                 dgvCourseSubjectCriteria.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 calc_Total()
@@ -207,7 +207,7 @@ Partial Public Class frmCourseSubjectCriteria
     End Sub
     Private Sub dgvTxbxMaxScore_Leave(sender As Object, e As EventArgs)
         Try
-            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 5 Then
+            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxMaxScore Then
                 calc_Total()
             End If
         Catch ex As Exception
@@ -216,25 +216,25 @@ Partial Public Class frmCourseSubjectCriteria
     End Sub
 
     Private Sub dgvTxbxSlOrder_KeyPress(sender As Object, e As KeyPressEventArgs)
-        If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 6 Then
+        If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxCriteriaOrder Then
             decimalTextBox(sender, True, e, 2, False)
         End If
     End Sub
 
     Private Sub dgvList_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvList.CellDoubleClick
         Try
-            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
-                dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(2).Value = dgvList.CurrentRow.Cells(0).Value
-                dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(4).Value = dgvList.CurrentRow.Cells(1).Value
+            If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
+                dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxAssessmentCriteriaId).Value = dgvList.CurrentRow.Cells(0).Value
+                dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxAssessmentCriteria).Value = dgvList.CurrentRow.Cells(1).Value
                 dgvList.Visible = False
                 dgvCourseSubjectCriteria.ClearSelection()
 
                 ' After a pick, focus moves on to the max score cell, or to cell 6 when max score
                 ' is not shown.
                 If maxScoreVisible Then
-                    dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(5)
+                    dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxMaxScore)
                 Else
-                    dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(6)
+                    dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxCriteriaOrder)
                 End If
 
                 dgvCourseSubjectCriteria.CurrentCell.Selected = True
@@ -264,20 +264,20 @@ Partial Public Class frmCourseSubjectCriteria
     Private Sub dgvList_KeyDown(sender As Object, e As KeyEventArgs) Handles dgvList.KeyDown
         Try
             If e.KeyValue = Keys.Enter Then
-                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
-                    dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(2).Value = dgvList.CurrentRow.Cells(0).Value
-                    dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(4).Value = dgvList.CurrentRow.Cells(1).Value
+                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
+                    dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxAssessmentCriteriaId).Value = dgvList.CurrentRow.Cells(0).Value
+                    dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxAssessmentCriteria).Value = dgvList.CurrentRow.Cells(1).Value
                     dgvList.Visible = False
                     ' Enter keeps focus on the criteria cell, while a double-click moves on to the
                     ' next cell.
-                    dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(4)
+                    dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxAssessmentCriteria)
                     dgvCourseSubjectCriteria.CurrentCell.Selected = True
                     dgvCourseSubjectCriteria.Focus()
                 End If
             ElseIf e.KeyValue = Keys.Escape Then
-                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = 4 Then
+                If dgvCourseSubjectCriteria.CurrentCell.ColumnIndex = cxAssessmentCriteria Then
                     dgvList.Visible = False
-                    dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(4)
+                    dgvCourseSubjectCriteria.CurrentCell = dgvCourseSubjectCriteria.Rows(dgvItemRowIndex).Cells(cxAssessmentCriteria)
                     dgvCourseSubjectCriteria.CurrentCell.Selected = True
                     dgvCourseSubjectCriteria.Focus()
                 End If
