@@ -292,12 +292,12 @@ Partial Public Class frmCourseSubjectTool
         If existTool = False Then
             dgvCourseSubjectTool.Rows(0).DefaultCellStyle.BackColor = Color.White
             dgvCourseSubjectTool.Rows(0).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(3).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(4).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(5).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(1).Value = 1
-            dgvCourseSubjectTool.Rows(0).Cells(1).Selected = False
-            dgvCourseSubjectTool.Rows(0).Cells(3).Selected = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxTool).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxMaxScore).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxSlOrder).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxSlNo).Value = 1
+            dgvCourseSubjectTool.Rows(0).Cells(cxSlNo).Selected = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxTool).Selected = False
         End If
     End Sub
 
@@ -311,28 +311,28 @@ Partial Public Class frmCourseSubjectTool
         dgvCourseSubjectTool.GridColor = Color.Gray
         For Each row As DataGridViewRow In grid.Rows
             ' A row with no serial counts as unused. It is blanked, shaded and made read-only.
-            If row.Cells(1).Value IsNot Nothing Then
+            If row.Cells(cxSlNo).Value IsNot Nothing Then
                 ' The flag is compared as the string "True".
-                If row.Cells(6).Value = "True" Then
+                If row.Cells(cxExists).Value = "True" Then
                     existTool = True
                     row.DefaultCellStyle.BackColor = gInactiveRowColor
-                    row.Cells(5).ReadOnly = False
-                    row.Cells(4).ReadOnly = True
-                    row.Cells(3).ReadOnly = True
+                    row.Cells(cxSlOrder).ReadOnly = False
+                    row.Cells(cxMaxScore).ReadOnly = True
+                    row.Cells(cxTool).ReadOnly = True
                 Else
                     row.DefaultCellStyle.BackColor = Color.White
-                    row.Cells(5).ReadOnly = False
-                    row.Cells(4).ReadOnly = False
-                    row.Cells(3).ReadOnly = False
+                    row.Cells(cxSlOrder).ReadOnly = False
+                    row.Cells(cxMaxScore).ReadOnly = False
+                    row.Cells(cxTool).ReadOnly = False
                 End If
-                row.Cells(1).Value = slno
+                row.Cells(cxSlNo).Value = slno
             Else
-                row.Cells(0).Value = Nothing
-                row.Cells(1).Value = Nothing
-                row.Cells(2).Value = Nothing
-                row.Cells(3).Value = Nothing
-                row.Cells(4).Value = Nothing
-                row.Cells(5).Value = Nothing
+                row.Cells(cxCourseSubToolId).Value = Nothing
+                row.Cells(cxSlNo).Value = Nothing
+                row.Cells(cxToolId).Value = Nothing
+                row.Cells(cxTool).Value = Nothing
+                row.Cells(cxMaxScore).Value = Nothing
+                row.Cells(cxSlOrder).Value = Nothing
                 row.DefaultCellStyle.BackColor = gInactiveRowColor
                 row.ReadOnly = True
             End If
@@ -343,9 +343,9 @@ Partial Public Class frmCourseSubjectTool
         ' If no row is flagged as an existing tool, row 0's tool, max mark and order cells stay
         ' editable.
         If existTool = False Then
-            dgvCourseSubjectTool.Rows(0).Cells(3).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(4).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(5).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxTool).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxMaxScore).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxSlOrder).ReadOnly = False
         End If
         firstRowStyle()
     End Sub
@@ -365,11 +365,11 @@ Partial Public Class frmCourseSubjectTool
             ' leaves only row 0 active.
             .Rows.Add(15)
             .DefaultCellStyle.BackColor = gInactiveRowColor
-            .Rows(0).Cells(1).Value = 1
+            .Rows(0).Cells(cxSlNo).Value = 1
             .CurrentRow.DefaultCellStyle.BackColor = Color.White
             .CurrentRow.ReadOnly = False
             ' Serial numbers are assigned in code and cannot be typed.
-            .Columns(1).ReadOnly = True
+            .Columns(cxSlNo).ReadOnly = True
             .GridColor = Color.Gray
             updateGridStatus(dgvCourseSubjectTool)
         End With

@@ -36,27 +36,27 @@ Partial Public Class frmCourseSubjectTool
                     courseSubTrialToolId = dtCourseSubTool.Rows(intI)!CourseSubjectTrialToolId
                     ' Column 6 holds the text "True" or "False", not a Boolean, for each row.
                     If dtSubjectToolId.Select("CourseSubjectTrialToolId=" & courseSubTrialToolId).Length > 0 Then
-                        .Rows(intI).Cells(6).Value = "True"
+                        .Rows(intI).Cells(cxExists).Value = "True"
                     Else
-                        .Rows(intI).Cells(6).Value = "False"
+                        .Rows(intI).Cells(cxExists).Value = "False"
                     End If
-                    .Rows(intI).Cells(0).Value = dtCourseSubTool.Rows(intI)!CourseSubjectTrialToolId
+                    .Rows(intI).Cells(cxCourseSubToolId).Value = dtCourseSubTool.Rows(intI)!CourseSubjectTrialToolId
                     ' Column 1 is the 1-based display position. The stored order goes to column 5
                     ' and can differ.
-                    .Rows(intI).Cells(1).Value = intI + 1
-                    .Rows(intI).Cells(2).Value = dtCourseSubTool.Rows(intI)!ToolId
-                    .Rows(intI).Cells(3).Value = dtCourseSubTool.Rows(intI)!ToolName
-                    .Rows(intI).Cells(4).Value = dtCourseSubTool.Rows(intI)!MaxMark
-                    .Rows(intI).Cells(5).Value = dtCourseSubTool.Rows(intI)!ToolOrder
+                    .Rows(intI).Cells(cxSlNo).Value = intI + 1
+                    .Rows(intI).Cells(cxToolId).Value = dtCourseSubTool.Rows(intI)!ToolId
+                    .Rows(intI).Cells(cxTool).Value = dtCourseSubTool.Rows(intI)!ToolName
+                    .Rows(intI).Cells(cxMaxScore).Value = dtCourseSubTool.Rows(intI)!MaxMark
+                    .Rows(intI).Cells(cxSlOrder).Value = dtCourseSubTool.Rows(intI)!ToolOrder
                 Next
             Else
                 chkbxshowinReportCard.Checked = False
                 ' With no saved tools, the first blank row is numbered 1 and the tool name cell
                 ' gets focus, ready for entry.
                 dgvCourseSubjectTool.Rows(0).DefaultCellStyle.BackColor = Color.White
-                dgvCourseSubjectTool.Rows(0).Cells(1).Value = 1
+                dgvCourseSubjectTool.Rows(0).Cells(cxSlNo).Value = 1
                 dgvCourseSubjectTool.ClearSelection()
-                dgvCourseSubjectTool.Rows(0).Cells(3).Selected = True
+                dgvCourseSubjectTool.Rows(0).Cells(cxTool).Selected = True
                 dgvCourseSubjectTool.Focus()
             End If
             dt.Dispose()
@@ -67,10 +67,10 @@ Partial Public Class frmCourseSubjectTool
         ' Hiding column 4 changes the width weights, so the space it used goes to the other
         ' columns.
         If maxScoreVisible = False Then
-            dgvCourseSubjectTool.Columns(4).Visible = False
+            dgvCourseSubjectTool.Columns(cxMaxScore).Visible = False
             uDgdSetColumnWidthAuto(dgvCourseSubjectTool, 0, 0.5, 0, 4, 0, 1, 0)
         Else
-            dgvCourseSubjectTool.Columns(4).Visible = True
+            dgvCourseSubjectTool.Columns(cxMaxScore).Visible = True
             uDgdSetColumnWidthAuto(dgvCourseSubjectTool, 0, 0.5, 0, 3, 1, 1, 0)
         End If
     End Sub
@@ -114,17 +114,17 @@ Partial Public Class frmCourseSubjectTool
         ElseIf (gridNoData() = True) Then
             uMsgE("No data to save")
             dgvCourseSubjectTool.ClearSelection()
-            dgvCourseSubjectTool.Rows(0).Cells(3).Selected = True
+            dgvCourseSubjectTool.Rows(0).Cells(cxTool).Selected = True
             dgvCourseSubjectTool.Focus()
             isValidSave = False
         ElseIf cboTerm.SelectedValue <> -9999L And cboPart.Text = gcnstPart1 And Val(totalToolMaxScore) < Val(maxScore) Then
             uMsgE("Total max.score of tools of '" & cboSubject.Text & "' is not equal to max.score set to the assessment '" & cboTrial.Text & "' for this subject")
-            dgvCourseSubjectTool.Rows(0).Cells(4).Selected = True
+            dgvCourseSubjectTool.Rows(0).Cells(cxMaxScore).Selected = True
             isValidSave = False
         ElseIf cboTerm.SelectedValue <> -9999L And totalToolMaxScore > maxScore Then
             uMsgE("Total exceeds the limit")
             dgvCourseSubjectTool.ClearSelection()
-            dgvCourseSubjectTool.Rows(0).Cells(4).Selected = True
+            dgvCourseSubjectTool.Rows(0).Cells(cxMaxScore).Selected = True
             dgvCourseSubjectTool.Focus()
             isValidSave = False
         ElseIf validAllotment() = True Then
@@ -142,7 +142,7 @@ Partial Public Class frmCourseSubjectTool
         ' Returns True only when every row has an empty tool name in column 3. With no rows the
         ' loop never runs and the result stays False.
         For introw As Integer = 0 To dgvCourseSubjectTool.RowCount - 1
-            If dgvCourseSubjectTool.Rows(introw).Cells(3).Value <> Nothing Then
+            If dgvCourseSubjectTool.Rows(introw).Cells(cxTool).Value <> Nothing Then
                 gridNoData = False
                 Exit For
             End If
@@ -163,43 +163,43 @@ Partial Public Class frmCourseSubjectTool
     Private Function isGridEmpty() As Boolean
         For Each row As DataGridViewRow In dgvCourseSubjectTool.Rows
             If maxScoreVisible = True Then
-                If row.Cells(2).Value <> Nothing Or row.Cells(4).Value <> Nothing Or row.Cells(5).Value <> Nothing Or row.Cells(0).Value <> Nothing Then
-                    If row.Cells(2).Value Is Nothing Then
+                If row.Cells(cxToolId).Value <> Nothing Or row.Cells(cxMaxScore).Value <> Nothing Or row.Cells(cxSlOrder).Value <> Nothing Or row.Cells(cxCourseSubToolId).Value <> Nothing Then
+                    If row.Cells(cxToolId).Value Is Nothing Then
                         uMsgE("Select Tool")
                         dgvCourseSubjectTool.ClearSelection()
-                        row.Cells(3).Selected = True
+                        row.Cells(cxTool).Selected = True
                         dgvCourseSubjectTool.Focus()
                         Return True
-                    ElseIf row.Cells(4).Value Is Nothing Then
+                    ElseIf row.Cells(cxMaxScore).Value Is Nothing Then
                         uMsgE("Enter Max.Mark")
                         dgvCourseSubjectTool.ClearSelection()
-                        row.Cells(4).Selected = True
+                        row.Cells(cxMaxScore).Selected = True
                         dgvCourseSubjectTool.Focus()
                         Return True
-                    ElseIf row.Cells(4).Value = 0 Then
+                    ElseIf row.Cells(cxMaxScore).Value = 0 Then
                         uMsgE("Enter valid Max.Mark")
                         dgvCourseSubjectTool.ClearSelection()
-                        row.Cells(4).Selected = True
+                        row.Cells(cxMaxScore).Selected = True
                         dgvCourseSubjectTool.Focus()
                         Return True
-                    ElseIf row.Cells(5).Value Is Nothing Then
+                    ElseIf row.Cells(cxSlOrder).Value Is Nothing Then
                         uMsgE("Enter Tool Order")
                         dgvCourseSubjectTool.ClearSelection()
-                        row.Cells(5).Selected = True
+                        row.Cells(cxSlOrder).Selected = True
                         dgvCourseSubjectTool.Focus()
                         Return True
                     End If
                 End If
             Else
-                If row.Cells(2).Value <> Nothing Or row.Cells(5).Value <> Nothing Or row.Cells(0).Value <> Nothing Then
-                    If row.Cells(2).Value Is Nothing Then
+                If row.Cells(cxToolId).Value <> Nothing Or row.Cells(cxSlOrder).Value <> Nothing Or row.Cells(cxCourseSubToolId).Value <> Nothing Then
+                    If row.Cells(cxToolId).Value Is Nothing Then
                         uMsgE("Select Tool")
-                        row.Cells(3).Selected = True
+                        row.Cells(cxTool).Selected = True
                         dgvCourseSubjectTool.Focus()
                         Return True
-                    ElseIf row.Cells(5).Value Is Nothing Then
+                    ElseIf row.Cells(cxSlOrder).Value Is Nothing Then
                         uMsgE("Enter Tool Order")
-                        row.Cells(5).Selected = True
+                        row.Cells(cxSlOrder).Selected = True
                         dgvCourseSubjectTool.Focus()
                         Return True
                     End If

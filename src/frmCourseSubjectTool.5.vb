@@ -49,7 +49,7 @@ Partial Public Class frmCourseSubjectTool
                 For j As Integer = 0 To dgvCourseSubjectTool.Rows.Count - 1
                     ' In all-terms mode the first grid row without a tool ends the loop for that
                     ' term, so rows after it are not saved.
-                    If Not IsDBNull(dgvCourseSubjectTool.Rows(j).Cells(2).Value) And dgvCourseSubjectTool.Rows(j).Cells(2).Value IsNot Nothing Then
+                    If Not IsDBNull(dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value) And dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value IsNot Nothing Then
                         ' A new Hashtable per row is needed because Hashtable.Add throws on a
                         ' duplicate key. Each branch below adds every column exactly once.
                         htCourseSubTrialTool = New Hashtable
@@ -58,7 +58,7 @@ Partial Public Class frmCourseSubjectTool
 
                             If courseSubTrialTerm1Id <> -1 Then
 
-                                rowArr1 = dtSubTrialToolId.Select("CourseSubjectTrialId=" & courseSubTrialTerm1Id & " AND ToolId=" & dgvCourseSubjectTool.Rows(j).Cells(2).Value)
+                                rowArr1 = dtSubTrialToolId.Select("CourseSubjectTrialId=" & courseSubTrialTerm1Id & " AND ToolId=" & dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value)
                                 If rowArr1.Count > 0 Then 'Update
                                     ' When the stored tool's id is not in dtSubjectToolId, the
                                     ' assessment, tool, max score and order are all rewritten.
@@ -66,17 +66,17 @@ Partial Public Class frmCourseSubjectTool
                                     ' and the stored max score is kept.
                                     If dtSubjectToolId.Select("CourseSubjectTrialToolId=" & rowArr1(0)("CourseSubjectTrialToolId")).Length = 0 Then
                                         htCourseSubTrialTool.Add("CourseSubjectTrialId", courseSubTrialTerm1Id)
-                                        htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(2).Value)
+                                        htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value)
                                         ' With the max score column hidden, tools are stored with
                                         ' a max score of 0.
                                         If maxScoreVisible Then
-                                            htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(4).Value)
+                                            htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(cxMaxScore).Value)
                                         Else
                                             htCourseSubTrialTool.Add("MaxMark", 0)
                                         End If
-                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(5).Value)
+                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(cxSlOrder).Value)
                                     Else
-                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(5).Value)
+                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(cxSlOrder).Value)
                                     End If
 
                                     ' The report-card flag comes from the single form checkbox, so
@@ -90,13 +90,13 @@ Partial Public Class frmCourseSubjectTool
                                     courseSubTrialToolId = getNewUnreservedId("CourseSubjectTrialToolId", "USACourseSubjectTrialTool", conSchool, tranObj)
                                     htCourseSubTrialTool.Add("CourseSubjectTrialToolId", courseSubTrialToolId)
                                     htCourseSubTrialTool.Add("CourseSubjectTrialId", courseSubTrialTerm1Id)
-                                    htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(2).Value)
+                                    htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value)
                                     If maxScoreVisible Then
-                                        htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(4).Value)
+                                        htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(cxMaxScore).Value)
                                     Else
                                         htCourseSubTrialTool.Add("MaxMark", 0)
                                     End If
-                                    htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(5).Value)
+                                    htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(cxSlOrder).Value)
                                     htCourseSubTrialTool.Add("ShowToolInReportCard", IIf(chkbxshowinReportCard.Checked, strSQL("Y"), strSQL("N")))
                                     saveRecords("USACourseSubjectTrialTool", htCourseSubTrialTool, "", conSchool, tranObj)
                                 End If
@@ -107,19 +107,19 @@ Partial Public Class frmCourseSubjectTool
 
                             If courseSubTrialTerm2Id <> -1 Then
 
-                                rowArr2 = dtSubTrialToolId.Select("CourseSubjectTrialId=" & courseSubTrialTerm2Id & " AND ToolId=" & dgvCourseSubjectTool.Rows(j).Cells(2).Value)
+                                rowArr2 = dtSubTrialToolId.Select("CourseSubjectTrialId=" & courseSubTrialTerm2Id & " AND ToolId=" & dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value)
                                 If rowArr2.Count > 0 Then 'Update
                                     If dtSubjectToolId.Select("CourseSubjectTrialToolId=" & rowArr2(0)("CourseSubjectTrialToolId")).Length = 0 Then
                                         htCourseSubTrialTool.Add("CourseSubjectTrialId", courseSubTrialTerm2Id)
-                                        htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(2).Value)
+                                        htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value)
                                         If maxScoreVisible Then
-                                            htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(4).Value)
+                                            htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(cxMaxScore).Value)
                                         Else
                                             htCourseSubTrialTool.Add("MaxMark", 0)
                                         End If
-                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(5).Value)
+                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(cxSlOrder).Value)
                                     Else
-                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(5).Value)
+                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(cxSlOrder).Value)
                                     End If
                                     htCourseSubTrialTool.Add("ShowToolInReportCard", IIf(chkbxshowinReportCard.Checked, strSQL("Y"), strSQL("N")))
                                     saveRecords("USACourseSubjectTrialTool", htCourseSubTrialTool, "CourseSubjectTrialToolId=" & rowArr2(0)("CourseSubjectTrialToolId"), conSchool, tranObj)
@@ -129,13 +129,13 @@ Partial Public Class frmCourseSubjectTool
                                     courseSubTrialToolId = getNewUnreservedId("CourseSubjectTrialToolId", "USACourseSubjectTrialTool", conSchool, tranObj)
                                     htCourseSubTrialTool.Add("CourseSubjectTrialToolId", courseSubTrialToolId)
                                     htCourseSubTrialTool.Add("CourseSubjectTrialId", courseSubTrialTerm2Id)
-                                    htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(2).Value)
+                                    htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value)
                                     If maxScoreVisible Then
-                                        htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(4).Value)
+                                        htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(cxMaxScore).Value)
                                     Else
                                         htCourseSubTrialTool.Add("MaxMark", 0)
                                     End If
-                                    htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(5).Value)
+                                    htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(cxSlOrder).Value)
                                     htCourseSubTrialTool.Add("ShowToolInReportCard", IIf(chkbxshowinReportCard.Checked, strSQL("Y"), strSQL("N")))
                                     saveRecords("USACourseSubjectTrialTool", htCourseSubTrialTool, "", conSchool, tranObj)
                                 End If
@@ -145,19 +145,19 @@ Partial Public Class frmCourseSubjectTool
                         Else
                             If courseSubTrialTerm3Id <> -1 Then
 
-                                rowArr3 = dtSubTrialToolId.Select("CourseSubjectTrialId=" & courseSubTrialTerm3Id & " AND ToolId=" & dgvCourseSubjectTool.Rows(j).Cells(2).Value)
+                                rowArr3 = dtSubTrialToolId.Select("CourseSubjectTrialId=" & courseSubTrialTerm3Id & " AND ToolId=" & dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value)
                                 If rowArr3.Count > 0 Then 'Update
                                     If dtSubjectToolId.Select("CourseSubjectTrialToolId=" & rowArr3(0)("CourseSubjectTrialToolId")).Length = 0 Then
                                         htCourseSubTrialTool.Add("CourseSubjectTrialId", courseSubTrialTerm3Id)
-                                        htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(2).Value)
+                                        htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value)
                                         If maxScoreVisible Then
-                                            htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(4).Value)
+                                            htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(cxMaxScore).Value)
                                         Else
                                             htCourseSubTrialTool.Add("MaxMark", 0)
                                         End If
-                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(5).Value)
+                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(cxSlOrder).Value)
                                     Else
-                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(5).Value)
+                                        htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(cxSlOrder).Value)
                                     End If
                                     htCourseSubTrialTool.Add("ShowToolInReportCard", IIf(chkbxshowinReportCard.Checked, strSQL("Y"), strSQL("N")))
                                     saveRecords("USACourseSubjectTrialTool", htCourseSubTrialTool, "CourseSubjectTrialToolId=" & rowArr3(0)("CourseSubjectTrialToolId"), conSchool, tranObj)
@@ -167,13 +167,13 @@ Partial Public Class frmCourseSubjectTool
                                     courseSubTrialToolId = getNewUnreservedId("CourseSubjectTrialToolId", "USACourseSubjectTrialTool", conSchool, tranObj)
                                     htCourseSubTrialTool.Add("CourseSubjectTrialToolId", courseSubTrialToolId)
                                     htCourseSubTrialTool.Add("CourseSubjectTrialId", courseSubTrialTerm3Id)
-                                    htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(2).Value)
+                                    htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value)
                                     If maxScoreVisible Then
-                                        htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(4).Value)
+                                        htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(cxMaxScore).Value)
                                     Else
                                         htCourseSubTrialTool.Add("MaxMark", 0)
                                     End If
-                                    htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(5).Value)
+                                    htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(cxSlOrder).Value)
                                     htCourseSubTrialTool.Add("ShowToolInReportCard", IIf(chkbxshowinReportCard.Checked, strSQL("Y"), strSQL("N")))
                                     saveRecords("USACourseSubjectTrialTool", htCourseSubTrialTool, "", conSchool, tranObj)
                                 End If
@@ -240,27 +240,27 @@ Partial Public Class frmCourseSubjectTool
             ' than ending the loop.
             For j As Integer = 0 To dgvCourseSubjectTool.Rows.Count - 1
                 htCourseSubTrialTool = New Hashtable
-                If Not IsDBNull(dgvCourseSubjectTool.Rows(j).Cells(2).Value) And dgvCourseSubjectTool.Rows(j).Cells(2).Value IsNot Nothing Then
+                If Not IsDBNull(dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value) And dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value IsNot Nothing Then
                     htCourseSubTrialTool.Add("CourseSubjectTrialId", courseSubTrialId)
-                    htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(2).Value)
+                    htCourseSubTrialTool.Add("ToolId", dgvCourseSubjectTool.Rows(j).Cells(cxToolId).Value)
                     If Not maxScoreVisible Then
                         htCourseSubTrialTool.Add("MaxMark", 0)
                     Else
-                        htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(4).Value)
+                        htCourseSubTrialTool.Add("MaxMark", dgvCourseSubjectTool.Rows(j).Cells(cxMaxScore).Value)
                     End If
 
-                    htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(5).Value)
+                    htCourseSubTrialTool.Add("ToolOrder", dgvCourseSubjectTool.Rows(j).Cells(cxSlOrder).Value)
                     ' Column 0 holds the stored CourseSubjectTrialToolId. When it is empty, the
                     ' row is new and gets a fresh id. Otherwise the existing record is updated in
                     ' place.
-                    If IsDBNull(dgvCourseSubjectTool.Rows(j).Cells(0).Value) Or dgvCourseSubjectTool.Rows(j).Cells(0).Value = Nothing Then
+                    If IsDBNull(dgvCourseSubjectTool.Rows(j).Cells(cxCourseSubToolId).Value) Or dgvCourseSubjectTool.Rows(j).Cells(cxCourseSubToolId).Value = Nothing Then
                         courseSubTrialToolId = getNewUnreservedId("CourseSubjectTrialToolId", "USACourseSubjectTrialTool", conSchool, tranObj)
                         htCourseSubTrialTool.Add("CourseSubjectTrialToolId", courseSubTrialToolId)
                         htCourseSubTrialTool.Add("ShowToolInReportCard", IIf(chkbxshowinReportCard.Checked, strSQL("Y"), strSQL("N")))
                         saveRecords("USACourseSubjectTrialTool", htCourseSubTrialTool, "", conSchool, tranObj)
                     Else
                         htCourseSubTrialTool.Add("ShowToolInReportCard", IIf(chkbxshowinReportCard.Checked, strSQL("Y"), strSQL("N")))
-                        saveRecords("USACourseSubjectTrialTool", htCourseSubTrialTool, "CourseSubjectTrialToolId=" & dgvCourseSubjectTool.Rows(j).Cells(0).Value, conSchool, tranObj)
+                        saveRecords("USACourseSubjectTrialTool", htCourseSubTrialTool, "CourseSubjectTrialToolId=" & dgvCourseSubjectTool.Rows(j).Cells(cxCourseSubToolId).Value, conSchool, tranObj)
                     End If
                 End If
             Next j
@@ -286,7 +286,7 @@ Partial Public Class frmCourseSubjectTool
             uMsgE("No data to delete")
             dgvCourseSubjectTool.ClearSelection()
             ' This assumes the grid has at least one row.
-            dgvCourseSubjectTool.Rows(0).Cells(3).Selected = True
+            dgvCourseSubjectTool.Rows(0).Cells(cxTool).Selected = True
             dgvCourseSubjectTool.Focus()
             isValidDelete = False
 
@@ -313,7 +313,7 @@ Partial Public Class frmCourseSubjectTool
         Dim strQry As String
         Dim rwcount As Integer = 0
         For intRow As Integer = 0 To dgvCourseSubjectTool.Rows.Count - 1
-            If Not IsDBNull(dgvCourseSubjectTool.Rows(intRow).Cells(2).Value) And dgvCourseSubjectTool.Rows(intRow).Cells(2).Value IsNot Nothing Then
+            If Not IsDBNull(dgvCourseSubjectTool.Rows(intRow).Cells(cxToolId).Value) And dgvCourseSubjectTool.Rows(intRow).Cells(cxToolId).Value IsNot Nothing Then
                 strQry = "SELECT USAUploadMark.UploadId, USAUploadMark.DivisionId, USAUploadMark.CourseSubjectId, USAUploadMark.SubjectId, USAUploadMark.TermId, USAUploadMark.TrialId, USAUploadMark.UploadStatus, USAUploadMark.ToolId
                             FROM USAUploadMark
                             WHERE ( ((USAUploadMark.CourseSubjectId)=" & cboSubject.SelectedValue & ")  AND ((USAUploadMark.UploadStatus)='Y'))"
@@ -338,7 +338,7 @@ Partial Public Class frmCourseSubjectTool
     ''' </summary>
     Private Function gridNoDataDelete() As Boolean
         For i As Integer = 0 To dgvCourseSubjectTool.RowCount - 1
-            If (dgvCourseSubjectTool.Rows(i).Cells(0).Value = Nothing) Then
+            If (dgvCourseSubjectTool.Rows(i).Cells(cxCourseSubToolId).Value = Nothing) Then
                 gridNoDataDelete = True
             Else
                 gridNoDataDelete = False
@@ -435,7 +435,7 @@ Partial Public Class frmCourseSubjectTool
                 End If
                 dgvCourseSubjectTool.ClearSelection()
                 ' This assumes viewData left at least one grid row.
-                dgvCourseSubjectTool.Rows(0).Cells(3).Selected = True
+                dgvCourseSubjectTool.Rows(0).Cells(cxTool).Selected = True
                 dgvCourseSubjectTool.Focus()
             End If
         Catch ex As Exception

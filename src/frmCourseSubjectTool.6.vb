@@ -285,8 +285,8 @@ Partial Public Class frmCourseSubjectTool
     Private Sub calc_Total()
         Dim total As Decimal
         For Each row As DataGridViewRow In dgvCourseSubjectTool.Rows
-            If row.Cells(2).Value <> Nothing Then
-                total += Val(row.Cells(4).Value)
+            If row.Cells(cxToolId).Value <> Nothing Then
+                total += Val(row.Cells(cxMaxScore).Value)
             End If
         Next row
         txtToolMaxMark.Text = total
@@ -299,9 +299,9 @@ Partial Public Class frmCourseSubjectTool
     Private Function isExistsTool(ByVal toolId As Integer, ByVal index As Integer) As Boolean
         Dim rFlag As Boolean = False
         For count = 0 To dgvCourseSubjectTool.RowCount - 1
-            If Not (dgvCourseSubjectTool.Rows(count).Cells(2).Value = Nothing) Then
+            If Not (dgvCourseSubjectTool.Rows(count).Cells(cxToolId).Value = Nothing) Then
                 If count <> index Then
-                    If toolId = dgvCourseSubjectTool.Rows(count).Cells(2).Value Then
+                    If toolId = dgvCourseSubjectTool.Rows(count).Cells(cxToolId).Value Then
                         rFlag = True
                         Exit For
                     End If
@@ -334,11 +334,11 @@ Partial Public Class frmCourseSubjectTool
             RemoveHandler colMaxMark.Leave, AddressOf txtBoxMaxMark_Leave
             RemoveHandler colMaxMark.TextChanged, AddressOf txtBoxMaxMark_TextChanged
 
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
                 AddHandler colToolDescrption.TextChanged, AddressOf txtBoxTool_TextChanged
                 AddHandler colToolDescrption.KeyDown, AddressOf txtBoxTool_KeyDown
                 AddHandler colToolDescrption.Leave, AddressOf txtBoxTool_Leave
-            ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+            ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore Then
                 colMaxMark.ReadOnly = False
                 ' Max mark (column 4) takes at most 3 characters and updates the total as it
                 ' changes.
@@ -346,7 +346,7 @@ Partial Public Class frmCourseSubjectTool
                 AddHandler colMaxMark.KeyPress, AddressOf txtBoxMaxMark_KeyPress
                 AddHandler colMaxMark.TextChanged, AddressOf txtBoxMaxMark_TextChanged
                 AddHandler colMaxMark.Leave, AddressOf txtBoxMaxMark_Leave
-            ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = 5 Then
+            ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxSlOrder Then
                 colMaxMark.ReadOnly = False
                 ' Item number (column 5) takes at most 2 characters and only gets the key filter,
                 ' so it never changes the total.
@@ -361,7 +361,7 @@ Partial Public Class frmCourseSubjectTool
     Private Sub txtBoxMaxMark_TextChanged(sender As Object, e As EventArgs)
         Try
             ' The total is recomputed both while typing and when the cell is left.
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore Then
                 dgvCourseSubjectTool.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 calc_Total()
             End If
@@ -372,7 +372,7 @@ Partial Public Class frmCourseSubjectTool
 
     Private Sub txtBoxMaxMark_Leave(sender As Object, e As EventArgs)
         Try
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore Then
                 calc_Total()
             End If
         Catch ex As Exception
@@ -381,7 +381,7 @@ Partial Public Class frmCourseSubjectTool
     End Sub
 
     Private Sub txtBoxMaxMark_KeyPress(sender As Object, e As KeyPressEventArgs)
-        If (dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4) Or dgvCourseSubjectTool.CurrentCell.ColumnIndex = 5 Then
+        If (dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore) Or dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxSlOrder Then
             decimalTextBox(sender, True, e, 2, False)
         End If
     End Sub
@@ -391,35 +391,35 @@ Partial Public Class frmCourseSubjectTool
             ' Row 0 gets no serial. Any later row whose previous row has a tool gets the previous
             ' serial plus one in column 1; for example, 3 above gives 4.
             If dgvCourseSubjectTool.CurrentRow.Index <> 0 Then
-                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(2).Value <> Nothing Then
+                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxToolId).Value <> Nothing Then
                     ' Column 6 holding "True" marks a row as inactive. Its description and max
                     ' mark are locked, but its item number stays editable.
-                    If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells(6).Value <> "True" Then
+                    If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells(cxExists).Value <> "True" Then
                         dgvCourseSubjectTool.CurrentRow.DefaultCellStyle.BackColor = Color.White
-                        dgvCourseSubjectTool.CurrentRow.Cells(1).Value = Val(dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(1).Value) + 1
-                        dgvCourseSubjectTool.CurrentRow.Cells(4).ReadOnly = False
-                        dgvCourseSubjectTool.CurrentRow.Cells(5).ReadOnly = False
-                        dgvCourseSubjectTool.CurrentRow.Cells(3).ReadOnly = False
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value = Val(dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxSlNo).Value) + 1
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxMaxScore).ReadOnly = False
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).ReadOnly = False
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxTool).ReadOnly = False
                     Else
                         dgvCourseSubjectTool.CurrentRow.DefaultCellStyle.BackColor = gInactiveRowColor
-                        dgvCourseSubjectTool.CurrentRow.Cells(3).ReadOnly = True
-                        dgvCourseSubjectTool.CurrentRow.Cells(4).ReadOnly = True
-                        dgvCourseSubjectTool.CurrentRow.Cells(5).ReadOnly = False
-                        dgvCourseSubjectTool.CurrentRow.Cells(1).Value = Val(dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(1).Value) + 1
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxTool).ReadOnly = True
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxMaxScore).ReadOnly = True
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).ReadOnly = False
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value = Val(dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxSlNo).Value) + 1
                     End If
                 End If
             End If
             ' The row after the current one is greyed and locked while it has no tool id. This
             ' makes tools get entered one row at a time.
             If dgvCourseSubjectTool.CurrentRow.Index <> dgvCourseSubjectTool.RowCount - 1 Then 'its not a last row
-                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).Cells(2).Value = Nothing Then
+                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).Cells(cxToolId).Value = Nothing Then
                     dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).ReadOnly = True
                     dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).DefaultCellStyle.BackColor = gInactiveRowColor
                 End If
             End If
-            If dgvCourseSubjectTool.CurrentRow.Cells(6).Value = "True" Then
+            If dgvCourseSubjectTool.CurrentRow.Cells(cxExists).Value = "True" Then
                 dgvCourseSubjectTool.CurrentRow.ReadOnly = True
-                dgvCourseSubjectTool.CurrentRow.Cells(5).ReadOnly = False
+                dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).ReadOnly = False
             End If
 
             ' The tool list is hidden when moving to an earlier row, or to a column other than the
@@ -445,45 +445,45 @@ Partial Public Class frmCourseSubjectTool
             toolGridColIndex = dgvCourseSubjectTool.CurrentCell.ColumnIndex
 
             If dgvCourseSubjectTool.CurrentRow.Index <> 0 Then
-                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells(2).Value = Nothing Then
+                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells(cxToolId).Value = Nothing Then
                 End If
             End If
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
                 ' With no tool id, the description and item number are cleared together so that no
                 ' half-filled row remains.
-                If dgvCourseSubjectTool.CurrentRow.Cells(2).Value Is Nothing Or dgvCourseSubjectTool.CurrentRow.Cells(2).Value Is DBNull.Value Then
-                    dgvCourseSubjectTool.CurrentRow.Cells(3).Value = Nothing
-                    dgvCourseSubjectTool.CurrentRow.Cells(5).Value = Nothing
+                If dgvCourseSubjectTool.CurrentRow.Cells(cxToolId).Value Is Nothing Or dgvCourseSubjectTool.CurrentRow.Cells(cxToolId).Value Is DBNull.Value Then
+                    dgvCourseSubjectTool.CurrentRow.Cells(cxTool).Value = Nothing
+                    dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).Value = Nothing
                 Else
                     ' The tool name is looked up by id through a parameter rather than built into
                     ' the query text.
                     strQry = "Select ToolName from USAToolMaster Where ToolId=?"
                     Cmd = New OleDbCommand(strQry, conSchool)
-                    Cmd.Parameters.AddWithValue("@ToolId", dgvCourseSubjectTool.CurrentRow.Cells(2).Value)
-                    dgvCourseSubjectTool.CurrentRow.Cells(3).Value = Cmd.ExecuteScalar
+                    Cmd.Parameters.AddWithValue("@ToolId", dgvCourseSubjectTool.CurrentRow.Cells(cxToolId).Value)
+                    dgvCourseSubjectTool.CurrentRow.Cells(cxTool).Value = Cmd.ExecuteScalar
                     ' A missing item number defaults to the highest item number in the grid plus
                     ' one; for example, 1, 2 and 5 give 6.
-                    If dgvCourseSubjectTool.CurrentRow.Cells(5).Value = Nothing Then
+                    If dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).Value = Nothing Then
                         Try
                             itemNumber = dgvCourseSubjectTool.Rows.Cast(Of Object)() _
                             .Select(Function(row) CType(row, DataGridViewRow)) _
-                            .Where(Function(row) row.Cells(5).FormattedValue.ToString() <> String.Empty) _
-                            .Select(Function(row) Convert.ToInt32(row.Cells(5).FormattedValue)) _
+                            .Where(Function(row) row.Cells(cxSlOrder).FormattedValue.ToString() <> String.Empty) _
+                            .Select(Function(row) Convert.ToInt32(row.Cells(cxSlOrder).FormattedValue)) _
                             .Max().ToString()
-                            dgvCourseSubjectTool.CurrentRow.Cells(5).Value = CDbl(itemNumber) + 1
+                            dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).Value = CDbl(itemNumber) + 1
                         Catch ex As Exception
-                            dgvCourseSubjectTool.CurrentRow.Cells(5).Value = CDbl(itemNumber) + 1
+                            dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).Value = CDbl(itemNumber) + 1
                         End Try
                     End If
                     ' On a duplicate, the row just left loses its tool id, description and item
                     ' number, and column 3 is selected again for a new choice.
-                    If isExistsTool(dgvCourseSubjectTool.CurrentRow.Cells(2).Value, dgvCourseSubjectTool.CurrentRow.Index) = True Then
+                    If isExistsTool(dgvCourseSubjectTool.CurrentRow.Cells(cxToolId).Value, dgvCourseSubjectTool.CurrentRow.Index) = True Then
                         uMsgE("Tool already added")
                         dgvCourseSubjectTool.ClearSelection()
-                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3).Selected = True
-                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3).Value = Nothing
-                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(2).Value = Nothing
-                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(5).Value = Nothing
+                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool).Selected = True
+                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool).Value = Nothing
+                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxToolId).Value = Nothing
+                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxSlOrder).Value = Nothing
                         dgvCourseSubjectTool.Focus()
                     End If
                 End If

@@ -16,11 +16,11 @@ Partial Public Class frmCourseSubjectTool
                 Else
                     ' Enter on column 5 moves to column 3 of the next row, and adds a row first
                     ' when the cursor is on the last row.
-                    If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 5 Then
+                    If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxSlOrder Then
                         If dgvCourseSubjectTool.CurrentRow.Index = dgvCourseSubjectTool.Rows.Count - 1 Then
-                            dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.Rows.Add()).Cells(3).Selected = True
+                            dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.Rows.Add()).Cells(cxTool).Selected = True
                         Else
-                            dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).Cells(3).Selected = True
+                            dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).Cells(cxTool).Selected = True
                         End If
                     Else
                         ' Otherwise Enter moves one column right, skipping a single hidden column.
@@ -38,17 +38,17 @@ Partial Public Class frmCourseSubjectTool
                 e.Handled = True
                 MyBase.OnKeyDown(e)
             ElseIf e.KeyCode = Keys.Delete Then
-                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
                     ' A row with no id in cell 0 has not been saved, so it is removed from the
                     ' grid only, with no database call and no confirmation.
-                    If IsDBNull(dgvCourseSubjectTool.CurrentRow.Cells(0).Value) OrElse dgvCourseSubjectTool.CurrentRow.Cells(0).Value = Nothing Then
+                    If IsDBNull(dgvCourseSubjectTool.CurrentRow.Cells(cxCourseSubToolId).Value) OrElse dgvCourseSubjectTool.CurrentRow.Cells(cxCourseSubToolId).Value = Nothing Then
                         dgvCourseSubjectTool.Rows.Remove(dgvCourseSubjectTool.CurrentRow)
                         dgvCourseSubjectTool.Rows.Add()
                         updateGridStatus(dgvCourseSubjectTool)
                         ' Paints the new current row white when the row above has a tool id (cell
                         ' 2) and a value in column 5, matching the unlock rule used in RowEnter.
                         If dgvCourseSubjectTool.CurrentRow.Index <> 0 Then
-                            If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(5).Value <> Nothing Then
+                            If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxToolId).Value <> Nothing And dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxSlOrder).Value <> Nothing Then
                                 For Each td As DataGridViewCell In dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells
                                     td.Style.BackColor = Color.White
                                 Next
@@ -61,14 +61,14 @@ Partial Public Class frmCourseSubjectTool
                         If isValidDelete() AndAlso uMsgBoxDelete(cnstFormCaption, " Course Subject Tool") Then
                             ' The database delete runs before the grid row is removed, because the
                             ' id is read from cell 0 of the current row.
-                            deleteRecords("USACourseSubjectTrialTool", "CourseSubjectTrialToolId=" & dgvCourseSubjectTool.CurrentRow.Cells(0).Value, conSchool, Nothing)
+                            deleteRecords("USACourseSubjectTrialTool", "CourseSubjectTrialToolId=" & dgvCourseSubjectTool.CurrentRow.Cells(cxCourseSubToolId).Value, conSchool, Nothing)
                             dgvCourseSubjectTool.Rows.Remove(dgvCourseSubjectTool.CurrentRow)
                             ' A blank row is added after each removal to keep an empty row
                             ' available for entry.
                             dgvCourseSubjectTool.Rows.Add()
                             updateGridStatus(dgvCourseSubjectTool)
                             If dgvCourseSubjectTool.CurrentRow.Index <> 0 Then
-                                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(5).Value <> Nothing Then
+                                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxToolId).Value <> Nothing And dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxSlOrder).Value <> Nothing Then
                                     For Each td As DataGridViewCell In dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells
                                         td.Style.BackColor = Color.White
                                     Next
@@ -77,28 +77,28 @@ Partial Public Class frmCourseSubjectTool
                             calc_Total()
                         End If
                     End If
-                ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+                ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore Then
                     ' Column 4 is cleared only when cell 6 is not the string "True". The check is
                     ' a string comparison.
-                    If dgvCourseSubjectTool.CurrentRow.Cells(6).Value <> "True" Then
+                    If dgvCourseSubjectTool.CurrentRow.Cells(cxExists).Value <> "True" Then
                         dgvCourseSubjectTool.CurrentCell.Value = Nothing
                     End If
-                ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = 5 Then
+                ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxSlOrder Then
                     dgvCourseSubjectTool.CurrentCell.Value = Nothing
                 End If
             ElseIf e.KeyCode = Keys.F12 Then
                 ' F12 opens the tool maintenance form from the tool column, and only when cell 1
                 ' of the row has a value.
-                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
-                    If dgvCourseSubjectTool.CurrentRow.Cells(1).Value <> Nothing Then
+                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
+                    If dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                         frmAssessmentTool.MdiParent = MainMenu
                         frmAssessmentTool.Show()
                         frmAssessmentTool.BringToFront()
                     End If
                 End If
             ElseIf e.KeyCode = Keys.F11 Then
-                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
-                    If dgvCourseSubjectTool.CurrentRow.Cells(1).Value <> Nothing Then
+                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
+                    If dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                         With dgvCourseSubjectTool
                             ' Places the lookup under the current cell, offset by the grid's own
                             ' position. Example: a cell with Top 40 and Height 22 in a grid with
@@ -142,12 +142,12 @@ Partial Public Class frmCourseSubjectTool
                     ' The next row becomes editable only when this row has cells 2, 4 and 5 filled
                     ' and the next row's cell 6 is not "True". This keeps rows being filled in
                     ' order.
-                    If dgvCourseSubjectTool.Rows(Index - 1).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(Index - 1).Cells(5).Value <> Nothing And dgvCourseSubjectTool.Rows(Index - 1).Cells(4).Value <> Nothing And dgvCourseSubjectTool.Rows(Index).Cells(6).Value <> "True" Then
+                    If dgvCourseSubjectTool.Rows(Index - 1).Cells(cxToolId).Value <> Nothing And dgvCourseSubjectTool.Rows(Index - 1).Cells(cxSlOrder).Value <> Nothing And dgvCourseSubjectTool.Rows(Index - 1).Cells(cxMaxScore).Value <> Nothing And dgvCourseSubjectTool.Rows(Index).Cells(cxExists).Value <> "True" Then
                         With dgvCourseSubjectTool.Rows(Index)
                             .ReadOnly = False
                             .DefaultCellStyle.BackColor = Color.White
                         End With
-                    ElseIf dgvCourseSubjectTool.Rows(Index).Cells(3).Value <> Nothing Then
+                    ElseIf dgvCourseSubjectTool.Rows(Index).Cells(cxTool).Value <> Nothing Then
                         With dgvCourseSubjectTool.Rows(Index)
                             .ReadOnly = False
                             .DefaultCellStyle.BackColor = Color.White
@@ -171,7 +171,7 @@ Partial Public Class frmCourseSubjectTool
                 Dim currentRow As DataGridViewRow = sender.CurrentRow
                 Dim index As Integer = dgvCourseSubjectTool.Rows.IndexOf(currentRow)
                 If index <> dgvCourseSubjectTool.Rows.Count - 1 Then
-                    If dgvCourseSubjectTool.Rows(index).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(index).Cells(5).Value <> Nothing And dgvCourseSubjectTool.Rows(index).Cells(4).Value <> Nothing And dgvCourseSubjectTool.Rows(index + 1).Cells(6).Value <> "True" Then
+                    If dgvCourseSubjectTool.Rows(index).Cells(cxToolId).Value <> Nothing And dgvCourseSubjectTool.Rows(index).Cells(cxSlOrder).Value <> Nothing And dgvCourseSubjectTool.Rows(index).Cells(cxMaxScore).Value <> Nothing And dgvCourseSubjectTool.Rows(index + 1).Cells(cxExists).Value <> "True" Then
                         With dgvCourseSubjectTool.Rows(index + 1)
                             .ReadOnly = False
                             .DefaultCellStyle.BackColor = Color.White
@@ -206,7 +206,7 @@ Partial Public Class frmCourseSubjectTool
                 blnSelectionChange = False
                 If toolGridColIndex = 5 Then
                     If toolGridRowIndex < dgvCourseSubjectTool.Rows.Count - 1 Then
-                        dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex + 1).Cells(3)
+                        dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex + 1).Cells(cxTool)
                         dgvCourseSubjectTool.CurrentCell.Selected = True
                     End If
                 Else
@@ -232,11 +232,11 @@ Partial Public Class frmCourseSubjectTool
             ' its own tool can be picked again.
             For r As Integer = 0 To dgvCourseSubjectTool.Rows.Count - 1
                 If r <> curRowIndex Then
-                    If dgvCourseSubjectTool.Rows(r).Cells(2).Value <> Nothing Then
+                    If dgvCourseSubjectTool.Rows(r).Cells(cxToolId).Value <> Nothing Then
                         If str = "" Then
-                            str += dgvCourseSubjectTool.Rows(r).Cells(2).Value.ToString
+                            str += dgvCourseSubjectTool.Rows(r).Cells(cxToolId).Value.ToString
                         Else
-                            str += "," & dgvCourseSubjectTool.Rows(r).Cells(2).Value.ToString
+                            str += "," & dgvCourseSubjectTool.Rows(r).Cells(cxToolId).Value.ToString
                         End If
                     End If
                 End If
@@ -283,16 +283,16 @@ Partial Public Class frmCourseSubjectTool
                 dgvTool.Rows(0).Cells(1).Selected = True
             End If
         ElseIf e.KeyValue = 123 Then
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
-                If dgvCourseSubjectTool.CurrentRow.Cells(1).Value <> Nothing Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
+                If dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                     frmAssessmentTool.MdiParent = MainMenu
                     frmAssessmentTool.Show()
                     frmAssessmentTool.BringToFront()
                 End If
             End If
         ElseIf e.KeyCode = Keys.F11 Then
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
-                If dgvCourseSubjectTool.CurrentRow.Cells(1).Value <> Nothing Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
+                If dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                     With dgvCourseSubjectTool
                         Dim rect As Rectangle = .GetCellDisplayRectangle(.CurrentCell.ColumnIndex, .CurrentRow.Index, True)
                         dgvTool.Left = rect.Left + .Left
@@ -317,9 +317,9 @@ Partial Public Class frmCourseSubjectTool
             ' Clearing the text also clears the tool id in cell 2, so a blank name never keeps a
             ' stale id.
             If String.IsNullOrWhiteSpace(sender.text) Then
-                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
-                    dgvCourseSubjectTool.CurrentRow.Cells(3).Value = Nothing
-                    dgvCourseSubjectTool.CurrentRow.Cells(2).Value = Nothing
+                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
+                    dgvCourseSubjectTool.CurrentRow.Cells(cxTool).Value = Nothing
+                    dgvCourseSubjectTool.CurrentRow.Cells(cxToolId).Value = Nothing
                 End If
             End If
         Catch ex As Exception
@@ -329,20 +329,20 @@ Partial Public Class frmCourseSubjectTool
 
     Private Sub dgvTool_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvTool.CellDoubleClick
         Try
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
                 ' Cell 0 of the lookup is the hidden ToolId and cell 1 is ToolName. Both are
                 ' written to the stored row.
-                dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(2).Value = dgvTool.CurrentRow.Cells(0).Value
-                dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3).Value = dgvTool.CurrentRow.Cells(1).Value
+                dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxToolId).Value = dgvTool.CurrentRow.Cells(0).Value
+                dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool).Value = dgvTool.CurrentRow.Cells(1).Value
                 dgvTool.Visible = False
                 dgvCourseSubjectTool.ClearSelection()
 
                 ' After a pick by double-click, focus goes to column 4 when maxScoreVisible is set
                 ' and to column 5 otherwise. A pick by Enter returns to column 3.
                 If maxScoreVisible Then
-                    dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(4)
+                    dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxMaxScore)
                 Else
-                    dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(5)
+                    dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxSlOrder)
                 End If
                 dgvCourseSubjectTool.CurrentCell.Selected = True
                 dgvCourseSubjectTool.Focus()
@@ -373,18 +373,18 @@ Partial Public Class frmCourseSubjectTool
         Try
             ' Key values: 13 is Enter, 27 is Escape and 38 is Up.
             If e.KeyValue = 13 Then
-                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
-                    dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(2).Value = dgvTool.CurrentRow.Cells(0).Value
-                    dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3).Value = dgvTool.CurrentRow.Cells(1).Value
+                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
+                    dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxToolId).Value = dgvTool.CurrentRow.Cells(0).Value
+                    dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool).Value = dgvTool.CurrentRow.Cells(1).Value
                     dgvTool.Visible = False
-                    dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3)
+                    dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool)
                     dgvCourseSubjectTool.CurrentCell.Selected = True
                     dgvCourseSubjectTool.Focus()
                 End If
             ElseIf e.KeyValue = 27 Then
-                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
                     dgvTool.Visible = False
-                    dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3)
+                    dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool)
                     dgvCourseSubjectTool.CurrentCell.Selected = True
                     dgvCourseSubjectTool.Focus()
                 End If
