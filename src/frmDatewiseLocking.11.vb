@@ -392,7 +392,7 @@ Partial Public Class frmDatewiseLocking
         Try
             ' Columns 2, 4, 7 and 10 keep their own colour; the others alternate white and grey by
             ' row.
-            If e.ColumnIndex <> 2 And e.ColumnIndex <> 4 And e.ColumnIndex <> 7 And e.ColumnIndex <> 10 Then
+            If e.ColumnIndex <> cxDivision And e.ColumnIndex <> cxSubjectName And e.ColumnIndex <> cxOptSubjectName And e.ColumnIndex <> cxToolName Then
                 With dgvUserPower
                     If e.RowIndex Mod 2 = 0 Then
                         e.CellStyle.BackColor = Color.White
@@ -411,7 +411,7 @@ Partial Public Class frmDatewiseLocking
             ' Empty cells and the header row (RowIndex -1) fall through to the grid's default
             ' painting.
             If e.FormattedValue <> "" Then
-                If e.ColumnIndex = 2 Or e.ColumnIndex = 4 Or e.ColumnIndex = 7 Then
+                If e.ColumnIndex = cxDivision Or e.ColumnIndex = cxSubjectName Or e.ColumnIndex = cxOptSubjectName Then
                     If e.RowIndex <> -1 Then
                         Using gridBrush As Brush = New SolidBrush(dgvUserPower.GridColor), backColorBrush As Brush = New SolidBrush(e.CellStyle.BackColor)
                             Using gridLinePen As Pen = New Pen(gridBrush)

@@ -69,19 +69,19 @@ Partial Public Class frmDatewiseLocking
             .Rows.Add(15)
             ' All thirteen columns, 0 to 12, are made read-only, so the grid cannot be edited. The
             ' order of these lines has no effect.
-            .Columns(11).ReadOnly = True
-            .Columns(0).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(2).ReadOnly = True
-            .Columns(5).ReadOnly = True
-            .Columns(1).ReadOnly = True
-            .Columns(4).ReadOnly = True
-            .Columns(8).ReadOnly = True
-            .Columns(6).ReadOnly = True
-            .Columns(7).ReadOnly = True
-            .Columns(9).ReadOnly = True
-            .Columns(10).ReadOnly = True
-            .Columns(12).ReadOnly = True
+            .Columns(cxDate).ReadOnly = True
+            .Columns(cxFinalId).ReadOnly = True
+            .Columns(cxSubjectTrialId).ReadOnly = True
+            .Columns(cxDivision).ReadOnly = True
+            .Columns(cxFinalOptid).ReadOnly = True
+            .Columns(cxDivisionId).ReadOnly = True
+            .Columns(cxSubjectName).ReadOnly = True
+            .Columns(cxFinalToolid).ReadOnly = True
+            .Columns(cxOptSubjectid).ReadOnly = True
+            .Columns(cxOptSubjectName).ReadOnly = True
+            .Columns(cxToolid).ReadOnly = True
+            .Columns(cxToolName).ReadOnly = True
+            .Columns(cxStatus).ReadOnly = True
         End With
     End Sub
 

@@ -221,45 +221,45 @@ Partial Public Class frmDatewiseLocking
                             If i >= .Rows.Count Then .Rows.Add()
                             ' Cell indices follow the designer's column order, so they must change
                             ' with it.
-                            .Rows(i).Cells(0).Value = dtFill.Rows(i).Item("FinalId").ToString 'FinalId
-                            .Rows(i).Cells(3).Value = dtFill.Rows(i).Item("CourseSubjectTrialId").ToString
-                            .Rows(i).Cells(2).Value = dtFill.Rows(i).Item("Description").ToString
-                            .Rows(i).Cells(5).Value = dtFill.Rows(i).Item("FinalOptionId").ToString
-                            .Rows(i).Cells(1).Value = dtFill.Rows(i).Item("DivisionID").ToString
-                            .Rows(i).Cells(4).Value = dtFill.Rows(i).Item("SubjectName").ToString
-                            .Rows(i).Cells(8).Value = dtFill.Rows(i).Item("FinalToolId").ToString
-                            .Rows(i).Cells(6).Value = dtFill.Rows(i).Item("Optsubid").ToString
-                            .Rows(i).Cells(7).Value = dtFill.Rows(i).Item("OptsubName").ToString
-                            .Rows(i).Cells(9).Value = dtFill.Rows(i).Item("ToolId").ToString
-                            .Rows(i).Cells(10).Value = dtFill.Rows(i).Item("ToolName").ToString
+                            .Rows(i).Cells(cxFinalId).Value = dtFill.Rows(i).Item("FinalId").ToString 'FinalId
+                            .Rows(i).Cells(cxSubjectTrialId).Value = dtFill.Rows(i).Item("CourseSubjectTrialId").ToString
+                            .Rows(i).Cells(cxDivision).Value = dtFill.Rows(i).Item("Description").ToString
+                            .Rows(i).Cells(cxFinalOptid).Value = dtFill.Rows(i).Item("FinalOptionId").ToString
+                            .Rows(i).Cells(cxDivisionId).Value = dtFill.Rows(i).Item("DivisionID").ToString
+                            .Rows(i).Cells(cxSubjectName).Value = dtFill.Rows(i).Item("SubjectName").ToString
+                            .Rows(i).Cells(cxFinalToolid).Value = dtFill.Rows(i).Item("FinalToolId").ToString
+                            .Rows(i).Cells(cxOptSubjectid).Value = dtFill.Rows(i).Item("Optsubid").ToString
+                            .Rows(i).Cells(cxOptSubjectName).Value = dtFill.Rows(i).Item("OptsubName").ToString
+                            .Rows(i).Cells(cxToolid).Value = dtFill.Rows(i).Item("ToolId").ToString
+                            .Rows(i).Cells(cxToolName).Value = dtFill.Rows(i).Item("ToolName").ToString
                             ' The date and status come from the tool if there is one, else from
                             ' the option, else from the final itself.
                             If IsDBNull(dtFill.Rows(i).Item("ToolId")) = False Then
                                 ' ToolDate lives in a String column here, so it is parsed back
                                 ' into a date.
-                                .Rows(i).Cells(11).Value = Convert.ToDateTime(dtFill.Rows(i).Item("ToolDate")).ToShortDateString()
+                                .Rows(i).Cells(cxDate).Value = Convert.ToDateTime(dtFill.Rows(i).Item("ToolDate")).ToShortDateString()
                                 ' "Y" shows Locked and "T" shows Temporarily Unlocked; any other
                                 ' value leaves the status cell blank.
                                 If dtFill.Rows(i).Item("ToolStatus").ToString = "Y" Then
-                                    .Rows(i).Cells(12).Value = "Locked"
+                                    .Rows(i).Cells(cxStatus).Value = "Locked"
                                 ElseIf dtFill.Rows(i).Item("ToolStatus").ToString = "T" Then
-                                    .Rows(i).Cells(12).Value = "Temporarily Unlocked"
+                                    .Rows(i).Cells(cxStatus).Value = "Temporarily Unlocked"
                                 End If
                             ElseIf IsDBNull(dtFill.Rows(i).Item("Optsubid")) = False Then
-                                .Rows(i).Cells(11).Value = Convert.ToDateTime(dtFill.Rows(i).Item("OptDate")).ToShortDateString()
+                                .Rows(i).Cells(cxDate).Value = Convert.ToDateTime(dtFill.Rows(i).Item("OptDate")).ToShortDateString()
                                 If dtFill.Rows(i).Item("OptStatus").ToString = "Y" Then
-                                    .Rows(i).Cells(12).Value = "Locked"
+                                    .Rows(i).Cells(cxStatus).Value = "Locked"
                                 ElseIf dtFill.Rows(i).Item("OptStatus").ToString = "T" Then
-                                    .Rows(i).Cells(12).Value = "Temporarily Unlocked"
+                                    .Rows(i).Cells(cxStatus).Value = "Temporarily Unlocked"
                                 End If
                             Else
                                 ' LockDate is never null here, because both queries keep only rows
                                 ' with a LockDate.
-                                .Rows(i).Cells(11).Value = Convert.ToDateTime(dtFill.Rows(i).Item("LockDate")).ToShortDateString()
+                                .Rows(i).Cells(cxDate).Value = Convert.ToDateTime(dtFill.Rows(i).Item("LockDate")).ToShortDateString()
                                 If dtFill.Rows(i).Item("Finalised").ToString = "Y" Then
-                                    .Rows(i).Cells(12).Value = "Locked"
+                                    .Rows(i).Cells(cxStatus).Value = "Locked"
                                 ElseIf dtFill.Rows(i).Item("Finalised").ToString = "T" Then
-                                    .Rows(i).Cells(12).Value = "Temporarily Unlocked"
+                                    .Rows(i).Cells(cxStatus).Value = "Temporarily Unlocked"
                                 End If
                             End If
 
