@@ -407,12 +407,12 @@ Partial Public Class frmCriteriaMarkEntry
         ' in column 1 are included.
         For i = 3 To dgvCriteriaMarkEntry.Rows.Count - 1
 
-            If dgvCriteriaMarkEntry.Rows(i).Cells(1).Value IsNot Nothing Then
+            If dgvCriteriaMarkEntry.Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
                 ' Each admission number gets its own "?" placeholder. OleDb binds parameters by
                 ' position, so the values must be added in the same order the placeholders are
                 ' built.
                 strAdmissionNo &= "?,"
-                admissionNos.Add(dgvCriteriaMarkEntry.Rows(i).Cells(1).Value)
+                admissionNos.Add(dgvCriteriaMarkEntry.Rows(i).Cells(cxAdmissionNo).Value)
             End If
         Next
         strAdmissionNo = strAdmissionNo.TrimEnd(",")

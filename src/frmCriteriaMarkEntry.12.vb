@@ -161,7 +161,7 @@ Partial Public Class frmCriteriaMarkEntry
             For i As Integer = 3 To .Rows.Count - 1
                 ' A row with nothing in column 1 is skipped entirely and is neither saved nor
                 ' deleted.
-                If .Rows(i).Cells(1).Value IsNot Nothing Then
+                If .Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
                     ' Column colIndex + 1 holds the entry for this row. Any value there saves the
                     ' row.
                     If .Rows(i).Cells(colIndex + 1).Value IsNot Nothing Then
@@ -170,17 +170,17 @@ Partial Public Class frmCriteriaMarkEntry
                         Call saveTrialDetails(i, tranObj)
                     ' With no entry left, a row whose column 0 is not -1 was saved before and is
                     ' now removed. A -1 row was never stored, so there is nothing to delete.
-                    ElseIf .Rows(i).Cells(0).Value <> -1 Then
+                    ElseIf .Rows(i).Cells(cxTrialEntryDetId).Value <> -1 Then
                         Dim dr4() As DataRow
-                        dr4 = dtToolEntry.Select("TrialEntryDetId=" & .Rows(i).Cells(0).Value & "")
+                        dr4 = dtToolEntry.Select("TrialEntryDetId=" & .Rows(i).Cells(cxTrialEntryDetId).Value & "")
                         ' Child rows go first: criteria details, then tool details, then the trial
                         ' detail row. This order means no detail row is left pointing at a deleted
                         ' parent.
                         For j = 0 To dr4.Count - 1
                             deleteRecords("USACriteriaMarkEntryDet", "ToolEntryDetId=" & dr4(j)("ToolEntryDetId"), conSchool, tranObj)
                         Next
-                        deleteRecords("USAToolMarkEntryDet", "TrialEntryDetId=" & .Rows(i).Cells(0).Value, conSchool, tranObj)
-                        deleteRecords("USATrialMarkEntryDet", "TrialEntryDetId=" & .Rows(i).Cells(0).Value, conSchool, tranObj)
+                        deleteRecords("USAToolMarkEntryDet", "TrialEntryDetId=" & .Rows(i).Cells(cxTrialEntryDetId).Value, conSchool, tranObj)
+                        deleteRecords("USATrialMarkEntryDet", "TrialEntryDetId=" & .Rows(i).Cells(cxTrialEntryDetId).Value, conSchool, tranObj)
                     End If
                 End If
             Next

@@ -13,7 +13,7 @@ Partial Public Class frmCriteriaMarkEntry
             trialEntryDetId = -1
             ht = New Hashtable
             ht.Add("TrialEntryId", trialEntryId)
-            ht.Add("AdmissionNo", .Rows(rowIndex).Cells(1).Value)
+            ht.Add("AdmissionNo", .Rows(rowIndex).Cells(cxAdmissionNo).Value)
             ' The overall columns sit just after colIndex: mark, percentage, then grade. For
             ' example, colIndex 10 reads columns 11, 12 and 13.
             ht.Add("Mark", .Rows(rowIndex).Cells(colIndex + 1).Value)
@@ -23,7 +23,7 @@ Partial Public Class frmCriteriaMarkEntry
             If cboPart.Tag = gcnstPart1Id Then
                 ht.Add("Description", DBNull.Value)
             Else
-                admNo = .Rows(rowIndex).Cells(1).Value
+                admNo = .Rows(rowIndex).Cells(cxAdmissionNo).Value
                 ' Hashtable keys match by type and value, so the lookup uses the Long admission
                 ' number. An Integer key with the same number would not be found.
                 If htdesList.ContainsKey(admNo) Then
@@ -36,9 +36,9 @@ Partial Public Class frmCriteriaMarkEntry
             ' A -1 in column 0 means the grid holds no detail id for this pupil. A row may still
             ' exist for this trial and admission number, so it is looked up first to avoid
             ' inserting a duplicate.
-            If .Rows(rowIndex).Cells(0).Value = -1 Then
+            If .Rows(rowIndex).Cells(cxTrialEntryDetId).Value = -1 Then
                 str = "Select USATrialMarkEntryDet.TrialEntryDetId From USATrialMarkEntry INNER Join USATrialMarkEntryDet On USATrialMarkEntry.TrialEntryId = USATrialMarkEntryDet.TrialEntryId " & _
-                            " Where (((USATrialMarkEntry.CourseSubjectTrialId) =" & courseSubjectTrialId & ") And ((USATrialMarkEntryDet.AdmissionNo) =" & .Rows(rowIndex).Cells(1).Value & " )) "
+                            " Where (((USATrialMarkEntry.CourseSubjectTrialId) =" & courseSubjectTrialId & ") And ((USATrialMarkEntryDet.AdmissionNo) =" & .Rows(rowIndex).Cells(cxAdmissionNo).Value & " )) "
 
                 dt = getDataTable(str, conSchool, tranObj)
 
@@ -58,8 +58,8 @@ Partial Public Class frmCriteriaMarkEntry
                     saveToolDetails(rowIndex, trialEntryDetId, tranObj)
                 End If
             Else
-                saveRecords("USATrialMarkEntryDet", ht, "TrialEntryDetId=" & .Rows(rowIndex).Cells(0).Value, conSchool, tranObj)
-                saveToolDetails(rowIndex, .Rows(rowIndex).Cells(0).Value, tranObj)
+                saveRecords("USATrialMarkEntryDet", ht, "TrialEntryDetId=" & .Rows(rowIndex).Cells(cxTrialEntryDetId).Value, conSchool, tranObj)
+                saveToolDetails(rowIndex, .Rows(rowIndex).Cells(cxTrialEntryDetId).Value, tranObj)
             End If
         End With
     End Sub

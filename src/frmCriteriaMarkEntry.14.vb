@@ -176,10 +176,10 @@ Partial Public Class frmCriteriaMarkEntry
             For i = 0 To .Rows.Count - 1
                 ' Rows with an empty column 1 are skipped. Column 0 holds TrialEntryDetId, and -1
                 ' marks a row that was never saved.
-                If .Rows(i).Cells(1).Value IsNot Nothing Then
-                    If .Rows(i).Cells(0).Value <> CLng(-1) Then
+                If .Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
+                    If .Rows(i).Cells(cxTrialEntryDetId).Value <> CLng(-1) Then
                         entriesExist = 1
-                        dr = dtToolEntry.Select("TrialEntryDetId=" & .Rows(i).Cells(0).Value)
+                        dr = dtToolEntry.Select("TrialEntryDetId=" & .Rows(i).Cells(cxTrialEntryDetId).Value)
 
                         For k As Integer = 0 To dr.Count - 1
                             ' Rows are deleted child first: criteria rows under each tool row,
@@ -187,8 +187,8 @@ Partial Public Class frmCriteriaMarkEntry
                             deleteRecords("USACriteriaMarkEntryDet", "ToolEntryDetId=" & dr(k).Item("ToolEntryDetId"), conSchool, tranObj)
                         Next
 
-                        deleteRecords("USAToolMarkEntryDet", "TrialEntryDetId=" & .Rows(i).Cells(0).Value, conSchool, tranObj)
-                        deleteRecords("USATrialMarkEntryDet", "TrialEntryDetId=" & .Rows(i).Cells(0).Value, conSchool, tranObj)
+                        deleteRecords("USAToolMarkEntryDet", "TrialEntryDetId=" & .Rows(i).Cells(cxTrialEntryDetId).Value, conSchool, tranObj)
+                        deleteRecords("USATrialMarkEntryDet", "TrialEntryDetId=" & .Rows(i).Cells(cxTrialEntryDetId).Value, conSchool, tranObj)
                     End If
                 End If
             Next

@@ -190,9 +190,9 @@ Partial Public Class frmCriteriaMarkEntry
         ' Reading starts at grid row 3, so the first three grid rows never reach the sheet. A row
         ' whose Cells(1) is Nothing is skipped and does not use up a sheet row.
         For i As Integer = 3 To dgvCriteriaMarkEntry.Rows.Count - 1
-            If dgvCriteriaMarkEntry.Rows(i).Cells(1).Value IsNot Nothing Then
-                setCellValues(xlWorkSheet1, "A" & xRow, "A" & xRow, False, False, 11, True, dgvCriteriaMarkEntry.Rows(i).Cells(2).Value.ToString, True, False)
-                setCellValues(xlWorkSheet1, "B" & xRow, "B" & xRow, False, False, 11, False, dgvCriteriaMarkEntry.Rows(i).Cells(3).Value.ToString, True, False)
+            If dgvCriteriaMarkEntry.Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
+                setCellValues(xlWorkSheet1, "A" & xRow, "A" & xRow, False, False, 11, True, dgvCriteriaMarkEntry.Rows(i).Cells(cxClassNo).Value.ToString, True, False)
+                setCellValues(xlWorkSheet1, "B" & xRow, "B" & xRow, False, False, 11, False, dgvCriteriaMarkEntry.Rows(i).Cells(cxName).Value.ToString, True, False)
 
                 If chkBlankRpt.Checked = False Then
                     If cboPart.Tag = gcnstPart1Id Then

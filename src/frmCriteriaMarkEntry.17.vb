@@ -39,7 +39,7 @@ Partial Public Class frmCriteriaMarkEntry
         ' Counting stops at the first grid row whose column 1 is empty. Grid rows 0 to 2 are not
         ' counted.
         For i As Integer = 3 To dgvCriteriaMarkEntry.Rows.Count - 1 Step 1
-            If String.IsNullOrEmpty(dgvCriteriaMarkEntry.Rows(i).Cells(1).Value) = True Then
+            If String.IsNullOrEmpty(dgvCriteriaMarkEntry.Rows(i).Cells(cxAdmissionNo).Value) = True Then
                 Exit For
             Else
                 xlRowCount = xlRowCount + 1
@@ -143,7 +143,7 @@ ErrHandler:
                 ' Grid row i maps to sheet row i + 4, so grid row 3 is sheet row 7. Names are
                 ' compared trimmed and case-insensitive. Unlike the row count, this loop does not
                 ' stop at an empty grid row.
-                If UCase(Trim(dgvCriteriaMarkEntry.Rows(i).Cells(3).Value)) <> UCase(Trim(.Cells(i + 4, 2).value)) Then
+                If UCase(Trim(dgvCriteriaMarkEntry.Rows(i).Cells(cxName).Value)) <> UCase(Trim(.Cells(i + 4, 2).value)) Then
                     flgError = 1
                     ' Empty names get a checkered red fill, and wrong names get red bold text.
                     If String.IsNullOrEmpty(Trim(.Cells(i + 4, 2).value)) Then

@@ -245,9 +245,9 @@ Partial Public Class frmCriteriaMarkEntry
             .SelectionMode = DataGridViewSelectionMode.CellSelect
 
             ' Class No., AdmissionNo and Name are display-only in the grid.
-            .Columns(2).ReadOnly = True
-            .Columns(1).ReadOnly = True
-            .Columns(3).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
+            .Columns(cxAdmissionNo).ReadOnly = True
+            .Columns(cxName).ReadOnly = True
 
             'ROW HEADER SIZE ADJUST
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.AutoSize

@@ -70,7 +70,7 @@ Partial Public Class frmCriteriaMarkEntry
                 ' The description column sits five columns after colIndex. Column 1 holds the
                 ' admission number, which keys htdesList.
                 If e.ColumnIndex = colIndex + 5 Then
-                    Dim admissionNo As Long = dgvCriteriaMarkEntry.Rows(e.RowIndex).Cells(1).Value
+                    Dim admissionNo As Long = dgvCriteriaMarkEntry.Rows(e.RowIndex).Cells(cxAdmissionNo).Value
                     If htdesList.ContainsKey(admissionNo) Then
                         description = htdesList(admissionNo)
                     End If

@@ -205,19 +205,19 @@ Partial Public Class frmCriteriaMarkEntry
                     uDgdfillHeader(Me.dgvCriteriaMarkEntry, New String() {"TrialEntryDetId", "AdmissionNo", "Class No.", "Name"})
                     udgdColumnAlign(dgvCriteriaMarkEntry, DataGridViewContentAlignment.MiddleLeft, 1, 3)
                     udgdColumnAlign(dgvCriteriaMarkEntry, DataGridViewContentAlignment.MiddleCenter, 2)
-                    .Columns(0).ReadOnly = True
-                    .Columns(2).ReadOnly = True
-                    .Columns(1).ReadOnly = True
-                    .Columns(3).ReadOnly = True
+                    .Columns(cxTrialEntryDetId).ReadOnly = True
+                    .Columns(cxClassNo).ReadOnly = True
+                    .Columns(cxAdmissionNo).ReadOnly = True
+                    .Columns(cxName).ReadOnly = True
                     '
-                    .Columns(0).Visible = False
-                    .Columns(1).Visible = False
-                    .Columns(2).Width = 70
-                    .Columns(3).Width = 250
+                    .Columns(cxTrialEntryDetId).Visible = False
+                    .Columns(cxAdmissionNo).Visible = False
+                    .Columns(cxClassNo).Width = 70
+                    .Columns(cxName).Width = 250
                     ' Freezing Name also freezes every column to its left, keeping class number
                     ' and name in view while mark columns scroll.
-                    .Columns(2).Frozen = True
-                    .Columns(3).Frozen = True
+                    .Columns(cxClassNo).Frozen = True
+                    .Columns(cxName).Frozen = True
                     '
                     .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
                     .ColumnHeadersHeight = 75
@@ -327,16 +327,16 @@ Partial Public Class frmCriteriaMarkEntry
                     ' + 3.
                     For studCount = 0 To dtStudentList.Rows.Count - 1 Step 1
                         .Rows.Add()
-                        .Rows(studCount + 3).Cells(1).Value = dtStudentList.Rows(studCount).Item("AdmissionNo")
-                        .Rows(studCount + 3).Cells(2).Value = dtStudentList.Rows(studCount).Item("ClassNo")
-                        .Rows(studCount + 3).Cells(3).Value = dtStudentList.Rows(studCount).Item("Name")
+                        .Rows(studCount + 3).Cells(cxAdmissionNo).Value = dtStudentList.Rows(studCount).Item("AdmissionNo")
+                        .Rows(studCount + 3).Cells(cxClassNo).Value = dtStudentList.Rows(studCount).Item("ClassNo")
+                        .Rows(studCount + 3).Cells(cxName).Value = dtStudentList.Rows(studCount).Item("Name")
                         '
                         Dim drToolMarkList() As DataRow = dtToolMarkList.Select("AdmissionNo=" & dtStudentList.Rows(studCount).Item("AdmissionNo"))
                         If drToolMarkList.Count > 0 Then
                             ' TrialEntryDetId and the trial totals are taken from the first tool
                             ' row only. The student's other rows supply just tool and criterion
                             ' marks.
-                            .Rows(studCount + 3).Cells(0).Value = drToolMarkList(0).Item("TrialEntryDetId")
+                            .Rows(studCount + 3).Cells(cxTrialEntryDetId).Value = drToolMarkList(0).Item("TrialEntryDetId")
                             For T = 0 To drToolMarkList.Count - 1 Step 1
                                 Dim drCriteriaMark() As DataRow = dtCriteriaMarkList.Select("ToolEntryDetId=" & drToolMarkList(T).Item("ToolEntryDetId"))
                                 If drCriteriaMark.Count > 0 Then
@@ -368,7 +368,7 @@ Partial Public Class frmCriteriaMarkEntry
                         Else
                             ' -1 in column 0 marks a student with no saved trial entry, and the
                             ' summary cells are cleared.
-                            .Rows(studCount + 3).Cells(0).Value = -1
+                            .Rows(studCount + 3).Cells(cxTrialEntryDetId).Value = -1
                             .Rows(studCount + 3).Cells(colIndex + 1).Value = Nothing
                             .Rows(studCount + 3).Cells(colIndex + 2).Value = Nothing
                             .Rows(studCount + 3).Cells(colIndex + 3).Value = Nothing
@@ -438,17 +438,17 @@ Partial Public Class frmCriteriaMarkEntry
                     uDgdfillHeader(Me.dgvCriteriaMarkEntry, New String() {"TrialEntryDetId", "AdmissionNo", "Class No.", "Name"})
                     udgdColumnAlign(dgvCriteriaMarkEntry, DataGridViewContentAlignment.MiddleLeft, 1, 3)
                     udgdColumnAlign(dgvCriteriaMarkEntry, DataGridViewContentAlignment.MiddleCenter, 2)
-                    .Columns(0).ReadOnly = True
-                    .Columns(2).ReadOnly = True
-                    .Columns(1).ReadOnly = True
-                    .Columns(3).ReadOnly = True
+                    .Columns(cxTrialEntryDetId).ReadOnly = True
+                    .Columns(cxClassNo).ReadOnly = True
+                    .Columns(cxAdmissionNo).ReadOnly = True
+                    .Columns(cxName).ReadOnly = True
                     '
-                    .Columns(0).Visible = False
-                    .Columns(1).Visible = False
-                    .Columns(2).Width = 70
-                    .Columns(3).Width = 250
-                    .Columns(2).Frozen = True
-                    .Columns(3).Frozen = True
+                    .Columns(cxTrialEntryDetId).Visible = False
+                    .Columns(cxAdmissionNo).Visible = False
+                    .Columns(cxClassNo).Width = 70
+                    .Columns(cxName).Width = 250
+                    .Columns(cxClassNo).Frozen = True
+                    .Columns(cxName).Frozen = True
                     '
                     .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
                     .ColumnHeadersHeight = 75
@@ -579,13 +579,13 @@ Partial Public Class frmCriteriaMarkEntry
                     udgdColumnNotSortable(Me.dgvCriteriaMarkEntry, intColIndexList.ToArray)
                     For studCount = 0 To dtStudentList.Rows.Count - 1 Step 1
                         .Rows.Add()
-                        .Rows(studCount + 3).Cells(1).Value = dtStudentList.Rows(studCount).Item("AdmissionNo")
-                        .Rows(studCount + 3).Cells(2).Value = dtStudentList.Rows(studCount).Item("ClassNo")
-                        .Rows(studCount + 3).Cells(3).Value = dtStudentList.Rows(studCount).Item("Name")
+                        .Rows(studCount + 3).Cells(cxAdmissionNo).Value = dtStudentList.Rows(studCount).Item("AdmissionNo")
+                        .Rows(studCount + 3).Cells(cxClassNo).Value = dtStudentList.Rows(studCount).Item("ClassNo")
+                        .Rows(studCount + 3).Cells(cxName).Value = dtStudentList.Rows(studCount).Item("Name")
                         '
                         Dim drToolMarkList() As DataRow = dtToolMarkList.Select("AdmissionNo=" & dtStudentList.Rows(studCount).Item("AdmissionNo"))
                         If drToolMarkList.Count > 0 Then
-                            .Rows(studCount + 3).Cells(0).Value = drToolMarkList(0).Item("TrialEntryDetId")
+                            .Rows(studCount + 3).Cells(cxTrialEntryDetId).Value = drToolMarkList(0).Item("TrialEntryDetId")
                             For T = 0 To drToolMarkList.Count - 1 Step 1
                                 Dim drCriteriaMark() As DataRow = dtCriteriaMarkList.Select("ToolEntryDetId=" & drToolMarkList(T).Item("ToolEntryDetId"))
                                 If drCriteriaMark.Count > 0 Then
@@ -609,7 +609,7 @@ Partial Public Class frmCriteriaMarkEntry
                             .Rows(studCount + 3).Cells(colIndex + 3).Value = drToolMarkList(0).Item("TrialGradeId")
                             .Rows(studCount + 3).Cells(colIndex + 4).Value = drToolMarkList(0).Item("TrialGrade")
                         Else
-                            .Rows(studCount + 3).Cells(0).Value = -1
+                            .Rows(studCount + 3).Cells(cxTrialEntryDetId).Value = -1
                             .Rows(studCount + 3).Cells(colIndex + 1).Value = Nothing
                             .Rows(studCount + 3).Cells(colIndex + 2).Value = Nothing
                             .Rows(studCount + 3).Cells(colIndex + 3).Value = Nothing

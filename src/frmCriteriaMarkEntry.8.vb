@@ -435,9 +435,9 @@ Partial Public Class frmCriteriaMarkEntry
                     For t = 0 To dtStudentList.Rows.Count - 1
                         .Rows.Add()
                         'get 1st column values
-                        .Rows.Item(t + 3).Cells(1).Value = dtStudentList.Rows(t)("AdmissionNo")
-                        .Rows.Item(t + 3).Cells(2).Value = dtStudentList.Rows(t)("ClassNo")
-                        .Rows.Item(t + 3).Cells(3).Value = dtStudentList.Rows(t)("Name")
+                        .Rows.Item(t + 3).Cells(cxAdmissionNo).Value = dtStudentList.Rows(t)("AdmissionNo")
+                        .Rows.Item(t + 3).Cells(cxClassNo).Value = dtStudentList.Rows(t)("ClassNo")
+                        .Rows.Item(t + 3).Cells(cxName).Value = dtStudentList.Rows(t)("Name")
 
                         Dim drToolRowMark() As DataRow
                         Dim drCriteriaRowMark() As DataRow
@@ -448,7 +448,7 @@ Partial Public Class frmCriteriaMarkEntry
                         drToolRowMark = dtToolMarkList.Select("AdmissionNo=" & dtStudentList.Rows(t)("AdmissionNo"))
                         If drToolRowMark.Count > 0 Then
                             'Set Header for Criteria for first row
-                            .Rows.Item(t + 3).Cells(0).Value = drToolRowMark(0)("TrialEntryDetId")
+                            .Rows.Item(t + 3).Cells(cxTrialEntryDetId).Value = drToolRowMark(0)("TrialEntryDetId")
                             ' There is one dtToolMarkList row per tool mark of the student.
                             For j = 0 To drToolRowMark.Count - 1  'after this loop, we have criteria and tool entered marks for a tool
                                 drCriteriaRowMark = dtCriteriaMarkList.Select("ToolEntryDetId=" & drToolRowMark(j)("ToolEntryDetId"))
@@ -505,7 +505,7 @@ Partial Public Class frmCriteriaMarkEntry
 
                         Else 'No entry for a student
                             'Apr16
-                            .Rows.Item(t + 3).Cells(0).Value = -1L
+                            .Rows.Item(t + 3).Cells(cxTrialEntryDetId).Value = -1L
                             'end
 
                             .Rows.Item(t + 3).Cells(colIndex + 1).Value = Nothing
@@ -546,7 +546,7 @@ Partial Public Class frmCriteriaMarkEntry
                                         'color to indicate description
                                         If c = colIndex + 5 Then
 
-                                            studentAdmnNo = .Rows(r).Cells(1).Value
+                                            studentAdmnNo = .Rows(r).Cells(cxAdmissionNo).Value
                                             If htdesList.Contains(studentAdmnNo) Then
                                                 ' A stored description turns the button cell purple.
                                                 ' The lookup key is the admission number from hidden
@@ -577,7 +577,7 @@ Partial Public Class frmCriteriaMarkEntry
                                         'color to indicate description
                                         If c = colIndex + 5 Then
 
-                                            studentAdmnNo = .Rows(r).Cells(1).Value
+                                            studentAdmnNo = .Rows(r).Cells(cxAdmissionNo).Value
                                             If htdesList.Contains(studentAdmnNo) Then
                                                 .Rows(r).Cells(c).Style.BackColor = Color.FromArgb(185, 173, 220)
 
@@ -892,9 +892,9 @@ Partial Public Class frmCriteriaMarkEntry
                     For t = 0 To dtStudentList.Rows.Count - 1
                         .Rows.Add()
                         'get 1st column values
-                        .Rows.Item(t + 3).Cells(1).Value = dtStudentList.Rows(t)("AdmissionNo")
-                        .Rows.Item(t + 3).Cells(2).Value = dtStudentList.Rows(t)("ClassNo")
-                        .Rows.Item(t + 3).Cells(3).Value = dtStudentList.Rows(t)("Name")
+                        .Rows.Item(t + 3).Cells(cxAdmissionNo).Value = dtStudentList.Rows(t)("AdmissionNo")
+                        .Rows.Item(t + 3).Cells(cxClassNo).Value = dtStudentList.Rows(t)("ClassNo")
+                        .Rows.Item(t + 3).Cells(cxName).Value = dtStudentList.Rows(t)("Name")
 
                         Dim drToolRowMark() As DataRow
                         Dim drCriteriaRowMark() As DataRow
@@ -903,7 +903,7 @@ Partial Public Class frmCriteriaMarkEntry
                         drToolRowMark = dtToolMarkList.Select("AdmissionNo=" & dtStudentList.Rows(t)("AdmissionNo"))
                         If drToolRowMark.Count > 0 Then
                             'Set Header for Criteria for first row
-                            .Rows.Item(t + 3).Cells(0).Value = drToolRowMark(0)("TrialEntryDetId")
+                            .Rows.Item(t + 3).Cells(cxTrialEntryDetId).Value = drToolRowMark(0)("TrialEntryDetId")
                             For j = 0 To drToolRowMark.Count - 1  'after this loop, we have criteria and tool entered marks for a tool
                                 drCriteriaRowMark = dtCriteriaMarkList.Select("ToolEntryDetId=" & drToolRowMark(j)("ToolEntryDetId"))
                                 If drCriteriaRowMark.Count > 0 Then
@@ -941,7 +941,7 @@ Partial Public Class frmCriteriaMarkEntry
                         Else 'No entry for a student
                             ' -1 in hidden column 0 marks a student with no saved entry; the
                             ' overall cells are left empty.
-                            .Rows.Item(t + 3).Cells(0).Value = -1L
+                            .Rows.Item(t + 3).Cells(cxTrialEntryDetId).Value = -1L
                             'end
 
                             .Rows.Item(t + 3).Cells(colIndex + 1).Value = Nothing
@@ -1001,7 +1001,7 @@ Partial Public Class frmCriteriaMarkEntry
                                         'color to indicate description
                                         If c = colIndex + 5 Then
 
-                                            studentAdmnNo = .Rows(r).Cells(1).Value
+                                            studentAdmnNo = .Rows(r).Cells(cxAdmissionNo).Value
                                             If htdesList.Contains(studentAdmnNo) Then
                                                 .Rows(r).Cells(c).Style.BackColor = Color.FromArgb(185, 173, 220)
 
@@ -1044,7 +1044,7 @@ Partial Public Class frmCriteriaMarkEntry
                                         'color to indicate description
                                         If c = colIndex + 5 Then
 
-                                            studentAdmnNo = .Rows(r).Cells(1).Value
+                                            studentAdmnNo = .Rows(r).Cells(cxAdmissionNo).Value
                                             If htdesList.Contains(studentAdmnNo) Then
                                                 .Rows(r).Cells(c).Style.BackColor = Color.FromArgb(185, 173, 220)
 

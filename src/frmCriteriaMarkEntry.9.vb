@@ -238,16 +238,16 @@ Partial Public Class frmCriteriaMarkEntry
                     uDgdfillHeader(dgvCriteriaMarkEntry, {"TrialEntryDetId", "AdmissionNo", "Class No.", "Name"})
                     udgdColumnAlign(dgvCriteriaMarkEntry, DataGridViewContentAlignment.MiddleLeft, {1, 3})
                     udgdColumnAlign(dgvCriteriaMarkEntry, DataGridViewContentAlignment.MiddleCenter, {2})
-                    .Columns(0).ReadOnly = True
-                    .Columns(2).ReadOnly = True
-                    .Columns(1).ReadOnly = True
-                    .Columns(3).ReadOnly = True
-                    .Columns(0).Visible = False
-                    .Columns(1).Visible = False
-                    .Columns(2).Width = 70
-                    .Columns(3).Width = 250
-                    .Columns(2).Frozen = True
-                    .Columns(3).Frozen = True
+                    .Columns(cxTrialEntryDetId).ReadOnly = True
+                    .Columns(cxClassNo).ReadOnly = True
+                    .Columns(cxAdmissionNo).ReadOnly = True
+                    .Columns(cxName).ReadOnly = True
+                    .Columns(cxTrialEntryDetId).Visible = False
+                    .Columns(cxAdmissionNo).Visible = False
+                    .Columns(cxClassNo).Width = 70
+                    .Columns(cxName).Width = 250
+                    .Columns(cxClassNo).Frozen = True
+                    .Columns(cxName).Frozen = True
                     .ShowCellToolTips = False
                     .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
                     .ColumnHeadersHeight = 75
@@ -456,14 +456,14 @@ Partial Public Class frmCriteriaMarkEntry
                     For i As Integer = 0 To dtStudentList.Rows.Count - 1
 
                         .Rows.Add()
-                        .Rows(i + 3).Cells(1).Value = dtStudentList.Rows(i)("AdmissionNo")
-                        .Rows(i + 3).Cells(2).Value = dtStudentList.Rows(i)("ClassNo")
-                        .Rows(i + 3).Cells(3).Value = dtStudentList.Rows(i)("Name")
+                        .Rows(i + 3).Cells(cxAdmissionNo).Value = dtStudentList.Rows(i)("AdmissionNo")
+                        .Rows(i + 3).Cells(cxClassNo).Value = dtStudentList.Rows(i)("ClassNo")
+                        .Rows(i + 3).Cells(cxName).Value = dtStudentList.Rows(i)("Name")
                         ' These are all tool-mark rows for one student. Only the first row
                         ' supplies the entry id, the overall grade and the remark.
                         Dim toolMarkRows() As DataRow = dtToolMarkList.Select("AdmissionNo=" & dtStudentList.Rows(i)("AdmissionNo"))
                         If toolMarkRows.Count > 0 Then
-                            .Rows(i + 3).Cells(0).Value = toolMarkRows(0).Item("TrialEntryDetId")
+                            .Rows(i + 3).Cells(cxTrialEntryDetId).Value = toolMarkRows(0).Item("TrialEntryDetId")
                             For j As Integer = 0 To toolMarkRows.Count - 1
 
                                 Dim criteriaMarkRows() As DataRow = dtCriteriaMarkList.Select("ToolEntryDetId=" & toolMarkRows(j)("ToolEntryDetId"))
@@ -544,7 +544,7 @@ Partial Public Class frmCriteriaMarkEntry
                             End If
                         Else
                             ' -1 in column 0 marks a student with no saved entry.
-                            .Rows(i + 3).Cells(0).Value = -1L
+                            .Rows(i + 3).Cells(cxTrialEntryDetId).Value = -1L
                             .Rows(i + 3).Cells(colIndex + 1).Value = Nothing
                             .Rows(i + 3).Cells(colIndex + 2).Value = Nothing
                             .Rows(i + 3).Cells(colIndex + 3).Value = Nothing
@@ -593,7 +593,7 @@ Partial Public Class frmCriteriaMarkEntry
                                         ' The Description button turns lavender (185,173,220) when
                                         ' the student already has a remark in htdesList.
                                         If j = colIndex + 5 Then
-                                            admissionNo = .Rows(i).Cells(1).Value
+                                            admissionNo = .Rows(i).Cells(cxAdmissionNo).Value
                                             If htdesList.Contains(admissionNo) Then
                                                 .Rows(i).Cells(j).Style.BackColor = Color.FromArgb(185, 173, 220)
                                             End If
@@ -614,7 +614,7 @@ Partial Public Class frmCriteriaMarkEntry
                                         .Rows(i).Cells(j).ReadOnly = False
                                         .Rows(i).Cells(j).Style.BackColor = Color.FromArgb(251, 240, 230)
                                         If j = colIndex + 5 Then
-                                            admissionNo = .Rows(i).Cells(1).Value
+                                            admissionNo = .Rows(i).Cells(cxAdmissionNo).Value
                                             If htdesList.Contains(admissionNo) Then
                                                 .Rows(i).Cells(j).Style.BackColor = Color.FromArgb(185, 173, 220)
                                             End If
@@ -645,16 +645,16 @@ Partial Public Class frmCriteriaMarkEntry
                     uDgdfillHeader(dgvCriteriaMarkEntry, {"TrialEntryDetId", "AdmissionNo", "Class No.", "Name"})
                     udgdColumnAlign(dgvCriteriaMarkEntry, DataGridViewContentAlignment.MiddleLeft, {1, 3})
                     udgdColumnAlign(dgvCriteriaMarkEntry, DataGridViewContentAlignment.MiddleCenter, {2})
-                    .Columns(0).ReadOnly = True
-                    .Columns(2).ReadOnly = True
-                    .Columns(1).ReadOnly = True
-                    .Columns(3).ReadOnly = True
-                    .Columns(0).Visible = False
-                    .Columns(1).Visible = False
-                    .Columns(2).Width = 70
-                    .Columns(3).Width = 250
-                    .Columns(2).Frozen = True
-                    .Columns(3).Frozen = True
+                    .Columns(cxTrialEntryDetId).ReadOnly = True
+                    .Columns(cxClassNo).ReadOnly = True
+                    .Columns(cxAdmissionNo).ReadOnly = True
+                    .Columns(cxName).ReadOnly = True
+                    .Columns(cxTrialEntryDetId).Visible = False
+                    .Columns(cxAdmissionNo).Visible = False
+                    .Columns(cxClassNo).Width = 70
+                    .Columns(cxName).Width = 250
+                    .Columns(cxClassNo).Frozen = True
+                    .Columns(cxName).Frozen = True
                     .ShowCellToolTips = False
                     .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
                     .ColumnHeadersHeight = 75
@@ -922,12 +922,12 @@ Partial Public Class frmCriteriaMarkEntry
                     For i As Integer = 0 To dtStudentList.Rows.Count - 1
 
                         .Rows.Add()
-                        .Rows(i + 3).Cells(1).Value = dtStudentList.Rows(i)("AdmissionNo")
-                        .Rows(i + 3).Cells(2).Value = dtStudentList.Rows(i)("ClassNo")
-                        .Rows(i + 3).Cells(3).Value = dtStudentList.Rows(i)("Name")
+                        .Rows(i + 3).Cells(cxAdmissionNo).Value = dtStudentList.Rows(i)("AdmissionNo")
+                        .Rows(i + 3).Cells(cxClassNo).Value = dtStudentList.Rows(i)("ClassNo")
+                        .Rows(i + 3).Cells(cxName).Value = dtStudentList.Rows(i)("Name")
                         Dim toolMarkRows() As DataRow = dtToolMarkList.Select("AdmissionNo=" & dtStudentList.Rows(i)("AdmissionNo"))
                         If toolMarkRows.Count > 0 Then
-                            .Rows(i + 3).Cells(0).Value = toolMarkRows(0).Item("TrialEntryDetId")
+                            .Rows(i + 3).Cells(cxTrialEntryDetId).Value = toolMarkRows(0).Item("TrialEntryDetId")
                             For j As Integer = 0 To toolMarkRows.Count - 1
 
                                 Dim criteriaMarkRows() As DataRow = dtCriteriaMarkList.Select("ToolEntryDetId=" & toolMarkRows(j)("ToolEntryDetId"))
@@ -991,7 +991,7 @@ Partial Public Class frmCriteriaMarkEntry
                                 htdesList.Add(admissionNo, toolMarkRows(0).Item("Description"))
                             End If
                         Else
-                            .Rows(i + 3).Cells(0).Value = -1L
+                            .Rows(i + 3).Cells(cxTrialEntryDetId).Value = -1L
                             .Rows(i + 3).Cells(colIndex + 1).Value = Nothing
                             .Rows(i + 3).Cells(colIndex + 2).Value = Nothing
                             .Rows(i + 3).Cells(colIndex + 3).Value = Nothing
@@ -1054,7 +1054,7 @@ Partial Public Class frmCriteriaMarkEntry
 
                                         .Rows(i).Cells(j).Style.BackColor = Color.FromArgb(251, 240, 230)
                                         If j = colIndex + 5 Then
-                                            admissionNo = .Rows(i).Cells(1).Value
+                                            admissionNo = .Rows(i).Cells(cxAdmissionNo).Value
                                             If htdesList.Contains(admissionNo) Then
                                                 .Rows(i).Cells(j).Style.BackColor = Color.FromArgb(185, 173, 220)
                                             End If
@@ -1091,7 +1091,7 @@ Partial Public Class frmCriteriaMarkEntry
 
                                         .Rows(i).Cells(j).Style.BackColor = Color.FromArgb(251, 240, 230)
                                         If j = colIndex + 5 Then
-                                            admissionNo = .Rows(i).Cells(1).Value
+                                            admissionNo = .Rows(i).Cells(cxAdmissionNo).Value
                                             If htdesList.Contains(admissionNo) Then
                                                 .Rows(i).Cells(j).Style.BackColor = Color.FromArgb(185, 173, 220)
                                             End If
