@@ -384,7 +384,7 @@ Public Class frmCourseSubject
         udgdColumnNotSortable(dgvCourseSubject, New Integer() {0, 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11})
         udgdColumnAlign(dgvCourseSubject, DataGridViewContentAlignment.MiddleCenter, New Integer() {8})
         With dgvCourseSubject
-            .Columns(6).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            .Columns(cxCourseName).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             .RowHeadersVisible = False
             .AllowUserToResizeColumns = False
             .AllowUserToOrderColumns = False
@@ -394,12 +394,12 @@ Public Class frmCourseSubject
             .MultiSelect = False
             .TabStop = False
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect
-            .Columns(6).ReadOnly = True
-            .Columns(7).ReadOnly = True
-            .Columns(8).ReadOnly = True
-            .Columns(9).ReadOnly = True
-            .Columns(10).ReadOnly = True
-            .Columns(11).ReadOnly = True
+            .Columns(cxCourseName).ReadOnly = True
+            .Columns(cxPartName).ReadOnly = True
+            .Columns(cxSlOrder).ReadOnly = True
+            .Columns(cxSubjectCode).ReadOnly = True
+            .Columns(cxSubject).ReadOnly = True
+            .Columns(cxReportCard).ReadOnly = True
         End With
     End Sub
     Private Sub fillGrid()
@@ -424,18 +424,18 @@ Public Class frmCourseSubject
                 If i >= .Rows.Count Then
                     .Rows.Add()
                 End If
-                .Rows(i).Cells(0).Value = tmpTable.Rows(i)("CourseSubjectId")
-                .Rows(i).Cells(1).Value = tmpTable.Rows(i)("CoursePartId")
-                .Rows(i).Cells(2).Value = tmpTable.Rows(i)("CourseID")
-                .Rows(i).Cells(3).Value = tmpTable.Rows(i)("SectionID")
-                .Rows(i).Cells(4).Value = tmpTable.Rows(i)("PartId")
-                .Rows(i).Cells(5).Value = tmpTable.Rows(i)("SubjectId")
-                .Rows(i).Cells(6).Value = tmpTable.Rows(i)("CourseName")
-                .Rows(i).Cells(7).Value = tmpTable.Rows(i)("Part")
-                .Rows(i).Cells(8).Value = tmpTable.Rows(i)("SlOrder")
-                .Rows(i).Cells(9).Value = tmpTable.Rows(i)("SubjectCode")
-                .Rows(i).Cells(10).Value = tmpTable.Rows(i)("SubjectName")
-                .Rows(i).Cells(11).Value = tmpTable.Rows(i)("ReportCard")
+                .Rows(i).Cells(cxCourseSubId).Value = tmpTable.Rows(i)("CourseSubjectId")
+                .Rows(i).Cells(cxCoursePartId).Value = tmpTable.Rows(i)("CoursePartId")
+                .Rows(i).Cells(cxCourseId).Value = tmpTable.Rows(i)("CourseID")
+                .Rows(i).Cells(cxSectionId).Value = tmpTable.Rows(i)("SectionID")
+                .Rows(i).Cells(cxPartId).Value = tmpTable.Rows(i)("PartId")
+                .Rows(i).Cells(cxSubjectId).Value = tmpTable.Rows(i)("SubjectId")
+                .Rows(i).Cells(cxCourseName).Value = tmpTable.Rows(i)("CourseName")
+                .Rows(i).Cells(cxPartName).Value = tmpTable.Rows(i)("Part")
+                .Rows(i).Cells(cxSlOrder).Value = tmpTable.Rows(i)("SlOrder")
+                .Rows(i).Cells(cxSubjectCode).Value = tmpTable.Rows(i)("SubjectCode")
+                .Rows(i).Cells(cxSubject).Value = tmpTable.Rows(i)("SubjectName")
+                .Rows(i).Cells(cxReportCard).Value = tmpTable.Rows(i)("ReportCard")
             Next
             tmpTable.Dispose()
         End With
@@ -596,15 +596,15 @@ Public Class frmCourseSubject
         ' This selects the first grid row of the course and scrolls it to the top. Blank filler
         ' rows are passed over by the Nothing check.
         For Each row As DataGridViewRow In dgvCourseSubject.Rows
-            If row.Cells(2).Value IsNot Nothing Then
-                If CInt(row.Cells(2).Value).Equals(courseid1) Then
+            If row.Cells(cxCourseId).Value IsNot Nothing Then
+                If CInt(row.Cells(cxCourseId).Value).Equals(courseid1) Then
                     rowIndex = row.Index
                     Exit For
                 End If
             End If
         Next
         If rowIndex <> -1 Then
-            dgvCourseSubject.Rows(rowIndex).Cells(6).Selected = True
+            dgvCourseSubject.Rows(rowIndex).Cells(cxCourseName).Selected = True
             dgvCourseSubject.Select()
             dgvCourseSubject.FirstDisplayedScrollingRowIndex = dgvCourseSubject.SelectedRows(0).Index
         End If
