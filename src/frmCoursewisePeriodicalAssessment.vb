@@ -106,7 +106,7 @@ Public Class frmCoursewisePeriodicalAssessment
         udgdColumnNotSortable(dgvCoursePeriodicAssessment, {cxAssessmentId, cxTrialId, cxAssessment, cxTrial, cxConvertScore, cxConvertFunction, cxPromotionBased, cxCoursePeriodicId, cxCoursePeriodicDetId})
 
         With dgvCoursePeriodicAssessment
-            .Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            .Columns(cxAssessment).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             .RowHeadersVisible = False
             .AllowUserToResizeColumns = False
             .AllowUserToOrderColumns = False
@@ -116,10 +116,10 @@ Public Class frmCoursewisePeriodicalAssessment
             .MultiSelect = False
             .TabStop = False
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect
-            .Columns(2).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(5).ReadOnly = True
-            .Columns(4).ReadOnly = True
+            .Columns(cxAssessment).ReadOnly = True
+            .Columns(cxTrial).ReadOnly = True
+            .Columns(cxConvertScore).ReadOnly = True
+            .Columns(cxConvertFunction).ReadOnly = True
 
         End With
 
@@ -141,10 +141,10 @@ Public Class frmCoursewisePeriodicalAssessment
             .Rows.Add(cnstGridMinRows)
             .CurrentRow.DefaultCellStyle.BackColor = Color.White
             .CurrentRow.ReadOnly = False
-            .Columns(2).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(5).ReadOnly = True
-            .Columns(4).ReadOnly = True
+            .Columns(cxAssessment).ReadOnly = True
+            .Columns(cxTrial).ReadOnly = True
+            .Columns(cxConvertScore).ReadOnly = True
+            .Columns(cxConvertFunction).ReadOnly = True
         End With
     End Sub
 
@@ -603,7 +603,7 @@ Public Class frmCoursewisePeriodicalAssessment
             For i As Integer = 0 To .Rows.Count - 1
                 ' Only rows carrying a CoursePeriodicDetId are data: -1 for a staged row, the real
                 ' id for a saved one. The blank padding rows are skipped.
-                If .Rows(i).Cells(8).Value <> Nothing Then
+                If .Rows(i).Cells(cxCoursePeriodicDetId).Value <> Nothing Then
                     dtGrid.Rows.Add()
                     ' Rows are indexed by grid position i, so data rows must be contiguous from
                     ' row 0. The fill routines always write from the top.
@@ -683,22 +683,22 @@ Public Class frmCoursewisePeriodicalAssessment
                 dgvCoursePeriodicAssessment.Rows.Add()
                 ' These literal column indexes must match the cx constants: 0 AssessmentId, 1
                 ' TrialId, 2 type, 3 trial, 4 convert, 5 To Max, 7 and 8 the ids.
-                dgvCoursePeriodicAssessment.Rows(i).Cells(0).Value = dtgridTrials.Rows(i)("AssessmentId")
-                dgvCoursePeriodicAssessment.Rows(i).Cells(2).Value = dtgridTrials.Rows(i)("AssessmentShort")
-                dgvCoursePeriodicAssessment.Rows(i).Cells(1).Value = dtgridTrials.Rows(i)("TrialId")
-                dgvCoursePeriodicAssessment.Rows(i).Cells(3).Value = dtgridTrials.Rows(i)("TrialName")
-                dgvCoursePeriodicAssessment.Rows(i).Cells(5).Value = dtgridTrials.Rows(i)("ConvertScore")
+                dgvCoursePeriodicAssessment.Rows(i).Cells(cxAssessmentId).Value = dtgridTrials.Rows(i)("AssessmentId")
+                dgvCoursePeriodicAssessment.Rows(i).Cells(cxAssessment).Value = dtgridTrials.Rows(i)("AssessmentShort")
+                dgvCoursePeriodicAssessment.Rows(i).Cells(cxTrialId).Value = dtgridTrials.Rows(i)("TrialId")
+                dgvCoursePeriodicAssessment.Rows(i).Cells(cxTrial).Value = dtgridTrials.Rows(i)("TrialName")
+                dgvCoursePeriodicAssessment.Rows(i).Cells(cxConvertScore).Value = dtgridTrials.Rows(i)("ConvertScore")
 
                 If dtgridTrials.Rows(i)("ConvertFunction") = "A" Then
-                    dgvCoursePeriodicAssessment.Rows(i).Cells(4).Value = "Average"
+                    dgvCoursePeriodicAssessment.Rows(i).Cells(cxConvertFunction).Value = "Average"
                 ElseIf dtgridTrials.Rows(i)("ConvertFunction") = "B" Then
-                    dgvCoursePeriodicAssessment.Rows(i).Cells(4).Value = "Best"
+                    dgvCoursePeriodicAssessment.Rows(i).Cells(cxConvertFunction).Value = "Best"
                 Else
-                    dgvCoursePeriodicAssessment.Rows(i).Cells(4).Value = "None"
+                    dgvCoursePeriodicAssessment.Rows(i).Cells(cxConvertFunction).Value = "None"
                 End If
 
-                dgvCoursePeriodicAssessment.Rows(i).Cells(7).Value = dtgridTrials.Rows(i)("CoursePeriodicId")
-                dgvCoursePeriodicAssessment.Rows(i).Cells(8).Value = dtgridTrials.Rows(i)("CoursePeriodicDetId")
+                dgvCoursePeriodicAssessment.Rows(i).Cells(cxCoursePeriodicId).Value = dtgridTrials.Rows(i)("CoursePeriodicId")
+                dgvCoursePeriodicAssessment.Rows(i).Cells(cxCoursePeriodicDetId).Value = dtgridTrials.Rows(i)("CoursePeriodicDetId")
 
                 dgvRowIndex += 1
 
@@ -1486,7 +1486,7 @@ Public Class frmCoursewisePeriodicalAssessment
         ' the same type, and a bottom border only where the value changes, the next row is blank,
         ' or the row is last. For example, UT, UT, HW shows UT once with a line under the second
         ' row. Only adjacent rows merge, and fillGrid's query orders them by AssessmentShort.
-        If e.ColumnIndex = 2 AndAlso e.RowIndex <> -1 Then
+        If e.ColumnIndex = cxAssessment AndAlso e.RowIndex <> -1 Then
             Using gridBrush As Brush = New SolidBrush(Me.dgvCoursePeriodicAssessment.GridColor), backColorBrush As Brush = New SolidBrush(e.CellStyle.BackColor)
                 Using gridLinePen As Pen = New Pen(gridBrush)
                     ' Erase the cell.
@@ -1520,7 +1520,7 @@ Public Class frmCoursewisePeriodicalAssessment
         End If
     End Sub
     Private Sub dgvCoursePeriodicAssessment_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs)
-        If e.ColumnIndex <> 2 Then
+        If e.ColumnIndex <> cxAssessment Then
             With dgvCoursePeriodicAssessment
                 If e.RowIndex Mod 2 = 0 Then
                     e.CellStyle.BackColor = Color.White
@@ -1536,11 +1536,11 @@ Public Class frmCoursewisePeriodicalAssessment
         Try
             If e.KeyCode = Keys.Delete Then
                 If dtgridTrials.Rows.Count > 0 Then
-                    If dgvCoursePeriodicAssessment.CurrentRow.Cells(8).Value <> Nothing Then
+                    If dgvCoursePeriodicAssessment.CurrentRow.Cells(cxCoursePeriodicDetId).Value <> Nothing Then
                         ' Removes rows from the working table and grid only. The database row goes
                         ' away on Save, through the delete step in save.
-                        coursePeriodicalDetId = dgvCoursePeriodicAssessment.CurrentRow.Cells(8).Value
-                        coursePeriodicalId = dgvCoursePeriodicAssessment.CurrentRow.Cells(7).Value
+                        coursePeriodicalDetId = dgvCoursePeriodicAssessment.CurrentRow.Cells(cxCoursePeriodicDetId).Value
+                        coursePeriodicalId = dgvCoursePeriodicAssessment.CurrentRow.Cells(cxCoursePeriodicId).Value
 
                         Dim drgridTrials() As DataRow
                         drgridTrials = dtgridTrials.Select("CoursePeriodicDetId=" & coursePeriodicalDetId)
@@ -1560,22 +1560,22 @@ Public Class frmCoursewisePeriodicalAssessment
                         dgvCoursePeriodicAssessment.Rows.Clear()
                         For i As Integer = 0 To dtgridTrials.Rows.Count - 1
                             dgvCoursePeriodicAssessment.Rows.Add()
-                            dgvCoursePeriodicAssessment.Rows(i).Cells(0).Value = dtgridTrials.Rows(i)("AssessmentId")
-                            dgvCoursePeriodicAssessment.Rows(i).Cells(2).Value = dtgridTrials.Rows(i)("AssessmentShort")
-                            dgvCoursePeriodicAssessment.Rows(i).Cells(1).Value = dtgridTrials.Rows(i)("TrialId")
-                            dgvCoursePeriodicAssessment.Rows(i).Cells(3).Value = dtgridTrials.Rows(i)("TrialName")
-                            dgvCoursePeriodicAssessment.Rows(i).Cells(5).Value = dtgridTrials.Rows(i)("ConvertScore")
+                            dgvCoursePeriodicAssessment.Rows(i).Cells(cxAssessmentId).Value = dtgridTrials.Rows(i)("AssessmentId")
+                            dgvCoursePeriodicAssessment.Rows(i).Cells(cxAssessment).Value = dtgridTrials.Rows(i)("AssessmentShort")
+                            dgvCoursePeriodicAssessment.Rows(i).Cells(cxTrialId).Value = dtgridTrials.Rows(i)("TrialId")
+                            dgvCoursePeriodicAssessment.Rows(i).Cells(cxTrial).Value = dtgridTrials.Rows(i)("TrialName")
+                            dgvCoursePeriodicAssessment.Rows(i).Cells(cxConvertScore).Value = dtgridTrials.Rows(i)("ConvertScore")
 
                             If dtgridTrials.Rows(i)("ConvertFunction") = "A" Then
-                                dgvCoursePeriodicAssessment.Rows(i).Cells(4).Value = "Average"
+                                dgvCoursePeriodicAssessment.Rows(i).Cells(cxConvertFunction).Value = "Average"
                             ElseIf dtgridTrials.Rows(i)("ConvertFunction") = "B" Then
-                                dgvCoursePeriodicAssessment.Rows(i).Cells(4).Value = "Best"
+                                dgvCoursePeriodicAssessment.Rows(i).Cells(cxConvertFunction).Value = "Best"
                             Else
-                                dgvCoursePeriodicAssessment.Rows(i).Cells(4).Value = "None"
+                                dgvCoursePeriodicAssessment.Rows(i).Cells(cxConvertFunction).Value = "None"
                             End If
 
-                            dgvCoursePeriodicAssessment.Rows(i).Cells(7).Value = dtgridTrials.Rows(i)("CoursePeriodicId")
-                            dgvCoursePeriodicAssessment.Rows(i).Cells(8).Value = dtgridTrials.Rows(i)("CoursePeriodicDetId")
+                            dgvCoursePeriodicAssessment.Rows(i).Cells(cxCoursePeriodicId).Value = dtgridTrials.Rows(i)("CoursePeriodicId")
+                            dgvCoursePeriodicAssessment.Rows(i).Cells(cxCoursePeriodicDetId).Value = dtgridTrials.Rows(i)("CoursePeriodicDetId")
 
                             dgvRowIndex += 1
 
