@@ -6,7 +6,7 @@ Partial Public Class frmCourseSubjectCriteria
             If dgvCourseSubjectCriteria.Enabled = True Then
                 updateGridStatus(dgvCourseSubjectCriteria)
 
-                Dim currentRow As DataGridViewRow = CType(sender, Object).CurrentRow
+                Dim currentRow As DataGridViewRow = sender.CurrentRow
                 ' indexRow is the position of the row below the one entered. IndexOf gives -1 for
                 ' a row not in the grid, which makes indexRow 0.
                 Dim indexRow As Integer = dgvCourseSubjectCriteria.Rows.IndexOf(currentRow) + 1
@@ -43,7 +43,7 @@ Partial Public Class frmCourseSubjectCriteria
     Private Sub dgvCourseSubjectCriteria_RowLeave(sender As Object, e As DataGridViewCellEventArgs) Handles dgvCourseSubjectCriteria.RowLeave
         Try
             If dgvCourseSubjectCriteria.Enabled = True Then
-                Dim currentRow As DataGridViewRow = CType(sender, Object).CurrentRow
+                Dim currentRow As DataGridViewRow = sender.CurrentRow
 
                 Dim indexRow As Integer = dgvCourseSubjectCriteria.Rows.IndexOf(currentRow)
                 ' The last row has no row below it, so its neighbour is never touched.
