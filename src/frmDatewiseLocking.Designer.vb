@@ -1,6 +1,6 @@
 Partial Public Class frmDatewiseLocking
 
-    'The view of the fields frmDatewiseLocking.vb declares (the first commit has no designer for it).
+    'Creates and lays out the controls whose fields frmDatewiseLocking.vb declares.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.GroupBox3 = New System.Windows.Forms.GroupBox()
