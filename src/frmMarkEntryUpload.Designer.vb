@@ -5,8 +5,8 @@ Partial Public Class frmMarkEntryUpload
     Friend WithEvents btnRefresh As System.Windows.Forms.Button
     Friend WithEvents btnClose As System.Windows.Forms.Button
 
-    'Members the pieces name that the first commit lacks: the file-name parts (as the cancel and
-    'frmMarkEntryImport name the files), the column counter, the cancel flag toWeb sets.
+    'The file-name parts (as the cancel and frmMarkEntryImport name the files), the column counter
+    'and the cancel flag toWeb sets.
     Dim tool As String = "Tool"
     Dim criteria As String = "Criteria"
     Dim xCol As Integer
@@ -35,7 +35,7 @@ Partial Public Class frmMarkEntryUpload
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    'The view of the fields the form's pieces declare (the first commit has no designer for it).
+    'The view of the fields the form's pieces declare.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
