@@ -556,9 +556,9 @@ Partial Public Class frmPatch
         End Try
     End Sub
     ''' <summary>
-    ''' Missing from the first commit, written from its caller: after the settings were copied to the
-    ''' _Temp tables and emptied, this seeds again, inside tranObj, the default layout the patch gives
-    ''' a new year: the three parts of courses six to ten and the trials of the tabulation method.
+    ''' After the settings were copied to the _Temp tables and emptied, this seeds again, inside
+    ''' tranObj, the default layout the patch gives a new year: the three parts of courses six to ten
+    ''' and the trials of the tabulation method.
     ''' </summary>
     Private Sub ResetSettings(ByVal tranObj As OleDb.OleDbTransaction)
         Dim courses() As String = {gcnstCourseSix, gcnstCourseSeven, gcnstCourseEight, gcnstCourseNine, gcnstCourseTen}
