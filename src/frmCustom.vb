@@ -1,7 +1,5 @@
 ''' <summary>
-''' The custom list that clsCustomArray fills and reads (no form of this name, nor one holding these
-''' members under another name, is in the first commit); written from its caller with only the
-''' members it uses.
+''' The custom list that clsCustomArray fills and reads, with only the members it uses.
 ''' </summary>
 Public Class frmCustom
     Inherits System.Windows.Forms.Form
