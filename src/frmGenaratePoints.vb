@@ -1,6 +1,6 @@
 Imports System.Data.OleDb
 ''' <summary>
-''' Generate points to set division (missing from the first commit; MainMenu's
+''' Generate points to set division (MainMenu's
 ''' mnuGeneratePointsToSetDivision opens it): each student's points for a term, the sum of the
 ''' GradePoint of the term grades (USACourseFinalTerm.TermGradeId) over the subjects that count for
 ''' promotion, highest first, so that divisions can be set from them.
