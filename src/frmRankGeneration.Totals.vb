@@ -2,7 +2,7 @@ Imports System.Data.OleDb
 Partial Public Class frmRankGeneration
     Inherits System.Windows.Forms.Form
 
-    ' The three lookups btnGenerate_Click and getFailedStudents call that the first commit lacks.
+    ' The three lookups btnGenerate_Click and getFailedStudents call.
 
     ''' <summary>
     ''' Admission numbers of the course's terminated students as a comma-separated list for the
