@@ -1,8 +1,8 @@
 Imports System.Data.OleDb
 ''' <summary>
 ''' Subject master over USASubjectMaster (opened by mnuSubject and by F12 on the subject boxes of
-''' frmCourseSubject and frmCourseSubSubject). Written from its callers in the style of
-''' frmAssessmentTool and frmGrade. Ids up to 100 are the predefined subjects frmPatch seeds.
+''' frmCourseSubject and frmCourseSubSubject). Ids up to 100 are the predefined subjects frmPatch
+''' seeds.
 ''' </summary>
 Public Class frmSubject
 
