@@ -350,7 +350,7 @@ Partial Class frmRemarksEntryMarkDetails
                     ' The internal total of the total row sits in the same column as each
                     ' subject's internal Total, one after the internal assessment columns.
                     rowNo = drs.Length + 1
-                    .Rows(rowNo1).Cells(rowNo).Value = CDec(totalInternalMark)
+                    .Rows(rowNo1).Cells(rowNo).Value = totalInternalMark
                     .Rows(rowNo1).Cells(rowNo).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                     .Rows(rowNo1).Cells(rowNo).Style.Font = New Font("Microsoft Sans Serif", 10, FontStyle.Bold)
                     rowNo = rowNo + 1
@@ -363,7 +363,7 @@ Partial Class frmRemarksEntryMarkDetails
                     percentage = ourRound(Convert.ToDouble(percentage))
                     terminalGrade = getGradeTerm(percentage)
 
-                    .Rows(rowNo1).Cells(rowNo).Value = CDec(totalTerminalMark)
+                    .Rows(rowNo1).Cells(rowNo).Value = totalTerminalMark
                     .Rows(rowNo1).Cells(rowNo).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                     .Rows(rowNo1).Cells(rowNo).Style.Font = New Font("Microsoft Sans Serif", 10, FontStyle.Bold)
                     rowNo = rowNo + 1
@@ -382,11 +382,11 @@ Partial Class frmRemarksEntryMarkDetails
                         AverageAllTotal = totalInternalMark + totalTerminalMark
                         TotalPercentage = (AverageAllTotal / AverageTotal) * 100
                         TotalPercentage = ourRound(Convert.ToDouble(TotalPercentage))
-                        .Rows(rowNo1).Cells(rowNo).Value = CDec(AverageAllTotal)
+                        .Rows(rowNo1).Cells(rowNo).Value = AverageAllTotal
                         .Rows(rowNo1).Cells(rowNo).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                         .Rows(rowNo1).Cells(rowNo).Style.Font = New Font("Microsoft Sans Serif", 10, FontStyle.Bold)
                         rowNo = rowNo + 1
-                        .Rows(rowNo1).Cells(rowNo).Value = CDec(TotalPercentage)
+                        .Rows(rowNo1).Cells(rowNo).Value = TotalPercentage
                         .Rows(rowNo1).Cells(rowNo).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                         .Rows(rowNo1).Cells(rowNo).Style.Font = New Font("Microsoft Sans Serif", 10, FontStyle.Bold)
 
