@@ -10,8 +10,7 @@ Imports Microsoft.Office.Interop
 Public Class frmAttendance
 
     ''' <summary>
-    ''' Grid column positions. They must match the header order in initGrid and the literal indexes
-    ''' 0 to 5 used across the form.
+    ''' Grid column positions. They must match the header order in initGrid.
     ''' </summary>
     Const cxAttendanceDetId As Byte = 0
     Const cxClassNo As Byte = 1
@@ -163,7 +162,7 @@ Public Class frmAttendance
             udgdColumnAlign(dgvAttendance, DataGridViewContentAlignment.MiddleLeft, {cxAttendanceDetId, cxAdmissionNo, cxName})
             udgdColumnAlign(dgvAttendance, DataGridViewContentAlignment.MiddleCenter, {cxClassNo, cxNoofDays, cxAttPercentage})
             udgdColumnNotSortable(dgvAttendance, {cxAttendanceDetId, cxAdmissionNo, cxName, cxClassNo, cxNoofDays, cxAttPercentage})
-            .Columns(0).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            .Columns(cxAttendanceDetId).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             .RowHeadersVisible = False
             .AllowUserToResizeColumns = False
             .AllowUserToOrderColumns = False
@@ -173,12 +172,12 @@ Public Class frmAttendance
             .MultiSelect = False
             .TabStop = False
             .SelectionMode = DataGridViewSelectionMode.CellSelect
-            .Columns(0).ReadOnly = True
-            .Columns(1).ReadOnly = True
-            .Columns(2).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(5).ReadOnly = True
-            .Columns(4).ReadOnly = True
+            .Columns(cxAttendanceDetId).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
+            .Columns(cxAdmissionNo).ReadOnly = True
+            .Columns(cxName).ReadOnly = True
+            .Columns(cxAttPercentage).ReadOnly = True
+            .Columns(cxNoofDays).ReadOnly = True
             initGridColor()
         End With
     End Sub
@@ -360,9 +359,9 @@ Public Class frmAttendance
                 If rowIndex >= .Rows.Count Then
                     .Rows.Add()
                 End If
-                .Rows(rowIndex).Cells(1).Value = dtGrid.Rows(rowIndex)("ClassNo").ToString
-                .Rows(rowIndex).Cells(3).Value = dtGrid.Rows(rowIndex)("Name").ToString
-                .Rows(rowIndex).Cells(2).Value = dtGrid.Rows(rowIndex)("AdmissionNo")
+                .Rows(rowIndex).Cells(cxClassNo).Value = dtGrid.Rows(rowIndex)("ClassNo").ToString
+                .Rows(rowIndex).Cells(cxName).Value = dtGrid.Rows(rowIndex)("Name").ToString
+                .Rows(rowIndex).Cells(cxAdmissionNo).Value = dtGrid.Rows(rowIndex)("AdmissionNo")
                 ' Looks up this student's saved detail by admission number. The number is
                 ' concatenated unquoted, so the filter expects it to be numeric. With attendanceId
                 ' -1 nothing matches and the row stays new.
@@ -371,9 +370,9 @@ Public Class frmAttendance
                     If IsDBNull(drr(0)("AttendanceDetId")) Then
                         ' -1 marks a row with no saved detail. saveAttendanceDet deletes only rows
                         ' whose id is not -1.
-                        .Rows(rowIndex).Cells(0).Value = -1
+                        .Rows(rowIndex).Cells(cxAttendanceDetId).Value = -1
                     Else
-                        .Rows(rowIndex).Cells(0).Value = drr(0)("AttendanceDetId")
+                        .Rows(rowIndex).Cells(cxAttendanceDetId).Value = drr(0)("AttendanceDetId")
                     End If
                     If Not IsDBNull(drr(0)("NoofDays")) Then
                         ' Same .5 rule as for working days, so "12.5" stays as is and "12.0" shows
@@ -381,32 +380,32 @@ Public Class frmAttendance
                         Dim stringArray As String() = Split(drr(0)("NoofDays"), ".")
                         If stringArray.Length > 0 And stringArray.Length = 2 Then
                             If stringArray(1) = 5 Then
-                                .Rows(rowIndex).Cells(4).Value = drr(0)("NoofDays")
+                                .Rows(rowIndex).Cells(cxNoofDays).Value = drr(0)("NoofDays")
                             Else
-                                .Rows(rowIndex).Cells(4).Value = stringArray(0)
+                                .Rows(rowIndex).Cells(cxNoofDays).Value = stringArray(0)
                             End If
                         Else
-                            .Rows(rowIndex).Cells(4).Value = drr(0)("NoofDays")
+                            .Rows(rowIndex).Cells(cxNoofDays).Value = drr(0)("NoofDays")
                         End If
                     Else
-                        .Rows(rowIndex).Cells(4).Value = drr(0)("NoofDays")
+                        .Rows(rowIndex).Cells(cxNoofDays).Value = drr(0)("NoofDays")
                     End If
-                    .Rows(rowIndex).Cells(5).Value = drr(0)("AttPercentage").ToString
+                    .Rows(rowIndex).Cells(cxAttPercentage).Value = drr(0)("AttPercentage").ToString
                 Else
-                    .Rows(rowIndex).Cells(0).Value = -1
-                    .Rows(rowIndex).Cells(4).Value = Nothing
-                    .Rows(rowIndex).Cells(5).Value = Nothing
+                    .Rows(rowIndex).Cells(cxAttendanceDetId).Value = -1
+                    .Rows(rowIndex).Cells(cxNoofDays).Value = Nothing
+                    .Rows(rowIndex).Cells(cxAttPercentage).Value = Nothing
                 End If
             Next rowIndex
             ' Days Present becomes editable only after a view has filled the grid. initGrid makes
             ' every column read-only again.
-            .Columns(4).ReadOnly = False
+            .Columns(cxNoofDays).ReadOnly = False
 
             'set color
             For rowIndex = 0 To .Rows.Count - 1
                 If rowIndex Mod 2 = 0 Then
                     For columnIndex = 0 To .Columns.Count - 1
-                        If columnIndex = 4 Then
+                        If columnIndex = cxNoofDays Then
                             ' The editable Days Present column gets its own tint on both even and
                             ' odd rows.
                             .Rows(rowIndex).Cells(columnIndex).Style.BackColor = Color.FromArgb(251, 240, 230)
@@ -416,7 +415,7 @@ Public Class frmAttendance
                     Next columnIndex
                 Else
                     For columnIndex = 0 To .Columns.Count - 1
-                        If columnIndex = 4 Then
+                        If columnIndex = cxNoofDays Then
                             .Rows(rowIndex).Cells(columnIndex).Style.BackColor = Color.FromArgb(251, 240, 230)
                         Else
                             .Rows(rowIndex).Cells(columnIndex).Style.BackColor = Color.FromArgb(234, 239, 238)
@@ -468,12 +467,12 @@ Public Class frmAttendance
                 ' Rows with a student and filled values are saved. A student row that was cleared
                 ' but has a saved detail id gets its detail deleted. Padding rows have a Nothing
                 ' admission number and are skipped.
-                If .Rows(row).Cells(2).Value IsNot Nothing And Not IsDBNull(.Rows(row).Cells(cxNoofDays).Value) _
+                If .Rows(row).Cells(cxAdmissionNo).Value IsNot Nothing And Not IsDBNull(.Rows(row).Cells(cxNoofDays).Value) _
                 And Not IsNothing(IsDBNull(.Rows(row).Cells(cxNoofDays).Value)) And Not IsDBNull(.Rows(row).Cells(cxAttPercentage).Value) _
                 And Not IsNothing(.Rows(row).Cells(cxAttPercentage).Value) Then
                     saveDetails(row, tranObj)
                 Else
-                    If .Rows(row).Cells(2).Value IsNot Nothing And
+                    If .Rows(row).Cells(cxAdmissionNo).Value IsNot Nothing And
                         .Rows(row).Cells(cxAttendanceDetId).Value <> -1 Then
                         deleteRecords("USAAttendanceDet", "AttendanceDetId=" & .Rows(row).Cells(cxAttendanceDetId).Value, conSchool, tranObj)
                     End If
@@ -504,7 +503,7 @@ Public Class frmAttendance
                 sqlString = "SELECT USAAttendanceDet.AttendanceDetId, USAAttendanceMaster.DivisionId, USAAttendanceMaster.TermId, USAAttendanceDet.AdmissionNo, USAAttendanceMaster.AttendanceId
                                 FROM USAAttendanceMaster INNER JOIN USAAttendanceDet ON USAAttendanceMaster.AttendanceId = USAAttendanceDet.AttendanceId
                                 WHERE (((USAAttendanceMaster.DivisionId)=" & cboDivision.SelectedValue & ") AND ((USAAttendanceMaster.TermId)=" & cboTerm.SelectedValue & ")" &
-                                " AND ((USAAttendanceDet.AdmissionNo)=" & .Rows(rowIndex).Cells(2).Value & ") AND ((USAAttendanceMaster.AttendanceId)=" & attendanceId & ") AND ((USAAttendanceMaster.TrialId) Is Null))"
+                                " AND ((USAAttendanceDet.AdmissionNo)=" & .Rows(rowIndex).Cells(cxAdmissionNo).Value & ") AND ((USAAttendanceMaster.AttendanceId)=" & attendanceId & ") AND ((USAAttendanceMaster.TrialId) Is Null))"
                 cmd = New OleDbCommand(sqlString, conSchool, tranObj)
                 If Not cmd.ExecuteScalar Is Nothing Then
                     attendanceDetId = cmd.ExecuteScalar
@@ -519,7 +518,7 @@ Public Class frmAttendance
                 sqlString = "SELECT USAAttendanceDet.AttendanceDetId, USAAttendanceMaster.DivisionId, USAAttendanceMaster.TermId, USAAttendanceDet.AdmissionNo, USAAttendanceMaster.AttendanceId
                                 FROM USAAttendanceMaster INNER JOIN USAAttendanceDet ON USAAttendanceMaster.AttendanceId = USAAttendanceDet.AttendanceId
                                 WHERE (((USAAttendanceMaster.DivisionId)=" & cboDivision.SelectedValue & ") AND ((USAAttendanceMaster.TermId)=" & cboTerm.SelectedValue & ")" &
-                                " AND ((USAAttendanceDet.AdmissionNo)=" & .Rows(rowIndex).Cells(2).Value & ") AND ((USAAttendanceMaster.AttendanceId)=" & attendanceId & ") AND ((USAAttendanceMaster.TrialId)=" & cboTrial.SelectedValue & "))"
+                                " AND ((USAAttendanceDet.AdmissionNo)=" & .Rows(rowIndex).Cells(cxAdmissionNo).Value & ") AND ((USAAttendanceMaster.AttendanceId)=" & attendanceId & ") AND ((USAAttendanceMaster.TrialId)=" & cboTrial.SelectedValue & "))"
                 cmd = New OleDbCommand(sqlString, conSchool, tranObj)
                 If Not cmd.ExecuteScalar Is Nothing Then
                     attendanceDetId = cmd.ExecuteScalar
@@ -662,13 +661,13 @@ Public Class frmAttendance
         setCellValues(xlsheet, "D" + (xlRowCount + 4).ToString, "D" + xlRowCount.ToString, True, True, 11, 0, "Percentage", True)
         xlRowCount += 5
         For i = 0 To dgvAttendance.Rows.Count - 1
-            If dgvAttendance.Rows(i).Cells(2).Value IsNot Nothing Then
+            If dgvAttendance.Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
                 rowCount += 1
                 ' The sheet row is xlRowCount + i. Student rows fill the grid from index 0 without
                 ' gaps, so the data stays contiguous.
-                setCellValues(xlsheet, "A" + (xlRowCount + i).ToString, "A" + (xlRowCount + i).ToString, False, False, 11, 0, dgvAttendance.Rows(i).Cells(1).Value.ToString, True)
+                setCellValues(xlsheet, "A" + (xlRowCount + i).ToString, "A" + (xlRowCount + i).ToString, False, False, 11, 0, dgvAttendance.Rows(i).Cells(cxClassNo).Value.ToString, True)
                 setCellValues(xlsheet, "B" + (xlRowCount + i).ToString, "B" + (xlRowCount + i).ToString, False, False, 11, 1, dgvAttendance.Rows(i).Cells(cxName).Value.ToString, True)
-                If dgvAttendance.Rows(i).Cells(4).Value IsNot Nothing Then
+                If dgvAttendance.Rows(i).Cells(cxNoofDays).Value IsNot Nothing Then
                     setCellValues(xlsheet, "C" + (xlRowCount + i).ToString, "C" + (xlRowCount + i).ToString, False, False, 11, 0, dgvAttendance.Rows(i).Cells(cxNoofDays).Value.ToString, True)
                     setCellValues(xlsheet, "D" + (xlRowCount + i).ToString, "D" + (xlRowCount + i).ToString, False, False, 11, 0, dgvAttendance.Rows(i).Cells(cxAttPercentage).Value.ToString, True)
                 End If
@@ -1151,12 +1150,12 @@ Public Class frmAttendance
             Dim strPercent As String
             Dim txtBoxText As String = sender.text
             If txtBoxText = Nothing Then
-                dgvAttendance.CurrentRow.Cells(5).Value = Nothing
+                dgvAttendance.CurrentRow.Cells(cxAttPercentage).Value = Nothing
             ElseIf txtBoxText = "." Then
-                dgvAttendance.CurrentRow.Cells(5).Value = Nothing
+                dgvAttendance.CurrentRow.Cells(cxAttPercentage).Value = Nothing
             ElseIf txtBoxText = 0 Then
                 strPercent = 0
-                dgvAttendance.CurrentRow.Cells(5).Value = strPercent
+                dgvAttendance.CurrentRow.Cells(cxAttPercentage).Value = strPercent
             Else
                 Dim stringArray As String() = Split(txtBoxText, ".")
                 If stringArray.Length > 0 And stringArray.Length = 2 Then
@@ -1176,11 +1175,11 @@ Public Class frmAttendance
                 If Val(sender.text) <= Val(txtMaxMark.Text) Then
                     strPercent = (Val(sender.text) / Val(txtMaxMark.Text)) * 100
                     strPercent = getOneDecimals(strPercent)
-                    dgvAttendance.CurrentRow.Cells(5).Value = strPercent
+                    dgvAttendance.CurrentRow.Cells(cxAttPercentage).Value = strPercent
                 Else
                     uMsgE("Check Total No. of Working Days")
                     sender.text = ""
-                    dgvAttendance.CurrentRow.Cells(4).Selected = True
+                    dgvAttendance.CurrentRow.Cells(cxNoofDays).Selected = True
                 End If
             End If
             valueChanged = True
@@ -1197,7 +1196,7 @@ Public Class frmAttendance
         Try
             If sender.text = "." Then
                 dgvAttendance.CurrentCell.Value = ""
-                dgvAttendance.CurrentRow.Cells(4).Value = Nothing
+                dgvAttendance.CurrentRow.Cells(cxNoofDays).Value = Nothing
             End If
         Catch ex As Exception
             errorTrap(ex.Message, "Item")
@@ -1213,12 +1212,12 @@ Public Class frmAttendance
         Try
             If dgvAttendance.CurrentCell.ColumnIndex = 4 Then
                 If e.KeyValue = Keys.Delete Then
-                    dgvAttendance.CurrentRow.Cells(4).Value = Nothing
-                    dgvAttendance.CurrentRow.Cells(5).Value = Nothing
+                    dgvAttendance.CurrentRow.Cells(cxNoofDays).Value = Nothing
+                    dgvAttendance.CurrentRow.Cells(cxAttPercentage).Value = Nothing
                     valueChanged = True
                 ElseIf e.KeyValue = Keys.Back Then
-                    dgvAttendance.CurrentRow.Cells(4).Value = Nothing
-                    dgvAttendance.CurrentRow.Cells(5).Value = Nothing
+                    dgvAttendance.CurrentRow.Cells(cxNoofDays).Value = Nothing
+                    dgvAttendance.CurrentRow.Cells(cxAttPercentage).Value = Nothing
                     valueChanged = True
                 End If
             End If
