@@ -923,12 +923,12 @@ Public Class frmUserwiseSubSubjectAllotment
         dtUploadMarkEntryeSSOnline = getDataTable(strsql, conSchool, sqlTran)
 
         If dtUploadMarkEntryeSSOnline.Rows.Count > 0 Then
-            Dim dtQbeqrow() As DataRow = dtUploadMarkEntryeSSOnline.Select("UploadStatus='QUEUED'")
-            Dim dtCrow() As DataRow = dtUploadMarkEntryeSSOnline.Select("UploadStatus='COMPLETED' And DownloadStatus='N'")
+            Dim drQueued() As DataRow = dtUploadMarkEntryeSSOnline.Select("UploadStatus='QUEUED'")
+            Dim drCompleted() As DataRow = dtUploadMarkEntryeSSOnline.Select("UploadStatus='COMPLETED' And DownloadStatus='N'")
 
-            If dtQbeqrow.Length > 0 Then
+            If drQueued.Length > 0 Then
                 _existes = True
-            ElseIf dtCrow.Length > 0 Then
+            ElseIf drCompleted.Length > 0 Then
                 _existes = True
 
             End If
