@@ -125,18 +125,18 @@ Partial Public Class frmMarkEntryUpload
 
         ' Only rows with Finalised = 'Y' and no LockDate are read, for the chosen assessment type,
         ' term and assessment.
-        Dim dtDeco As DataTable = getDataTable("SELECT Distinct USAUserPowerFinal.FinalId,USAUserPowerFinal.CourseSubjectId, USAUserPowerFinal.DivisionId, USAUserPowerFinal.CourseSubjectTrialId, USAUserPowerFinal.Finalised, USACoursePart.CourseId, USACourseSubjectAssessment.AssessmentId, USACourseSubjectTrial.TermId, USACourseSubjectTrial.TrialId
+        Dim dtFinalised As DataTable = getDataTable("SELECT Distinct USAUserPowerFinal.FinalId,USAUserPowerFinal.CourseSubjectId, USAUserPowerFinal.DivisionId, USAUserPowerFinal.CourseSubjectTrialId, USAUserPowerFinal.Finalised, USACoursePart.CourseId, USACourseSubjectAssessment.AssessmentId, USACourseSubjectTrial.TermId, USACourseSubjectTrial.TrialId
                 FROM ((USACoursePart INNER JOIN USACourseSubject ON USACoursePart.CoursePartId = USACourseSubject.CoursePartId) INNER JOIN USACourseSubjectAssessment ON USACourseSubject.CourseSubjectId = USACourseSubjectAssessment.CourseSubjectId) INNER JOIN (USACourseSubjectTrial INNER JOIN USAUserPowerFinal ON USACourseSubjectTrial.CourseSubjectTrialId = USAUserPowerFinal.CourseSubjectTrialId) ON USACourseSubjectAssessment.CourseSubjectAssessmentId = USACourseSubjectTrial.CourseSubjectAssessmentId
                 WHERE (((USAUserPowerFinal.Finalised)='Y') " & strFinalCondition & " AND ((USACourseSubjectAssessment.AssessmentId)=" & cboAssessment.SelectedValue & ") AND ((USACourseSubjectTrial.TermId)=" & cboTerm.SelectedValue & ") AND ((USACourseSubjectTrial.TrialId)=" & cboTrial.SelectedValue & ")  And LockDate IS NULL )", conSchool, Nothing)
 
         ' A user row is kept only when no finalised, unlocked row has the same CourseSubjectId and
-        ' DivisionId. For example, user row (12, 3) is dropped if dtDeco holds (12, 3), but kept
-        ' if dtDeco only holds (12, 4).
+        ' DivisionId. For example, user row (12, 3) is dropped if dtFinalised holds (12, 3), but kept
+        ' if dtFinalised only holds (12, 4).
         For k As Integer = 0 To dtUsersWithoutSubSubId.Rows.Count - 1
             ' The flag is reset for each user row so that one match does not drop later rows.
             i = 0
-            For j As Integer = 0 To dtDeco.Rows.Count - 1
-                If dtDeco.Rows(j)("CourseSubjectId") = dtUsersWithoutSubSubId.Rows(k)("CourseSubjectId") And dtDeco.Rows(j)("DivisionId") = dtUsersWithoutSubSubId.Rows(k)("DivisionId") Then
+            For j As Integer = 0 To dtFinalised.Rows.Count - 1
+                If dtFinalised.Rows(j)("CourseSubjectId") = dtUsersWithoutSubSubId.Rows(k)("CourseSubjectId") And dtFinalised.Rows(j)("DivisionId") = dtUsersWithoutSubSubId.Rows(k)("DivisionId") Then
                     i = 1
                     TrmLockStatus = 1
                 End If
