@@ -284,15 +284,13 @@ Partial Public Class frmRemarksEntryMarkDetails
     ''' rounded percentage.
     ''' </summary>
     Private Function getGradePer(percentage As Decimal) As String
-        Dim strGrade As String
         ' The percentage is rounded with the same ourRound used for the shown %, so the grade
         ' matches the displayed value. If no band covers it, rowsGradeName(0) throws.
         Dim DB_Per As Decimal = ourRound(percentage)
         Call getGradeTypePer()
         Dim rowsGradeName As DataRow()
         rowsGradeName = dtGradeDetails.Select("MinPercentage<=" & DB_Per & " AND MaxPercentage>=" & DB_Per)
-        strGrade = rowsGradeName(0)("GradeName")
-        Return strGrade
+        Return rowsGradeName(0)("GradeName")
     End Function
     Private Sub getGradeTypePer()
         ' The grade type is taken from the first Part 1 course part found with a trial in this
