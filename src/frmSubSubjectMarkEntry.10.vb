@@ -223,11 +223,11 @@ Partial Public Class frmSubSubjectMarkEntry
 
                             If .Rows(i).Cells(clIndex).Value IsNot Nothing Then
                                 If clIndex = 5 Then
-                                    str = .Rows(i).Cells(5).Value.ToString
+                                    str = .Rows(i).Cells(cxMark).Value.ToString
                                 ElseIf clIndex = 8 Then
                                     ' In column 7, -99999 is treated as no entry, so such a row
                                     ' does not trigger the replace prompt.
-                                    str = IIf(CDbl(.Rows(i).Cells(7).Value.ToString) = -99999, "", .Rows(i).Cells(7).Value.ToString)
+                                    str = IIf(CDbl(.Rows(i).Cells(cxGradeId).Value.ToString) = -99999, "", .Rows(i).Cells(cxGradeId).Value.ToString)
                                 End If
                             End If
 
@@ -264,9 +264,9 @@ Partial Public Class frmSubSubjectMarkEntry
 
                                 ' Rows with an empty column 2 are skipped, but i still advances,
                                 ' so each clipboard line stays tied to its own grid row.
-                                If .Rows(iRow).Cells(2).Value IsNot Nothing Then
+                                If .Rows(iRow).Cells(cxAdmissionNo).Value IsNot Nothing Then
 
-                                    If .Rows(iRow).Cells(2).Value.ToString <> "" Then
+                                    If .Rows(iRow).Cells(cxAdmissionNo).Value.ToString <> "" Then
 
                                         'condition for pasting score, max mark and grade depending on the column details
                                         If clIndex = 5 Then
@@ -297,13 +297,13 @@ Partial Public Class frmSubSubjectMarkEntry
                                                     CheckMaxMark(Nothing, iRow)  'if value is other than number or if the number is more than maxmark, then blank that cell value
                                                 End If
                                             Else
-                                                If .Rows(iRow).Cells(5).Value Is Nothing Then
+                                                If .Rows(iRow).Cells(cxMark).Value Is Nothing Then
                                                     If vPaste Then
                                                         CheckMaxMark(Trim(arrClipBoard_Complete(i)), iRow)    'set complete process of max mark
                                                     ElseIf Not IsNumeric(arrClipBoard_Complete(i)) Then
                                                         CheckMaxMark(Nothing, iRow)  'if value is other than number, then blank that cell value
                                                     End If
-                                                ElseIf .Rows(iRow).Cells(5).Value IsNot Nothing And .Rows(iRow).Cells(5).Value.ToString = "" Then
+                                                ElseIf .Rows(iRow).Cells(cxMark).Value IsNot Nothing And .Rows(iRow).Cells(cxMark).Value.ToString = "" Then
                                                     If vPaste Then
                                                         CheckMaxMark(Trim(arrClipBoard_Complete(i)), iRow)    'set complete process of max mark
                                                     ElseIf Not IsNumeric(arrClipBoard_Complete(i)) Then

@@ -103,7 +103,7 @@ Partial Public Class frmSubSubjectMarkEntry
         udgdColumnNotSortable(dgvTrialMarkEntry, 0, 2, 3, 1, 4, 7, 8, 9, 5, 6)
         udgdSetColumnBold(dgvTrialMarkEntry, "Microsoft Sans Serif", 9.75D, 4)
         With dgvTrialMarkEntry
-            .Columns(0).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            .Columns(cxTrialEntryDetId).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             .RowHeadersVisible = False
             .AllowUserToResizeColumns = False
             .AllowUserToOrderColumns = False
@@ -113,15 +113,15 @@ Partial Public Class frmSubSubjectMarkEntry
             .MultiSelect = False
             .TabStop = False
             .SelectionMode = DataGridViewSelectionMode.CellSelect
-            .Columns(0).ReadOnly = True
-            .Columns(1).ReadOnly = True
-            .Columns(2).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(6).ReadOnly = True
-            .Columns(7).ReadOnly = True
-            .Columns(8).ReadOnly = True
-            .Columns(4).ReadOnly = True
-            .Columns(9).ReadOnly = True
+            .Columns(cxTrialEntryDetId).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
+            .Columns(cxAdmissionNo).ReadOnly = True
+            .Columns(cxName).ReadOnly = True
+            .Columns(cxPercentage).ReadOnly = True
+            .Columns(cxGradeId).ReadOnly = True
+            .Columns(cxGrade).ReadOnly = True
+            .Columns(cxAttendance).ReadOnly = True
+            .Columns(cxDescription).ReadOnly = True
         End With
         initGridColor()
     End Sub
@@ -161,41 +161,41 @@ Partial Public Class frmSubSubjectMarkEntry
                 ' An empty id marks a student with no saved detail row yet; -1L is stored in its
                 ' place.
                 If dtGrid.Rows(iTrialMark).Item("SubSubjectTrialEntryDetId") = "" Then
-                    .Rows(iTrialMark).Cells(0).Value = -1L
+                    .Rows(iTrialMark).Cells(cxTrialEntryDetId).Value = -1L
                 Else
-                    .Rows(iTrialMark).Cells(0).Value = dtGrid.Rows(iTrialMark).Item("SubSubjectTrialEntryDetId")
+                    .Rows(iTrialMark).Cells(cxTrialEntryDetId).Value = dtGrid.Rows(iTrialMark).Item("SubSubjectTrialEntryDetId")
                 End If
-                .Rows(iTrialMark).Cells(1).Value = dtGrid.Rows(iTrialMark).Item("ClassNo")
-                .Rows(iTrialMark).Cells(3).Value = dtGrid.Rows(iTrialMark).Item("Name")
-                .Rows(iTrialMark).Cells(2).Value = dtGrid.Rows(iTrialMark).Item("AdmissionNo")
+                .Rows(iTrialMark).Cells(cxClassNo).Value = dtGrid.Rows(iTrialMark).Item("ClassNo")
+                .Rows(iTrialMark).Cells(cxName).Value = dtGrid.Rows(iTrialMark).Item("Name")
+                .Rows(iTrialMark).Cells(cxAdmissionNo).Value = dtGrid.Rows(iTrialMark).Item("AdmissionNo")
                 ' A blank attendance is shown as present, with the mark editable.
                 If dtGrid.Rows(iTrialMark).Item("Attendance") = "" Then
-                    .Rows(iTrialMark).Cells(4).Value = "P"
-                    .Rows(iTrialMark).Cells(4).Style.ForeColor = Color.Green
-                    .Rows(iTrialMark).Cells(5).ReadOnly = False
-                    .Rows(iTrialMark).Cells(5).Value = dtGrid.Rows(iTrialMark).Item("Mark")
+                    .Rows(iTrialMark).Cells(cxAttendance).Value = "P"
+                    .Rows(iTrialMark).Cells(cxAttendance).Style.ForeColor = Color.Green
+                    .Rows(iTrialMark).Cells(cxMark).ReadOnly = False
+                    .Rows(iTrialMark).Cells(cxMark).Value = dtGrid.Rows(iTrialMark).Item("Mark")
                 Else
-                    .Rows(iTrialMark).Cells(4).Value = dtGrid.Rows(iTrialMark).Item("Attendance")
+                    .Rows(iTrialMark).Cells(cxAttendance).Value = dtGrid.Rows(iTrialMark).Item("Attendance")
                     If dtGrid.Rows(iTrialMark).Item("Attendance") = "P" Then
-                        .Rows(iTrialMark).Cells(5).ReadOnly = False
-                        .Rows(iTrialMark).Cells(4).Style.ForeColor = Color.Green
-                        .Rows(iTrialMark).Cells(5).Value = dtGrid.Rows(iTrialMark).Item("Mark")
+                        .Rows(iTrialMark).Cells(cxMark).ReadOnly = False
+                        .Rows(iTrialMark).Cells(cxAttendance).Style.ForeColor = Color.Green
+                        .Rows(iTrialMark).Cells(cxMark).Value = dtGrid.Rows(iTrialMark).Item("Mark")
                     Else
-                        .Rows(iTrialMark).Cells(5).ReadOnly = True
-                        .Rows(iTrialMark).Cells(4).Style.ForeColor = Color.Red
-                        .Rows(iTrialMark).Cells(5).Value = Nothing
+                        .Rows(iTrialMark).Cells(cxMark).ReadOnly = True
+                        .Rows(iTrialMark).Cells(cxAttendance).Style.ForeColor = Color.Red
+                        .Rows(iTrialMark).Cells(cxMark).Value = Nothing
                     End If
                 End If
-                .Rows(iTrialMark).Cells(6).Value = dtGrid.Rows(iTrialMark).Item("Percentage")
-                .Rows(iTrialMark).Cells(8).Value = dtGrid.Rows(iTrialMark).Item("Grade")
-                .Rows(iTrialMark).Cells(7).Value = dtGrid.Rows(iTrialMark).Item("GradeId")
+                .Rows(iTrialMark).Cells(cxPercentage).Value = dtGrid.Rows(iTrialMark).Item("Percentage")
+                .Rows(iTrialMark).Cells(cxGrade).Value = dtGrid.Rows(iTrialMark).Item("Grade")
+                .Rows(iTrialMark).Cells(cxGradeId).Value = dtGrid.Rows(iTrialMark).Item("GradeId")
             Next
             ' Attendance is unlocked only after the data rows are filled. The loop below then
             ' locks attendance and mark cell by cell on the blank padding rows.
-            .Columns(4).ReadOnly = False
+            .Columns(cxAttendance).ReadOnly = False
             For iTrialMark = dtGrid.Rows.Count To .Rows.Count - 1
-                .Rows(iTrialMark).Cells(4).ReadOnly = True
-                .Rows(iTrialMark).Cells(5).ReadOnly = True
+                .Rows(iTrialMark).Cells(cxAttendance).ReadOnly = True
+                .Rows(iTrialMark).Cells(cxMark).ReadOnly = True
             Next
             ' Attendance and mark (columns 4 and 5) keep one fixed colour on every row so the
             ' editable cells stand out. The other columns follow the row striping.
@@ -217,7 +217,7 @@ Partial Public Class frmSubSubjectMarkEntry
                 End If
             Next
             .ClearSelection()
-            .Rows(0).Cells(4).Selected = True
+            .Rows(0).Cells(cxAttendance).Selected = True
             .Focus()
         End With
         flagDelete = 1
@@ -231,13 +231,13 @@ Partial Public Class frmSubSubjectMarkEntry
     Private Sub SetSelectionColor(ByVal rowIndex As Integer)
         ColourRow = rowIndex
         With dgvTrialMarkEntry
-            .Rows(rowIndex).Cells(1).Style.BackColor = Color.FromArgb(174, 242, 229)    '''''highlight-stu detail....
-            .Rows(rowIndex).Cells(3).Style.BackColor = Color.FromArgb(174, 242, 229)
-            .Rows(rowIndex).Cells(4).Style.BackColor = Color.FromArgb(174, 242, 229)
-            .Rows(rowIndex).Cells(8).Style.BackColor = Color.FromArgb(174, 242, 229)
-            .Rows(rowIndex).Cells(5).Style.BackColor = Color.FromArgb(174, 242, 229)
-            .Rows(rowIndex).Cells(6).Style.BackColor = Color.FromArgb(174, 242, 229)
-            .Rows(rowIndex).Cells(9).Style.BackColor = Color.FromArgb(174, 242, 229)
+            .Rows(rowIndex).Cells(cxClassNo).Style.BackColor = Color.FromArgb(174, 242, 229)    '''''highlight-stu detail....
+            .Rows(rowIndex).Cells(cxName).Style.BackColor = Color.FromArgb(174, 242, 229)
+            .Rows(rowIndex).Cells(cxAttendance).Style.BackColor = Color.FromArgb(174, 242, 229)
+            .Rows(rowIndex).Cells(cxGrade).Style.BackColor = Color.FromArgb(174, 242, 229)
+            .Rows(rowIndex).Cells(cxMark).Style.BackColor = Color.FromArgb(174, 242, 229)
+            .Rows(rowIndex).Cells(cxPercentage).Style.BackColor = Color.FromArgb(174, 242, 229)
+            .Rows(rowIndex).Cells(cxDescription).Style.BackColor = Color.FromArgb(174, 242, 229)
         End With
     End Sub
     Private Sub initgridMarkEntry()
@@ -263,7 +263,7 @@ Partial Public Class frmSubSubjectMarkEntry
         udgdColumnAlign(dgvTrialMarkEntry, DataGridViewContentAlignment.MiddleCenter, 1, 4, 7, 8, 9, 5, 6)
         udgdColumnNotSortable(dgvTrialMarkEntry, 0, 2, 3, 1, 4, 7, 8, 9, 5, 6)
         With dgvTrialMarkEntry
-            .Columns(0).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            .Columns(cxTrialEntryDetId).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             .RowHeadersVisible = False
             .AllowUserToResizeColumns = False
             .AllowUserToOrderColumns = False
@@ -273,17 +273,17 @@ Partial Public Class frmSubSubjectMarkEntry
             .MultiSelect = False
             .TabStop = False
             .SelectionMode = DataGridViewSelectionMode.CellSelect
-            .Columns(0).ReadOnly = True
-            .Columns(1).ReadOnly = True
-            .Columns(2).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(6).ReadOnly = True
-            .Columns(7).ReadOnly = True
-            .Columns(8).ReadOnly = True
-            .Columns(4).ReadOnly = True
+            .Columns(cxTrialEntryDetId).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
+            .Columns(cxAdmissionNo).ReadOnly = True
+            .Columns(cxName).ReadOnly = True
+            .Columns(cxPercentage).ReadOnly = True
+            .Columns(cxGradeId).ReadOnly = True
+            .Columns(cxGrade).ReadOnly = True
+            .Columns(cxAttendance).ReadOnly = True
             ' Apart from the mark, the Description button column is the only column left writable
             ' in this layout.
-            .Columns(9).ReadOnly = False
+            .Columns(cxDescription).ReadOnly = False
             .ShowCellToolTips = False
         End With
         initGridColor()
@@ -303,21 +303,21 @@ Partial Public Class frmSubSubjectMarkEntry
                     .Rows.Add()
                 End If
                 If dtGrid.Rows(iTrialMark).Item("SubSubjectTrialEntryId") = "" Then
-                    .Rows(iTrialMark).Cells(0).Value = -1L
+                    .Rows(iTrialMark).Cells(cxTrialEntryDetId).Value = -1L
                 Else
-                    .Rows(iTrialMark).Cells(0).Value = dtGrid.Rows(iTrialMark).Item("SubSubjectTrialEntryId")
+                    .Rows(iTrialMark).Cells(cxTrialEntryDetId).Value = dtGrid.Rows(iTrialMark).Item("SubSubjectTrialEntryId")
                 End If
-                .Rows(iTrialMark).Cells(1).Value = dtGrid.Rows(iTrialMark).Item("ClassNo")
-                .Rows(iTrialMark).Cells(3).Value = dtGrid.Rows(iTrialMark).Item("Name")
-                .Rows(iTrialMark).Cells(2).Value = dtGrid.Rows(iTrialMark).Item("AdmissionNo")
+                .Rows(iTrialMark).Cells(cxClassNo).Value = dtGrid.Rows(iTrialMark).Item("ClassNo")
+                .Rows(iTrialMark).Cells(cxName).Value = dtGrid.Rows(iTrialMark).Item("Name")
+                .Rows(iTrialMark).Cells(cxAdmissionNo).Value = dtGrid.Rows(iTrialMark).Item("AdmissionNo")
                 ' In this layout attendance is always P, and column 4 stays read-only.
-                .Rows(iTrialMark).Cells(4).Value = "P"
-                .Rows(iTrialMark).Cells(5).ReadOnly = False
-                .Rows(iTrialMark).Cells(5).Value = dtGrid.Rows(iTrialMark).Item("Mark")
+                .Rows(iTrialMark).Cells(cxAttendance).Value = "P"
+                .Rows(iTrialMark).Cells(cxMark).ReadOnly = False
+                .Rows(iTrialMark).Cells(cxMark).Value = dtGrid.Rows(iTrialMark).Item("Mark")
                 ' The percentage is left blank in this layout.
-                .Rows(iTrialMark).Cells(6).Value = Nothing
-                .Rows(iTrialMark).Cells(8).Value = dtGrid.Rows(iTrialMark).Item("Grade")
-                .Rows(iTrialMark).Cells(7).Value = dtGrid.Rows(iTrialMark).Item("GradeId")
+                .Rows(iTrialMark).Cells(cxPercentage).Value = Nothing
+                .Rows(iTrialMark).Cells(cxGrade).Value = dtGrid.Rows(iTrialMark).Item("Grade")
+                .Rows(iTrialMark).Cells(cxGradeId).Value = dtGrid.Rows(iTrialMark).Item("GradeId")
 
                 Dim admissionNumber As Int64 = dtGrid.Rows(iTrialMark).Item("AdmissionNo")
             Next
@@ -332,7 +332,7 @@ Partial Public Class frmSubSubjectMarkEntry
                                 ' On padding rows the admission cell is Nothing, which converts to
                                 ' 0. Keys are looked up as Int64, so entries stored under another
                                 ' integer type will not match.
-                                Dim admissionNumber As Int64 = .Rows(rowSizeCount).Cells(2).Value
+                                Dim admissionNumber As Int64 = .Rows(rowSizeCount).Cells(cxAdmissionNo).Value
                                 If htdesList.Contains(admissionNumber) Then
                                     .Rows(rowSizeCount).Cells(columnSizeCount).Style.BackColor = Color.FromArgb(185, 173, 220)
                                 End If
@@ -346,7 +346,7 @@ Partial Public Class frmSubSubjectMarkEntry
                         Else
                             .Rows(rowSizeCount).Cells(columnSizeCount).Style.BackColor = Color.FromArgb(251, 240, 230)
                             If columnSizeCount = 9 Then
-                                Dim admissionNumber As Int64 = .Rows(rowSizeCount).Cells(2).Value
+                                Dim admissionNumber As Int64 = .Rows(rowSizeCount).Cells(cxAdmissionNo).Value
                                 If htdesList.Contains(admissionNumber) Then
                                     .Rows(rowSizeCount).Cells(columnSizeCount).Style.BackColor = Color.FromArgb(185, 173, 220)
                                 End If
@@ -357,7 +357,7 @@ Partial Public Class frmSubSubjectMarkEntry
             Next
             .ClearSelection()
             ' Starts on the mark cell because attendance cannot be changed in this layout.
-            .Rows(0).Cells(5).Selected = True
+            .Rows(0).Cells(cxMark).Selected = True
             .Focus()
         End With
         flagDelete = 1
@@ -367,21 +367,21 @@ Partial Public Class frmSubSubjectMarkEntry
         valueChanged = True
         With dgvTrialMarkEntry
             ' Rows without an admission number are padding and are not toggled.
-            If .CurrentRow.Cells(2).Value IsNot Nothing Then
+            If .CurrentRow.Cells(cxAdmissionNo).Value IsNot Nothing Then
                 ' Compares with the cell's committed value, not the text being typed, so each call
                 ' flips between A and P.
                 If CStr(.CurrentCell.Value) = "A" Then
                     sender.Text = "P"
-                    .CurrentRow.Cells(4).Style.ForeColor = Color.Green
-                    .CurrentRow.Cells(5).ReadOnly = False
+                    .CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Green
+                    .CurrentRow.Cells(cxMark).ReadOnly = False
                 Else
                     sender.Text = "A"
-                    .CurrentRow.Cells(5).Value = Nothing
-                    .CurrentRow.Cells(6).Value = Nothing
-                    .CurrentRow.Cells(8).Value = Nothing
-                    .CurrentRow.Cells(7).Value = Nothing
-                    .CurrentRow.Cells(4).Style.ForeColor = Color.Red
-                    .CurrentRow.Cells(5).ReadOnly = True
+                    .CurrentRow.Cells(cxMark).Value = Nothing
+                    .CurrentRow.Cells(cxPercentage).Value = Nothing
+                    .CurrentRow.Cells(cxGrade).Value = Nothing
+                    .CurrentRow.Cells(cxGradeId).Value = Nothing
+                    .CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Red
+                    .CurrentRow.Cells(cxMark).ReadOnly = True
                 End If
             End If
         End With
@@ -392,16 +392,16 @@ Partial Public Class frmSubSubjectMarkEntry
             ' Only P and A change the text. Every other key still sets valueChanged.
             If e.KeyValue = Keys.P Then
                 sender.text = "P"
-                dgvTrialMarkEntry.CurrentRow.Cells(4).Style.ForeColor = Color.Green
-                dgvTrialMarkEntry.CurrentRow.Cells(5).ReadOnly = False
+                dgvTrialMarkEntry.CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Green
+                dgvTrialMarkEntry.CurrentRow.Cells(cxMark).ReadOnly = False
             ElseIf e.KeyValue = Keys.A Then
                 sender.text = "A"
-                dgvTrialMarkEntry.CurrentRow.Cells(5).Value = Nothing
-                dgvTrialMarkEntry.CurrentRow.Cells(6).Value = Nothing
-                dgvTrialMarkEntry.CurrentRow.Cells(8).Value = Nothing
-                dgvTrialMarkEntry.CurrentRow.Cells(7).Value = Nothing
-                dgvTrialMarkEntry.CurrentRow.Cells(4).Style.ForeColor = Color.Red
-                dgvTrialMarkEntry.CurrentRow.Cells(5).ReadOnly = True
+                dgvTrialMarkEntry.CurrentRow.Cells(cxMark).Value = Nothing
+                dgvTrialMarkEntry.CurrentRow.Cells(cxPercentage).Value = Nothing
+                dgvTrialMarkEntry.CurrentRow.Cells(cxGrade).Value = Nothing
+                dgvTrialMarkEntry.CurrentRow.Cells(cxGradeId).Value = Nothing
+                dgvTrialMarkEntry.CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Red
+                dgvTrialMarkEntry.CurrentRow.Cells(cxMark).ReadOnly = True
             End If
         Catch ex As Exception
             ' Errors here, for example when there is no current row, are reported through

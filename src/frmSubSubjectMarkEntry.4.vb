@@ -23,21 +23,21 @@ Partial Public Class frmSubSubjectMarkEntry
                     ' Clearing the mark also clears percentage, grade id and grade name, so no
                     ' stale grade stays on the row.
                     Case ""
-                        dgvTrialMarkEntry.CurrentRow.Cells(5).Value = vbNullString
-                        dgvTrialMarkEntry.CurrentRow.Cells(6).Value = vbNullString
-                        dgvTrialMarkEntry.CurrentRow.Cells(8).Value = vbNullString
-                        dgvTrialMarkEntry.CurrentRow.Cells(7).Value = vbNullString
+                        dgvTrialMarkEntry.CurrentRow.Cells(cxMark).Value = vbNullString
+                        dgvTrialMarkEntry.CurrentRow.Cells(cxPercentage).Value = vbNullString
+                        dgvTrialMarkEntry.CurrentRow.Cells(cxGrade).Value = vbNullString
+                        dgvTrialMarkEntry.CurrentRow.Cells(cxGradeId).Value = vbNullString
                     Case "." 'to enter decimals in marklist press  .. goes to next cell as text property is cleared in checkDot
 
                         ' The mark cell is left alone here. CheckDot empties it instead.
-                        dgvTrialMarkEntry.CurrentRow.Cells(6).Value = vbNullString
-                        dgvTrialMarkEntry.CurrentRow.Cells(8).Value = vbNullString
-                        dgvTrialMarkEntry.CurrentRow.Cells(7).Value = vbNullString
+                        dgvTrialMarkEntry.CurrentRow.Cells(cxPercentage).Value = vbNullString
+                        dgvTrialMarkEntry.CurrentRow.Cells(cxGrade).Value = vbNullString
+                        dgvTrialMarkEntry.CurrentRow.Cells(cxGradeId).Value = vbNullString
                     Case Else
 
                         If Val(sender.text) = 0 Then 'zero marks
                             percent = 0
-                            dgvTrialMarkEntry.CurrentRow.Cells(6).Value = percent
+                            dgvTrialMarkEntry.CurrentRow.Cells(cxPercentage).Value = percent
                             setGrade(percent)
                         Else
                             ' If the maximum mark is empty or 0, Val gives 0 and every nonzero
@@ -47,7 +47,7 @@ Partial Public Class frmSubSubjectMarkEntry
                                     ' Example: 45 out of a maximum of 60 gives 75 before rounding.
                                     percent = (Val(sender.text) / Val(txtMaxMark.Text)) * 100
                                     percent = ourRound(percent)
-                                    dgvTrialMarkEntry.CurrentRow.Cells(6).Value = percent
+                                    dgvTrialMarkEntry.CurrentRow.Cells(cxPercentage).Value = percent
                                     setGrade(percent)
                                 ElseIf entryMethod = "M" Then ' part2 and markEntry
                                     setGrade(sender.text)
@@ -57,7 +57,7 @@ Partial Public Class frmSubSubjectMarkEntry
                                 ' again so it can be re-entered.
                                 uMsgE("Check Mark")
                                 sender.text = ""
-                                dgvTrialMarkEntry.CurrentRow.Cells(5).Selected = True
+                                dgvTrialMarkEntry.CurrentRow.Cells(cxMark).Selected = True
                             End If
                         End If
                 End Select
@@ -84,7 +84,7 @@ Partial Public Class frmSubSubjectMarkEntry
                 ' While a combo is being bound, SelectedValue can still be the DataRowView instead
                 ' of the id, so only a real id is copied into the grade id cell.
                 If (Not IsNothing(sender.SelectedValue)) AndAlso (Not TypeOf sender.SelectedValue Is DataRowView) Then
-                    .CurrentRow.Cells(7).Value = sender.SelectedValue
+                    .CurrentRow.Cells(cxGradeId).Value = sender.SelectedValue
                     valueChanged = True
                 End If
             End With
@@ -115,11 +115,11 @@ Partial Public Class frmSubSubjectMarkEntry
             ' CurrentRow.
             If rowno <> 0 Then
 
-                dgvTrialMarkEntry.Rows(rowno).Cells(7).Value = arrFind(0).Item("GradeId")
-                dgvTrialMarkEntry.Rows(rowno).Cells(8).Value = arrFind(0).Item("GradeName")
+                dgvTrialMarkEntry.Rows(rowno).Cells(cxGradeId).Value = arrFind(0).Item("GradeId")
+                dgvTrialMarkEntry.Rows(rowno).Cells(cxGrade).Value = arrFind(0).Item("GradeName")
             Else
-                dgvTrialMarkEntry.CurrentRow.Cells(7).Value = arrFind(0).Item("GradeId")
-                dgvTrialMarkEntry.CurrentRow.Cells(8).Value = arrFind(0).Item("GradeName")
+                dgvTrialMarkEntry.CurrentRow.Cells(cxGradeId).Value = arrFind(0).Item("GradeId")
+                dgvTrialMarkEntry.CurrentRow.Cells(cxGrade).Value = arrFind(0).Item("GradeName")
             End If
 
         End If
@@ -447,41 +447,41 @@ Partial Public Class frmSubSubjectMarkEntry
             If rowIndex <> -1 Then
 
                 If rowIndex Mod 2 = 0 Then
-                    .Rows(rowIndex).Cells(1).Style.BackColor = Color.White
-                    .Rows(rowIndex).Cells(3).Style.BackColor = Color.White
-                    .Rows(rowIndex).Cells(4).Style.BackColor = Color.White
-                    .Rows(rowIndex).Cells(8).Style.BackColor = Color.White
-                    .Rows(rowIndex).Cells(5).Style.BackColor = Color.White
-                    .Rows(rowIndex).Cells(6).Style.BackColor = Color.White
-                    .Rows(rowIndex).Cells(9).Style.BackColor = Color.White
+                    .Rows(rowIndex).Cells(cxClassNo).Style.BackColor = Color.White
+                    .Rows(rowIndex).Cells(cxName).Style.BackColor = Color.White
+                    .Rows(rowIndex).Cells(cxAttendance).Style.BackColor = Color.White
+                    .Rows(rowIndex).Cells(cxGrade).Style.BackColor = Color.White
+                    .Rows(rowIndex).Cells(cxMark).Style.BackColor = Color.White
+                    .Rows(rowIndex).Cells(cxPercentage).Style.BackColor = Color.White
+                    .Rows(rowIndex).Cells(cxDescription).Style.BackColor = Color.White
                 Else
-                    .Rows(rowIndex).Cells(1).Style.BackColor = Color.FromArgb(234, 239, 238)
-                    .Rows(rowIndex).Cells(3).Style.BackColor = Color.FromArgb(234, 239, 238)
-                    .Rows(rowIndex).Cells(4).Style.BackColor = Color.FromArgb(234, 239, 238)
-                    .Rows(rowIndex).Cells(8).Style.BackColor = Color.FromArgb(234, 239, 238)
-                    .Rows(rowIndex).Cells(5).Style.BackColor = Color.FromArgb(234, 239, 238)
-                    .Rows(rowIndex).Cells(6).Style.BackColor = Color.FromArgb(234, 239, 238)
-                    .Rows(rowIndex).Cells(9).Style.BackColor = Color.FromArgb(234, 239, 238)
+                    .Rows(rowIndex).Cells(cxClassNo).Style.BackColor = Color.FromArgb(234, 239, 238)
+                    .Rows(rowIndex).Cells(cxName).Style.BackColor = Color.FromArgb(234, 239, 238)
+                    .Rows(rowIndex).Cells(cxAttendance).Style.BackColor = Color.FromArgb(234, 239, 238)
+                    .Rows(rowIndex).Cells(cxGrade).Style.BackColor = Color.FromArgb(234, 239, 238)
+                    .Rows(rowIndex).Cells(cxMark).Style.BackColor = Color.FromArgb(234, 239, 238)
+                    .Rows(rowIndex).Cells(cxPercentage).Style.BackColor = Color.FromArgb(234, 239, 238)
+                    .Rows(rowIndex).Cells(cxDescription).Style.BackColor = Color.FromArgb(234, 239, 238)
                 End If
 
                 ' These tints are applied after the stripe so they override it on the editable
                 ' columns.
                 If Not flagDelete = 0 Then
-                    .Rows(rowIndex).Cells(4).Style.BackColor = Color.FromArgb(251, 240, 230)
-                    .Rows(rowIndex).Cells(5).Style.BackColor = Color.FromArgb(251, 240, 230)
-                    .Rows(rowIndex).Cells(9).Style.BackColor = Color.FromArgb(251, 240, 230)
+                    .Rows(rowIndex).Cells(cxAttendance).Style.BackColor = Color.FromArgb(251, 240, 230)
+                    .Rows(rowIndex).Cells(cxMark).Style.BackColor = Color.FromArgb(251, 240, 230)
+                    .Rows(rowIndex).Cells(cxDescription).Style.BackColor = Color.FromArgb(251, 240, 230)
 
-                    Dim StudentId As Long = .Rows(rowIndex).Cells(2).Value
+                    Dim StudentId As Long = .Rows(rowIndex).Cells(cxAdmissionNo).Value
                     ' Hashtable keys are compared with Object.Equals, so an Integer key never
                     ' matches this Long. The keys in htdesList must be stored as Long for the
                     ' highlight to show.
                     If htdesList.Contains(StudentId) Then
-                        .Rows(rowIndex).Cells(9).Style.BackColor = Color.FromArgb(185, 173, 220)
+                        .Rows(rowIndex).Cells(cxDescription).Style.BackColor = Color.FromArgb(185, 173, 220)
                     End If
 
                     ' The grade column is tinted as editable only in grade entry method "G".
                     If entryMethod = "G" Then
-                        .Rows(rowIndex).Cells(8).Style.BackColor = Color.FromArgb(251, 240, 230)
+                        .Rows(rowIndex).Cells(cxGrade).Style.BackColor = Color.FromArgb(251, 240, 230)
                     End If
                 End If
 

@@ -15,9 +15,9 @@ Partial Public Class frmSubSubjectMarkEntry
             ' that was current before the jump.
             rowIndex = .CurrentCell.RowIndex
             For i = 0 To .Rows.Count - 1
-                If .Rows(i).Cells(4).Value = "P" Then
+                If .Rows(i).Cells(cxAttendance).Value = "P" Then
                     If entryMethod = "M" Then
-                        If String.IsNullOrWhiteSpace(.Rows(i).Cells(5).Value) Then
+                        If String.IsNullOrWhiteSpace(.Rows(i).Cells(cxMark).Value) Then
                             columnIndex = 5
                             dr = MsgBox("Some mark entries are missing! Do you want to continue ?", MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2 + MsgBoxStyle.YesNo, "Confirm " & cnstFormCaption & " Replace ")
                         End If
@@ -154,7 +154,7 @@ returnZ:
         getIds(Nothing)
         Dim count As Integer = 0
         For i As Integer = 0 To dgvTrialMarkEntry.Rows.Count - 1
-            If dgvTrialMarkEntry.Rows(i).Cells(2).Value IsNot Nothing Then
+            If dgvTrialMarkEntry.Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
                 Dim query As String
                 Dim result As Object
                 query = "Select 1 " _
@@ -163,7 +163,7 @@ returnZ:
                 ' OleDb matches parameters by position to the "?" marker, so the "@AdmissionNo"
                 ' name is not used for matching.
                 Dim cmd As New OleDb.OleDbCommand(query, conSchool)
-                cmd.Parameters.AddWithValue("@AdmissionNo", dgvTrialMarkEntry.Rows(i).Cells(2).Value)
+                cmd.Parameters.AddWithValue("@AdmissionNo", dgvTrialMarkEntry.Rows(i).Cells(cxAdmissionNo).Value)
                 result = cmd.ExecuteScalar
                 If result = 1 Then
                     count = 1
@@ -234,11 +234,11 @@ WHERE (((USATrialMarkEntry.CourseSubjectId)=" & cboSubject.SelectedValue & ") AN
         ' returns False silently.
         With dgvTrialMarkEntry
             For i = 0 To .Rows.Count - 1
-                If .Rows(i).Cells(4).Value = "A" Then
+                If .Rows(i).Cells(cxAttendance).Value = "A" Then
                     isValidEntry = True
                     GoTo ReturnZ
                 ElseIf entryMethod = "M" Then
-                    If Not String.IsNullOrWhiteSpace(.Rows(i).Cells(5).Value) Then
+                    If Not String.IsNullOrWhiteSpace(.Rows(i).Cells(cxMark).Value) Then
                         isValidEntry = True
                         GoTo ReturnZ
                     End If
@@ -342,13 +342,13 @@ ReturnZ:
         ' removes it. A blank row that was never saved writes nothing.
         With dgvTrialMarkEntry
             For i = 0 To .Rows.Count - 1
-                If .Rows(i).Cells(2).Value IsNot Nothing Then
-                    If .Rows(i).Cells(4).Value = "A" Then
+                If .Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
+                    If .Rows(i).Cells(cxAttendance).Value = "A" Then
                         saveDetails(i, tranObj)
-                    ElseIf Not String.IsNullOrWhiteSpace(.Rows(i).Cells(5).Value) Then
+                    ElseIf Not String.IsNullOrWhiteSpace(.Rows(i).Cells(cxMark).Value) Then
                         saveDetails(i, tranObj)
-                    ElseIf .Rows(i).Cells(0).Value <> -1 Then
-                        deleteRecords("USASubSubjectTrialMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(0).Value, conSchool, tranObj)
+                    ElseIf .Rows(i).Cells(cxTrialEntryDetId).Value <> -1 Then
+                        deleteRecords("USASubSubjectTrialMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(cxTrialEntryDetId).Value, conSchool, tranObj)
                     End If
                 End If
             Next

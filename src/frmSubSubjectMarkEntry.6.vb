@@ -13,21 +13,21 @@ Partial Public Class frmSubSubjectMarkEntry
             ' duplicate key and the insert branch adds SubSubjectTrialEntryDetId.
             ht = New Hashtable
             ht.Add("SubSubjectTrialEntryId", SubSubjectTrialEntryId)
-            ht.Add("AdmissionNo", .Rows(rowIndex).Cells(2).Value)
-            ht.Add("Mark", .Rows(rowIndex).Cells(5).Value)
-            ht.Add("MarkInPer", .Rows(rowIndex).Cells(6).Value)
-            ht.Add("GradeId", .Rows(rowIndex).Cells(7).Value)
-            ht.Add("Attendance", strSQL(.Rows(rowIndex).Cells(4).Value))
+            ht.Add("AdmissionNo", .Rows(rowIndex).Cells(cxAdmissionNo).Value)
+            ht.Add("Mark", .Rows(rowIndex).Cells(cxMark).Value)
+            ht.Add("MarkInPer", .Rows(rowIndex).Cells(cxPercentage).Value)
+            ht.Add("GradeId", .Rows(rowIndex).Cells(cxGradeId).Value)
+            ht.Add("Attendance", strSQL(.Rows(rowIndex).Cells(cxAttendance).Value))
             ' A key of -1 means the grid holds no detail id for this student. An existing detail
             ' row for the same admission number is looked up first and updated, so a second detail
             ' row is not inserted.
-            If .Rows(rowIndex).Cells(0).Value = -1L Then
+            If .Rows(rowIndex).Cells(cxTrialEntryDetId).Value = -1L Then
                 sqlDet = "SELECT USASubSubjectTrialMarkEntryDet.SubSubjectTrialEntryDetId" & vbCrLf & _
                          "FROM USASubSubjectTrialMarkEntry INNER JOIN USASubSubjectTrialMarkEntryDet ON USASubSubjectTrialMarkEntry.SubSubjectTrialEntryId = USASubSubjectTrialMarkEntryDet.SubSubjectTrialEntryId" & vbCrLf & _
                          "WHERE (((USASubSubjectTrialMarkEntry.CourseSubSubjectTrialId)=" & SubSubjectTrialEntryId & ") AND ((USASubSubjectTrialMarkEntryDet.AdmissionNo)=?))"
 
                 Dim cmdDet As New OleDbCommand(sqlDet, conSchool, tranObj)
-                cmdDet.Parameters.AddWithValue("?", .Rows(rowIndex).Cells(2).Value)
+                cmdDet.Parameters.AddWithValue("?", .Rows(rowIndex).Cells(cxAdmissionNo).Value)
                 dt = New DataTable
                 Dim daDet As New OleDbDataAdapter(cmdDet)
                 daDet.Fill(dt)
@@ -40,7 +40,7 @@ Partial Public Class frmSubSubjectMarkEntry
                     saveRecords("USASubSubjectTrialMarkEntryDet", ht, "", conSchool, tranObj)
                 End If
             Else
-                saveRecords("USASubSubjectTrialMarkEntryDet", ht, "SubSubjectTrialEntryDetId=" & .Rows(rowIndex).Cells(0).Value, conSchool, tranObj)
+                saveRecords("USASubSubjectTrialMarkEntryDet", ht, "SubSubjectTrialEntryDetId=" & .Rows(rowIndex).Cells(cxTrialEntryDetId).Value, conSchool, tranObj)
             End If
         End With
     End Sub
@@ -325,11 +325,11 @@ Partial Public Class frmSubSubjectMarkEntry
 
         With dgvTrialMarkEntry
             For i As Integer = 0 To .Rows.Count - 1
-                If Not .Rows(i).Cells(2).Value Is Nothing Then
-                    If .Rows(i).Cells(0).Value <> -1L Then
+                If Not .Rows(i).Cells(cxAdmissionNo).Value Is Nothing Then
+                    If .Rows(i).Cells(cxTrialEntryDetId).Value <> -1L Then
                         deletionCount = 1
 
-                        deleteRecords("USASubSubjectTrialMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(0).Value, conSchool, tranObj)
+                        deleteRecords("USASubSubjectTrialMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(cxTrialEntryDetId).Value, conSchool, tranObj)
                     End If
                 End If
             Next

@@ -52,24 +52,24 @@ Partial Public Class frmSubSubjectMarkEntry
         For i As Integer = 0 To dgvTrialMarkEntry.Rows.Count - 1
             ' Grid rows with no value in column 2 are skipped. rowcount counts only the written
             ' rows and sets where the border ends.
-            If dgvTrialMarkEntry.Rows(i).Cells(2).Value IsNot Nothing Then
+            If dgvTrialMarkEntry.Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
                 rowcount = rowcount + 1
-                setCellValues(xlWorkSheet1, "A" & xRow + i, "A" & xRow + i, False, False, 11, True, dgvTrialMarkEntry.Rows(i).Cells(1).Value.ToString)
-                setCellValues(xlWorkSheet1, "B" & xRow + i, "B" & xRow + i, False, False, 11, False, dgvTrialMarkEntry.Rows(i).Cells(3).Value.ToString)
+                setCellValues(xlWorkSheet1, "A" & xRow + i, "A" & xRow + i, False, False, 11, True, dgvTrialMarkEntry.Rows(i).Cells(cxClassNo).Value.ToString)
+                setCellValues(xlWorkSheet1, "B" & xRow + i, "B" & xRow + i, False, False, 11, False, dgvTrialMarkEntry.Rows(i).Cells(cxName).Value.ToString)
                 If Not chkBlankRpt.Checked Then
 
                     If cboPart.Tag = gcnstPart1Id Then
-                        setCellValues(xlWorkSheet1, "C" & xRow + i, "C" & xRow + i, False, False, 11, True, dgvTrialMarkEntry.Rows(i).Cells(4).Value.ToString)
-                        If dgvTrialMarkEntry.Rows(i).Cells(5).Value IsNot Nothing Then
-                            setCellValues(xlWorkSheet1, "D" & xRow + i, "D" & xRow + i, False, False, 11, True, dgvTrialMarkEntry.Rows(i).Cells(5).Value.ToString)
+                        setCellValues(xlWorkSheet1, "C" & xRow + i, "C" & xRow + i, False, False, 11, True, dgvTrialMarkEntry.Rows(i).Cells(cxAttendance).Value.ToString)
+                        If dgvTrialMarkEntry.Rows(i).Cells(cxMark).Value IsNot Nothing Then
+                            setCellValues(xlWorkSheet1, "D" & xRow + i, "D" & xRow + i, False, False, 11, True, dgvTrialMarkEntry.Rows(i).Cells(cxMark).Value.ToString)
                         End If
 
                     ElseIf entryMethod = "M" Then
-                        setCellValues(xlWorkSheet1, "C" & xRow + i, "C" & xRow + i, False, False, 11, True, Convert.ToString(dgvTrialMarkEntry.Rows(i).Cells(5).Value))
+                        setCellValues(xlWorkSheet1, "C" & xRow + i, "C" & xRow + i, False, False, 11, True, Convert.ToString(dgvTrialMarkEntry.Rows(i).Cells(cxMark).Value))
 
                     Else
                         Dim cell As New DataGridViewComboBoxCell
-                        cell = dgvTrialMarkEntry.Rows(i).Cells(8)
+                        cell = dgvTrialMarkEntry.Rows(i).Cells(cxGrade)
                         ' -99999 marks a combo cell with no grade chosen, and it is written as an
                         ' empty cell. Any other value must exist as a GradeId in dt, or indexing
                         ' the first match fails.
@@ -147,7 +147,7 @@ Partial Public Class frmSubSubjectMarkEntry
         ' Counting stops at the first grid row with an empty column 2, so only the leading filled
         ' rows are compared with the sheet.
         For i As Integer = 0 To dgvTrialMarkEntry.Rows.Count - 1
-            If String.IsNullOrEmpty(dgvTrialMarkEntry.Rows(i).Cells(2).Value) Then
+            If String.IsNullOrEmpty(dgvTrialMarkEntry.Rows(i).Cells(cxAdmissionNo).Value) Then
                 Exit For
             End If
             rowCount = rowCount + 1
@@ -190,7 +190,7 @@ Partial Public Class frmSubSubjectMarkEntry
             ' Names are compared trimmed and case-insensitively. A blank sheet name gets a red
             ' checker fill, and a differing name gets bold red text, so the two cases stay
             ' distinguishable.
-            If UCase(Trim(dgvTrialMarkEntry.Rows(row).Cells(3).Value)) <> UCase(Trim(sheet.Cells(row + 5, 2).value)) Then
+            If UCase(Trim(dgvTrialMarkEntry.Rows(row).Cells(cxName).Value)) <> UCase(Trim(sheet.Cells(row + 5, 2).value)) Then
                 flg = 1
                 If String.IsNullOrEmpty(Trim(sheet.Cells(row + 5, 2).value)) Then
 

@@ -149,46 +149,46 @@ Partial Public Class frmSubSubjectMarkEntry
                         ' must be in the same order as the grid rows.
                         For i As Integer = 5 To wsXl.UsedRange.Rows.Count
                             If cboPart.Tag = gcnstPart1Id Then
-                                dgv.Rows(i - 5).Cells(4).Value = wsXl.Cells(i, 3).value
+                                dgv.Rows(i - 5).Cells(cxAttendance).Value = wsXl.Cells(i, 3).value
                                 If wsXl.Cells(i, 3).value = "A" Or wsXl.Cells(i, 3).value = "a" Then
-                                    dgv.Rows(i - 5).Cells(4).Value = "A"
-                                    dgv.Rows(i - 5).Cells(4).Style.ForeColor = Color.Red
+                                    dgv.Rows(i - 5).Cells(cxAttendance).Value = "A"
+                                    dgv.Rows(i - 5).Cells(cxAttendance).Style.ForeColor = Color.Red
                                     ' An absent student has no mark, so the mark cell is locked
                                     ' and percentage and grade are cleared.
-                                    dgv.Rows(i - 5).Cells(5).ReadOnly = True
-                                    dgv.Rows(i - 5).Cells(5).Value = Nothing
-                                    dgv.Rows(i - 5).Cells(6).Value = Nothing
-                                    dgv.Rows(i - 5).Cells(8).Value = Nothing
-                                    dgv.Rows(i - 5).Cells(7).Value = Nothing
+                                    dgv.Rows(i - 5).Cells(cxMark).ReadOnly = True
+                                    dgv.Rows(i - 5).Cells(cxMark).Value = Nothing
+                                    dgv.Rows(i - 5).Cells(cxPercentage).Value = Nothing
+                                    dgv.Rows(i - 5).Cells(cxGrade).Value = Nothing
+                                    dgv.Rows(i - 5).Cells(cxGradeId).Value = Nothing
                                 Else
-                                    dgv.Rows(i - 5).Cells(4).Value = "P"
-                                    dgv.Rows(i - 5).Cells(4).Style.ForeColor = Color.Green
-                                    dgv.Rows(i - 5).Cells(5).ReadOnly = False
+                                    dgv.Rows(i - 5).Cells(cxAttendance).Value = "P"
+                                    dgv.Rows(i - 5).Cells(cxAttendance).Style.ForeColor = Color.Green
+                                    dgv.Rows(i - 5).Cells(cxMark).ReadOnly = False
                                     If wsXl.Cells(i, 4).value IsNot Nothing Then
-                                        dgv.Rows(i - 5).Cells(5).Value = wsXl.Cells(i, 4).value
+                                        dgv.Rows(i - 5).Cells(cxMark).Value = wsXl.Cells(i, 4).value
                                         ' Percentage is mark over maximum times 100, rounded by
                                         ' ourRound; 45 out of 60 gives 75. It is matched against a
                                         ' grade band whose two ends are both inclusive.
                                         strGreatestPercentage = ourRound(Convert.ToDecimal(wsXl.Cells(i, 4).value) / txtMaxMark.Text * 100)
-                                        dgv.Rows(i - 5).Cells(6).Value = strGreatestPercentage
+                                        dgv.Rows(i - 5).Cells(cxPercentage).Value = strGreatestPercentage
                                         drPercent = dt.Select("MinPercentage<=" & strGreatestPercentage & " AND MaxPercentage>=" & strGreatestPercentage)
                                         If drPercent.Count > 0 Then
-                                            dgv.Rows(i - 5).Cells(8).Value = drPercent(0).Item("GradeName")
-                                            dgv.Rows(i - 5).Cells(7).Value = drPercent(0).Item("GradeId")
+                                            dgv.Rows(i - 5).Cells(cxGrade).Value = drPercent(0).Item("GradeName")
+                                            dgv.Rows(i - 5).Cells(cxGradeId).Value = drPercent(0).Item("GradeId")
                                         End If
                                     Else
-                                        dgv.Rows(i - 5).Cells(5).Value = Nothing
-                                        dgv.Rows(i - 5).Cells(6).Value = Nothing
-                                        dgv.Rows(i - 5).Cells(8).Value = Nothing
-                                        dgv.Rows(i - 5).Cells(7).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxMark).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxPercentage).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxGrade).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxGradeId).Value = Nothing
                                     End If
                                 End If
 
                             Else
                                 If entryMethod = "M" Then
                                     If wsXl.Cells(i, 3).value IsNot Nothing Then
-                                        dgv.Rows(i - 5).Cells(5).Value = wsXl.Cells(i, 3).value
-                                        dgv.Rows(i - 5).Cells(6).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxMark).Value = wsXl.Cells(i, 3).value
+                                        dgv.Rows(i - 5).Cells(cxPercentage).Value = Nothing
                                         decGreatestMark = wsXl.Cells(i, 3).value
                                         ' A zero or fractional mark is raised to the next whole
                                         ' grade point before lookup, so 0 becomes 1, 3.2 becomes 4
@@ -199,35 +199,35 @@ Partial Public Class frmSubSubjectMarkEntry
                                         End If
                                         drPercent = dt.Select("GradePoint=" & decGreatestMark)
                                         If drPercent.Count > 0 Then
-                                            dgv.Rows(i - 5).Cells(8).Value = drPercent(0).Item("GradeName")
-                                            dgv.Rows(i - 5).Cells(7).Value = drPercent(0).Item("GradeId")
+                                            dgv.Rows(i - 5).Cells(cxGrade).Value = drPercent(0).Item("GradeName")
+                                            dgv.Rows(i - 5).Cells(cxGradeId).Value = drPercent(0).Item("GradeId")
                                         End If
                                     Else
-                                        dgv.Rows(i - 5).Cells(5).Value = Nothing
-                                        dgv.Rows(i - 5).Cells(6).Value = Nothing
-                                        dgv.Rows(i - 5).Cells(8).Value = Nothing
-                                        dgv.Rows(i - 5).Cells(7).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxMark).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxPercentage).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxGrade).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxGradeId).Value = Nothing
                                     End If
                                 Else
                                     Dim cmbGradeColumn As New DataGridViewComboBoxCell
-                                    cmbGradeColumn = dgv.Rows(i - 5).Cells(8)
+                                    cmbGradeColumn = dgv.Rows(i - 5).Cells(cxGrade)
                                     If wsXl.Cells(i, 3).value IsNot Nothing Then
-                                        dgv.Rows(i - 5).Cells(5).Value = Nothing
-                                        dgv.Rows(i - 5).Cells(6).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxMark).Value = Nothing
+                                        dgv.Rows(i - 5).Cells(cxPercentage).Value = Nothing
                                         drPercent = dt.Select("GradeName=" & strSQL(wsXl.Cells(i, 3).value))
                                         If drPercent.Count > 0 Then
                                             cmbGradeColumn.Value = drPercent(0).Item("GradeId")
-                                            dgv.Rows(i - 5).Cells(7).Value = drPercent(0).Item("GradeId")
+                                            dgv.Rows(i - 5).Cells(cxGradeId).Value = drPercent(0).Item("GradeId")
                                         Else
                                             ' -99999 marks a grade that is blank or not in the
                                             ' grade table. Check_Grade relies on this value to
                                             ' know which cells it may still fill.
                                             cmbGradeColumn.Value = -99999
-                                            dgv.Rows(i - 5).Cells(7).Value = -99999
+                                            dgv.Rows(i - 5).Cells(cxGradeId).Value = -99999
                                         End If
                                     Else
                                         cmbGradeColumn.Value = -99999
-                                        dgv.Rows(i - 5).Cells(7).Value = -99999
+                                        dgv.Rows(i - 5).Cells(cxGradeId).Value = -99999
                                     End If
                                 End If
                             End If
@@ -265,47 +265,47 @@ L0:
         valueChanged = True
         Select Case Mark
             Case Nothing
-                dgv.Rows(Rowno).Cells(5).Value = Nothing
-                dgv.Rows(Rowno).Cells(6).Value = Nothing
-                dgv.Rows(Rowno).Cells(8).Value = Nothing
-                dgv.Rows(Rowno).Cells(7).Value = Nothing
+                dgv.Rows(Rowno).Cells(cxMark).Value = Nothing
+                dgv.Rows(Rowno).Cells(cxPercentage).Value = Nothing
+                dgv.Rows(Rowno).Cells(cxGrade).Value = Nothing
+                dgv.Rows(Rowno).Cells(cxGradeId).Value = Nothing
             ' A lone dot is a decimal still being typed, so the mark is kept but percentage and
             ' grade are cleared.
             Case "."
-                dgv.Rows(Rowno).Cells(6).Value = Nothing
-                dgv.Rows(Rowno).Cells(8).Value = Nothing
-                dgv.Rows(Rowno).Cells(7).Value = Nothing
+                dgv.Rows(Rowno).Cells(cxPercentage).Value = Nothing
+                dgv.Rows(Rowno).Cells(cxGrade).Value = Nothing
+                dgv.Rows(Rowno).Cells(cxGradeId).Value = Nothing
             Case Else
                 ' A zero mark still counts as present, gets 0 percent, and goes through the grade
                 ' lookup.
                 If CDbl(Mark) = 0 Then
                     Dim decGreatestPercentage = CDec(0)
-                    dgv.Rows(Rowno).Cells(5).Value = Mark
-                    dgv.Rows(Rowno).Cells(6).Value = decGreatestPercentage
+                    dgv.Rows(Rowno).Cells(cxMark).Value = Mark
+                    dgv.Rows(Rowno).Cells(cxPercentage).Value = decGreatestPercentage
                     setGrade(decGreatestPercentage, Rowno)
-                    dgv.Rows(Rowno).Cells(4).Value = "P"
-                    dgv.Rows(Rowno).Cells(4).Style.ForeColor = Color.Green
+                    dgv.Rows(Rowno).Cells(cxAttendance).Value = "P"
+                    dgv.Rows(Rowno).Cells(cxAttendance).Style.ForeColor = Color.Green
                     Exit Select
                 End If
                 ' A mark above the maximum leaves the row's cells as they were.
                 If Val(Mark) <= Val(txtMaxMark.Text) Then
                     Mark = IIf(IsNumeric(Mark), getTwoDecimals(Mark), Mark)
-                    dgv.Rows(Rowno).Cells(4).Value = "P"
-                    dgv.Rows(Rowno).Cells(4).Style.ForeColor = Color.Green
+                    dgv.Rows(Rowno).Cells(cxAttendance).Value = "P"
+                    dgv.Rows(Rowno).Cells(cxAttendance).Style.ForeColor = Color.Green
 
                     If cboPart.Tag = gcnstPart1Id Then
                         Dim decGreatestPercentage As Decimal
                         decGreatestPercentage = (Val(Mark) / Val(txtMaxMark.Text) * 100)
                         decGreatestPercentage = ourRound(decGreatestPercentage)
-                        dgv.Rows(Rowno).Cells(5).Value = Mark
-                        dgv.Rows(Rowno).Cells(6).Value = decGreatestPercentage
+                        dgv.Rows(Rowno).Cells(cxMark).Value = Mark
+                        dgv.Rows(Rowno).Cells(cxPercentage).Value = decGreatestPercentage
                         setGrade(decGreatestPercentage, Rowno)
 
                     Else
                         ' Outside Part 1 the mark itself is the grade point, so no percentage is
                         ' worked out.
                         If entryMethod = "M" Then
-                            dgv.Rows(Rowno).Cells(5).Value = Mark
+                            dgv.Rows(Rowno).Cells(cxMark).Value = Mark
                             setGrade(CDec(Mark), Rowno)
 
                         End If
@@ -318,7 +318,7 @@ L0:
     Private Sub Check_Grade(ByVal Grade As String, ByVal R As Integer, ByVal Replace As Boolean, ByVal isPastable As Boolean)
         Dim drPercent() As DataRow
         Dim cmbGradeColumn As New DataGridViewComboBoxCell
-        cmbGradeColumn = dgvTrialMarkEntry.Rows(R).Cells(8)
+        cmbGradeColumn = dgvTrialMarkEntry.Rows(R).Cells(cxGrade)
         ' The grade table is reloaded on each call. With no grades there is nothing to match, and
         ' the cell is left alone.
         getGrade(Nothing)
@@ -332,11 +332,11 @@ L0:
         ' anything else resets it to -99999.
         If Replace Then
             If isPastable = True And drPercent.Length <> 0 Then
-                dgvTrialMarkEntry.Rows(R).Cells(7).Value = drPercent(0).Item("GradeId")
+                dgvTrialMarkEntry.Rows(R).Cells(cxGradeId).Value = drPercent(0).Item("GradeId")
                 id = drPercent(0).Item("GradeId")
                 cmbGradeColumn.Value = id
             Else
-                dgvTrialMarkEntry.Rows(R).Cells(7).Value = -99999L
+                dgvTrialMarkEntry.Rows(R).Cells(cxGradeId).Value = -99999L
                 id = -99999
                 cmbGradeColumn.Value = id
             End If
@@ -345,9 +345,9 @@ L0:
 
         ' Without Replace, only a cell still holding the -99999 marker is filled, so a grade
         ' already chosen is kept.
-        If dgvTrialMarkEntry.Rows(R).Cells(7).Value = -99999L Then
+        If dgvTrialMarkEntry.Rows(R).Cells(cxGradeId).Value = -99999L Then
             If isPastable = True And drPercent.Length <> 0 Then
-                dgvTrialMarkEntry.Rows(R).Cells(7).Value = drPercent(0).Item("GradeId")
+                dgvTrialMarkEntry.Rows(R).Cells(cxGradeId).Value = drPercent(0).Item("GradeId")
                 id = drPercent(0).Item("GradeId")
                 cmbGradeColumn.Value = id
             End If

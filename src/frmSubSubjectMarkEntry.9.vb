@@ -163,7 +163,7 @@ Partial Public Class frmSubSubjectMarkEntry
             ' htdesList is keyed by that number as a Long.
             If e.ColumnIndex = 9 And e.RowIndex >= 0 Then
                 Dim admissionNo As Long
-                admissionNo = CLng(dgvTrialMarkEntry.Rows(e.RowIndex).Cells(2).Value)
+                admissionNo = CLng(dgvTrialMarkEntry.Rows(e.RowIndex).Cells(cxAdmissionNo).Value)
                 If htdesList.ContainsKey(admissionNo) Then des = CStr(htdesList.Item(admissionNo))
                 frmTrialMarkEntryDescription.des = des
                 frmTrialMarkEntryDescription.admissionNo = CStr(admissionNo)
@@ -190,25 +190,25 @@ Partial Public Class frmSubSubjectMarkEntry
                 valueChanged = True
                 With dgvTrialMarkEntry
                     ' Rows without an admission number are not student rows and can't be toggled.
-                    If .CurrentRow.Cells(2).Value IsNot Nothing Then
+                    If .CurrentRow.Cells(cxAdmissionNo).Value IsNot Nothing Then
                         ' The value is read from CurrentCell, so the double-clicked cell must be
                         ' the current one. Any value other than "A", including an empty cell,
                         ' becomes "A".
                         If .CurrentCell.Value = "A" Then
                             .CurrentCell.Value = "P"
-                            .CurrentRow.Cells(4).Style.ForeColor = Color.Green
-                            .CurrentRow.Cells(5).ReadOnly = False
+                            .CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Green
+                            .CurrentRow.Cells(cxMark).ReadOnly = False
                         Else
                             ' Marking a student absent clears the mark, the grade and columns 6
                             ' and 7, and locks the mark cell until the student is marked present
                             ' again.
                             .CurrentCell.Value = "A"
-                            .CurrentRow.Cells(5).Value = Nothing
-                            .CurrentRow.Cells(6).Value = Nothing
-                            .CurrentRow.Cells(8).Value = Nothing
-                            .CurrentRow.Cells(7).Value = Nothing
-                            .CurrentRow.Cells(4).Style.ForeColor = Color.Red
-                            .CurrentRow.Cells(5).ReadOnly = True
+                            .CurrentRow.Cells(cxMark).Value = Nothing
+                            .CurrentRow.Cells(cxPercentage).Value = Nothing
+                            .CurrentRow.Cells(cxGrade).Value = Nothing
+                            .CurrentRow.Cells(cxGradeId).Value = Nothing
+                            .CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Red
+                            .CurrentRow.Cells(cxMark).ReadOnly = True
                         End If
                     End If
                 End With
@@ -244,10 +244,10 @@ Partial Public Class frmSubSubjectMarkEntry
         PasteCol = 0
         With dgvTrialMarkEntry
             If e.RowIndex >= 0 Then
-                If .Rows(e.RowIndex).Cells(2).Value IsNot Nothing Then
+                If .Rows(e.RowIndex).Cells(cxAdmissionNo).Value IsNot Nothing Then
                     ' An admission number of 0 marks a row that is not a student, so no menu is
                     ' offered for it.
-                    If .Rows(e.RowIndex).Cells(2).Value = 0 Then
+                    If .Rows(e.RowIndex).Cells(cxAdmissionNo).Value = 0 Then
                         .ContextMenuStrip.Hide()
                         Exit Sub
                     End If
@@ -333,10 +333,10 @@ Partial Public Class frmSubSubjectMarkEntry
             If dgvTrialMarkEntry.CurrentCell.ColumnIndex = 5 Then
                 If e.KeyValue = Keys.Delete Then
 
-                    dgvTrialMarkEntry.CurrentRow.Cells(5).Value = Nothing
-                    dgvTrialMarkEntry.CurrentRow.Cells(6).Value = Nothing
-                    dgvTrialMarkEntry.CurrentRow.Cells(8).Value = Nothing
-                    dgvTrialMarkEntry.CurrentRow.Cells(7).Value = Nothing
+                    dgvTrialMarkEntry.CurrentRow.Cells(cxMark).Value = Nothing
+                    dgvTrialMarkEntry.CurrentRow.Cells(cxPercentage).Value = Nothing
+                    dgvTrialMarkEntry.CurrentRow.Cells(cxGrade).Value = Nothing
+                    dgvTrialMarkEntry.CurrentRow.Cells(cxGradeId).Value = Nothing
                     valueChanged = True
 
                 ElseIf e.KeyValue = Keys.Back Then
