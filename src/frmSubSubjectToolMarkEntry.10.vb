@@ -384,7 +384,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 ' colour to white.
                 If e.ColumnIndex = colIndex + 5 Then
                     Dim subSubjectTTId As Long
-                    subSubjectTTId = CLng(dgvSubSubjectToolMarkEntry.Rows(e.RowIndex).Cells(2).Value)
+                    subSubjectTTId = CLng(dgvSubSubjectToolMarkEntry.Rows(e.RowIndex).Cells(cxAdmissionNo).Value)
                     dgvSubSubjectToolMarkEntry.Rows(e.RowIndex).Cells(e.ColumnIndex).Style.BackColor = Color.White
                 End If
             End If
@@ -486,12 +486,12 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 With dgvSubSubjectToolMarkEntry
                     i = 0
                     ' Rows with nothing in column 2 are not toggled.
-                    If .CurrentRow.Cells(2).Value Is Nothing Then
+                    If .CurrentRow.Cells(cxAdmissionNo).Value Is Nothing Then
                     Else
                         ' Any value other than "A", including an empty cell, toggles to absent.
                         If .CurrentCell.Value = "A" Then
                             .CurrentCell.Value = "P"
-                            .CurrentRow.Cells(4).Style.ForeColor = Color.Green
+                            .CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Green
                             colCount = 5
                             While colCount <= colIndex
                                 i = i + 1
@@ -502,7 +502,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                             End While
                         Else
                             .CurrentCell.Value = "A"
-                            .CurrentRow.Cells(4).Style.ForeColor = Color.Red
+                            .CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Red
                             colCount = 5
                             While colCount <= colIndex
                                 i = i + 1
@@ -614,9 +614,9 @@ Partial Public Class frmSubSubjectToolMarkEntry
         PasteCol = 0
         With dgvSubSubjectToolMarkEntry
             If e.RowIndex >= 0 Then
-                If .Rows(e.RowIndex).Cells(2).Value IsNot Nothing Then
+                If .Rows(e.RowIndex).Cells(cxAdmissionNo).Value IsNot Nothing Then
                     ' Rows whose column 2 is empty or 0 never get the context menu.
-                    If .Rows(e.RowIndex).Cells(2).Value = 0 Then
+                    If .Rows(e.RowIndex).Cells(cxAdmissionNo).Value = 0 Then
                         If .ContextMenuStrip IsNot Nothing Then
                             .ContextMenuStrip.Hide()
                         End If
@@ -657,7 +657,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
         Dim cellvalue As String
         valueChanged = True
         With dgvSubSubjectToolMarkEntry
-            If .CurrentRow.Cells(2).Value Is Nothing Then
+            If .CurrentRow.Cells(cxAdmissionNo).Value Is Nothing Then
             Else
                 Dim i, colCount As Integer
                 i = 0
@@ -666,7 +666,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 cellvalue = CStr(.CurrentCell.Value)
                 If cellvalue = "A" Then
                     sender.Text = "P"
-                    .CurrentRow.Cells(4).Style.ForeColor = Color.Green
+                    .CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Green
                     colCount = 5
                     While colCount <= colIndex
                         i = i + 1
@@ -686,7 +686,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                     .CurrentRow.Cells(4 + i + 2).Value = Nothing
                     .CurrentRow.Cells(4 + i + 3).Value = Nothing
                     .CurrentRow.Cells(4 + i + 4).Value = Nothing
-                    .CurrentRow.Cells(4).Style.ForeColor = Color.Red
+                    .CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Red
                 End If
             End If
         End With

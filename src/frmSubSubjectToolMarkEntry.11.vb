@@ -26,7 +26,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 Dim iCol As Integer = 0
                 If e.KeyValue = Keys.P Then
                     sender.text = "P"
-                    .CurrentRow.Cells(4).Style.ForeColor = Color.Green
+                    .CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Green
 
                     ' Marks sit in columns 5 to colIndex. P unlocks them, and A locks and clears
                     ' them.
@@ -50,7 +50,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                     .CurrentRow.Cells(4 + iCol + 2).Value = Nothing
                     .CurrentRow.Cells(4 + iCol + 3).Value = Nothing
                     .CurrentRow.Cells(4 + iCol + 4).Value = Nothing
-                    .CurrentRow.Cells(4).Style.ForeColor = Color.Red
+                    .CurrentRow.Cells(cxAttendance).Style.ForeColor = Color.Red
 
 
                 End If
@@ -241,8 +241,8 @@ Partial Public Class frmSubSubjectToolMarkEntry
                                 ' A row is pasted only when column 2 has a value. Rows with a
                                 ' blank column 2 are skipped, but they still use up a clipboard
                                 ' line.
-                                If .Rows(cRow).Cells(2).Value IsNot Nothing Then
-                                    If .Rows(cRow).Cells(2).Value.ToString() <> "" Then
+                                If .Rows(cRow).Cells(cxAdmissionNo).Value IsNot Nothing Then
+                                    If .Rows(cRow).Cells(cxAdmissionNo).Value.ToString() <> "" Then
                                         Dim maxMark As Double = Val(Me.txtMaxMark.Text)
 
                                         ' A blank line counts as valid, because Val("") is 0 and

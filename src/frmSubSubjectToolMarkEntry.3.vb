@@ -71,10 +71,10 @@ Partial Public Class frmSubSubjectToolMarkEntry
 
             ' Class number, admission number, name and attendance are display only. Column 0 is
             ' not made read-only here.
-            .Columns(1).ReadOnly = True
-            .Columns(2).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(4).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
+            .Columns(cxAdmissionNo).ReadOnly = True
+            .Columns(cxName).ReadOnly = True
+            .Columns(cxAttendance).ReadOnly = True
 
             .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.AutoSize
             .ColumnHeadersHeight = 18

@@ -266,22 +266,22 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 Call udgdColumnAlign(dgvSubSubjectToolMarkEntry, DataGridViewContentAlignment.MiddleLeft, 2, 3)
                 Call udgdColumnAlign(dgvSubSubjectToolMarkEntry, DataGridViewContentAlignment.MiddleCenter, 4, 1)
 
-                .Columns(0).ReadOnly = True
-                .Columns(1).ReadOnly = True
-                .Columns(2).ReadOnly = True
-                .Columns(3).ReadOnly = True
-                .Columns(4).ReadOnly = False
+                .Columns(cxSubSubjectTrialEntryDetId).ReadOnly = True
+                .Columns(cxClassNo).ReadOnly = True
+                .Columns(cxAdmissionNo).ReadOnly = True
+                .Columns(cxName).ReadOnly = True
+                .Columns(cxAttendance).ReadOnly = False
 
-                .Columns(0).Visible = False
-                .Columns(2).Visible = False
+                .Columns(cxSubSubjectTrialEntryDetId).Visible = False
+                .Columns(cxAdmissionNo).Visible = False
 
-                .Columns(1).Width = 70
-                .Columns(3).Width = 250
-                .Columns(4).Width = 80
+                .Columns(cxClassNo).Width = 70
+                .Columns(cxName).Width = 250
+                .Columns(cxAttendance).Width = 80
 
-                .Columns(1).Frozen = True
-                .Columns(3).Frozen = True
-                .Columns(4).Frozen = True
+                .Columns(cxClassNo).Frozen = True
+                .Columns(cxName).Frozen = True
+                .Columns(cxAttendance).Frozen = True
 
                 ' Column layout: 0 is the entry-detail id (hidden), 1 class no, 2 admission no
                 ' (hidden), 3 name and 4 attendance. Then comes one column per tool, followed by
@@ -367,27 +367,27 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 'insert data in rows
                 For i = 0 To dtStudentList.Rows.Count - 1 'for each student retrieved
                     .Rows.Add()
-                    .Rows(i + 2).Cells(2).Value = dtStudentList.Rows(i).Item("AdmissionNo")
-                    .Rows(i + 2).Cells(1).Value = dtStudentList.Rows(i).Item("ClassNo")
-                    .Rows(i + 2).Cells(3).Value = dtStudentList.Rows(i).Item("Name")
+                    .Rows(i + 2).Cells(cxAdmissionNo).Value = dtStudentList.Rows(i).Item("AdmissionNo")
+                    .Rows(i + 2).Cells(cxClassNo).Value = dtStudentList.Rows(i).Item("ClassNo")
+                    .Rows(i + 2).Cells(cxName).Value = dtStudentList.Rows(i).Item("Name")
 
                     drvrToolMarkDetails = dtToolMarkList.Select("AdmissionNo=" & dtStudentList.Rows(i)("AdmissionNo"))
                     If drvrToolMarkDetails.Count > 0 Then 'the student has alredy been evaluated for this subject trail= mark entry done for this subject trial
-                        .Rows(i + 2).Cells(0).Value = drvrToolMarkDetails(0).Item("SubSubjectTrialEntryDetId")
-                        .Rows(i + 2).Cells(4).Value = drvrToolMarkDetails(0).Item("Attendance")
+                        .Rows(i + 2).Cells(cxSubSubjectTrialEntryDetId).Value = drvrToolMarkDetails(0).Item("SubSubjectTrialEntryDetId")
+                        .Rows(i + 2).Cells(cxAttendance).Value = drvrToolMarkDetails(0).Item("Attendance")
 
                         'for attendance coloR purpose
                         j = 0
                         ' For an absent student ("A"), every tool cell in the row is locked. Any
                         ' other attendance value leaves the cells editable.
                         If drvrToolMarkDetails(0).Item("Attendance") = "A" Then
-                            .Rows(i + 2).Cells(4).Style.ForeColor = Color.Red
+                            .Rows(i + 2).Cells(cxAttendance).Style.ForeColor = Color.Red
                             For k = 5 To colIndex
                                 j += 1
                                 .Rows(i + 2).Cells(4 + j).ReadOnly = True
                             Next
                         Else
-                            .Rows(i + 2).Cells(4).Style.ForeColor = Color.Green
+                            .Rows(i + 2).Cells(cxAttendance).Style.ForeColor = Color.Green
                             For k = 5 To colIndex
                                 j += 1
                                 .Rows(i + 2).Cells(4 + j).ReadOnly = False
@@ -430,9 +430,9 @@ Partial Public Class frmSubSubjectToolMarkEntry
                     Else
                         ' Students with no stored marks default to present and get -1 as their
                         ' detail id.
-                        .Rows(i + 2).Cells(4).Value = "P"
-                        .Rows(i + 2).Cells(4).Style.ForeColor = Color.Green
-                        .Rows(i + 2).Cells(0).Value = -1L
+                        .Rows(i + 2).Cells(cxAttendance).Value = "P"
+                        .Rows(i + 2).Cells(cxAttendance).Style.ForeColor = Color.Green
+                        .Rows(i + 2).Cells(cxSubSubjectTrialEntryDetId).Value = -1L
                         For intNoOfVisibleColumnsInGrid = 5 To colIndex
                             .Rows(i + 2).Cells(intNoOfVisibleColumnsInGrid).Style.Alignment = DataGridViewContentAlignment.MiddleCenter
                         Next
@@ -443,7 +443,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 .ClearSelection()
                 ' Row 2 is the first student. The caller only fills the grid when at least one
                 ' student was found, so this row exists.
-                .Rows(2).Cells(4).Selected = True
+                .Rows(2).Cells(cxAttendance).Selected = True
                 .Focus()
 
                 'set backcolor

@@ -90,7 +90,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
             ' Rows 0 and 1 are not student rows, so scanning starts at row 2. A row marked "A"
             ' always counts as data. Under method "M", a filled total column also counts.
             For i As Integer = 2 To .Rows.Count - 1
-                If .Rows(i).Cells(4).Value = "A" Then Return True
+                If .Rows(i).Cells(cxAttendance).Value = "A" Then Return True
                 If entryMethod = "M" Then
                     If .Rows(i).Cells(colIndex + 1).Value IsNot Nothing Then Return True
                 End If
@@ -115,7 +115,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
             For RowIndex As Integer = 2 To .Rows.Count - 1
                 For mainColIndex As Integer = 5 To colIndex
                     ' Only "P" rows under entry method "M" are checked for blank or DBNull marks.
-                    If (entryMethod = "M" And .Rows(RowIndex).Cells(4).Value = "P") Then
+                    If (entryMethod = "M" And .Rows(RowIndex).Cells(cxAttendance).Value = "P") Then
                         If .Rows(RowIndex).Cells(mainColIndex).Value Is Nothing Then
                             indexCol = mainColIndex
                             result = MsgBox("Some mark entries are missing! Do you want to continue ?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "Confirm " & cnstFormCaption & " Replace ")

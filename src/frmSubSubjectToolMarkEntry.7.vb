@@ -43,9 +43,9 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 Dim cVal As Object = .Rows(i).Cells(colIndex + 1).Value
                 ' Cell 2 holds the admission number, so rows without a student are ignored
                 ' entirely.
-                If .Rows(i).Cells(2).Value IsNot Nothing Then
+                If .Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
                     ' An attendance of "A" is saved even when no mark is entered.
-                    If .Rows(i).Cells(4).Value = "A" Then
+                    If .Rows(i).Cells(cxAttendance).Value = "A" Then
                         saveSubSubjectTrialDetails(i, tranObj)
                     Else
                         If .Rows(i).Cells(colIndex + 1).Value IsNot Nothing Then
@@ -59,9 +59,9 @@ Partial Public Class frmSubSubjectToolMarkEntry
                                 ' A saved row (detail id in cell 0 is not -1) that has been
                                 ' emptied is removed. Tool rows go first because they reference
                                 ' the detail row.
-                                If .Rows(i).Cells(0).Value <> -1 Then
-                                    deleteRecords("USASubSubjectToolMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(0).Value, conSchool, tranObj)
-                                    deleteRecords("USASubSubjectTrialMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(0).Value, conSchool, tranObj)
+                                If .Rows(i).Cells(cxSubSubjectTrialEntryDetId).Value <> -1 Then
+                                    deleteRecords("USASubSubjectToolMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(cxSubSubjectTrialEntryDetId).Value, conSchool, tranObj)
+                                    deleteRecords("USASubSubjectTrialMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(cxSubSubjectTrialEntryDetId).Value, conSchool, tranObj)
                                 End If
                             End If
                         End If
@@ -84,19 +84,19 @@ Partial Public Class frmSubSubjectToolMarkEntry
             ht = New Hashtable()
 
             ht.Add("SubSubjectTrialEntryId", SubSubjectTrialEntryId)
-            ht.Add("AdmissionNo", .Rows(rowIndex).Cells(2).Value)
+            ht.Add("AdmissionNo", .Rows(rowIndex).Cells(cxAdmissionNo).Value)
             ' Grid layout: colIndex+1 is the mark, colIndex+2 the percentage, colIndex+3 the
             ' grade, cell 4 attendance, cell 0 the detail id.
             ht.Add("Mark", .Rows(rowIndex).Cells(colIndex + 1).Value)
             ht.Add("MarkInPer", .Rows(rowIndex).Cells(colIndex + 2).Value)
             ht.Add("GradeId", .Rows(rowIndex).Cells(colIndex + 3).Value)
-            ht.Add("Attendance", strSQL(.Rows(rowIndex).Cells(4).Value))
+            ht.Add("Attendance", strSQL(.Rows(rowIndex).Cells(cxAttendance).Value))
 
 
             ' A new grid row (-1) is first matched by term, course sub-subject trial and admission
             ' number. This way a student already stored for this term updates that row rather than
             ' getting a duplicate.
-            If .Rows(rowIndex).Cells(0).Value = -1 Then
+            If .Rows(rowIndex).Cells(cxSubSubjectTrialEntryDetId).Value = -1 Then
                 qur = "Select USASubSubjectTrialMarkEntryDet.SubSubjectTrialEntryDetId, USASubSubjectTrialMarkEntry.TermId, USASubSubjectTrialMarkEntry.CourseSubSubjectTrialId, USASubSubjectTrialMarkEntryDet.AdmissionNo
                             From USASubSubjectTrialMarkEntry INNER Join USASubSubjectTrialMarkEntryDet On USASubSubjectTrialMarkEntry.SubSubjectTrialEntryId = USASubSubjectTrialMarkEntryDet.SubSubjectTrialEntryId
                             Where (((USASubSubjectTrialMarkEntry.TermId) = ?) And ((USASubSubjectTrialMarkEntry.CourseSubSubjectTrialId) = ?) And ((USASubSubjectTrialMarkEntryDet.AdmissionNo) = ?))"
@@ -104,7 +104,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
                 Dim cmd As New OleDbCommand(qur, conSchool, tranObj)
                 cmd.Parameters.AddWithValue("@TermId", cboTerm.SelectedValue)
                 cmd.Parameters.AddWithValue("@CourseSubSubjectTrialId", CourseSubSubjectTrialId)
-                cmd.Parameters.AddWithValue("@AdmissionNo", .Rows(rowIndex).Cells(2).Value)
+                cmd.Parameters.AddWithValue("@AdmissionNo", .Rows(rowIndex).Cells(cxAdmissionNo).Value)
                 dt = New DataTable()
                 Using da As New OleDbDataAdapter(cmd)
                     da.Fill(dt)
@@ -120,8 +120,8 @@ Partial Public Class frmSubSubjectToolMarkEntry
                     saveSubSubjectToolDetails(rowIndex, trialEntrysDetId, tranObj)
                 End If
             Else
-                saveRecords("USASubSubjectTrialMarkEntryDet", ht, "SubSubjectTrialEntryDetId=" & .Rows(rowIndex).Cells(0).Value, conSchool, tranObj)
-                saveSubSubjectToolDetails(rowIndex, .Rows(rowIndex).Cells(0).Value, tranObj)
+                saveRecords("USASubSubjectTrialMarkEntryDet", ht, "SubSubjectTrialEntryDetId=" & .Rows(rowIndex).Cells(cxSubSubjectTrialEntryDetId).Value, conSchool, tranObj)
+                saveSubSubjectToolDetails(rowIndex, .Rows(rowIndex).Cells(cxSubSubjectTrialEntryDetId).Value, tranObj)
             End If
         End With
     End Sub
@@ -296,12 +296,12 @@ Partial Public Class frmSubSubjectToolMarkEntry
         Dim flag = 0
         With dgvSubSubjectToolMarkEntry
             For i As Integer = 0 To .Rows.Count - 1
-                If .Rows(i).Cells(2).Value IsNot Nothing Then
-                    If .Rows(i).Cells(0).Value <> -1 Then
+                If .Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
+                    If .Rows(i).Cells(cxSubSubjectTrialEntryDetId).Value <> -1 Then
                         flag = 1
                         ' Tool rows are deleted before the detail row they reference.
-                        deleteRecords("USASubSubjectToolMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(0).Value, conSchool, tranObj)
-                        deleteRecords("USASubSubjectTrialMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(0).Value, conSchool, tranObj)
+                        deleteRecords("USASubSubjectToolMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(cxSubSubjectTrialEntryDetId).Value, conSchool, tranObj)
+                        deleteRecords("USASubSubjectTrialMarkEntryDet", "SubSubjectTrialEntryDetId=" & .Rows(i).Cells(cxSubSubjectTrialEntryDetId).Value, conSchool, tranObj)
                     End If
                 End If
             Next

@@ -63,11 +63,11 @@ Partial Public Class frmSubSubjectToolMarkEntry
         Dim c As Integer
         For r = 0 To dgvSubSubjectToolMarkEntry.Rows.Count - 1
             ' Grid rows with nothing in column 2 leave their sheet row empty.
-            If dgvSubSubjectToolMarkEntry.Rows(r).Cells(2).Value Is Nothing = False Then
-                setCellValues(summarysheet, "A" & xRow + r, "A" & xRow + r, False, False, 11, True, dgvSubSubjectToolMarkEntry.Rows(r).Cells(1).Value.ToString, True, False)
-                setCellValues(summarysheet, "B" & xRow + r, "B" & xRow + r, False, False, 11, False, dgvSubSubjectToolMarkEntry.Rows(r).Cells(3).Value.ToString, True, False)
+            If dgvSubSubjectToolMarkEntry.Rows(r).Cells(cxAdmissionNo).Value Is Nothing = False Then
+                setCellValues(summarysheet, "A" & xRow + r, "A" & xRow + r, False, False, 11, True, dgvSubSubjectToolMarkEntry.Rows(r).Cells(cxClassNo).Value.ToString, True, False)
+                setCellValues(summarysheet, "B" & xRow + r, "B" & xRow + r, False, False, 11, False, dgvSubSubjectToolMarkEntry.Rows(r).Cells(cxName).Value.ToString, True, False)
                 If chkBlankRpt.Checked = False Then
-                    setCellValues(summarysheet, "C" & xRow + r, "C" & xRow + r, False, False, 11, True, dgvSubSubjectToolMarkEntry.Rows(r).Cells(4).Value, True, False)
+                    setCellValues(summarysheet, "C" & xRow + r, "C" & xRow + r, False, False, 11, True, dgvSubSubjectToolMarkEntry.Rows(r).Cells(cxAttendance).Value, True, False)
                     categoryIndex = 3
                     For c = 5 To colIndex
                         If dgvSubSubjectToolMarkEntry.Rows(r).Cells(c).Value Is Nothing = False Then
@@ -135,13 +135,13 @@ Partial Public Class frmSubSubjectToolMarkEntry
                             ' Data starts at sheet row 6 (grid row 2). This relies on validImport
                             ' having matched the row count.
                             For i = 6 To wsXl.UsedRange.Rows.Count
-                                ws.Rows(i - 4).Cells(4).Value = wsXl.Cells(i, 3).value
+                                ws.Rows(i - 4).Cells(cxAttendance).Value = wsXl.Cells(i, 3).value
                                 ' Only "A" or "a" counts as absent. Any other value becomes "P".
                                 If wsXl.Cells(i, 3).value = "A" Or wsXl.Cells(i, 3).value = "a" Then
 
-                                    ws.Rows(i - 4).Cells(4).Value = "A"
+                                    ws.Rows(i - 4).Cells(cxAttendance).Value = "A"
 
-                                    ws.Rows(i - 4).Cells(4).Style.ForeColor = Color.Red
+                                    ws.Rows(i - 4).Cells(cxAttendance).Style.ForeColor = Color.Red
                                     ' An absent student's marks are cleared and locked, and total,
                                     ' percentage and grade are emptied too.
                                     For c = 5 To colIndex
@@ -153,8 +153,8 @@ Partial Public Class frmSubSubjectToolMarkEntry
                                     .Rows(i - 4).Cells(colIndex + 3).Value = Nothing
                                     .Rows(i - 4).Cells(colIndex + 4).Value = Nothing
                                 Else
-                                    ws.Rows(i - 4).Cells(4).Value = "P"
-                                    ws.Rows(i - 4).Cells(4).Style.ForeColor = Color.Green
+                                    ws.Rows(i - 4).Cells(cxAttendance).Value = "P"
+                                    ws.Rows(i - 4).Cells(cxAttendance).Style.ForeColor = Color.Green
                                     Dim k As Integer
                                     k = 5
                                     totMark = 0
@@ -311,7 +311,7 @@ lblerror:
         ' exactly that many rows after its five header rows. Example: 40 students means 45 used
         ' rows.
         For r = 2 To dgvSubSubjectToolMarkEntry.Rows.Count - 1
-            If String.IsNullOrEmpty(dgvSubSubjectToolMarkEntry.Rows(r).Cells(2).Value) Then
+            If String.IsNullOrEmpty(dgvSubSubjectToolMarkEntry.Rows(r).Cells(cxAdmissionNo).Value) Then
                 Exit For
             End If
             rowCount = rowCount + 1
@@ -338,7 +338,7 @@ lblerror:
             For i = 2 To dgvSubSubjectToolMarkEntry.Rows.Count - 1
                 ' Names are compared after trimming and ignoring case. An empty name gets a red
                 ' checkered fill, and a different name is shown in red bold.
-                If UCase(Trim(CStr(dgvSubSubjectToolMarkEntry.Rows(i).Cells(3).Value))) <> UCase(Trim(.cells(i + 4, 2).value)) Then
+                If UCase(Trim(CStr(dgvSubSubjectToolMarkEntry.Rows(i).Cells(cxName).Value))) <> UCase(Trim(.cells(i + 4, 2).value)) Then
                     errorCount = 1
                     If String.IsNullOrEmpty(Trim(.cells(i + 4, 2).value)) Then
                         xlsheet.range("B" & i + 4).Interior.ColorIndex = 3

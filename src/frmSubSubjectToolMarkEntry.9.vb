@@ -421,14 +421,14 @@ Partial Public Class frmSubSubjectToolMarkEntry
         Dim count = 0
         ' Rows 0 and 1 are header rows. Rows with no admission number in column 2 are skipped.
         For i = 2 To dgvSubSubjectToolMarkEntry.Rows.Count - 1
-            If dgvSubSubjectToolMarkEntry.Rows(i).Cells(2).Value IsNot Nothing Then
+            If dgvSubSubjectToolMarkEntry.Rows(i).Cells(cxAdmissionNo).Value IsNot Nothing Then
                 strSQL = "SELECT 1 FROM USASubSubjectToolMarkEntryDet
                             WHERE (((USASubSubjectToolMarkEntryDet.SubSubjectTrialEntryDetId) In (SELECT USASubSubjectTrialMarkEntryDet.SubSubjectTrialEntryDetId 
                             FROM USASubSubjectTrialMarkEntryDet
                             WHERE (((USASubSubjectTrialMarkEntryDet.SubSubjectTrialEntryId)=" & SubSubjectTrialEntryId & ") AND ((USASubSubjectTrialMarkEntryDet.AdmissionNo)= ?)))))"
 
                 Dim cmdBy As New OleDbCommand(strSQL, conSchool)
-                cmdBy.Parameters.AddWithValue("?", dgvSubSubjectToolMarkEntry.Rows(i).Cells(2).Value)
+                cmdBy.Parameters.AddWithValue("?", dgvSubSubjectToolMarkEntry.Rows(i).Cells(cxAdmissionNo).Value)
 
                 ' ExecuteScalar returns Nothing when no tool marks exist, and Nothing never equals
                 ' 1. The first student who already has marks makes the result False.
@@ -465,9 +465,9 @@ Partial Public Class frmSubSubjectToolMarkEntry
                     .CurrentRow.Cells(j).ReadOnly = False
                 Next
                 ' Entering a mark sets attendance to present, shown in green.
-                .Rows(Rowno).Cells(4).Value = "P"
+                .Rows(Rowno).Cells(cxAttendance).Value = "P"
 
-                .Rows(Rowno).Cells(4).Style.ForeColor = Color.Green
+                .Rows(Rowno).Cells(cxAttendance).Style.ForeColor = Color.Green
                 valueChanged = True
                 ' When findGrandMarks rejects the mark, the cell is emptied and selected so the
                 ' user can re-enter it.
