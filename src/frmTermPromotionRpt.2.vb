@@ -90,10 +90,10 @@ Partial Public Class frmTermPromotionRpt
             Call initGrid()
             .Rows.Clear()
             .Rows.Add()
-            .Columns(1).ReadOnly = True
-            .Columns(4).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(1).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
+            .Columns(cxName).ReadOnly = True
+            .Columns(cxAdmissionNo).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
         End With
     End Sub
 
@@ -136,11 +136,11 @@ Partial Public Class frmTermPromotionRpt
         dgvTrialMarkEntryRpt.CurrentCell.Selected = False
         ' refreshForm calls this right after initGrid, so the checkbox column ends up hidden
         ' despite the Visible = True set there.
-        dgvTrialMarkEntryRpt.Columns(0).Visible = False
-        dgvTrialMarkEntryRpt.Columns(1).ReadOnly = True
-        dgvTrialMarkEntryRpt.Columns(4).ReadOnly = True
-        dgvTrialMarkEntryRpt.Columns(3).ReadOnly = True
-        dgvTrialMarkEntryRpt.Columns(1).ReadOnly = True
+        dgvTrialMarkEntryRpt.Columns(cxCheckBox).Visible = False
+        dgvTrialMarkEntryRpt.Columns(cxClassNo).ReadOnly = True
+        dgvTrialMarkEntryRpt.Columns(cxName).ReadOnly = True
+        dgvTrialMarkEntryRpt.Columns(cxAdmissionNo).ReadOnly = True
+        dgvTrialMarkEntryRpt.Columns(cxClassNo).ReadOnly = True
     End Sub
 
     Private Sub initGrid()
@@ -153,7 +153,7 @@ Partial Public Class frmTermPromotionRpt
         dgvTrialMarkEntryRpt.Columns.Insert(0, col)
         col.HeaderText = ""
         udgdColumnAlign(dgvTrialMarkEntryRpt, DataGridViewContentAlignment.MiddleCenter, 0)
-        dgvTrialMarkEntryRpt.Columns(0).Visible = True
+        dgvTrialMarkEntryRpt.Columns(cxCheckBox).Visible = True
         With dgvTrialMarkEntryRpt
             Call uDgdfillHeader(dgvTrialMarkEntryRpt, "Cl No.", "Admnid", "Admn No.", "Name")
             Call uDgdSetColumnWidthAuto(dgvTrialMarkEntryRpt, 0, 7, 0, 10, 10)

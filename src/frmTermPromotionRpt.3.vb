@@ -46,7 +46,7 @@ Partial Public Class frmTermPromotionRpt
         Me.dgvTrialMarkEntryRpt.Columns.Insert(0, colchk)
         colchk.HeaderText = ""
         uDgdColumnAlign(Me.dgvTrialMarkEntryRpt, DataGridViewContentAlignment.MiddleCenter, 0)
-        Me.dgvTrialMarkEntryRpt.Columns(0).Visible = True
+        Me.dgvTrialMarkEntryRpt.Columns(cxCheckBox).Visible = True
 
         Me.dt.Select()
 
@@ -415,13 +415,13 @@ Partial Public Class frmTermPromotionRpt
             If col > 4 Then dgvTrialMarkEntryRpt.Columns(col).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
         Next col
 
-        dgvTrialMarkEntryRpt.Columns(0).ReadOnly = False
+        dgvTrialMarkEntryRpt.Columns(cxCheckBox).ReadOnly = False
         ' In a DataGridView, freezing a column also freezes every column to its left. Column 4
         ' therefore keeps the checkbox through the name in place while the grid scrolls
         ' horizontally.
-        dgvTrialMarkEntryRpt.Columns(1).Frozen = True
-        dgvTrialMarkEntryRpt.Columns(3).Frozen = True
-        dgvTrialMarkEntryRpt.Columns(4).Frozen = True
+        dgvTrialMarkEntryRpt.Columns(cxClassNo).Frozen = True
+        dgvTrialMarkEntryRpt.Columns(cxAdmissionNo).Frozen = True
+        dgvTrialMarkEntryRpt.Columns(cxName).Frozen = True
         ''------------Set Header Allignment to bottom center-------------------------
         dgvTrialMarkEntryRpt.ColumnHeadersDefaultCellStyle.Font = New Font(DefaultFont, FontStyle.Bold)
         dgvTrialMarkEntryRpt.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
@@ -454,12 +454,12 @@ Partial Public Class frmTermPromotionRpt
         For Grid = 0 To dt.Rows.Count - 1 'getting nuber of students
             If IsDBNull(dt.Rows(i)("AdmissionNo")) = False Then
                 dgvTrialMarkEntryRpt.Rows.Add()
-                dgvTrialMarkEntryRpt.Rows(Grid).Cells(1).Value = dt.Rows(i)("ClassNo")
-                dgvTrialMarkEntryRpt.Rows(Grid).Cells(2).Value = dt.Rows(i)("AdmissionNo") 'ADMISSION NO
-                dgvTrialMarkEntryRpt.Rows(Grid).Cells(3).Value = dt.Rows(i)("AdmissionNoActual") 'ADMISSION NO
-                dgvTrialMarkEntryRpt.Rows(Grid).Cells(4).Value = dt.Rows(i)("Name") 'STUDENT NAME
-                dgvTrialMarkEntryRpt.Rows(Grid).Cells(5).Value = dt.Rows(i)("GName")
-                dgvTrialMarkEntryRpt.Rows(Grid).Cells(6).Value = dt.Rows(i)("GMobileno")
+                dgvTrialMarkEntryRpt.Rows(Grid).Cells(cxClassNo).Value = dt.Rows(i)("ClassNo")
+                dgvTrialMarkEntryRpt.Rows(Grid).Cells(cxAdmissionNoId).Value = dt.Rows(i)("AdmissionNo") 'ADMISSION NO
+                dgvTrialMarkEntryRpt.Rows(Grid).Cells(cxAdmissionNo).Value = dt.Rows(i)("AdmissionNoActual") 'ADMISSION NO
+                dgvTrialMarkEntryRpt.Rows(Grid).Cells(cxName).Value = dt.Rows(i)("Name") 'STUDENT NAME
+                dgvTrialMarkEntryRpt.Rows(Grid).Cells(cxGuardianName).Value = dt.Rows(i)("GName")
+                dgvTrialMarkEntryRpt.Rows(Grid).Cells(cxGmobNo).Value = dt.Rows(i)("GMobileno")
 
                 StrACondition = "1 = 1"
                 If Me.cboSubject.SelectedValue <> -9999 Then
