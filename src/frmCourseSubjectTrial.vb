@@ -249,7 +249,7 @@ Public Class frmCourseSubjectTrial
         Dim selectedCourseId As Integer = courseId
         For Each row As DataGridViewRow In gvCourseSubTrial.Rows
             ' Add check to avoid null error
-            If row.Cells(2).Value IsNot Nothing Then
+            If row.Cells(cxCourseId).Value IsNot Nothing Then
                 ' If Course is found, get the row index and break out of loop
                 If CInt(row.Cells(cxCourseId).Value) = selectedCourseId Then
                     selectedRowIndex = row.Index
@@ -262,7 +262,7 @@ Public Class frmCourseSubjectTrial
         If selectedRowIndex <> -1 Then
             ' With FullRowSelect, selecting one cell selects the row, so SelectedRows(0) exists
             ' here.
-            gvCourseSubTrial.Rows(selectedRowIndex).Cells(3).Selected = True
+            gvCourseSubTrial.Rows(selectedRowIndex).Cells(cxCourse).Selected = True
             gvCourseSubTrial.Select()
             gvCourseSubTrial.FirstDisplayedScrollingRowIndex = gvCourseSubTrial.SelectedRows(0).Index
         End If
@@ -1249,10 +1249,10 @@ Public Class frmCourseSubjectTrial
         Dim selectedCourseId As Integer = courseSubAssId
         Dim selectedRowIndex As Integer = -1
         For Each row As DataGridViewRow In gvCourseSubTrial.Rows
-            If row.Cells(0).Value IsNot Nothing Then
+            If row.Cells(cxCouseSubTrialId).Value IsNot Nothing Then
                 ' This matches column 0, CourseSubjectTrialId, so the argument must be a
                 ' CourseSubjectTrialId.
-                If CInt(row.Cells(0).Value).Equals(selectedCourseId) Then
+                If CInt(row.Cells(cxCouseSubTrialId).Value).Equals(selectedCourseId) Then
                     selectedRowIndex = row.Index
                     Exit For
                 End If
