@@ -130,7 +130,7 @@ Partial Public Class frmSubSubjectMarkEntry
         With dgvTrialMarkEntry
             ' Adds 25 blank rows so the grid shows a full striped page before any students are
             ' loaded. Even rows are white and odd rows are grey.
-            .Rows.Add(25)
+            .Rows.Add(cnstGridMinRows)
             For rowSizeCount = 0 To .Rows.Count - 1
                 If rowSizeCount Mod 2 = 0 Then
                     .Rows(rowSizeCount).DefaultCellStyle.BackColor = Color.White
@@ -153,7 +153,7 @@ Partial Public Class frmSubSubjectMarkEntry
             .Rows.Clear()
             ' There are always at least 25 rows, and more are added when there are more students.
             ' This means Rows(0) below exists even when dtGrid is empty.
-            .Rows.Add(25)
+            .Rows.Add(cnstGridMinRows)
             For iTrialMark = 0 To (dtGrid.Rows.Count - 1)
                 If iTrialMark >= .Rows.Count Then
                     .Rows.Add()
@@ -297,7 +297,7 @@ Partial Public Class frmSubSubjectMarkEntry
         htdesList.Clear()
         With dgvTrialMarkEntry
             .Rows.Clear()
-            .Rows.Add(25)
+            .Rows.Add(cnstGridMinRows)
             For iTrialMark = 0 To (dtGrid.Rows.Count - 1)
                 If iTrialMark >= .Rows.Count Then
                     .Rows.Add()

@@ -87,7 +87,7 @@ Partial Public Class frmSubSubjectToolMarkEntry
         With dgvSubSubjectToolMarkEntry
             ' 25 blank rows give a striped empty grid before a class is loaded. Stripes go by row
             ' index, so row 0 is white.
-            .Rows.Add(25)
+            .Rows.Add(cnstGridMinRows)
 
             For i As Integer = 0 To .Rows.Count - 1 Step 1
                 If i Mod 2 = 0 Then
