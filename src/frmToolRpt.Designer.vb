@@ -1,5 +1,5 @@
-' The view of frmToolRpt, which the first commit declares (controls, Dispose, New) but never lays
-' out: the layout of the sibling report frmTrialMarkEntryRpt with frmToolRpt's own controls.
+' The layout of frmToolRpt (its controls, Dispose and New are declared in frmToolRpt.vb): the
+' layout of the sibling report frmTrialMarkEntryRpt with frmToolRpt's own controls.
 Partial Class frmToolRpt
     Inherits System.Windows.Forms.Form
 
