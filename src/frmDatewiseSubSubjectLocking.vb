@@ -1,7 +1,7 @@
 Imports System.Data.OleDb
 ''' <summary>
-''' Datewise sub subject locking (missing from the first commit; frmMarkEntryControlSystem's
-''' "Datewise Sub Subject Locking" opens it): locks the mark entry of a division's sub subjects
+''' Datewise sub subject locking (frmMarkEntryControlSystem's "Datewise Sub Subject Locking"
+''' opens it): locks the mark entry of a division's sub subjects
 ''' of an assessment from a date, as USAUserPowerFinalSubSubject rows (Finalised 'Y', LockDate)
 ''' under the USAUserPowerFinal row of the subject, division and assessment; Unlock removes them.
 ''' </summary>
