@@ -65,7 +65,7 @@ Public Class frmGrade
         ' the merged column 3 painting assumes.
         Call udgdColumnNotSortable(gvGradeList, 0, 4, 5, 6, 7, 8, 3, 1)
         With gvGradeList
-            .Columns(0).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+            .Columns(cxGradeId).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             .RowHeadersVisible = False
             .AllowUserToResizeColumns = False
             .AllowUserToOrderColumns = False
@@ -76,17 +76,17 @@ Public Class frmGrade
             .TabStop = False
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect
 
-            .Columns(3).DefaultCellStyle.BackColor = Color.White
+            .Columns(cxGradeType).DefaultCellStyle.BackColor = Color.White
 
-            .Columns(0).ReadOnly = True
-            .Columns(1).ReadOnly = True
-            .Columns(4).ReadOnly = True
-            .Columns(5).ReadOnly = True
-            .Columns(8).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(7).ReadOnly = True
-            .Columns(6).ReadOnly = True
-            .Columns(2).ReadOnly = True
+            .Columns(cxGradeId).ReadOnly = True
+            .Columns(cxGradeSlNo).ReadOnly = True
+            .Columns(cxGradeName).ReadOnly = True
+            .Columns(cxGradePoint).ReadOnly = True
+            .Columns(cxGradeRemarks).ReadOnly = True
+            .Columns(cxGradeType).ReadOnly = True
+            .Columns(cxMaxPer).ReadOnly = True
+            .Columns(cxMinPer).ReadOnly = True
+            .Columns(cxTypeId).ReadOnly = True
         End With
 
     End Sub
