@@ -73,12 +73,12 @@ Partial Public Class frmUploadToWeb
         dgvUploadToWeb.Rows.Add(26)
         dgvUploadToWeb.CurrentCell.Selected = False
 
-        dgvUploadToWeb.Columns(0).Visible = False
-        dgvUploadToWeb.Columns(1).ReadOnly = True
-        dgvUploadToWeb.Columns(2).ReadOnly = True
-        dgvUploadToWeb.Columns(3).ReadOnly = True
-        dgvUploadToWeb.Columns(4).ReadOnly = True
-        dgvUploadToWeb.Columns(5).ReadOnly = True
+        dgvUploadToWeb.Columns(cxCheckBox).Visible = False
+        dgvUploadToWeb.Columns(cxSlNo).ReadOnly = True
+        dgvUploadToWeb.Columns(cxAdmissionNo).ReadOnly = True
+        dgvUploadToWeb.Columns(cxClassNo).ReadOnly = True
+        dgvUploadToWeb.Columns(cxName).ReadOnly = True
+        dgvUploadToWeb.Columns(cxDivision).ReadOnly = True
     End Sub
 
     Private Sub initGrid()
@@ -94,7 +94,7 @@ Partial Public Class frmUploadToWeb
             .Columns.Insert(0, chk)
             chk.HeaderText = ""
             udgdColumnAlign(dgvUploadToWeb, DataGridViewContentAlignment.MiddleCenter, 0)
-            .Columns(0).Visible = False
+            .Columns(cxCheckBox).Visible = False
 
             uDgdfillHeader(dgvUploadToWeb, {"Sl No.", "Admn No.", "Cl No.", "Name", "Division", "AdmnNoOri"})
             ' There are seven weights: one for the checkbox column plus one per header. AdmnNoOri

@@ -74,29 +74,29 @@ Partial Public Class frmUploadToWeb
 
     Private Sub fillGrid(dtStud As DataTable)
         ' Column 0 holds the check boxes that isValidCheck reads.
-        dgvUploadToWeb.Columns(0).Visible = True
+        dgvUploadToWeb.Columns(cxCheckBox).Visible = True
         With dgvUploadToWeb
             .Rows.Clear()
             For intRow As Integer = 0 To dtStud.Rows.Count - 1
                 If intRow >= .Rows.Count Then
                     .Rows.Add()
                 End If
-                .Rows(intRow).Cells(1).Value = intRow + 1
-                .Rows(intRow).Cells(2).Value = dtStud.Rows(intRow).Item("AdmissionNoActual")
+                .Rows(intRow).Cells(cxSlNo).Value = intRow + 1
+                .Rows(intRow).Cells(cxAdmissionNo).Value = dtStud.Rows(intRow).Item("AdmissionNoActual")
                 ' AdmissionNo goes into column 6, after Description in column 5.
-                .Rows(intRow).Cells(6).Value = dtStud.Rows(intRow).Item("AdmissionNo")
-                .Rows(intRow).Cells(3).Value = dtStud.Rows(intRow).Item("ClassNo")
-                .Rows(intRow).Cells(4).Value = dtStud.Rows(intRow).Item("Name")
-                .Rows(intRow).Cells(5).Value = dtStud.Rows(intRow).Item("Description")
+                .Rows(intRow).Cells(cxAdmissionNoOri).Value = dtStud.Rows(intRow).Item("AdmissionNo")
+                .Rows(intRow).Cells(cxClassNo).Value = dtStud.Rows(intRow).Item("ClassNo")
+                .Rows(intRow).Cells(cxName).Value = dtStud.Rows(intRow).Item("Name")
+                .Rows(intRow).Cells(cxDivision).Value = dtStud.Rows(intRow).Item("Description")
             Next
             dtStud.Dispose()
         End With
         ' Columns 1 to 5 are made read-only so that only the check box column can be edited.
-        dgvUploadToWeb.Columns(1).ReadOnly = True
-        dgvUploadToWeb.Columns(2).ReadOnly = True
-        dgvUploadToWeb.Columns(3).ReadOnly = True
-        dgvUploadToWeb.Columns(4).ReadOnly = True
-        dgvUploadToWeb.Columns(5).ReadOnly = True
+        dgvUploadToWeb.Columns(cxSlNo).ReadOnly = True
+        dgvUploadToWeb.Columns(cxAdmissionNo).ReadOnly = True
+        dgvUploadToWeb.Columns(cxClassNo).ReadOnly = True
+        dgvUploadToWeb.Columns(cxName).ReadOnly = True
+        dgvUploadToWeb.Columns(cxDivision).ReadOnly = True
     End Sub
 
     Private Sub dgvUploadToWeb_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvUploadToWeb.CellContentClick
