@@ -74,11 +74,11 @@ Partial Public Class frmco_scholasticAssessmentRpt
             Call initGrid()
             .Rows.Clear()
             .Rows.Add()
-            .Columns(1).ReadOnly = True
-            .Columns(2).ReadOnly = True
-            .Columns(4).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(2).ReadOnly = True
+            .Columns(cxTrailEnryId).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
+            .Columns(cxName).ReadOnly = True
+            .Columns(cxAdmissionNo).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
         End With
     End Sub
 
@@ -178,12 +178,12 @@ Partial Public Class frmco_scholasticAssessmentRpt
             .Rows.Add(26)
             .CurrentCell.Selected = False
 
-            .Columns(0).Visible = False
-            .Columns(1).ReadOnly = True
-            .Columns(2).ReadOnly = True
-            .Columns(4).ReadOnly = True
-            .Columns(3).ReadOnly = True
-            .Columns(2).ReadOnly = True
+            .Columns(cxCheckBox).Visible = False
+            .Columns(cxTrailEnryId).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
+            .Columns(cxName).ReadOnly = True
+            .Columns(cxAdmissionNo).ReadOnly = True
+            .Columns(cxClassNo).ReadOnly = True
 
         End With
 
@@ -202,9 +202,9 @@ Partial Public Class frmco_scholasticAssessmentRpt
         chk.HeaderText = "Select "
         ' The select column is hidden only when smsOption equals this exact value.
         If smsOption = "}xƒŠ|" Then
-            dgvTrialMarkEntryRpt.Columns(0).Visible = False
+            dgvTrialMarkEntryRpt.Columns(cxCheckBox).Visible = False
         Else
-            dgvTrialMarkEntryRpt.Columns(0).Visible = True
+            dgvTrialMarkEntryRpt.Columns(cxCheckBox).Visible = True
         End If
 
         With dgvTrialMarkEntryRpt

@@ -107,7 +107,7 @@ Partial Public Class frmco_scholasticAssessmentRpt
                 StrSubject = cboSubject.Text
             End If
 
-            dgvTrialMarkEntryRpt.Columns(0).Visible = True
+            dgvTrialMarkEntryRpt.Columns(cxCheckBox).Visible = True
             With dgvTrialMarkEntryRpt
 
                 ' Width factors, one per grid column, in column order. Column 0 is the checkbox,
@@ -190,12 +190,12 @@ Partial Public Class frmco_scholasticAssessmentRpt
                     .Columns(col).SortMode = DataGridViewColumnSortMode.NotSortable
                     .Columns(col).ReadOnly = True
                 Next
-                dgvTrialMarkEntryRpt.Columns(1).ReadOnly = True
-                dgvTrialMarkEntryRpt.Columns(2).ReadOnly = True
-                dgvTrialMarkEntryRpt.Columns(4).ReadOnly = True
-                dgvTrialMarkEntryRpt.Columns(3).ReadOnly = True
-                dgvTrialMarkEntryRpt.Columns(5).ReadOnly = True
-                dgvTrialMarkEntryRpt.Columns(6).ReadOnly = True
+                dgvTrialMarkEntryRpt.Columns(cxTrailEnryId).ReadOnly = True
+                dgvTrialMarkEntryRpt.Columns(cxClassNo).ReadOnly = True
+                dgvTrialMarkEntryRpt.Columns(cxName).ReadOnly = True
+                dgvTrialMarkEntryRpt.Columns(cxAdmissionNo).ReadOnly = True
+                dgvTrialMarkEntryRpt.Columns(cxAdmissionNoPrimary).ReadOnly = True
+                dgvTrialMarkEntryRpt.Columns(cxGuardianName).ReadOnly = True
                 udgdColumnNotSortable(dgvTrialMarkEntryRpt, 2, 4, 3)
                 dgvTrialMarkEntryRpt.ColumnHeadersDefaultCellStyle.Font = New Font(DefaultFont, FontStyle.Bold)
 
@@ -224,15 +224,15 @@ Partial Public Class frmco_scholasticAssessmentRpt
                     ' Both subqueries carry CourseSubjectTrialId, so the field is read by its
                     ' qualified name Q1.CourseSubjectTrialId.
                     If Not IsDBNull(dt.Rows(h)("AdmissionNo")) Then
-                        .Rows(k).Cells(1).Value = dt.Rows(h)("TrialEntryId")
+                        .Rows(k).Cells(cxTrailEnryId).Value = dt.Rows(h)("TrialEntryId")
 
 
-                        .Rows(k).Cells(5).Value = dt.Rows(h)("AdmissionNo")
+                        .Rows(k).Cells(cxAdmissionNoPrimary).Value = dt.Rows(h)("AdmissionNo")
 
-                        .Rows(k).Cells(2).Value = dt.Rows(h)("ClassNo")
-                        .Rows(k).Cells(3).Value = dt.Rows(h)("AdmissionNoActual")
-                        .Rows(k).Cells(4).Value = dt.Rows(h)("Name")
-                        .Rows(k).Cells(6).Value = dt.Rows(h)("GName")
+                        .Rows(k).Cells(cxClassNo).Value = dt.Rows(h)("ClassNo")
+                        .Rows(k).Cells(cxAdmissionNo).Value = dt.Rows(h)("AdmissionNoActual")
+                        .Rows(k).Cells(cxName).Value = dt.Rows(h)("Name")
+                        .Rows(k).Cells(cxGuardianName).Value = dt.Rows(h)("GName")
 
                         If Not IsDBNull(dt.Rows(h)("Q1.CourseSubjectTrialId")) Then
                             If IsDBNull(dt.Rows(h)("Mark")) Then
