@@ -108,39 +108,39 @@ Partial Public Class frmTrialMarkEntryRpt
     ''' </summary>
     Private Function OpenLogFile() As StreamWriter
         Dim fileName As String
-        Dim bb As String = Application.StartupPath
-        bb = bb + "\LogSMS"
-        If Not Directory.Exists(bb) Then
-            Directory.CreateDirectory(bb)
+        Dim logFolder As String = Application.StartupPath
+        logFolder = logFolder + "\LogSMS"
+        If Not Directory.Exists(logFolder) Then
+            Directory.CreateDirectory(logFolder)
         End If
-        Dim systemDate, sysMonth, sysYear, sysHr, sysMin, sysSec As String
-        systemDate = Date.Now.Date.Day
+        Dim sysDay, sysMonth, sysYear, sysHr, sysMin, sysSec As String
+        sysDay = Date.Now.Date.Day
         sysMonth = Date.Now.Date.Month
         sysYear = Date.Now.Date.Year
         sysHr = Date.Now.Hour
         sysMin = Date.Now.Minute
         sysSec = Date.Now.Second
-        fileName = sysYear & "_" & SetToLength(sysMonth, 2, "0", "Left") & "_" & SetToLength(systemDate, 2, "0", "Left") & "_" & SetToLength(sysHr, 2, "0", "Left") & "_" & SetToLength(sysMin, 2, "0", "Left") & "_" & SetToLength(sysSec, 2, "0", "Left")
-        OpenLogFile = File.AppendText(bb + "\" & fileName & ".txt")
+        fileName = sysYear & "_" & SetToLength(sysMonth, 2, "0", "Left") & "_" & SetToLength(sysDay, 2, "0", "Left") & "_" & SetToLength(sysHr, 2, "0", "Left") & "_" & SetToLength(sysMin, 2, "0", "Left") & "_" & SetToLength(sysSec, 2, "0", "Left")
+        OpenLogFile = File.AppendText(logFolder + "\" & fileName & ".txt")
     End Function
     ''' <summary>
     ''' logType is appended to StartupPath with no separator, so it must start with "\".
     ''' </summary>
     Private Function OpenLogFile(ByVal logType As String) As StreamWriter
         Dim fileName As String
-        Dim bb As String = Application.StartupPath & logType
-        If Not Directory.Exists(bb) Then
-            Directory.CreateDirectory(bb)
+        Dim logFolder As String = Application.StartupPath & logType
+        If Not Directory.Exists(logFolder) Then
+            Directory.CreateDirectory(logFolder)
         End If
-        Dim systemDate, sysMonth, sysYear, sysHr, sysMin, sysSec As String
-        systemDate = Date.Now.Date.Day
+        Dim sysDay, sysMonth, sysYear, sysHr, sysMin, sysSec As String
+        sysDay = Date.Now.Date.Day
         sysMonth = Date.Now.Date.Month
         sysYear = Date.Now.Date.Year
         sysHr = Date.Now.Hour
         sysMin = Date.Now.Minute
         sysSec = Date.Now.Second
-        fileName = sysYear & "_" & SetToLength(sysMonth, 2, "0", "Left") & "_" & SetToLength(systemDate, 2, "0", "Left") & "_" & SetToLength(sysHr, 2, "0", "Left") & "_" & SetToLength(sysMin, 2, "0", "Left") & "_" & SetToLength(sysSec, 2, "0", "Left")
-        OpenLogFile = File.AppendText(bb + "\" & fileName & ".txt")
+        fileName = sysYear & "_" & SetToLength(sysMonth, 2, "0", "Left") & "_" & SetToLength(sysDay, 2, "0", "Left") & "_" & SetToLength(sysHr, 2, "0", "Left") & "_" & SetToLength(sysMin, 2, "0", "Left") & "_" & SetToLength(sysSec, 2, "0", "Left")
+        OpenLogFile = File.AppendText(logFolder + "\" & fileName & ".txt")
     End Function
     ''' <summary>
     ''' Does nothing unless sendSMS is set. Writes one log line per row through w, which must
