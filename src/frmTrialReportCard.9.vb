@@ -197,15 +197,15 @@ Partial Public Class frmTrialReportCard
     ''' part goes through formatToCurrency.
     ''' </summary>
     Private Function twoDecimal(fig As Decimal) As Decimal
-        Dim uprAge As Double, lwrAge As Double
+        Dim figure As Double, wholePart As Double
         Dim result As Decimal
-        uprAge = CDbl(fig)
-        lwrAge = Int(uprAge)
+        figure = CDbl(fig)
+        wholePart = Int(figure)
 
-        If uprAge - lwrAge > 0 Then
-            result = formatToCurrency(uprAge)
+        If figure - wholePart > 0 Then
+            result = formatToCurrency(figure)
         Else
-            result = uprAge
+            result = figure
         End If
         Return result
     End Function
