@@ -341,12 +341,12 @@ Partial Public Class frmco_scholasticAssessmentRpt
         End If
 
         Dim tot As Integer = 0
-        Dim rey As Double = rtxtSMS.TextLength / maxLen
-        tot = CInt(rey)
+        Dim quotient As Double = rtxtSMS.TextLength / maxLen
+        tot = CInt(quotient)
         ' CInt rounds to nearest with halves to even, so this test turns the quotient into a
         ' ceiling. 161 chars: 1.006 -> 1 -> 2 segments. 240 chars: 1.5 -> 2 -> 2. 400 chars: 2.5
         ' -> 2 -> 3.
-        If rey > tot Then
+        If quotient > tot Then
             Return tot + 1
         Else
             Return tot
