@@ -93,11 +93,9 @@ Partial Public Class frmTrialMarkEntryRpt
         Return partId
     End Function
     Private Function getGrade() As DataTable
-        Dim dtableGrade As DataTable
         Dim GradeTypeId As Integer
         GradeTypeId = getPartId()
-        dtableGrade = getDataTable("Select GradeId, USAGradeMaster.GradeName, USAGradeMaster.GradePoint, USAGradeMaster.MinPercentage, USAGradeMaster.MaxPercentage  FROM USAGradeMaster WHERE USAGradeMaster.GradeTypeId=" & GradeTypeId, conSchool)
-        Return dtableGrade
+        Return getDataTable("Select GradeId, USAGradeMaster.GradeName, USAGradeMaster.GradePoint, USAGradeMaster.MinPercentage, USAGradeMaster.MaxPercentage  FROM USAGradeMaster WHERE USAGradeMaster.GradeTypeId=" & GradeTypeId, conSchool)
     End Function
     ''' <summary>
     ''' Every call fetches the grade table from the database again through getGrade.
