@@ -500,11 +500,9 @@ Partial Public Class frmco_scholasticAssessmentRpt
         sSec = DateTime.Now.Second
 
         sDate = sYear & "_" & Me.SetToLength(sMonth, 2, "0", "Left") & "_" & Me.SetToLength(sDay, 2, "0", "Left") & "_" & Me.SetToLength(sHour, 2, "0", "Left") & "_" & Me.SetToLength(sMin, 2, "0", "Left") & "_" & Me.SetToLength(sSec, 2, "0", "Left")
-        Dim sw As StreamWriter
         ' The name is year_MM_dd_HH_mm_ss with a 24-hour clock. A second open within the same
         ' second appends to the same file. The caller owns the writer and must close it.
-        sw = File.AppendText(sFile & "\" & sDate & ".txt")
-        Return sw
+        Return File.AppendText(sFile & "\" & sDate & ".txt")
     End Function
 
     Private Function OpenLogFile(logType As String) As StreamWriter
@@ -527,9 +525,7 @@ Partial Public Class frmco_scholasticAssessmentRpt
         sSec = DateTime.Now.Second
 
         sDate = sYear & "_" & Me.SetToLength(sMonth, 2, "0", "Left") & "_" & Me.SetToLength(sDay, 2, "0", "Left") & "_" & Me.SetToLength(sHour, 2, "0", "Left") & "_" & Me.SetToLength(sMin, 2, "0", "Left") & "_" & Me.SetToLength(sSec, 2, "0", "Left")
-        Dim sw As StreamWriter
-        sw = File.AppendText(sFile & "\" & sDate & ".txt")
-        Return sw
+        Return File.AppendText(sFile & "\" & sDate & ".txt")
     End Function
 #End Region
 End Class
