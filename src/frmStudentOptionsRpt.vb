@@ -162,7 +162,7 @@ ORDER BY A.SlOrder,A.ClassNo, A.Name"
 
             ' This name must match the dataset name defined inside rdlcStudentOptions.rdlc.
             datasource.Name = "dsStudentOptionsRpt"
-            datasource.Value = CType(dt, DataTable)
+            datasource.Value = dt
 
             ' Cleared first so repeated views do not add a second copy of the data source.
             rvStudentOptions.LocalReport.DataSources.Clear()
