@@ -3,12 +3,11 @@ Partial Public Class frmMarkEntryImport
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' The import run btnImport_Click calls (missing from the first commit), written after the
-    ''' upload's getSubjects: for each allotted row of dtUsers it sets the shared ids and the user's
-    ''' name and password, then runs the sub-subject, criteria, tool or trial level check that fits
-    ''' the subject. Those checks download each sheet (toWeb) and import it, and record every
-    ''' imported subject in dtImportStatus and dtDelImportStatus, and every other one in
-    ''' dtSubjectStatus.
+    ''' The import run btnImport_Click calls: for each allotted row of dtUsers it sets the shared
+    ''' ids and the user's name and password, then runs the sub-subject, criteria, tool or trial
+    ''' level check that fits the subject. Those checks download each sheet (toWeb) and import it,
+    ''' and record every imported subject in dtImportStatus and dtDelImportStatus, and every other
+    ''' one in dtSubjectStatus.
     ''' </summary>
     Private Sub getSubjects(ByVal tranObj As OleDbTransaction)
         dtImportStatus = New DataTable

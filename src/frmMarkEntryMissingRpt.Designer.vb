@@ -1,5 +1,5 @@
-' The view of frmMarkEntryMissingRpt, which the first commit declares (controls, init, handlers) but
-' never lays out; with btnRefresh and btnClose that its handlers name.
+' The view of frmMarkEntryMissingRpt: the layout of the controls its pieces declare, with
+' btnRefresh and btnClose that its handlers name.
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class frmMarkEntryMissingRpt
     Inherits System.Windows.Forms.Form

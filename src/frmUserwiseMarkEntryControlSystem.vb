@@ -1,8 +1,8 @@
 Imports System.Data.OleDb
 ''' <summary>
-''' Userwise mark entry allotment (missing from the first commit; frmMarkEntryControlSystem's
-''' "Userwise Allotment" opens it): the subjects of a course a user may enter marks for in a
-''' division, kept in USAUserPower as the mark entry, upload and import screens read them.
+''' Userwise mark entry allotment (frmMarkEntryControlSystem's "Userwise Allotment" opens it):
+''' the subjects of a course a user may enter marks for in a division, kept in USAUserPower as
+''' the mark entry, upload and import screens read them.
 ''' </summary>
 Public Class frmUserwiseMarkEntryControlSystem
 

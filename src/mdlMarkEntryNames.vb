@@ -1,6 +1,6 @@
 ''' <summary>
-''' Names the mark entry screens use that no module of the first commit declares, written from
-''' their callers: frmPeriodicalAssessmentConversion (gcnstGenId, gCnst2, gGen_ASC) and
+''' Names the mark entry screens use that no other module declares, with the values their
+''' callers expect: frmPeriodicalAssessmentConversion (gcnstGenId, gCnst2, gGen_ASC) and
 ''' frmTrialMarkEntry (gEnumOptionSubject).
 ''' </summary>
 Module mdlMarkEntryNames
