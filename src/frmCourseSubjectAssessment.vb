@@ -261,7 +261,7 @@ Public Class frmCourseSubjectAssessment
     udgdColumnNotSortable(dgvCourseSubjectAssmnt, cxCourseSubjectAssessmentId, cxSectionId, cxCourseID, cxPartId, cxCourseSubjectId,
                           cxAssessmentId, cxSubjectId, cxCourse, cxPart, cxSubject, cxAssessmentOrder, cxAssessmentName, cxWeightage, cxConsiderPromotion)
     With dgvCourseSubjectAssmnt
-      .Columns(7).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+      .Columns(cxCourse).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
       .RowHeadersVisible = False
       .AllowUserToResizeColumns = False
       .AllowUserToOrderColumns = False
@@ -271,14 +271,14 @@ Public Class frmCourseSubjectAssessment
       .MultiSelect = False
       .TabStop = False
       .SelectionMode = DataGridViewSelectionMode.FullRowSelect
-      .Columns(1).ReadOnly = True
-      .Columns(7).ReadOnly = True
-      .Columns(8).ReadOnly = True
-      .Columns(6).ReadOnly = True
-      .Columns(10).ReadOnly = True
-      .Columns(11).ReadOnly = True
-      .Columns(12).ReadOnly = True
-      .Columns(13).ReadOnly = True
+      .Columns(cxSectionId).ReadOnly = True
+      .Columns(cxCourse).ReadOnly = True
+      .Columns(cxPart).ReadOnly = True
+      .Columns(cxSubjectId).ReadOnly = True
+      .Columns(cxAssessmentOrder).ReadOnly = True
+      .Columns(cxAssessmentName).ReadOnly = True
+      .Columns(cxWeightage).ReadOnly = True
+      .Columns(cxConsiderPromotion).ReadOnly = True
     End With
   End Sub
 
@@ -340,14 +340,14 @@ Public Class frmCourseSubjectAssessment
     Dim inumbers As Integer = courseId
     Dim r As Integer = -1
     For Each item As DataGridViewRow In dgvCourseSubjectAssmnt.Rows
-      If item.Cells(2).Value IsNot Nothing Then
-        If CInt(item.Cells(2).Value).Equals(inumbers) Then
+      If item.Cells(cxCourseID).Value IsNot Nothing Then
+        If CInt(item.Cells(cxCourseID).Value).Equals(inumbers) Then
           r = item.Index
           Exit For
         End If
       End If
     Next
-    If Not r = -1 Then dgvCourseSubjectAssmnt.Rows(r).Cells(7).Selected = True
+    If Not r = -1 Then dgvCourseSubjectAssmnt.Rows(r).Cells(cxCourse).Selected = True
   End Sub
 
   ''' <summary>
@@ -357,14 +357,14 @@ Public Class frmCourseSubjectAssessment
     Dim inumbers As Integer = courseSubAssTypeId
     Dim r As Integer = -1
     For Each item As DataGridViewRow In dgvCourseSubjectAssmnt.Rows
-      If item.Cells(0).Value IsNot Nothing Then
-        If CInt(item.Cells(0).Value).Equals(inumbers) Then
+      If item.Cells(cxCourseSubjectAssessmentId).Value IsNot Nothing Then
+        If CInt(item.Cells(cxCourseSubjectAssessmentId).Value).Equals(inumbers) Then
           r = item.Index
           Exit For
         End If
       End If
     Next
-    If Not r = -1 Then dgvCourseSubjectAssmnt.Rows(r).Cells(11).Selected = True
+    If Not r = -1 Then dgvCourseSubjectAssmnt.Rows(r).Cells(cxAssessmentName).Selected = True
 
   End Sub
 
@@ -604,32 +604,32 @@ Public Class frmCourseSubjectAssessment
   Private Sub loadCSAssessment()
     ' Padding rows added by fillGrid hold Nothing, which VB compares equal to 0, so clicking a
     ' blank row does nothing.
-    If dgvCourseSubjectAssmnt.CurrentRow.Cells(0).Value <> 0 Then
-      courseSubjectAssessmentId = dgvCourseSubjectAssmnt.CurrentRow.Cells(0).Value
+    If dgvCourseSubjectAssmnt.CurrentRow.Cells(cxCourseSubjectAssessmentId).Value <> 0 Then
+      courseSubjectAssessmentId = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxCourseSubjectAssessmentId).Value
       SelectedCourseSubjectAssTypeId = courseSubjectAssessmentId
 
-      cboSection.SelectedValue = dgvCourseSubjectAssmnt.CurrentRow.Cells(1).Value
+      cboSection.SelectedValue = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxSectionId).Value
       fillEditCourse()
-      cboCourse.SelectedValue = dgvCourseSubjectAssmnt.CurrentRow.Cells(2).Value
-      cboCourse.Tag = dgvCourseSubjectAssmnt.CurrentRow.Cells(2).Value
+      cboCourse.SelectedValue = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxCourseID).Value
+      cboCourse.Tag = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxCourseID).Value
       fillEditPart()
-      cboPart.SelectedValue = dgvCourseSubjectAssmnt.CurrentRow.Cells(3).Value
+      cboPart.SelectedValue = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxPartId).Value
       fillEditSubject()
-      cboSubject.SelectedValue = dgvCourseSubjectAssmnt.CurrentRow.Cells(6).Value
-      cboSubject.Tag = dgvCourseSubjectAssmnt.CurrentRow.Cells(6).Value
+      cboSubject.SelectedValue = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxSubjectId).Value
+      cboSubject.Tag = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxSubjectId).Value
       fillAssessment()
-      cboAssessment.SelectedValue = dgvCourseSubjectAssmnt.CurrentRow.Cells(5).Value
-      If dgvCourseSubjectAssmnt.CurrentRow.Cells(12).Value = Nothing Then
+      cboAssessment.SelectedValue = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxAssessmentId).Value
+      If dgvCourseSubjectAssmnt.CurrentRow.Cells(cxWeightage).Value = Nothing Then
         txtWeightage.Text = ""
       Else
-        txtWeightage.Text = dgvCourseSubjectAssmnt.CurrentRow.Cells(12).Value
+        txtWeightage.Text = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxWeightage).Value
       End If
-      If dgvCourseSubjectAssmnt.CurrentRow.Cells(10).Value = Nothing Then
+      If dgvCourseSubjectAssmnt.CurrentRow.Cells(cxAssessmentOrder).Value = Nothing Then
         txtOrder.Text = ""
       Else
-        txtOrder.Text = dgvCourseSubjectAssmnt.CurrentRow.Cells(10).Value
+        txtOrder.Text = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxAssessmentOrder).Value
       End If
-      considerpromotion = dgvCourseSubjectAssmnt.CurrentRow.Cells(13).Value
+      considerpromotion = dgvCourseSubjectAssmnt.CurrentRow.Cells(cxConsiderPromotion).Value
       If considerpromotion = "Yes" Then
         chkbxPromotion.Checked = True
         txtWeightage.Enabled = False
