@@ -1164,13 +1164,13 @@ Public Class frmRemarksEntry
                 ' row.
                 If dgvRemarks.Visible Then
                     dgvRemarks.Focus()
-                    dgvRemarks.Rows(0).Selected = True
+                    dgvRemarks.Rows(cnstFirstRow).Selected = True
                 End If
             ElseIf e.KeyCode = Keys.Enter Then
 
                 If dgvRemarks.Visible Then
                     dgvRemarks.Focus()
-                    dgvRemarks.Rows(0).Selected = True
+                    dgvRemarks.Rows(cnstFirstRow).Selected = True
                 ElseIf Me.dgvCoursePeriodicAssessment.CurrentCell.ColumnIndex = cxRemarks Then
                     If dgvCoursePeriodicAssessment.CurrentRow.Index = (dgvCoursePeriodicAssessment.Rows.Count - 1) Then
                         dgvCoursePeriodicAssessment.Rows.Add()
