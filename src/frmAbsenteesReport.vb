@@ -748,18 +748,18 @@ Public Class frmAbsenteesReport
         End Try
     End Sub
     ''' <summary>
-    ''' Cancel keeps an earlier saved list: bvar becomes 1 when dsCustom still holds a row for
-    ''' cmbString, and the selection is left as it is. With no saved list the subject goes back to
-    ''' -9999.
+    ''' Cancel keeps an earlier saved list: customEntryFound becomes 1 when dsCustom still holds a
+    ''' row for cmbString, and the selection is left as it is. With no saved list the subject goes
+    ''' back to -9999.
     ''' </summary>
     Private Sub btnCustomCancel_Click(sender As Object, e As EventArgs) Handles btnCustomCancel.Click
         pnlCustom.Visible = False
         Call uEnableControls(True, cboCourse, cboDivision, cboSubject, cboTerm, cboTrial, cboAssessment, btnView, btnRefresh, btnClose)
-        Dim bvar As Integer
+        Dim customEntryFound As Integer
         If dsCustom.Tables(0).Rows.Count > 0 Then
             For i = 0 To dsCustom.Tables(0).Rows.Count - 1
                 If dsCustom.Tables(0).Rows(i)(0) = cmbString Then
-                    bvar = 1
+                    customEntryFound = 1
                 End If
             Next
         Else
@@ -768,13 +768,13 @@ Public Class frmAbsenteesReport
         If dsCustom.Tables(0).Rows.Count > 0 Then
             For i = 0 To dsCustom.Tables(0).Rows.Count - 1
                 If dsCustom.Tables(0).Rows(i)(0) = cmbString Then
-                    bvar = 1
+                    customEntryFound = 1
                 End If
             Next
         Else
             cboSubject.SelectedValue = -9999
         End If
-        If bvar = 0 Then
+        If customEntryFound = 0 Then
             ctrl.Focus()
             If cmbString = clscustomarray.Subject Then
                 If ctrl.SelectedIndex = -1 Then

@@ -2034,14 +2034,14 @@ FROM Courses INNER JOIN ((USACoursePart INNER JOIN (USACourseSubject INNER JOIN 
         uEnableControls(True, cboCourse, cboTerm, cboAssessmentType, chklistAssessments, gbxConvertFunction, btnSave, btnDelete)
         btnSave.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.SaveAction)
         btnDelete.Enabled = isActionAvailable(cnstFormCaption, gEnumAction.DeleteAction)
-        Dim hj As Integer
+        Dim customEntryFound As Integer
 
-        ' hj becomes 1 when a custom entry for cmbString already exists. With no custom rows at
-        ' all, the combo goes back to -9999.
+        ' customEntryFound becomes 1 when a custom entry for cmbString already exists. With no
+        ' custom rows at all, the combo goes back to -9999.
         If dsCustom.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To dsCustom.Tables(0).Rows.Count - 1
                 If dsCustom.Tables(0).Rows(i)(0) = cmbString Then
-                    hj = 1
+                    customEntryFound = 1
                 End If
             Next
 
@@ -2053,7 +2053,7 @@ FROM Courses INNER JOIN ((USACoursePart INNER JOIN (USACourseSubject INNER JOIN 
 
         fillAssessmentType()
         fillAssessment()
-        If hj = 0 Then
+        If customEntryFound = 0 Then
             ctrl.Focus()
             If cmbString = clscustomarray.Subject Then
                 If (ctrl.SelectedIndex = -1) Then

@@ -30,13 +30,13 @@ Partial Public Class frmGeneralTabulationRpt
     End Sub
 
     Private Sub setTextTOFile(ByVal w As IO.StreamWriter, ByVal mob As String, ByVal contName As String, ByVal sendStatus As String, ByVal strmsg As String)
-        Dim akwrite As String
+        Dim logLine As String
         Dim msgpadchar As String = " "
         Dim msgjustify As String = "Right"
         ' Fixed widths of 18, 40 and 22 keep SMS log entries in columns. The message width is its
         ' own length plus 10.
-        akwrite = SetToLength(mob, 18, msgpadchar, msgjustify) + SetToLength(contName, 40, msgpadchar, msgjustify) + SetToLength(sendStatus, 22, msgpadchar, msgjustify) + SetToLength(strmsg, Len(strmsg) + 10, msgpadchar, msgjustify)
-        saveSMSFile(akwrite, w)
+        logLine = SetToLength(mob, 18, msgpadchar, msgjustify) + SetToLength(contName, 40, msgpadchar, msgjustify) + SetToLength(sendStatus, 22, msgpadchar, msgjustify) + SetToLength(strmsg, Len(strmsg) + 10, msgpadchar, msgjustify)
+        saveSMSFile(logLine, w)
     End Sub
 
     Public Sub LogWriteHeading(ByVal logMessage As String, ByVal w As TextWriter)
@@ -75,13 +75,13 @@ Partial Public Class frmGeneralTabulationRpt
     End Function
 
     Private Sub setTextTOFileEmail(ByVal w As IO.StreamWriter, ByVal email As String, ByVal strname As String, ByVal strmsgStatus As String, ByVal strmsg As String)
-        Dim akwrite As String
+        Dim logLine As String
         Dim msgpadchar As String = " "
         Dim msgjustify As String = "Right"
         ' E-mail and name widths follow their own lengths plus padding, so e-mail log lines do not
         ' line up in columns the way SMS lines do.
-        akwrite = SetToLength(email, Len(email) + 10, msgpadchar, msgjustify) + SetToLength(strname, Len(strname) + 5, msgpadchar, msgjustify) + SetToLength(strmsgStatus, 15, msgpadchar, msgjustify) + SetToLength(strmsg, Len(strmsg) + 10, msgpadchar, msgjustify)
-        saveSMSFile(akwrite, w)
+        logLine = SetToLength(email, Len(email) + 10, msgpadchar, msgjustify) + SetToLength(strname, Len(strname) + 5, msgpadchar, msgjustify) + SetToLength(strmsgStatus, 15, msgpadchar, msgjustify) + SetToLength(strmsg, Len(strmsg) + 10, msgpadchar, msgjustify)
+        saveSMSFile(logLine, w)
     End Sub
     Private Sub contentFillEmail()
         Dim MsgSend As String
