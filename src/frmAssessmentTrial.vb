@@ -2,8 +2,7 @@ Imports System.Data.OleDb
 Public Class frmAssessmentTrial
     ''' <summary>
     ''' Column indexes into gvAssessmentTrial. They must match the header order given in initGrid:
-    ''' TrialId, AssessmentId, Sl.No., Assessment, Assessment Type. CellPainting and CellFormatting
-    ''' test the literal 4 for the cxAssessment column.
+    ''' TrialId, AssessmentId, Sl.No., Assessment, Assessment Type.
     ''' </summary>
     Const cxTrialId As Byte = 0
     Const cxSlno As Byte = 2
@@ -378,7 +377,7 @@ Public Class frmAssessmentTrial
     ''' default painting of these cells.
     ''' </summary>
     Private Sub gvAssessmentTrial_CellPainting(sender As System.Object, e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles gvAssessmentTrial.CellPainting
-        If e.ColumnIndex = 4 AndAlso e.RowIndex <> -1 Then
+        If e.ColumnIndex = cxAssessment AndAlso e.RowIndex <> -1 Then
             Using gridBrush As System.Drawing.Brush = New System.Drawing.SolidBrush(Me.gvAssessmentTrial.GridColor), backColorBrush As System.Drawing.Brush = New System.Drawing.SolidBrush(e.CellStyle.BackColor)
                 Using gridLinePen As System.Drawing.Pen = New System.Drawing.Pen(gridBrush)
                     e.Graphics.FillRectangle(backColorBrush, e.CellBounds)
@@ -414,7 +413,7 @@ Public Class frmAssessmentTrial
         ' Rows are striped, with even rows white and odd rows light grey. In the type column only
         ' DBNull cells get the stripe, so a merged block keeps one background instead of striping
         ' row by row.
-        If e.ColumnIndex = 4 Then  'condition added to reset backgroud color 
+        If e.ColumnIndex = cxAssessment Then  'condition added to reset backgroud color 
 
             With gvAssessmentTrial
                 If IsDBNull(e.Value) Then

@@ -1204,7 +1204,7 @@ WHERE  (((USACoursePart.CourseId) IN(" & cboCourse.Tag & ")));", conSchool)
   ''' each other.
   ''' </summary>
   Private Sub dgvCourseSubjectAssmnt_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles dgvCourseSubjectAssmnt.CellPainting
-    If e.ColumnIndex = 7 Or e.ColumnIndex = 3 Or e.ColumnIndex = 9 Then
+    If e.ColumnIndex = cxCourse Or e.ColumnIndex = cxPartId Or e.ColumnIndex = cxSubject Then
       If e.RowIndex = -1 Then
         Return
       End If
@@ -1254,7 +1254,7 @@ WHERE  (((USACoursePart.CourseId) IN(" & cboCourse.Tag & ")));", conSchool)
   Private Sub dgvCourseSubjectAssmnt_CellFormatting(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles dgvCourseSubjectAssmnt.CellFormatting
     ' The grouped columns are left out of the striping so a merged run keeps one background
     ' colour.
-    If e.ColumnIndex <> 7 And e.ColumnIndex <> 3 And e.ColumnIndex <> 9 Then
+    If e.ColumnIndex <> cxCourse And e.ColumnIndex <> cxPartId And e.ColumnIndex <> cxSubject Then
       With dgvCourseSubjectAssmnt
         If e.RowIndex Mod 2 = 0 Then
           e.CellStyle.BackColor = Color.White
