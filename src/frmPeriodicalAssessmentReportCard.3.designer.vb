@@ -1,4 +1,0 @@
-Partial Class frmPeriodicalAssessmentReportCard
-    Inherits System.Windows.Forms.Form
-
-End Class
