@@ -224,7 +224,7 @@ Partial Public Class frmCourseSubSubject
                 Me.dgvCourseSubSubject.ClearSelection()
                 ' This expects at least one grid row. Column 3 holds the sub-subject name, where
                 ' editing starts.
-                Me.dgvCourseSubSubject.Rows(0).Cells(3).Selected = True
+                Me.dgvCourseSubSubject.Rows(0).Cells(cxSubject).Selected = True
                 Me.dgvCourseSubSubject.Focus()
             End If
         Catch ex As Exception
@@ -253,42 +253,42 @@ Partial Public Class frmCourseSubSubject
     Private Sub dgvCourseSubjectTool_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvCourseSubSubject.CellEnter
         Try
             ' A row becomes active only when the row above has a SubjectId, so rows fill top-down.
-            If dgvCourseSubSubject.CurrentRow.Index <> 0 AndAlso dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(2).Value <> vbNullString Then
-                If dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index).Cells(6).Value <> "True" Then
+            If dgvCourseSubSubject.CurrentRow.Index <> 0 AndAlso dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(cxSubjectId).Value <> vbNullString Then
+                If dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index).Cells(cxExists).Value <> "True" Then
                     dgvCourseSubSubject.CurrentRow.DefaultCellStyle.BackColor = Color.White
                     ' The serial number continues from the row above. For example, a previous
                     ' value of 3 gives 4.
-                    dgvCourseSubSubject.CurrentRow.Cells(1).Value = Val(dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(1).Value) + 1
+                    dgvCourseSubSubject.CurrentRow.Cells(cxSlNo).Value = Val(dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(cxSlNo).Value) + 1
 
                     If isExistinSubSubjectMarkEntry() Then
                         dgvCourseSubSubject.ReadOnly = True
                     Else
-                        dgvCourseSubSubject.CurrentRow.Cells(4).ReadOnly = False
-                        dgvCourseSubSubject.CurrentRow.Cells(5).ReadOnly = False
-                        dgvCourseSubSubject.CurrentRow.Cells(3).ReadOnly = False
+                        dgvCourseSubSubject.CurrentRow.Cells(cxMaxScore).ReadOnly = False
+                        dgvCourseSubSubject.CurrentRow.Cells(cxSlOrder).ReadOnly = False
+                        dgvCourseSubSubject.CurrentRow.Cells(cxSubject).ReadOnly = False
                     End If
                 Else
                     ' A row flagged "True" in column 6 is greyed out, and only column 5 stays
                     ' editable.
                     dgvCourseSubSubject.CurrentRow.DefaultCellStyle.BackColor = Me.gInactiveRowColor
-                    dgvCourseSubSubject.CurrentRow.Cells(3).ReadOnly = True
-                    dgvCourseSubSubject.CurrentRow.Cells(4).ReadOnly = True
-                    dgvCourseSubSubject.CurrentRow.Cells(5).ReadOnly = False
-                    dgvCourseSubSubject.CurrentRow.Cells(1).Value = Val(dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(1).Value) + 1
+                    dgvCourseSubSubject.CurrentRow.Cells(cxSubject).ReadOnly = True
+                    dgvCourseSubSubject.CurrentRow.Cells(cxMaxScore).ReadOnly = True
+                    dgvCourseSubSubject.CurrentRow.Cells(cxSlOrder).ReadOnly = False
+                    dgvCourseSubSubject.CurrentRow.Cells(cxSlNo).Value = Val(dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(cxSlNo).Value) + 1
 
                 End If
 
             End If
             ' The row below stays locked and greyed until this row has a subject, which stops
             ' users skipping ahead.
-            If dgvCourseSubSubject.CurrentRow.Index <> dgvCourseSubSubject.RowCount - 1 AndAlso dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index + 1).Cells(2).Value = vbNullString Then
+            If dgvCourseSubSubject.CurrentRow.Index <> dgvCourseSubSubject.RowCount - 1 AndAlso dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index + 1).Cells(cxSubjectId).Value = vbNullString Then
                 dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index + 1).ReadOnly = True
                 dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index + 1).DefaultCellStyle.BackColor = Me.gInactiveRowColor
             End If
 
-            If dgvCourseSubSubject.CurrentRow.Cells(6).Value = "True" Then
+            If dgvCourseSubSubject.CurrentRow.Cells(cxExists).Value = "True" Then
                 dgvCourseSubSubject.CurrentRow.ReadOnly = True
-                dgvCourseSubSubject.CurrentRow.Cells(5).ReadOnly = False
+                dgvCourseSubSubject.CurrentRow.Cells(cxSlOrder).ReadOnly = False
             End If
 
             ' The suggestion list is hidden when the user moves to an earlier row or another
@@ -312,32 +312,32 @@ Partial Public Class frmCourseSubSubject
             toolGridRowIndex = dgvCourseSubSubject.CurrentRow.Index
             toolGridColIndex = dgvCourseSubSubject.CurrentCell.ColumnIndex
             If dgvCourseSubSubject.CurrentRow.Index <> 0 Then
-                If dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index).Cells(2).Value = vbNullString Then
+                If dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index).Cells(cxSubjectId).Value = vbNullString Then
 
                 End If
             End If
 
             ' When leaving the name column without a chosen SubjectId, the typed text and column 5
             ' are cleared, so no name remains without an id.
-            If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
-                If dgvCourseSubSubject.CurrentRow.Cells(2).Value Is Nothing Or dgvCourseSubSubject.CurrentRow.Cells(2).Value Is System.DBNull.Value Then
-                    dgvCourseSubSubject.CurrentRow.Cells(3).Value = Nothing
-                    dgvCourseSubSubject.CurrentRow.Cells(5).Value = Nothing
+            If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
+                If dgvCourseSubSubject.CurrentRow.Cells(cxSubjectId).Value Is Nothing Or dgvCourseSubSubject.CurrentRow.Cells(cxSubjectId).Value Is System.DBNull.Value Then
+                    dgvCourseSubSubject.CurrentRow.Cells(cxSubject).Value = Nothing
+                    dgvCourseSubSubject.CurrentRow.Cells(cxSlOrder).Value = Nothing
                 Else
                     ' With an id chosen, the name is reloaded from the subject master, replacing
                     ' whatever partial text was typed.
-                    strQry = "Select SubjectName from USASubjectMaster Where SubjectId=" & dgvCourseSubSubject.CurrentRow.Cells(2).Value
+                    strQry = "Select SubjectName from USASubjectMaster Where SubjectId=" & dgvCourseSubSubject.CurrentRow.Cells(cxSubjectId).Value
                     cmd = New OleDbCommand(strQry, conSchool)
-                    dgvCourseSubSubject.CurrentRow.Cells(3).Value = cmd.ExecuteScalar()
+                    dgvCourseSubSubject.CurrentRow.Cells(cxSubject).Value = cmd.ExecuteScalar()
                     ' A duplicate subject empties the row again and puts the selection back on its
                     ' name cell.
-                    If isExistsSubject(dgvCourseSubSubject.CurrentRow.Cells(2).Value, dgvCourseSubSubject.CurrentRow.Index) Then
+                    If isExistsSubject(dgvCourseSubSubject.CurrentRow.Cells(cxSubjectId).Value, dgvCourseSubSubject.CurrentRow.Index) Then
                         uMsgE("Sub Subject already added")
                         dgvCourseSubSubject.ClearSelection()
-                        dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(3).Selected = True
-                        dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(3).Value = Nothing
-                        dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(2).Value = Nothing
-                        dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(5).Value = Nothing
+                        dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSubject).Selected = True
+                        dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSubject).Value = Nothing
+                        dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSubjectId).Value = Nothing
+                        dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSlOrder).Value = Nothing
                         dgvCourseSubSubject.Focus()
                     End If
                 End If
@@ -355,9 +355,9 @@ Partial Public Class frmCourseSubSubject
         Dim blnExist As Boolean = False
 
         For i As Integer = 0 To dgvCourseSubSubject.RowCount - 1
-            If Not dgvCourseSubSubject.Rows(i).Cells(2).Value = Nothing Then
+            If Not dgvCourseSubSubject.Rows(i).Cells(cxSubjectId).Value = Nothing Then
                 If i <> index Then
-                    If toolId = dgvCourseSubSubject.Rows(i).Cells(2).Value Then
+                    If toolId = dgvCourseSubSubject.Rows(i).Cells(cxSubjectId).Value Then
                         Return True
                     End If
                 End If
@@ -388,18 +388,18 @@ Partial Public Class frmCourseSubSubject
             RemoveHandler tbMaxMark.Leave, AddressOf txtBoxMaxMark_Leave
             RemoveHandler tbMaxMark.TextChanged, AddressOf txtBoxMaxMark_TextChanged
 
-            If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
+            If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
                 AddHandler tb.TextChanged, AddressOf txtBoxTool_TextChanged
                 AddHandler tb.KeyDown, AddressOf txtBoxTool_KeyDown
                 AddHandler tb.Leave, AddressOf txtBoxTool_Leave
-            ElseIf dgvCourseSubSubject.CurrentCell.ColumnIndex = 4 Then
+            ElseIf dgvCourseSubSubject.CurrentCell.ColumnIndex = cxMaxScore Then
                 tbMaxMark.ReadOnly = False
                 ' The max mark accepts up to three characters, which allows values up to 999.
                 tbMaxMark.MaxLength = 3
                 AddHandler tbMaxMark.KeyPress, AddressOf txtBoxMaxMark_KeyPress
                 AddHandler tbMaxMark.TextChanged, AddressOf txtBoxMaxMark_TextChanged
                 AddHandler tbMaxMark.Leave, AddressOf txtBoxMaxMark_Leave
-            ElseIf dgvCourseSubSubject.CurrentCell.ColumnIndex = 5 Then
+            ElseIf dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSlOrder Then
                 tbMaxMark.ReadOnly = False
                 ' Column 5 accepts at most two characters.
                 tbMaxMark.MaxLength = 2
@@ -420,11 +420,11 @@ Partial Public Class frmCourseSubSubject
             ' suggestions leave them out.
             For i As Integer = 0 To dgvCourseSubSubject.Rows.Count - 1
                 If i <> index Then
-                    If dgvCourseSubSubject.Rows(i).Cells(2).Value <> vbNullString Then
+                    If dgvCourseSubSubject.Rows(i).Cells(cxSubjectId).Value <> vbNullString Then
                         If strIDs = "" Then
-                            strIDs += dgvCourseSubSubject.Rows(i).Cells(2).Value.ToString
+                            strIDs += dgvCourseSubSubject.Rows(i).Cells(cxSubjectId).Value.ToString
                         Else
-                            strIDs += "," + dgvCourseSubSubject.Rows(i).Cells(2).Value.ToString
+                            strIDs += "," + dgvCourseSubSubject.Rows(i).Cells(cxSubjectId).Value.ToString
                         End If
                     End If
                 End If
@@ -462,7 +462,7 @@ Partial Public Class frmCourseSubSubject
                 dgvsub.Top = dgvFound.Top + dgvFound.Height + .Top
             End With
             ' Column 0 is the SubjectId. It stays in the data but is hidden from the list.
-            dgvsub.Columns(0).Visible = False
+            dgvsub.Columns(cxPopToolId).Visible = False
             If dtTool.Rows.Count = 0 Then
                 dgvsub.Visible = False
             Else

@@ -8,19 +8,19 @@ Partial Public Class frmCourseSubSubject
     Private Sub txtBoxTool_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Down Then
             If dgvsub.Visible = True Then
-                dgvsub.Rows(0).Cells(1).Selected = True
+                dgvsub.Rows(0).Cells(cxPopTool).Selected = True
             End If
         ElseIf e.KeyValue = Keys.F12 Then
-            If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
-                If dgvCourseSubSubject.CurrentRow.Cells(1).Value <> Nothing Then
+            If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
+                If dgvCourseSubSubject.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                     frmSubject.MdiParent = MainMenu
                     frmSubject.Show()
                     frmSubject.BringToFront()
                 End If
             End If
         ElseIf e.KeyCode = Keys.F11 Then
-            If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
-                If dgvCourseSubSubject.CurrentRow.Cells(1).Value <> Nothing Then
+            If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
+                If dgvCourseSubSubject.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                     With dgvCourseSubSubject
                         ' The cell rectangle is relative to the grid, so the grid's own Left and
                         ' Top are added to place the pop-up just below the cell. Example: grid Top
@@ -31,7 +31,7 @@ Partial Public Class frmCourseSubSubject
                     End With
                     ' Column 0 of the pop-up holds the id copied into column 2 on selection, so it
                     ' is hidden from view.
-                    dgvsub.Columns(0).Visible = False
+                    dgvsub.Columns(cxPopToolId).Visible = False
                     If dgvsub.Rows.Count = 0 Then
                         dgvsub.Visible = False
                     Else
@@ -46,11 +46,11 @@ Partial Public Class frmCourseSubSubject
     Private Sub txtBoxTool_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             If String.IsNullOrWhiteSpace(sender.text) = True Then
-                If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
+                If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
                     ' Blank text clears the name and the id together; a leftover id would still
                     ' count the row in calc_Total.
-                    dgvCourseSubSubject.CurrentRow.Cells(3).Value = Nothing
-                    dgvCourseSubSubject.CurrentRow.Cells(2).Value = Nothing
+                    dgvCourseSubSubject.CurrentRow.Cells(cxSubject).Value = Nothing
+                    dgvCourseSubSubject.CurrentRow.Cells(cxSubjectId).Value = Nothing
                 End If
             End If
         Catch ex As Exception
@@ -59,7 +59,7 @@ Partial Public Class frmCourseSubSubject
     End Sub
     Private Sub txtBoxMaxMark_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
-            If dgvCourseSubSubject.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxMaxScore Then
                 ' The total is recalculated on every keystroke in the max mark column, not only
                 ' when the cell is left.
                 dgvCourseSubSubject.CommitEdit(DataGridViewDataErrorContexts.Commit)
@@ -72,18 +72,18 @@ Partial Public Class frmCourseSubSubject
     Private Sub calc_Total()
         Dim tmp_total As Decimal
         For Each dr As DataGridViewRow In dgvCourseSubSubject.Rows
-            If dr.Cells(2).Value <> Nothing Then
+            If dr.Cells(cxSubjectId).Value <> Nothing Then
                 ' Only rows with a sub-part id in column 2 count, and Val turns an empty or
                 ' non-numeric mark into 0. Example: marks 20, 30.5 and blank on three rows with
                 ' ids, plus 10 on a row with no id, give 50.5.
-                tmp_total += Val(dr.Cells(4).Value)
+                tmp_total += Val(dr.Cells(cxMaxScore).Value)
             End If
         Next
         txtSubSubjectMaxMark.Text = tmp_total
     End Sub
     Private Sub txtBoxMaxMark_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
-            If dgvCourseSubSubject.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxMaxScore Then
                 calc_Total()
             End If
         Catch ex As Exception
@@ -94,7 +94,7 @@ Partial Public Class frmCourseSubSubject
     Private Sub txtBoxMaxMark_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         ' Both mark columns, 4 and 5, take input through decimalTextBox; other columns are not
         ' filtered here.
-        If dgvCourseSubSubject.CurrentCell.ColumnIndex = 4 Or dgvCourseSubSubject.CurrentCell.ColumnIndex = 5 Then
+        If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxMaxScore Or dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSlOrder Then
             decimalTextBox(sender, True, e, 2, False)
         End If
     End Sub
@@ -110,13 +110,13 @@ Partial Public Class frmCourseSubSubject
                     dgvsub.Focus()
                     dgvsub.Rows(0).Selected = True
                 Else
-                    If dgvCourseSubSubject.CurrentCell.ColumnIndex = 4 Then
+                    If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxMaxScore Then
                         ' Enter on the max mark of the last row adds one row. On any other row it
                         ' goes to the name cell of the next row.
                         If dgvCourseSubSubject.CurrentRow.Index = (dgvCourseSubSubject.Rows.Count() - 1) Then
                             dgvCourseSubSubject.Rows.Add()
                         Else
-                            dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index + 1).Cells(3).Selected = True
+                            dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index + 1).Cells(cxSubject).Selected = True
                         End If
                     Else
                         ' When the next column is hidden the move lands two columns right, so only
@@ -134,10 +134,10 @@ Partial Public Class frmCourseSubSubject
                 e.Handled = True
                 MyBase.OnKeyDown(e)
             ElseIf e.KeyCode = Keys.Delete Then
-                If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
+                If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
                     ' A row with no value in column 0 is removed without the isValidDelete check.
                     ' Any other row is removed only when isValidDelete passes.
-                    If (IsDBNull(dgvCourseSubSubject.CurrentRow.Cells(0).Value)) OrElse (dgvCourseSubSubject.CurrentRow.Cells(0).Value = Nothing) Then
+                    If (IsDBNull(dgvCourseSubSubject.CurrentRow.Cells(cxCourseSubSubjectTrialId).Value)) OrElse (dgvCourseSubSubject.CurrentRow.Cells(cxCourseSubSubjectTrialId).Value = Nothing) Then
                         dgvCourseSubSubject.Rows.Remove(dgvCourseSubSubject.CurrentRow)
                         ' A blank row is appended after each removal, so the grid keeps the same
                         ' number of rows and always ends with an empty one.
@@ -146,8 +146,8 @@ Partial Public Class frmCourseSubSubject
                         ' The current row is shown white when the row above has values in columns
                         ' 2 and 5.
                         If dgvCourseSubSubject.CurrentRow.Index <> 0 AndAlso _
-                            (dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(2).Value <> Nothing _
-                             And dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(5).Value <> Nothing) Then
+                            (dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(cxSubjectId).Value <> Nothing _
+                             And dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(cxSlOrder).Value <> Nothing) Then
                             For Each Cell As DataGridViewCell In dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index).Cells
                                 Cell.Style.BackColor() = Color.White
                             Next
@@ -158,42 +158,42 @@ Partial Public Class frmCourseSubSubject
                         dgvCourseSubSubject.Rows.Add()
                         updateGridStatus(dgvCourseSubSubject)
                         If dgvCourseSubSubject.CurrentRow.Index <> 0 AndAlso _
-                            (dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(2).Value <> Nothing _
-                             And dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(5).Value <> Nothing) Then
+                            (dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(cxSubjectId).Value <> Nothing _
+                             And dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index - 1).Cells(cxSlOrder).Value <> Nothing) Then
                             For Each Cell As DataGridViewCell In dgvCourseSubSubject.Rows(dgvCourseSubSubject.CurrentRow.Index).Cells
                                 Cell.Style.BackColor() = Color.White
                             Next
                         End If
                         calc_Total()
                     End If
-                ElseIf dgvCourseSubSubject.CurrentCell.ColumnIndex = 4 Then
+                ElseIf dgvCourseSubSubject.CurrentCell.ColumnIndex = cxMaxScore Then
                     ' A max mark is cleared only when column 6 isn't "True"; flagged rows keep
                     ' theirs.
-                    If dgvCourseSubSubject.CurrentRow.Cells(6).Value <> "True" Then
+                    If dgvCourseSubSubject.CurrentRow.Cells(cxExists).Value <> "True" Then
                         dgvCourseSubSubject.CurrentCell.Value = Nothing
                     End If
-                ElseIf dgvCourseSubSubject.CurrentCell.ColumnIndex = 5 Then
+                ElseIf dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSlOrder Then
                     dgvCourseSubSubject.CurrentCell.Value = Nothing
                 End If
             ElseIf e.KeyCode = Keys.F12 Then
-                If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
+                If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
                     ' The subject form opens as an MDI child of MainMenu only when column 1 of the
                     ' current row has a value.
-                    If dgvCourseSubSubject.CurrentRow.Cells(1).Value <> Nothing Then
+                    If dgvCourseSubSubject.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                         frmSubject.MdiParent = MainMenu
                         frmSubject.Show()
                         frmSubject.BringToFront()
                     End If
                 End If
             ElseIf e.KeyCode = Keys.F11 Then
-                If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
-                    If dgvCourseSubSubject.CurrentRow.Cells(1).Value <> Nothing Then
+                If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
+                    If dgvCourseSubSubject.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                         With dgvCourseSubSubject
                             Dim rect As Rectangle = .GetCellDisplayRectangle(.CurrentCell.ColumnIndex, .CurrentRow.Index, True)
                             dgvsub.Left = rect.Left + .Left
                             dgvsub.Top = rect.Top + rect.Height + .Top
                         End With
-                        dgvsub.Columns(0).Visible = False
+                        dgvsub.Columns(cxPopToolId).Visible = False
                         If dgvsub.Rows.Count = 0 Then
                             dgvsub.Visible = False
                         Else
@@ -228,10 +228,10 @@ Partial Public Class frmCourseSubSubject
                     ' The next row opens for editing only once this row has both a sub-part id and
                     ' a max mark and the next row's column 6 isn't "True". A next row that already
                     ' holds a name stays editable; any other is locked and greyed.
-                    If (dgvCourseSubSubject.Rows(row_ind - 1).Cells(2).Value <> Nothing And dgvCourseSubSubject.Rows(row_ind - 1).Cells(4).Value <> Nothing) And (dgvCourseSubSubject.Rows(row_ind).Cells(6).Value <> "True") Then
+                    If (dgvCourseSubSubject.Rows(row_ind - 1).Cells(cxSubjectId).Value <> Nothing And dgvCourseSubSubject.Rows(row_ind - 1).Cells(cxMaxScore).Value <> Nothing) And (dgvCourseSubSubject.Rows(row_ind).Cells(cxExists).Value <> "True") Then
                         dgvCourseSubSubject.Rows(row_ind).ReadOnly = False
                         dgvCourseSubSubject.Rows(row_ind).DefaultCellStyle.BackColor = Color.White
-                    ElseIf dgvCourseSubSubject.Rows(row_ind).Cells(3).Value <> Nothing Then
+                    ElseIf dgvCourseSubSubject.Rows(row_ind).Cells(cxSubject).Value <> Nothing Then
                         dgvCourseSubSubject.Rows(row_ind).ReadOnly = False
                         dgvCourseSubSubject.Rows(row_ind).DefaultCellStyle.BackColor = Color.White
                     Else
@@ -251,7 +251,7 @@ Partial Public Class frmCourseSubSubject
                 Dim row_ind As Integer = dgvCourseSubSubject.Rows.IndexOf(row_Current)
                 If row_ind = dgvCourseSubSubject.Rows.Count - 1 Then
                 Else
-                    If dgvCourseSubSubject.Rows(row_ind).Cells(2).Value <> Nothing And dgvCourseSubSubject.Rows(row_ind).Cells(4).Value <> Nothing And dgvCourseSubSubject.Rows(row_ind + 1).Cells(6).Value <> "True" Then
+                    If dgvCourseSubSubject.Rows(row_ind).Cells(cxSubjectId).Value <> Nothing And dgvCourseSubSubject.Rows(row_ind).Cells(cxMaxScore).Value <> Nothing And dgvCourseSubSubject.Rows(row_ind + 1).Cells(cxExists).Value <> "True" Then
                         dgvCourseSubSubject.Rows(row_ind + 1).ReadOnly = False
                         dgvCourseSubSubject.Rows(row_ind + 1).DefaultCellStyle.BackColor = Color.White
                     ElseIf dgvCourseSubSubject.Visible = False Then
@@ -277,9 +277,9 @@ Partial Public Class frmCourseSubSubject
                 blnSelectionChange = False
                 ' After the max mark column the cursor wraps to the name cell of the next row.
                 ' Otherwise it steps one column right only when that cell is visible.
-                If toolGridColIndex = 4 Then
+                If toolGridColIndex = cxMaxScore Then
                     If toolGridRowIndex < dgvCourseSubSubject.Rows.Count - 1 Then
-                        dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex + 1).Cells(3)
+                        dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex + 1).Cells(cxSubject)
                         dgvCourseSubSubject.CurrentCell.Selected = True
                     End If
                 Else
@@ -295,11 +295,11 @@ Partial Public Class frmCourseSubSubject
     End Sub
     Private Sub dgvTool_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvsub.CellDoubleClick
         Try
-            If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
+            If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
                 ' Choices go to the row stored in toolGridRowIndex, not necessarily the current
                 ' row. Pop-up column 0 gives the id and column 1 the name.
-                dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(2).Value = dgvsub.CurrentRow.Cells(0).Value
-                dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(3).Value = dgvsub.CurrentRow.Cells(1).Value
+                dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSubjectId).Value = dgvsub.CurrentRow.Cells(cxPopToolId).Value
+                dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSubject).Value = dgvsub.CurrentRow.Cells(cxPopTool).Value
 
                 dgvsub.Visible = False
                 ' Selection is cleared so only the mark cell chosen below ends up selected.
@@ -307,9 +307,9 @@ Partial Public Class frmCourseSubSubject
 
                 ' Focus goes to the max mark column when it is shown, otherwise to column 5.
                 If maxScoreVisible = True Then
-                    dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(4)
+                    dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxMaxScore)
                 Else
-                    dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(5)
+                    dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSlOrder)
                 End If
                 dgvCourseSubSubject.CurrentCell.Selected = True
                 dgvCourseSubSubject.Focus()
@@ -480,21 +480,21 @@ Partial Public Class frmCourseSubSubject
     Private Sub dgvTool_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles dgvsub.KeyDown
         Try
             If e.KeyValue = Keys.Enter Then
-                If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
-                    dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(2).Value = dgvsub.CurrentRow.Cells(0).Value
-                    dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(3).Value = dgvsub.CurrentRow.Cells(1).Value
+                If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
+                    dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSubjectId).Value = dgvsub.CurrentRow.Cells(cxPopToolId).Value
+                    dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSubject).Value = dgvsub.CurrentRow.Cells(cxPopTool).Value
 
                     dgvsub.Visible = False
 
                     ' Unlike a double click, Enter leaves the cursor on the name cell.
-                    dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(3)
+                    dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSubject)
                     dgvCourseSubSubject.CurrentCell.Selected = True
                     dgvCourseSubSubject.Focus()
                 End If
             ElseIf e.KeyValue = Keys.Escape Then
-                If dgvCourseSubSubject.CurrentCell.ColumnIndex = 3 Then
+                If dgvCourseSubSubject.CurrentCell.ColumnIndex = cxSubject Then
                     dgvsub.Visible = False
-                    dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(3)
+                    dgvCourseSubSubject.CurrentCell = dgvCourseSubSubject.Rows(toolGridRowIndex).Cells(cxSubject)
                     dgvCourseSubSubject.CurrentCell.Selected = True
                     dgvCourseSubSubject.Focus()
                 End If

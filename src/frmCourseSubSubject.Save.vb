@@ -81,15 +81,15 @@ Partial Public Class frmCourseSubSubject
                         For k = 0 To dgvCourseSubSubject.Rows.Count - 1
                             hash = New Collections.Hashtable
                             ' Grid rows with nothing in column 3 are skipped.
-                            If dgvCourseSubSubject.Rows(k).Cells(3).Value <> Nothing Then
+                            If dgvCourseSubSubject.Rows(k).Cells(cxSubject).Value <> Nothing Then
                                 hash.Add("CourseSubjectTrialId", courseSubTrialId2)
-                                hash.Add("SubjectId", dgvCourseSubSubject.Rows(k).Cells(2).Value)
+                                hash.Add("SubjectId", dgvCourseSubSubject.Rows(k).Cells(cxSubjectId).Value)
                                 ' When the max score column is hidden, every sub-subject is saved
                                 ' with MaxScore 0.
                                 If maxScoreVisible = False Then
                                     hash.Add("MaxScore", 0)
                                 Else
-                                    hash.Add("MaxScore", dgvCourseSubSubject.Rows(k).Cells(4).Value)
+                                    hash.Add("MaxScore", dgvCourseSubSubject.Rows(k).Cells(cxMaxScore).Value)
                                 End If
 
                                 If Not cboSubject.SelectedValue = Nothing Then
@@ -98,7 +98,7 @@ Partial Public Class frmCourseSubSubject
                                 ' The order is taken from the first stored row with the same
                                 ' course subject and sub-subject, across all trials, and is 0 when
                                 ' there is none.
-                                dr = dt2.Select("CourseSubjectId = " & cboSubject.SelectedValue & " And SubjectId = " & dgvCourseSubSubject.Rows(k).Cells(2).Value)
+                                dr = dt2.Select("CourseSubjectId = " & cboSubject.SelectedValue & " And SubjectId = " & dgvCourseSubSubject.Rows(k).Cells(cxSubjectId).Value)
                                 If dr.Count > 0 Then
                                     hash.Add("SubSubjectOrder", dr(0)("SubSubjectOrder"))
                                 Else
@@ -107,7 +107,7 @@ Partial Public Class frmCourseSubSubject
 
                                 ' Only grid rows with no CourseSubSubjectTrialId in column 0 are
                                 ' written, each one with a fresh id.
-                                If IsDBNull(dgvCourseSubSubject.Rows(k).Cells(0).Value) Or dgvCourseSubSubject.Rows(k).Cells(0).Value = Nothing Then
+                                If IsDBNull(dgvCourseSubSubject.Rows(k).Cells(cxCourseSubSubjectTrialId).Value) Or dgvCourseSubSubject.Rows(k).Cells(cxCourseSubSubjectTrialId).Value = Nothing Then
                                     CourseSubSubjectTrialId = getNewUnreservedId("CourseSubSubjectTrialId", "USACourseSubSubjectTrial", conSchool, tranObj)
                                     hash.Add("CourseSubSubjectTrialId", CourseSubSubjectTrialId)
                                     strQry = "SELECT USACourseSubSubjectTrial.CourseSubSubjectTrialId, USACourseSubSubjectTrial.CourseSubjectTrialId, USACourseSubSubjectTrial.CourseSubjectId, USACourseSubSubjectTrial.SubjectId, USACourseSubSubjectTrial.MaxScore, USACourseSubSubjectTrial.SubSubjectOrder FROM USACourseSubSubjectTrial WHERE (((USACourseSubSubjectTrial.CourseSubjectTrialId)=" & courseSubTrialId2 & "))"
@@ -172,27 +172,27 @@ Partial Public Class frmCourseSubSubject
                         getCourseSubTrialId2(dt.Rows(i).Item("TrialId"), tranObj)
                         For k = 0 To dgvCourseSubSubject.Rows.Count - 1
                             hash = New Collections.Hashtable
-                            If dgvCourseSubSubject.Rows(k).Cells(3).Value <> Nothing Then
+                            If dgvCourseSubSubject.Rows(k).Cells(cxSubject).Value <> Nothing Then
                                 hash.Add("CourseSubjectTrialId", courseSubTrialId2)
-                                hash.Add("SubjectId", dgvCourseSubSubject.Rows(k).Cells(2).Value)
+                                hash.Add("SubjectId", dgvCourseSubSubject.Rows(k).Cells(cxSubjectId).Value)
                                 If maxScoreVisible = False Then
                                     hash.Add("MaxScore", 0)
                                 Else
-                                    hash.Add("MaxScore", dgvCourseSubSubject.Rows(k).Cells(4).Value)
+                                    hash.Add("MaxScore", dgvCourseSubSubject.Rows(k).Cells(cxMaxScore).Value)
                                 End If
 
                                 If Not cboSubject.SelectedValue = Nothing Then
                                     hash.Add("CourseSubjectId", strSQL(cboSubject.SelectedValue))
                                 End If
 
-                                dr = dt2.Select("CourseSubjectId = " & cboSubject.SelectedValue & " And SubjectId = " & dgvCourseSubSubject.Rows(k).Cells(2).Value)
+                                dr = dt2.Select("CourseSubjectId = " & cboSubject.SelectedValue & " And SubjectId = " & dgvCourseSubSubject.Rows(k).Cells(cxSubjectId).Value)
                                 If dr.Count > 0 Then
                                     hash.Add("SubSubjectOrder", dr(0)("SubSubjectOrder"))
                                 Else
                                     hash.Add("SubSubjectOrder", 0)
                                 End If
 
-                                If IsDBNull(dgvCourseSubSubject.Rows(k).Cells(0).Value) Or dgvCourseSubSubject.Rows(k).Cells(0).Value = Nothing Then
+                                If IsDBNull(dgvCourseSubSubject.Rows(k).Cells(cxCourseSubSubjectTrialId).Value) Or dgvCourseSubSubject.Rows(k).Cells(cxCourseSubSubjectTrialId).Value = Nothing Then
                                     CourseSubSubjectTrialId = getNewUnreservedId("CourseSubSubjectTrialId", "USACourseSubSubjectTrial", conSchool, tranObj)
                                     hash.Add("CourseSubSubjectTrialId", CourseSubSubjectTrialId)
                                     saveRecords("USACourseSubSubjectTrial", hash, "", conSchool, tranObj)
@@ -227,19 +227,19 @@ Partial Public Class frmCourseSubSubject
             dt2 = getDataTable(strQry, conSchool, tranObj)
             For i = 0 To dgvCourseSubSubject.Rows.Count - 1
                 hash = New Collections.Hashtable
-                If IsDBNull(dgvCourseSubSubject.Rows(i).Cells(2).Value) = False And dgvCourseSubSubject.Rows(i).Cells(2).Value IsNot Nothing Then
+                If IsDBNull(dgvCourseSubSubject.Rows(i).Cells(cxSubjectId).Value) = False And dgvCourseSubSubject.Rows(i).Cells(cxSubjectId).Value IsNot Nothing Then
                     hash.Add("CourseSubjectTrialId", courseSubTrialId)
-                    hash.Add("SubjectId", dgvCourseSubSubject.Rows(i).Cells(2).Value)
+                    hash.Add("SubjectId", dgvCourseSubSubject.Rows(i).Cells(cxSubjectId).Value)
                     If maxScoreVisible = False Then
                         hash.Add("MaxScore", 0)
                     Else
-                        hash.Add("MaxScore", dgvCourseSubSubject.Rows(i).Cells(4).Value)
+                        hash.Add("MaxScore", dgvCourseSubSubject.Rows(i).Cells(cxMaxScore).Value)
                     End If
 
                     If Not cboSubject.SelectedValue = Nothing Then
                         hash.Add("CourseSubjectId", strSQL(cboSubject.SelectedValue))
                     End If
-                    dr = dt2.Select("CourseSubjectId = " & cboSubject.SelectedValue & " And SubjectId = " & dgvCourseSubSubject.Rows(i).Cells(2).Value)
+                    dr = dt2.Select("CourseSubjectId = " & cboSubject.SelectedValue & " And SubjectId = " & dgvCourseSubSubject.Rows(i).Cells(cxSubjectId).Value)
                     If dr.Count > 0 Then
                         hash.Add("SubSubjectOrder", dr(0)("SubSubjectOrder"))
                     Else

@@ -255,12 +255,12 @@ Partial Public Class frmCourseSubSubject
     Private Sub firstRowStyle()
         If existSubSubject = False Then
             dgvCourseSubSubject.Rows(0).DefaultCellStyle.BackColor = Color.White
-            dgvCourseSubSubject.Rows(0).Cells(3).ReadOnly = False
-            dgvCourseSubSubject.Rows(0).Cells(4).ReadOnly = False
-            dgvCourseSubSubject.Rows(0).Cells(5).ReadOnly = False
-            dgvCourseSubSubject.Rows(0).Cells(1).Value = 1
-            dgvCourseSubSubject.Rows(0).Cells(1).Selected = False
-            dgvCourseSubSubject.Rows(0).Cells(3).Selected = False
+            dgvCourseSubSubject.Rows(0).Cells(cxSubject).ReadOnly = False
+            dgvCourseSubSubject.Rows(0).Cells(cxMaxScore).ReadOnly = False
+            dgvCourseSubSubject.Rows(0).Cells(cxSlOrder).ReadOnly = False
+            dgvCourseSubSubject.Rows(0).Cells(cxSlNo).Value = 1
+            dgvCourseSubSubject.Rows(0).Cells(cxSlNo).Selected = False
+            dgvCourseSubSubject.Rows(0).Cells(cxSubject).Selected = False
         End If
     End Sub
     ''' <summary>
@@ -272,30 +272,30 @@ Partial Public Class frmCourseSubSubject
         Dim i As Long = 1
         dgvCourseSubSubject.GridColor = Color.Gray
         For Each row As DataGridViewRow In grid.Rows
-            If row.Cells(1).Value IsNot Nothing Then
+            If row.Cells(cxSlNo).Value IsNot Nothing Then
                 ' ExistTool is compared as the string "True", so it must be stored in that form.
-                If row.Cells(6).Value = "True" Then 'disable
+                If row.Cells(cxExists).Value = "True" Then 'disable
                     existSubSubject = True
                     row.DefaultCellStyle.BackColor = gInactiveRowColor
-                    row.Cells(5).ReadOnly = False
-                    row.Cells(4).ReadOnly = True
-                    row.Cells(3).ReadOnly = True
+                    row.Cells(cxSlOrder).ReadOnly = False
+                    row.Cells(cxMaxScore).ReadOnly = True
+                    row.Cells(cxSubject).ReadOnly = True
                 Else
                     row.DefaultCellStyle.BackColor = Color.White
-                    row.Cells(5).ReadOnly = False
-                    row.Cells(4).ReadOnly = False
-                    row.Cells(3).ReadOnly = False
+                    row.Cells(cxSlOrder).ReadOnly = False
+                    row.Cells(cxMaxScore).ReadOnly = False
+                    row.Cells(cxSubject).ReadOnly = False
                 End If
                 ' i grows for every row, filled or not, so Sl.No. equals the row position rather
                 ' than a count of filled rows.
-                row.Cells(1).Value = i
+                row.Cells(cxSlNo).Value = i
             Else
-                row.Cells(0).Value = Nothing
-                row.Cells(1).Value = Nothing
-                row.Cells(2).Value = Nothing
-                row.Cells(3).Value = Nothing
-                row.Cells(4).Value = Nothing
-                row.Cells(5).Value = Nothing
+                row.Cells(cxCourseSubSubjectTrialId).Value = Nothing
+                row.Cells(cxSlNo).Value = Nothing
+                row.Cells(cxSubjectId).Value = Nothing
+                row.Cells(cxSubject).Value = Nothing
+                row.Cells(cxMaxScore).Value = Nothing
+                row.Cells(cxSlOrder).Value = Nothing
                 row.DefaultCellStyle.BackColor = gInactiveRowColor
                 row.ReadOnly = True
             End If
@@ -303,9 +303,9 @@ Partial Public Class frmCourseSubSubject
         Next
         ' With no existing rows, row 0 stays editable so the first sub-subject can be entered.
         If existSubSubject = False Then
-            dgvCourseSubSubject.Rows(0).Cells(3).ReadOnly = False
-            dgvCourseSubSubject.Rows(0).Cells(4).ReadOnly = False
-            dgvCourseSubSubject.Rows(0).Cells(5).ReadOnly = False
+            dgvCourseSubSubject.Rows(0).Cells(cxSubject).ReadOnly = False
+            dgvCourseSubSubject.Rows(0).Cells(cxMaxScore).ReadOnly = False
+            dgvCourseSubSubject.Rows(0).Cells(cxSlOrder).ReadOnly = False
         End If
         firstRowStyle()
     End Sub
@@ -326,11 +326,11 @@ Partial Public Class frmCourseSubSubject
             .RowHeadersVisible = False
             .Rows.Add(15)
             .DefaultCellStyle.BackColor = gInactiveRowColor
-            .Rows(0).Cells(1).Value = 1
+            .Rows(0).Cells(cxSlNo).Value = 1
             .CurrentRow.DefaultCellStyle.BackColor = Color.White
             .CurrentRow.ReadOnly = False
             ' Sl.No. is set by code in updateGridStatus, so users cannot edit it.
-            .Columns(1).ReadOnly = True
+            .Columns(cxSlNo).ReadOnly = True
             .GridColor = Color.Gray
         End With
         updateGridStatus(dgvCourseSubSubject)

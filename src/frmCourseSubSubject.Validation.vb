@@ -52,12 +52,12 @@ ORDER BY USACourseSubSubjectTrial.SubSubjectOrder;
 
                     ' After the loop this field holds the id of the last loaded row only.
                     CourseSubSubjectTrialId = dtCourseSubSubject.Rows(i)("CourseSubSubjectTrialId")
-                    .Rows(i).Cells(0).Value = dtCourseSubSubject.Rows(i)("CourseSubSubjectTrialId")
-                    .Rows(i).Cells(1).Value = i + 1
-                    .Rows(i).Cells(2).Value = dtCourseSubSubject.Rows(i)("SubjectId")
-                    .Rows(i).Cells(3).Value = dtCourseSubSubject.Rows(i)("SubjectName")
-                    .Rows(i).Cells(4).Value = dtCourseSubSubject.Rows(i)("MaxScore")
-                    .Rows(i).Cells(5).Value = dtCourseSubSubject.Rows(i)("SubSubjectOrder")
+                    .Rows(i).Cells(cxCourseSubSubjectTrialId).Value = dtCourseSubSubject.Rows(i)("CourseSubSubjectTrialId")
+                    .Rows(i).Cells(cxSlNo).Value = i + 1
+                    .Rows(i).Cells(cxSubjectId).Value = dtCourseSubSubject.Rows(i)("SubjectId")
+                    .Rows(i).Cells(cxSubject).Value = dtCourseSubSubject.Rows(i)("SubjectName")
+                    .Rows(i).Cells(cxMaxScore).Value = dtCourseSubSubject.Rows(i)("MaxScore")
+                    .Rows(i).Cells(cxSlOrder).Value = dtCourseSubSubject.Rows(i)("SubSubjectOrder")
                 Next
 
             Else
@@ -65,9 +65,9 @@ ORDER BY USACourseSubSubjectTrial.SubSubjectOrder;
                 ' cell, ready for entry.
                 dgvCourseSubSubject.Rows(0).DefaultCellStyle.BackColor = Color.White
 
-                dgvCourseSubSubject.Rows(0).Cells(1).Value = 1
+                dgvCourseSubSubject.Rows(0).Cells(cxSlNo).Value = 1
                 Me.dgvCourseSubSubject.ClearSelection()
-                Me.dgvCourseSubSubject.Rows(0).Cells(3).Selected = True
+                Me.dgvCourseSubSubject.Rows(0).Cells(cxSubject).Selected = True
                 Me.dgvCourseSubSubject.Focus()
             End If
 
@@ -78,12 +78,12 @@ ORDER BY USACourseSubSubjectTrial.SubSubjectOrder;
         End With
 
         If maxScoreVisible = False Then
-            dgvCourseSubSubject.Columns.Item(4).Visible = False
+            dgvCourseSubSubject.Columns.Item(cxMaxScore).Visible = False
             ' Width weights follow the seven columns. A hidden max column gets 0 and its share
             ' goes to the name.
             uDgdSetColumnWidthAuto(dgvCourseSubSubject, New Double() {0, 0.5, 0, 4, 0, 0, 0})
         Else
-            dgvCourseSubSubject.Columns.Item(4).Visible = True
+            dgvCourseSubSubject.Columns.Item(cxMaxScore).Visible = True
             uDgdSetColumnWidthAuto(dgvCourseSubSubject, New Double() {0, 0.5, 0, 3, 1, 0, 0})
         End If
 
@@ -98,7 +98,7 @@ ORDER BY USACourseSubSubjectTrial.SubSubjectOrder;
             ' Only cell 0, the stored CourseSubSubjectTrialId, counts here, so rows typed in but
             ' never saved do not make a delete possible. With zero rows the loop never runs and
             ' the result stays False.
-            If dgvCourseSubSubject.Rows(i).Cells(0).Value <> Nothing Then
+            If dgvCourseSubSubject.Rows(i).Cells(cxCourseSubSubjectTrialId).Value <> Nothing Then
                 gridNoDataDelete = False
                 Exit For
             End If
@@ -207,7 +207,7 @@ ORDER BY USACourseSubSubjectTrial.SubSubjectOrder;
         If gridNoDataDelete() = True Then
             uMsgE("No data to delete")
             dgvCourseSubSubject.ClearSelection()
-            dgvCourseSubSubject.Rows(0).Cells(3).Selected = True
+            dgvCourseSubSubject.Rows(0).Cells(cxSubject).Selected = True
             dgvCourseSubSubject.Focus()
             Return False
         End If
@@ -232,7 +232,7 @@ ORDER BY USACourseSubSubjectTrial.SubSubjectOrder;
         ' Rows are scanned until the first one with no SubjectId. An empty first row means no
         ' upload check and a False result.
         For i = 0 To dgvCourseSubSubject.Rows.Count - 1
-            If dgvCourseSubSubject.Rows(i).Cells(2).Value <> Nothing Then
+            If dgvCourseSubSubject.Rows(i).Cells(cxSubjectId).Value <> Nothing Then
                 Dim dtAllot As DataTable
 
                 ' Only uploads marked 'Y' for the selected subject block the change.
@@ -388,41 +388,41 @@ ORDER BY USACourseSubSubjectTrial.SubSubjectOrder;
     Private Function isGridEmpty() As Boolean
         For Each row As DataGridViewRow In dgvCourseSubSubject.Rows   'Nothing entered in grid
             If maxScoreVisible = True Then
-                If row.Cells(2).Value <> Nothing Or row.Cells(4).Value <> Nothing Or row.Cells(0).Value <> Nothing Then     'when user selected subject name
-                    If row.Cells(2).Value Is Nothing Then
+                If row.Cells(cxSubjectId).Value <> Nothing Or row.Cells(cxMaxScore).Value <> Nothing Or row.Cells(cxCourseSubSubjectTrialId).Value <> Nothing Then     'when user selected subject name
+                    If row.Cells(cxSubjectId).Value Is Nothing Then
                         uMsgE("Select Subject")
                         dgvCourseSubSubject.ClearSelection()
-                        row.Cells(3).Selected = True
+                        row.Cells(cxSubject).Selected = True
                         dgvCourseSubSubject.Focus()
                         Return True
                     End If
-                    If row.Cells(4).Value Is Nothing Then
+                    If row.Cells(cxMaxScore).Value Is Nothing Then
                         uMsgE("Enter Max.Mark")
                         dgvCourseSubSubject.ClearSelection()
-                        row.Cells(4).Selected = True
+                        row.Cells(cxMaxScore).Selected = True
                         dgvCourseSubSubject.Focus()
                         Return True
-                    ElseIf row.Cells(4).Value = 0 Then
+                    ElseIf row.Cells(cxMaxScore).Value = 0 Then
                         uMsgE("Enter valid Max.Mark")
                         dgvCourseSubSubject.ClearSelection()
-                        row.Cells(4).Selected = True
+                        row.Cells(cxMaxScore).Selected = True
                         dgvCourseSubSubject.Focus()
                         Return True
                     End If
-                    If row.Cells(5).Value Is Nothing Then
+                    If row.Cells(cxSlOrder).Value Is Nothing Then
 
                     End If
                 End If
             Else
-                If row.Cells(2).Value <> Nothing Or row.Cells(5).Value <> Nothing Or row.Cells(0).Value <> Nothing Then
-                    If row.Cells(2).Value Is Nothing Then
+                If row.Cells(cxSubjectId).Value <> Nothing Or row.Cells(cxSlOrder).Value <> Nothing Or row.Cells(cxCourseSubSubjectTrialId).Value <> Nothing Then
+                    If row.Cells(cxSubjectId).Value Is Nothing Then
                         uMsgE("Select Subject")
-                        row.Cells(3).Selected = True
+                        row.Cells(cxSubject).Selected = True
                         dgvCourseSubSubject.Focus()
                         Return True
                     End If
 
-                    If row.Cells(5).Value Is Nothing Then
+                    If row.Cells(cxSlOrder).Value Is Nothing Then
 
                     End If
                 End If
@@ -438,7 +438,7 @@ ORDER BY USACourseSubSubjectTrial.SubSubjectOrder;
         For i As Integer = 0 To dgvCourseSubSubject.RowCount - 1
             ' Unlike the delete check, this looks at the subject name cell, so new unsaved rows
             ' count as data.
-            If dgvCourseSubSubject.Rows(i).Cells(3).Value <> Nothing Then
+            If dgvCourseSubSubject.Rows(i).Cells(cxSubject).Value <> Nothing Then
                 gridNoData = False
                 Exit For
             End If
@@ -479,20 +479,20 @@ ORDER BY USACourseSubSubjectTrial.SubSubjectOrder;
         ElseIf gridNoData() = True Then
             uMsgE("No data to save")
             dgvCourseSubSubject.ClearSelection()
-            dgvCourseSubSubject.Rows(0).Cells(3).Selected = True
+            dgvCourseSubSubject.Rows(0).Cells(cxSubject).Selected = True
             dgvCourseSubSubject.Focus()
 
             Return False
 
         ElseIf cboTerm.SelectedValue <> -9999 And Val(TotSubjSubSubjTrialMaxScore) < Val(TotSubjTrialMaxScore) Then
             uMsgE("Total max.score of sub subject of '" & cboSubject.Text & "' is not equal to max.score set to the assessment '" & cboTrial.Text & "' for this subject")
-            dgvCourseSubSubject.Rows(0).Cells(4).Selected = True
+            dgvCourseSubSubject.Rows(0).Cells(cxMaxScore).Selected = True
             Return False
 
         ElseIf cboTerm.SelectedValue <> -9999 And TotSubjSubSubjTrialMaxScore > TotSubjTrialMaxScore And cboTrial.SelectedValue <> -9998 And cboTrial.SelectedValue <> -9999 Then
             uMsgE("Total exceeds the limit")
             dgvCourseSubSubject.ClearSelection()
-            dgvCourseSubSubject.Rows(0).Cells(4).Selected = True
+            dgvCourseSubSubject.Rows(0).Cells(cxMaxScore).Selected = True
             dgvCourseSubSubject.Focus()
             Return False
         ElseIf isSubSubjectalreadyinuse(1) = True Then
