@@ -325,17 +325,17 @@ Partial Public Class frmCourseSubSubjectTool
             ' Column 3 is the tool name, column 4 the max mark with up to three digits, and column
             ' 5 the order with up to two digits. Column 5 gets only the key filter, not the
             ' TextChanged and Leave handlers of column 4.
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
                 AddHandler txtEdited.TextChanged, AddressOf txtBoxTool_TextChanged
                 AddHandler txtEdited.KeyDown, AddressOf txtBoxTool_KeyDown
                 AddHandler txtEdited.Leave, AddressOf txtBoxTool_Leave
-            ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+            ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore Then
                 txtNumeric.ReadOnly = False
                 txtNumeric.MaxLength = 3
                 AddHandler txtNumeric.KeyPress, AddressOf txtBoxMaxMark_KeyPress
                 AddHandler txtNumeric.TextChanged, AddressOf txtBoxMaxMark_TextChanged
                 AddHandler txtNumeric.Leave, AddressOf txtBoxMaxMark_Leave
-            ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = 5 Then
+            ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxSlOrder Then
                 txtNumeric.ReadOnly = False
                 txtNumeric.MaxLength = 2
                 AddHandler txtNumeric.KeyPress, AddressOf txtBoxMaxMark_KeyPress
@@ -352,37 +352,37 @@ Partial Public Class frmCourseSubSubjectTool
             ' serial in column 1 is the previous row's serial plus one, so 3 above gives 4. This
             ' happens only once the row above has a tool id.
             If dgvCourseSubjectTool.CurrentRow.Index <> 0 Then
-                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(2).Value <> Nothing Then
+                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxToolId).Value <> Nothing Then
                     ' A row whose column 6 holds "True" is greyed and keeps its tool and max mark.
                     ' Only its order in column 5 stays editable.
-                    If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells(6).Value <> "True" Then
+                    If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells(cxExists).Value <> "True" Then
                         dgvCourseSubjectTool.CurrentRow.DefaultCellStyle.BackColor = Color.White
-                        dgvCourseSubjectTool.CurrentRow.Cells(1).Value = Val(dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(1).Value) + 1
-                        dgvCourseSubjectTool.CurrentRow.Cells(4).ReadOnly = False
-                        dgvCourseSubjectTool.CurrentRow.Cells(5).ReadOnly = False
-                        dgvCourseSubjectTool.CurrentRow.Cells(3).ReadOnly = False
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value = Val(dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxSlNo).Value) + 1
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxMaxScore).ReadOnly = False
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).ReadOnly = False
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxTool).ReadOnly = False
                     Else
                         dgvCourseSubjectTool.CurrentRow.DefaultCellStyle.BackColor = gInactiveRowColor
-                        dgvCourseSubjectTool.CurrentRow.Cells(3).ReadOnly = True
-                        dgvCourseSubjectTool.CurrentRow.Cells(4).ReadOnly = True
-                        dgvCourseSubjectTool.CurrentRow.Cells(5).ReadOnly = False
-                        dgvCourseSubjectTool.CurrentRow.Cells(1).Value = Val(dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(1).Value) + 1
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxTool).ReadOnly = True
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxMaxScore).ReadOnly = True
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).ReadOnly = False
+                        dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value = Val(dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxSlNo).Value) + 1
                     End If
                 End If
             End If
             ' The next row stays read-only and grey while it has no tool id, so rows are filled
             ' one after another without gaps.
             If dgvCourseSubjectTool.CurrentRow.Index <> dgvCourseSubjectTool.RowCount - 1 Then
-                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).Cells(2).Value = Nothing Then
+                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).Cells(cxToolId).Value = Nothing Then
                     dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).ReadOnly = True
                     dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).DefaultCellStyle.BackColor = gInactiveRowColor
                 End If
             End If
             ' Making the whole row read-only also locks column 5, so that cell is reopened right
             ' after.
-            If dgvCourseSubjectTool.CurrentRow.Cells(6).Value = "True" Then
+            If dgvCourseSubjectTool.CurrentRow.Cells(cxExists).Value = "True" Then
                 dgvCourseSubjectTool.CurrentRow.ReadOnly = True
-                dgvCourseSubjectTool.CurrentRow.Cells(5).ReadOnly = False
+                dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).ReadOnly = False
             End If
 
             'Added on 12-06-2013
@@ -408,24 +408,24 @@ Partial Public Class frmCourseSubSubjectTool
             toolGridRowIndex = dgvCourseSubjectTool.CurrentRow.Index
             toolGridColIndex = dgvCourseSubjectTool.CurrentCell.ColumnIndex
             If dgvCourseSubjectTool.CurrentRow.Index <> 0 Then
-                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells(2).Value = Nothing Then
+                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells(cxToolId).Value = Nothing Then
                 End If
             End If
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
                 ' Without a tool id in column 2 the row holds no tool, so any stale name and order
                 ' are cleared.
-                If (dgvCourseSubjectTool.CurrentRow.Cells(2).Value Is Nothing) Or (dgvCourseSubjectTool.CurrentRow.Cells(2).Value Is DBNull.Value) Then
-                    dgvCourseSubjectTool.CurrentRow.Cells(3).Value = Nothing
-                    dgvCourseSubjectTool.CurrentRow.Cells(5).Value = Nothing
+                If (dgvCourseSubjectTool.CurrentRow.Cells(cxToolId).Value Is Nothing) Or (dgvCourseSubjectTool.CurrentRow.Cells(cxToolId).Value Is DBNull.Value) Then
+                    dgvCourseSubjectTool.CurrentRow.Cells(cxTool).Value = Nothing
+                    dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).Value = Nothing
                 Else
                     ' OleDb binds ? placeholders by position, so the parameter name is ignored and
                     ' only the order of the Add calls matters.
                     strQry = "Select ToolName from USAToolMaster Where ToolId=?"
                     cmd = New OleDbCommand(strQry, conSchool)
-                    cmd.Parameters.AddWithValue("@ToolId", dgvCourseSubjectTool.CurrentRow.Cells(2).Value)
-                    dgvCourseSubjectTool.CurrentRow.Cells(3).Value = cmd.ExecuteScalar
+                    cmd.Parameters.AddWithValue("@ToolId", dgvCourseSubjectTool.CurrentRow.Cells(cxToolId).Value)
+                    dgvCourseSubjectTool.CurrentRow.Cells(cxTool).Value = cmd.ExecuteScalar
 
-                    If dgvCourseSubjectTool.CurrentRow.Cells(5).Value = Nothing Then
+                    If dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).Value = Nothing Then
                         ' Max throws on an empty sequence and Convert.ToInt32 throws on text that
                         ' is not a number. Either way strMaxMark keeps its initial "0", so the
                         ' fallback gives order 1.
@@ -434,24 +434,24 @@ Partial Public Class frmCourseSubSubjectTool
                             ' 5. With orders 1, 2 and 5 present, the new row gets 6. The current
                             ' row is left out because its column 5 is still empty.
                             strMaxMark = (From row As DataGridViewRow In dgvCourseSubjectTool.Rows.Cast(Of Object)()
-                                          Where row.Cells(5).FormattedValue.ToString() <> String.Empty
-                                          Select Convert.ToInt32(row.Cells(5).FormattedValue)).Max.ToString
-                            dgvCourseSubjectTool.CurrentRow.Cells(5).Value = CDbl(strMaxMark) + 1
+                                          Where row.Cells(cxSlOrder).FormattedValue.ToString() <> String.Empty
+                                          Select Convert.ToInt32(row.Cells(cxSlOrder).FormattedValue)).Max.ToString
+                            dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).Value = CDbl(strMaxMark) + 1
                         Catch ex As Exception
-                            dgvCourseSubjectTool.CurrentRow.Cells(5).Value = CDbl(strMaxMark) + 1
+                            dgvCourseSubjectTool.CurrentRow.Cells(cxSlOrder).Value = CDbl(strMaxMark) + 1
                         End Try
                     End If
 
                     ' A duplicate tool empties the id, name and order of the row just left and
                     ' returns selection to its name cell. This keeps a tool from appearing twice
                     ' in the list.
-                    If isExistsTool(dgvCourseSubjectTool.CurrentRow.Cells(2).Value, dgvCourseSubjectTool.CurrentRow.Index) = True Then
+                    If isExistsTool(dgvCourseSubjectTool.CurrentRow.Cells(cxToolId).Value, dgvCourseSubjectTool.CurrentRow.Index) = True Then
                         uMsgE("Tool already added")
                         dgvCourseSubjectTool.ClearSelection()
-                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3).Selected = True
-                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3).Value = Nothing
-                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(2).Value = Nothing
-                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(5).Value = Nothing
+                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool).Selected = True
+                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool).Value = Nothing
+                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxToolId).Value = Nothing
+                        dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxSlOrder).Value = Nothing
                         dgvCourseSubjectTool.Focus()
                     End If
                 End If

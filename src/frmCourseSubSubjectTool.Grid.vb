@@ -133,13 +133,13 @@ Partial Public Class frmCourseSubSubjectTool
             .Rows.Add(15)
             .DefaultCellStyle.BackColor = gInactiveRowColor
 
-            .Rows(0).Cells(1).Value = 1
+            .Rows(0).Cells(cxSlNo).Value = 1
             .CurrentRow.DefaultCellStyle.BackColor = Color.White
             .CurrentRow.ReadOnly = False
 
             ' The serial column stays read-only because updateGridStatus rewrites it from the row
             ' position.
-            .Columns(1).ReadOnly = True
+            .Columns(cxSlNo).ReadOnly = True
 
             .GridColor = Color.Gray
         End With
@@ -156,32 +156,32 @@ Partial Public Class frmCourseSubSubjectTool
         Dim i As Long = 1
         dgvCourseSubjectTool.GridColor = Color.Gray
         For Each courseSubtoolRow As DataGridViewRow In grid.Rows
-            If Not (courseSubtoolRow.Cells(1).Value Is Nothing) Then
+            If Not (courseSubtoolRow.Cells(cxSlNo).Value Is Nothing) Then
                 ' A string compare, which matches the "True"/"False" text that fillGrid writes
                 ' into column 6.
-                If courseSubtoolRow.Cells(6).Value = "True" Then
+                If courseSubtoolRow.Cells(cxExists).Value = "True" Then
                     existTool = True
                     courseSubtoolRow.DefaultCellStyle.BackColor = gInactiveRowColor
-                    courseSubtoolRow.Cells(5).ReadOnly = False
-                    courseSubtoolRow.Cells(4).ReadOnly = True
-                    courseSubtoolRow.Cells(3).ReadOnly = True
+                    courseSubtoolRow.Cells(cxSlOrder).ReadOnly = False
+                    courseSubtoolRow.Cells(cxMaxScore).ReadOnly = True
+                    courseSubtoolRow.Cells(cxTool).ReadOnly = True
                 Else
                     courseSubtoolRow.DefaultCellStyle.BackColor = Color.White
-                    courseSubtoolRow.Cells(5).ReadOnly = False
-                    courseSubtoolRow.Cells(4).ReadOnly = False
-                    courseSubtoolRow.Cells(3).ReadOnly = False
+                    courseSubtoolRow.Cells(cxSlOrder).ReadOnly = False
+                    courseSubtoolRow.Cells(cxMaxScore).ReadOnly = False
+                    courseSubtoolRow.Cells(cxTool).ReadOnly = False
                 End If
 
                 ' The counter i rises for every row, blank or not, so the serial always equals the
                 ' row index + 1.
-                courseSubtoolRow.Cells(1).Value = i
+                courseSubtoolRow.Cells(cxSlNo).Value = i
             Else
-                courseSubtoolRow.Cells(0).Value = Nothing
-                courseSubtoolRow.Cells(1).Value = Nothing
-                courseSubtoolRow.Cells(2).Value = Nothing
-                courseSubtoolRow.Cells(3).Value = Nothing
-                courseSubtoolRow.Cells(4).Value = Nothing
-                courseSubtoolRow.Cells(5).Value = Nothing
+                courseSubtoolRow.Cells(cxCourseSubToolId).Value = Nothing
+                courseSubtoolRow.Cells(cxSlNo).Value = Nothing
+                courseSubtoolRow.Cells(cxToolId).Value = Nothing
+                courseSubtoolRow.Cells(cxTool).Value = Nothing
+                courseSubtoolRow.Cells(cxMaxScore).Value = Nothing
+                courseSubtoolRow.Cells(cxSlOrder).Value = Nothing
                 courseSubtoolRow.DefaultCellStyle.BackColor = gInactiveRowColor
                 courseSubtoolRow.ReadOnly = True
             End If
@@ -190,9 +190,9 @@ Partial Public Class frmCourseSubSubjectTool
         ' When no tool has marks, row 0 is reopened so a first tool can be typed into an otherwise
         ' empty grid.
         If existTool = False Then
-            dgvCourseSubjectTool.Rows(0).Cells(3).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(4).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(5).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxTool).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxMaxScore).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxSlOrder).ReadOnly = False
         End If
 
         ' firstRowStyle reads existTool, so it must run after the loop above has set that flag.
@@ -202,12 +202,12 @@ Partial Public Class frmCourseSubSubjectTool
         If existTool = False Then
             dgvCourseSubjectTool.Rows(0).DefaultCellStyle.BackColor = Color.White
             dgvCourseSubjectTool.Rows(0).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(3).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(4).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(5).ReadOnly = False
-            dgvCourseSubjectTool.Rows(0).Cells(1).Value = 1
-            dgvCourseSubjectTool.Rows(0).Cells(1).Selected = False
-            dgvCourseSubjectTool.Rows(0).Cells(3).Selected = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxTool).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxMaxScore).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxSlOrder).ReadOnly = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxSlNo).Value = 1
+            dgvCourseSubjectTool.Rows(0).Cells(cxSlNo).Selected = False
+            dgvCourseSubjectTool.Rows(0).Cells(cxTool).Selected = False
         End If
     End Sub
     ''' <summary>
@@ -269,25 +269,25 @@ Partial Public Class frmCourseSubSubjectTool
                     courseSubSubjectTrialToolId = dtCourseSubTool.Rows(rw).Item("CourseSubSubjectTrialToolId")
                     Dim exTool As Integer = dtSubjectToolId.Select("CourseSubSubjectTrialToolId=" & courseSubSubjectTrialToolId).Length
                     If exTool > 0 Then
-                        .Rows(rw).Cells(6).Value = "True"
+                        .Rows(rw).Cells(cxExists).Value = "True"
                     Else
-                        .Rows(rw).Cells(6).Value = "False"
+                        .Rows(rw).Cells(cxExists).Value = "False"
                     End If
-                    .Rows(rw).Cells(0).Value = dtCourseSubTool.Rows(rw).Item("CourseSubSubjectTrialToolId")
-                    .Rows(rw).Cells(1).Value = rw + 1
-                    .Rows(rw).Cells(2).Value = dtCourseSubTool.Rows(rw).Item("ToolId")
-                    .Rows(rw).Cells(3).Value = dtCourseSubTool.Rows(rw).Item("ToolName")
-                    .Rows(rw).Cells(4).Value = dtCourseSubTool.Rows(rw).Item("MaxMark")
-                    .Rows(rw).Cells(5).Value = dtCourseSubTool.Rows(rw).Item("ToolOrder")
+                    .Rows(rw).Cells(cxCourseSubToolId).Value = dtCourseSubTool.Rows(rw).Item("CourseSubSubjectTrialToolId")
+                    .Rows(rw).Cells(cxSlNo).Value = rw + 1
+                    .Rows(rw).Cells(cxToolId).Value = dtCourseSubTool.Rows(rw).Item("ToolId")
+                    .Rows(rw).Cells(cxTool).Value = dtCourseSubTool.Rows(rw).Item("ToolName")
+                    .Rows(rw).Cells(cxMaxScore).Value = dtCourseSubTool.Rows(rw).Item("MaxMark")
+                    .Rows(rw).Cells(cxSlOrder).Value = dtCourseSubTool.Rows(rw).Item("ToolOrder")
                 Next
             Else
                 ' With no tools set up, row 0 is made white and its name cell selected, so entry
                 ' starts there.
                 chkbxshowinReportCard.Checked = False
                 dgvCourseSubjectTool.Rows(0).DefaultCellStyle.BackColor = Color.White
-                dgvCourseSubjectTool.Rows(0).Cells(1).Value = 1
+                dgvCourseSubjectTool.Rows(0).Cells(cxSlNo).Value = 1
                 dgvCourseSubjectTool.ClearSelection()
-                dgvCourseSubjectTool.Rows(0).Cells(3).Selected = True
+                dgvCourseSubjectTool.Rows(0).Cells(cxTool).Selected = True
                 dgvCourseSubjectTool.Focus()
             End If
             dt.Dispose()
@@ -296,10 +296,10 @@ Partial Public Class frmCourseSubSubjectTool
             ' Hiding the max-mark column moves its width onto the name column (3 + 1 becomes 4).
             ' The total stays at 5.5, so the other columns keep their share.
             If maxScoreVisible = False Then
-                dgvCourseSubjectTool.Columns(4).Visible = False
+                dgvCourseSubjectTool.Columns(cxMaxScore).Visible = False
                 uDgdSetColumnWidthAuto(dgvCourseSubjectTool, {0, 0.5, 0, 4, 0, 1, 0})
             Else
-                dgvCourseSubjectTool.Columns(4).Visible = True
+                dgvCourseSubjectTool.Columns(cxMaxScore).Visible = True
                 uDgdSetColumnWidthAuto(dgvCourseSubjectTool, {0, 0.5, 0, 3, 1, 1, 0})
             End If
 
@@ -315,8 +315,8 @@ Partial Public Class frmCourseSubSubjectTool
     Private Sub calc_Total()
         Dim maxTotal As Decimal
         For Each row As DataGridViewRow In dgvCourseSubjectTool.Rows
-            If row.Cells(2).Value <> Nothing Then
-                maxTotal = maxTotal + Val(row.Cells(4).Value)
+            If row.Cells(cxToolId).Value <> Nothing Then
+                maxTotal = maxTotal + Val(row.Cells(cxMaxScore).Value)
             End If
         Next
         txtToolMaxMark.Text = maxTotal
@@ -350,9 +350,9 @@ Partial Public Class frmCourseSubSubjectTool
     ''' </summary>
     Private Function isExistsTool(ByVal toolId As Integer, ByVal index As Integer) As Boolean
         For i As Integer = 0 To dgvCourseSubjectTool.RowCount - 1
-            If Not (dgvCourseSubjectTool.Rows(i).Cells(2).Value = Nothing) Then
+            If Not (dgvCourseSubjectTool.Rows(i).Cells(cxToolId).Value = Nothing) Then
                 If Not i = index Then
-                    If toolId = dgvCourseSubjectTool.Rows(i).Cells(2).Value Then
+                    If toolId = dgvCourseSubjectTool.Rows(i).Cells(cxToolId).Value Then
                         Return True
                     End If
                 End If

@@ -17,13 +17,13 @@ Partial Public Class frmCourseSubSubjectTool
                     dgvTool.Focus()
                     dgvTool.Rows(0).Selected = True
                 Else
-                    If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 5 Then
+                    If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxSlOrder Then
                         ' Enter on the last column of the last row adds a new row instead of
                         ' moving.
                         If dgvCourseSubjectTool.CurrentRow.Index = dgvCourseSubjectTool.Rows.Count - 1 Then
                             dgvCourseSubjectTool.Rows.Add()
                         Else
-                            dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).Cells(3).Selected = True
+                            dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index + 1).Cells(cxTool).Selected = True
                         End If
 
                     Else
@@ -43,17 +43,17 @@ Partial Public Class frmCourseSubSubjectTool
 
             ElseIf e.KeyCode = Keys.Delete Then 'delete button
 
-                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
                     ' A row with no value in column 0 is removed without the isValidDelete check.
                     ' Other rows must pass it.
-                    If IsDBNull(dgvCourseSubjectTool.CurrentRow.Cells(0).Value) OrElse dgvCourseSubjectTool.CurrentRow.Cells(0).Value = Nothing Then
+                    If IsDBNull(dgvCourseSubjectTool.CurrentRow.Cells(cxCourseSubToolId).Value) OrElse dgvCourseSubjectTool.CurrentRow.Cells(cxCourseSubToolId).Value = Nothing Then
                         dgvCourseSubjectTool.Rows.Remove(dgvCourseSubjectTool.CurrentRow)
                         ' A blank row is added after every removal, so the grid keeps the same row
                         ' count.
                         dgvCourseSubjectTool.Rows.Add()
                         updateGridStatus(dgvCourseSubjectTool)
                         If dgvCourseSubjectTool.CurrentRow.Index <> 0 Then
-                            If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(5).Value <> Nothing Then
+                            If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxToolId).Value <> Nothing And dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxSlOrder).Value <> Nothing Then
                                 For Each selectedCell As DataGridViewCell In dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells
                                     selectedCell.Style.BackColor = Color.White
                                 Next
@@ -67,7 +67,7 @@ Partial Public Class frmCourseSubSubjectTool
                             dgvCourseSubjectTool.Rows.Add()
                             updateGridStatus(dgvCourseSubjectTool)
                             If dgvCourseSubjectTool.CurrentRow.Index <> 0 Then
-                                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(5).Value <> Nothing Then
+                                If dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxToolId).Value <> Nothing And dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index - 1).Cells(cxSlOrder).Value <> Nothing Then
                                     For Each selectedCell As DataGridViewCell In dgvCourseSubjectTool.Rows(dgvCourseSubjectTool.CurrentRow.Index).Cells
                                         selectedCell.Style.BackColor = Color.White
                                     Next
@@ -77,13 +77,13 @@ Partial Public Class frmCourseSubSubjectTool
                         End If
                     End If
 
-                ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+                ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore Then
                     ' A max mark is cleared only when column 6 is not "True".
-                    If dgvCourseSubjectTool.CurrentRow.Cells(6).Value <> "True" Then
+                    If dgvCourseSubjectTool.CurrentRow.Cells(cxExists).Value <> "True" Then
                         dgvCourseSubjectTool.CurrentCell.Value = Nothing
                     End If
 
-                ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = 5 Then  'item desc
+                ElseIf dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxSlOrder Then  'item desc
                     dgvCourseSubjectTool.CurrentCell.Value = Nothing
 
                 End If
@@ -91,10 +91,10 @@ Partial Public Class frmCourseSubSubjectTool
             ElseIf e.KeyCode = Keys.F12 Then 'Open assessment tool
 
                 'check if current column is tool column
-                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
 
                     'check if there is tool selected
-                    If dgvCourseSubjectTool.CurrentRow.Cells(1).Value <> Nothing Then
+                    If dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                         ' The editor opens only when column 1 of the row has a value.
                         frmAssessmentTool.MdiParent = MainMenu
                         frmAssessmentTool.Show()
@@ -105,15 +105,15 @@ Partial Public Class frmCourseSubSubjectTool
             ElseIf e.KeyCode = Keys.F11 Then
                 ' F11 shows the list again under the tool cell with the rows already loaded; no
                 ' new query is run.
-                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
-                    If dgvCourseSubjectTool.CurrentRow.Cells(1).Value <> Nothing Then
+                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
+                    If dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                         Dim rect As Rectangle
                         With dgvCourseSubjectTool
                             rect = .GetCellDisplayRectangle(.CurrentCell.ColumnIndex, .CurrentRow.Index, True)
                             dgvTool.Left = rect.Left + .Left
                             dgvTool.Top = rect.Top + rect.Height + .Top
                         End With
-                        dgvTool.Columns(0).Visible = False
+                        dgvTool.Columns(cxPopToolId).Visible = False
                         If dgvTool.Rows.Count = 0 Then
                             dgvTool.Visible = False
                         Else
@@ -153,10 +153,10 @@ Partial Public Class frmCourseSubSubjectTool
                     ' The row below is unlocked when this row has columns 2, 4 and 5 filled and
                     ' the row below is not marked "True" in column 6, or when it already holds a
                     ' tool name. Otherwise it is locked and shaded.
-                    If (dgvCourseSubjectTool.Rows((row - 1)).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(row - 1).Cells(5).Value <> Nothing And dgvCourseSubjectTool.Rows(row - 1).Cells(4).Value <> Nothing) And dgvCourseSubjectTool.Rows(row).Cells(6).Value <> "True" Then
+                    If (dgvCourseSubjectTool.Rows((row - 1)).Cells(cxToolId).Value <> Nothing And dgvCourseSubjectTool.Rows(row - 1).Cells(cxSlOrder).Value <> Nothing And dgvCourseSubjectTool.Rows(row - 1).Cells(cxMaxScore).Value <> Nothing) And dgvCourseSubjectTool.Rows(row).Cells(cxExists).Value <> "True" Then
                         dgvCourseSubjectTool.Rows(row).ReadOnly = False
                         dgvCourseSubjectTool.Rows(row).DefaultCellStyle.BackColor = Color.White
-                    ElseIf dgvCourseSubjectTool.Rows(row).Cells(3).Value <> Nothing Then
+                    ElseIf dgvCourseSubjectTool.Rows(row).Cells(cxTool).Value <> Nothing Then
                         dgvCourseSubjectTool.Rows(row).ReadOnly = False
                         dgvCourseSubjectTool.Rows(row).DefaultCellStyle.BackColor = Color.White
                     Else
@@ -185,7 +185,7 @@ Partial Public Class frmCourseSubSubjectTool
                 If row <> dgvCourseSubjectTool.Rows.Count - 1 Then
                     ' On leaving a row the same rule unlocks the next row. The next row is locked
                     ' only while the grid is hidden; otherwise it keeps its state.
-                    If (dgvCourseSubjectTool.Rows(row).Cells(2).Value <> Nothing And dgvCourseSubjectTool.Rows(row).Cells(5).Value <> Nothing And dgvCourseSubjectTool.Rows(row).Cells(4).Value <> Nothing) And dgvCourseSubjectTool.Rows(row + 1).Cells(6).Value <> "True" Then
+                    If (dgvCourseSubjectTool.Rows(row).Cells(cxToolId).Value <> Nothing And dgvCourseSubjectTool.Rows(row).Cells(cxSlOrder).Value <> Nothing And dgvCourseSubjectTool.Rows(row).Cells(cxMaxScore).Value <> Nothing) And dgvCourseSubjectTool.Rows(row + 1).Cells(cxExists).Value <> "True" Then
                         dgvCourseSubjectTool.Rows(row + 1).ReadOnly = False
                         dgvCourseSubjectTool.Rows(row + 1).DefaultCellStyle.BackColor = Color.White
                     ElseIf dgvCourseSubjectTool.Visible = False Then
@@ -214,12 +214,12 @@ Partial Public Class frmCourseSubSubjectTool
                 ' SelectionChanged again; the redirect then runs only once for each finished edit.
                 blnSelectionChange = False
 
-                If toolGridColIndex = 5 Then
+                If toolGridColIndex = cxSlOrder Then
                     ' After an edit ends, the grid's own move goes down a row, so this sends focus
                     ' right instead. Leaving column 5, the last entry column, wraps to the tool
                     ' column (3) of the next row.
                     If toolGridRowIndex < dgvCourseSubjectTool.Rows.Count - 1 Then
-                        dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex + 1).Cells(3)
+                        dgvCourseSubjectTool.CurrentCell = dgvCourseSubjectTool.Rows(toolGridRowIndex + 1).Cells(cxTool)
                         dgvCourseSubjectTool.CurrentCell.Selected = True
                     End If
                 Else
@@ -245,13 +245,13 @@ Partial Public Class frmCourseSubSubjectTool
 
     Private Sub dgvTool_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvTool.CellDoubleClick
         Try
-            If Me.dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+            If Me.dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
 
 
                 ' Column 2 takes the hidden ToolId (list column 0) and column 3 the name.
                 ' toolGridRowIndex is used because focus is in the list, not the grid.
-                Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(2).Value = Me.dgvTool.CurrentRow.Cells(0).Value
-                Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3).Value = Me.dgvTool.CurrentRow.Cells(1).Value
+                Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxToolId).Value = Me.dgvTool.CurrentRow.Cells(cxPopToolId).Value
+                Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool).Value = Me.dgvTool.CurrentRow.Cells(cxPopTool).Value
 
 
                 dgvTool.Visible = False
@@ -259,9 +259,9 @@ Partial Public Class frmCourseSubSubjectTool
 
                 ' When the max mark column is hidden, focus skips to column 5.
                 If maxScoreVisible Then
-                    Me.dgvCourseSubjectTool.CurrentCell = Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(4)
+                    Me.dgvCourseSubjectTool.CurrentCell = Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxMaxScore)
                 Else
-                    Me.dgvCourseSubjectTool.CurrentCell = Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(5)
+                    Me.dgvCourseSubjectTool.CurrentCell = Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxSlOrder)
                 End If
 
 
@@ -319,22 +319,22 @@ Partial Public Class frmCourseSubSubjectTool
             ' 13 is Enter: copy the chosen ToolId and name into the row and return to the tool
             ' cell.
             If e.KeyValue = 13 Then
-                If Me.dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+                If Me.dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
 
-                    Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(2).Value = Me.dgvTool.CurrentRow.Cells(0).Value
-                    Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3).Value = Me.dgvTool.CurrentRow.Cells(1).Value
+                    Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxToolId).Value = Me.dgvTool.CurrentRow.Cells(cxPopToolId).Value
+                    Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool).Value = Me.dgvTool.CurrentRow.Cells(cxPopTool).Value
                     dgvTool.Visible = False
-                    Me.dgvCourseSubjectTool.CurrentCell = Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3)
+                    Me.dgvCourseSubjectTool.CurrentCell = Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool)
                     Me.dgvCourseSubjectTool.CurrentCell.Selected = True
                     dgvCourseSubjectTool.Focus()
 
                 End If
 
             ElseIf e.KeyValue = 27 Then
-                If Me.dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
+                If Me.dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
 
                     dgvTool.Visible = False
-                    Me.dgvCourseSubjectTool.CurrentCell = Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(3)
+                    Me.dgvCourseSubjectTool.CurrentCell = Me.dgvCourseSubjectTool.Rows(toolGridRowIndex).Cells(cxTool)
                     Me.dgvCourseSubjectTool.CurrentCell.Selected = True
                     dgvCourseSubjectTool.Focus()
 
@@ -403,11 +403,11 @@ Partial Public Class frmCourseSubSubjectTool
                 ' The current row's own ToolId is left out so its tool stays selectable while
                 ' being retyped. Example: other rows hold 4 and 9, giving "not in (4,9)".
                 If i <> LastIndex Then
-                    If dgvCourseSubjectTool.Rows(i).Cells(2).Value <> Nothing Then
+                    If dgvCourseSubjectTool.Rows(i).Cells(cxToolId).Value <> Nothing Then
                         If toolIdLists = "" Then
-                            toolIdLists = toolIdLists & dgvCourseSubjectTool.Rows(i).Cells(2).Value.ToString
+                            toolIdLists = toolIdLists & dgvCourseSubjectTool.Rows(i).Cells(cxToolId).Value.ToString
                         Else
-                            toolIdLists = toolIdLists & "," & dgvCourseSubjectTool.Rows(i).Cells(2).Value.ToString
+                            toolIdLists = toolIdLists & "," & dgvCourseSubjectTool.Rows(i).Cells(cxToolId).Value.ToString
                         End If
                     End If
                 End If
@@ -437,7 +437,7 @@ Partial Public Class frmCourseSubSubjectTool
                 dgvTool.Top = rect.Top + rect.Height + .Top
             End With
 
-            dgvTool.Columns(0).Visible = False
+            dgvTool.Columns(cxPopToolId).Visible = False
             If dgvTool.Rows.Count = 0 Then
                 dgvTool.Visible = False
             Else
@@ -459,13 +459,13 @@ Partial Public Class frmCourseSubSubjectTool
         If e.KeyValue = 40 Then
             If dgvTool.Visible Then
                 ' 40 is Down: highlight the first list row.
-                dgvTool.Rows(0).Cells(1).Selected = True
+                dgvTool.Rows(0).Cells(cxPopTool).Selected = True
 
             End If
 
         ElseIf e.KeyValue = 123 Then  'Invoke F12 Function Key
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
-                If dgvCourseSubjectTool.CurrentRow.Cells(1).Value <> Nothing Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
+                If dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                     frmAssessmentTool.MdiParent = MainMenu
                     frmAssessmentTool.Show()
                     frmAssessmentTool.BringToFront()
@@ -475,8 +475,8 @@ Partial Public Class frmCourseSubSubjectTool
 
             End If
         ElseIf e.KeyCode = Keys.F11 Then
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
-                If dgvCourseSubjectTool.CurrentRow.Cells(1).Value <> Nothing Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
+                If dgvCourseSubjectTool.CurrentRow.Cells(cxSlNo).Value <> Nothing Then
                     Dim rect As Rectangle
                     With dgvCourseSubjectTool
                         rect = .GetCellDisplayRectangle(.CurrentCell.ColumnIndex, .CurrentRow.Index, True)
@@ -484,7 +484,7 @@ Partial Public Class frmCourseSubSubjectTool
                         dgvTool.Top = rect.Top + rect.Height + .Top
 
                     End With
-                    dgvTool.Columns(0).Visible = False
+                    dgvTool.Columns(cxPopToolId).Visible = False
                     If dgvTool.Rows.Count = 0 Then
                         dgvTool.Visible = False
                     Else
@@ -506,9 +506,9 @@ Partial Public Class frmCourseSubSubjectTool
             ' Blank tool text clears both the name and the hidden ToolId, so no id remains without
             ' a name.
             If String.IsNullOrWhiteSpace(sender.text) Then
-                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 3 Then
-                    dgvCourseSubjectTool.CurrentRow.Cells(3).Value = Nothing
-                    dgvCourseSubjectTool.CurrentRow.Cells(2).Value = Nothing
+                If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxTool Then
+                    dgvCourseSubjectTool.CurrentRow.Cells(cxTool).Value = Nothing
+                    dgvCourseSubjectTool.CurrentRow.Cells(cxToolId).Value = Nothing
                 End If
             End If
         Catch ex As Exception
@@ -520,8 +520,8 @@ Partial Public Class frmCourseSubSubjectTool
 
 #Region "MarkScore Numeric"
     Private Sub txtBoxMaxMark_KeyPress(sender As Object, e As KeyPressEventArgs)
-        If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 _
-            Or dgvCourseSubjectTool.CurrentCell.ColumnIndex = 5 Then
+        If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore _
+            Or dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxSlOrder Then
 
             ' Columns 4 and 5 send each keystroke through decimalTextBox. Other columns accept any
             ' key.
@@ -534,7 +534,7 @@ Partial Public Class frmCourseSubSubjectTool
 
         Try
             ' Only the max mark column (4) feeds the total.
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore Then
                 calc_Total()
             End If
 
@@ -547,7 +547,7 @@ Partial Public Class frmCourseSubSubjectTool
     Private Sub txtBoxMaxMark_TextChanged(sender As Object, e As EventArgs)
         Try
             ' Recalculating on every change keeps the total in step while typing.
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore Then
                 dgvCourseSubjectTool.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 calc_Total()
             End If
@@ -561,7 +561,7 @@ Partial Public Class frmCourseSubSubjectTool
 
     Private Sub txtMaxMark_TextChanged(sender As Object, e As EventArgs) Handles txtMaxMark.TextChanged
         Try
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore Then
                 calc_Total()
             End If
 
@@ -571,8 +571,8 @@ Partial Public Class frmCourseSubSubjectTool
     End Sub
 
     Private Sub txtMaxMark_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtMaxMark.KeyPress
-        If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 _
-            Or dgvCourseSubjectTool.CurrentCell.ColumnIndex = 5 Then
+        If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore _
+            Or dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxSlOrder Then
 
             decimalTextBox(sender, True, e, 2, False)
 
@@ -582,7 +582,7 @@ Partial Public Class frmCourseSubSubjectTool
     Private Sub txtMaxMark_Leave(sender As Object, e As EventArgs) Handles txtMaxMark.Leave
 
         Try
-            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = 4 Then
+            If dgvCourseSubjectTool.CurrentCell.ColumnIndex = cxMaxScore Then
                 calc_Total()
             End If
 

@@ -12,49 +12,49 @@ Partial Public Class frmCourseSubSubjectTool
     Private Function isGridEmpty() As Boolean
         For Each dr As DataGridViewRow In dgvCourseSubjectTool.Rows
             If maxScoreVisible Then
-                If dr.Cells(2).Value <> Nothing Or dr.Cells(4).Value <> Nothing Or dr.Cells(5).Value <> Nothing Or dr.Cells(0).Value <> Nothing Then
+                If dr.Cells(cxToolId).Value <> Nothing Or dr.Cells(cxMaxScore).Value <> Nothing Or dr.Cells(cxSlOrder).Value <> Nothing Or dr.Cells(cxCourseSubToolId).Value <> Nothing Then
                     ' A missing tool is checked in column 2, but the selection goes to column 3.
-                    If dr.Cells(2).Value Is Nothing Then
+                    If dr.Cells(cxToolId).Value Is Nothing Then
                         uMsgE("Select Tool")
                         dgvCourseSubjectTool.ClearSelection()
-                        dr.Cells(3).Selected = True
+                        dr.Cells(cxTool).Selected = True
                         dgvCourseSubjectTool.Focus()
                         isGridEmpty = True
                         Exit Function
-                    ElseIf dr.Cells(4).Value Is Nothing Then
+                    ElseIf dr.Cells(cxMaxScore).Value Is Nothing Then
                         uMsgE("Enter Max.Mark")
                         dgvCourseSubjectTool.ClearSelection()
-                        dr.Cells(4).Selected = True
+                        dr.Cells(cxMaxScore).Selected = True
                         dgvCourseSubjectTool.Focus()
                         isGridEmpty = True
                         Exit Function
-                    ElseIf dr.Cells(4).Value = 0 Then
+                    ElseIf dr.Cells(cxMaxScore).Value = 0 Then
                         uMsgE("Enter valid Max.Mark")
                         dgvCourseSubjectTool.ClearSelection()
-                        dr.Cells(4).Selected = True
+                        dr.Cells(cxMaxScore).Selected = True
                         dgvCourseSubjectTool.Focus()
                         isGridEmpty = True
                         Exit Function
-                    ElseIf dr.Cells(5).Value Is Nothing Then
+                    ElseIf dr.Cells(cxSlOrder).Value Is Nothing Then
                         uMsgE("Enter Tool Order")
                         dgvCourseSubjectTool.ClearSelection()
-                        dr.Cells(5).Selected = True
+                        dr.Cells(cxSlOrder).Selected = True
                         dgvCourseSubjectTool.Focus()
                         isGridEmpty = True
                         Exit Function
                     End If
                 End If
             Else
-                If dr.Cells(2).Value <> Nothing Or dr.Cells(5).Value <> Nothing Or dr.Cells(0).Value <> Nothing Then
-                    If dr.Cells(2).Value Is Nothing Then
+                If dr.Cells(cxToolId).Value <> Nothing Or dr.Cells(cxSlOrder).Value <> Nothing Or dr.Cells(cxCourseSubToolId).Value <> Nothing Then
+                    If dr.Cells(cxToolId).Value Is Nothing Then
                         uMsgE("Select Tool")
-                        dr.Cells(3).Selected = True
+                        dr.Cells(cxTool).Selected = True
                         dgvCourseSubjectTool.Focus()
                         isGridEmpty = True
                         Exit Function
-                    ElseIf dr.Cells(5).Value Is Nothing Then
+                    ElseIf dr.Cells(cxSlOrder).Value Is Nothing Then
                         uMsgE("Enter Tool Order")
-                        dr.Cells(5).Selected = True
+                        dr.Cells(cxSlOrder).Selected = True
                         dgvCourseSubjectTool.Focus()
                         isGridEmpty = True
                         Exit Function
@@ -72,7 +72,7 @@ Partial Public Class frmCourseSubSubjectTool
     ''' </summary>
     Private Function gridNoData() As Boolean
         For rowCnt As Integer = 0 To dgvCourseSubjectTool.RowCount - 1 Step 1
-            If dgvCourseSubjectTool.Rows(rowCnt).Cells(3).Value <> Nothing Then
+            If dgvCourseSubjectTool.Rows(rowCnt).Cells(cxTool).Value <> Nothing Then
                 gridNoData = False
                 Exit For
             Else
@@ -147,7 +147,7 @@ Partial Public Class frmCourseSubSubjectTool
         ElseIf gridNoData() Then
             uMsgE("No data to save")
             dgvCourseSubjectTool.ClearSelection()
-            dgvCourseSubjectTool.Rows(0).Cells(3).Selected = True
+            dgvCourseSubjectTool.Rows(0).Cells(cxTool).Selected = True
             dgvCourseSubjectTool.Focus()
             isValidSave = False
         ElseIf (cboTerm.SelectedValue <> -9999L And Val(toalToolMaxMark) < Val(toalTrialMaxMark)) Then
@@ -156,12 +156,12 @@ Partial Public Class frmCourseSubSubjectTool
                     "' is not equal to max.score set to the assessment '" & _
                     cboTrial.Text & _
                     "' for this Sub subject")
-            dgvCourseSubjectTool.Rows(0).Cells(4).Selected = True
+            dgvCourseSubjectTool.Rows(0).Cells(cxMaxScore).Selected = True
             isValidSave = False
         ElseIf (cboTerm.SelectedValue <> -9999L And toalToolMaxMark > toalTrialMaxMark) Then
             uMsgE("Total exceeds the limit")
             dgvCourseSubjectTool.ClearSelection()
-            dgvCourseSubjectTool.Rows(0).Cells(4).Selected = True
+            dgvCourseSubjectTool.Rows(0).Cells(cxMaxScore).Selected = True
             dgvCourseSubjectTool.Focus()
             isValidSave = False
         ElseIf isExistinToolMarkEntry() Then
@@ -238,10 +238,10 @@ Partial Public Class frmCourseSubSubjectTool
             For i As Integer = 1 To cboTerm.Items.Count - 1
                 For rCnt As Integer = 0 To dgvCourseSubjectTool.Rows.Count - 1
                     SubSubTrialId = getSubSubjectTrialId(cboSubSubject.SelectedItem, cboTerm.Items(i), tranObj)
-                    If Not IsDBNull(dgvCourseSubjectTool.Rows(rCnt).Cells(2).Value) And dgvCourseSubjectTool.Rows(rCnt).Cells(2).Value IsNot Nothing Then
+                    If Not IsDBNull(dgvCourseSubjectTool.Rows(rCnt).Cells(cxToolId).Value) And dgvCourseSubjectTool.Rows(rCnt).Cells(cxToolId).Value IsNot Nothing Then
 
                         hs = New Hashtable
-                        strWhere = dtCourseSubSubjectTrialToolAll.Select("CourseSubSubjectTrialId=" & SubSubTrialId & " AND ToolId=" & dgvCourseSubjectTool.Rows(rCnt).Cells(2).Value)
+                        strWhere = dtCourseSubSubjectTrialToolAll.Select("CourseSubSubjectTrialId=" & SubSubTrialId & " AND ToolId=" & dgvCourseSubjectTool.Rows(rCnt).Cells(cxToolId).Value)
 
                         If strWhere.Count > 0 Then
 
@@ -251,15 +251,15 @@ Partial Public Class frmCourseSubSubjectTool
 
                             If drArr.Length = 0 Then
                                 hs.Add("CourseSubSubjectTrialId", SubSubTrialId)
-                                hs.Add("ToolId", dgvCourseSubjectTool.Rows(rCnt).Cells(2).Value)
+                                hs.Add("ToolId", dgvCourseSubjectTool.Rows(rCnt).Cells(cxToolId).Value)
                                 If maxScoreVisible Then
-                                    hs.Add("MaxMark", dgvCourseSubjectTool.Rows(rCnt).Cells(4).Value)
+                                    hs.Add("MaxMark", dgvCourseSubjectTool.Rows(rCnt).Cells(cxMaxScore).Value)
                                 Else
                                     hs.Add("MaxMark", 0)
                                 End If
-                                hs.Add("ToolOrder", dgvCourseSubjectTool.Rows(rCnt).Cells(5).Value)
+                                hs.Add("ToolOrder", dgvCourseSubjectTool.Rows(rCnt).Cells(cxSlOrder).Value)
                             Else
-                                hs.Add("ToolOrder", dgvCourseSubjectTool.Rows(rCnt).Cells(5).Value)
+                                hs.Add("ToolOrder", dgvCourseSubjectTool.Rows(rCnt).Cells(cxSlOrder).Value)
                             End If
 
                             ' One checkbox sets the report-card flag for every saved tool.
@@ -271,14 +271,14 @@ Partial Public Class frmCourseSubSubjectTool
                             hs.Add("CourseSubSubjectTrialToolId", courseSubSubjectTrialToolId + cnt)
                             cnt += 1
                             hs.Add("CourseSubSubjectTrialId", SubSubTrialId)
-                            hs.Add("ToolId", dgvCourseSubjectTool.Rows(rCnt).Cells(2).Value)
+                            hs.Add("ToolId", dgvCourseSubjectTool.Rows(rCnt).Cells(cxToolId).Value)
 
                             If maxScoreVisible Then
-                                hs.Add("MaxMark", dgvCourseSubjectTool.Rows(rCnt).Cells(4).Value)
+                                hs.Add("MaxMark", dgvCourseSubjectTool.Rows(rCnt).Cells(cxMaxScore).Value)
                             Else
                                 hs.Add("MaxMark", 0)
                             End If
-                            hs.Add("ToolOrder", dgvCourseSubjectTool.Rows(rCnt).Cells(5).Value)
+                            hs.Add("ToolOrder", dgvCourseSubjectTool.Rows(rCnt).Cells(cxSlOrder).Value)
 
                             hs.Add("ShowToolInReportCard", IIf(chkbxshowinReportCard.Checked = True, strSQL("Y"), strSQL("N")))
 
@@ -325,15 +325,15 @@ Partial Public Class frmCourseSubSubjectTool
 
         For rCnt As Integer = 0 To dgvCourseSubjectTool.Rows.Count - 1
             hs = New Hashtable
-            If Not IsDBNull(dgvCourseSubjectTool.Rows(rCnt).Cells(2).Value) And dgvCourseSubjectTool.Rows(rCnt).Cells(2).Value IsNot Nothing Then
+            If Not IsDBNull(dgvCourseSubjectTool.Rows(rCnt).Cells(cxToolId).Value) And dgvCourseSubjectTool.Rows(rCnt).Cells(cxToolId).Value IsNot Nothing Then
                 hs.Add("CourseSubSubjectTrialId", courseSubSubjectTrialId)
-                hs.Add("ToolId", dgvCourseSubjectTool.Rows(rCnt).Cells(2).Value)
+                hs.Add("ToolId", dgvCourseSubjectTool.Rows(rCnt).Cells(cxToolId).Value)
                 If maxScoreVisible = False Then
                     hs.Add("MaxMark", 0)
                 Else
-                    hs.Add("MaxMark", dgvCourseSubjectTool.Rows(rCnt).Cells(4).Value)
+                    hs.Add("MaxMark", dgvCourseSubjectTool.Rows(rCnt).Cells(cxMaxScore).Value)
                 End If
-                hs.Add("ToolOrder", dgvCourseSubjectTool.Rows(rCnt).Cells(5).Value)
+                hs.Add("ToolOrder", dgvCourseSubjectTool.Rows(rCnt).Cells(cxSlOrder).Value)
 
                 ' Each inserted row takes a freshly reserved id inside the transaction.
                 courseSubSubjectTrialToolId = getNewUnreservedId("CourseSubSubjectTrialToolId", "USACourseSubSubjectTrialTool", conSchool, tranObj)
@@ -371,7 +371,7 @@ Partial Public Class frmCourseSubSubjectTool
         ElseIf gridNoDataDelete() Then
             uMsgE("No data to delete")
             dgvCourseSubjectTool.ClearSelection()
-            dgvCourseSubjectTool.Rows(0).Cells(3).Selected = True
+            dgvCourseSubjectTool.Rows(0).Cells(cxTool).Selected = True
             dgvCourseSubjectTool.Focus()
             isValidDelete = False
         ElseIf isExistinToolMarkEntry() Then
@@ -413,7 +413,7 @@ Partial Public Class frmCourseSubSubjectTool
     ''' </summary>
     Private Function gridNoDataDelete() As Boolean
         For rowCnt As Integer = 0 To dgvCourseSubjectTool.RowCount - 1 Step 1
-            If dgvCourseSubjectTool.Rows(rowCnt).Cells(0).Value <> Nothing Then
+            If dgvCourseSubjectTool.Rows(rowCnt).Cells(cxCourseSubToolId).Value <> Nothing Then
                 gridNoDataDelete = False
                 Exit For
             Else
@@ -502,7 +502,7 @@ Partial Public Class frmCourseSubSubjectTool
                 End If
                 dgvCourseSubjectTool.ClearSelection()
                 ' Selecting row 0 needs at least one grid row.
-                dgvCourseSubjectTool.Rows(0).Cells(3).Selected = True
+                dgvCourseSubjectTool.Rows(0).Cells(cxTool).Selected = True
                 dgvCourseSubjectTool.Focus()
             End If
         Catch ex As Exception
