@@ -163,7 +163,7 @@ Partial Public Class frmCriteriaMarkEntry
 
                         If finalOptionId <> -1 Then
                             ' The # delimiters make an Access-style date literal. The server date
-                            ' is turned into text with the current culture's default format.
+                            ' is written month-first, as Jet reads such a literal.
                             qry = "Select USAUserPowerFinalTool.FinalToolId
                                             FROM    USAUserPowerFinalTool INNER JOIN
                                            USAUserPowerFinal ON USAUserPowerFinal.FinalId = USAUserPowerFinalTool.FinalId
