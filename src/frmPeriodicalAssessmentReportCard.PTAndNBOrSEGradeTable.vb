@@ -101,18 +101,15 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                             End If
                             Exit For
                         Else
-                            ' On a miss at the first column this blanks all three grade cells. It
-                            ' also moves iCol forward by two, which changes the For counter, so
-                            ' the loop skips the columns it has just blanked.
+                            ' On a miss this blanks only this column's grade cell, so the next
+                            ' column still looks up the next assessment.
                             If iCol = xColMark Then
                                 rgbColor = "183,222,232"
                                 setCellValues(shXl, getExcelColumnChar(iCol) & xRow, getExcelColumnChar(iCol) & xRow, False, False, 11, True, "", False, rgbColor)
-                                iCol += 1
                             End If
                             If iCol = xColMark + 1 Then
                                 rgbColor = "216,228,188"
                                 setCellValues(shXl, getExcelColumnChar(iCol) & xRow, getExcelColumnChar(iCol) & xRow, False, False, 11, True, "", False, rgbColor)
-                                iCol += 1
                             End If
                             If iCol = xColMark + 2 Then
                                 rgbColor = "216,228,188"
@@ -224,12 +221,10 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                             If iCol = xColMark Then
                                 rgbColor = "183,222,232"
                                 setCellValues(shXl, getExcelColumnChar(iCol) & xRow, getExcelColumnChar(iCol) & xRow, False, False, 11, True, "", False, rgbColor)
-                                iCol += 1
                             End If
                             If iCol = xColMark + 1 Then
                                 rgbColor = "216,228,188"
                                 setCellValues(shXl, getExcelColumnChar(iCol) & xRow, getExcelColumnChar(iCol) & xRow, False, False, 11, True, "", False, rgbColor)
-                                iCol += 1
                             End If
                             If iCol = xColMark + 2 Then
                                 rgbColor = "216,228,188"

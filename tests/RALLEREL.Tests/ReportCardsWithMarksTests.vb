@@ -408,6 +408,39 @@ Public Class ReportCardsWithMarksTests
         Return f
     End Function
 
+    <Fact>
+    Public Sub PeriodicalAssessmentReportCard_ExportOnlyGrade_ShowsLaterGradesWhenTheFirstAssessmentHasNone()
+        dialogs = MakeClass()
+        ' Promotion by internal or terminal (PT, NB + SE table) with Periodic Assessment 1 made of the
+        ' Periodical Test, the Note Book Submission and the Subject Enrichment; Mathematics is an
+        ' additional subject. Anu has Note Book (B1) and Subject Enrichment (B2) grades in English and
+        ' Mathematics but no Periodical Test row.
+        Exec("UPDATE USACoursePromotionSetting SET PromotionMethod=?", CInt(genumPromotionMethod.proMtInternalorTerminal))
+        Exec("UPDATE USACourseSubjectAssessment SET ConsiderPromotion='N' WHERE CourseSubjectId=104")
+        For Each a In {CInt(gcnstPeriodicalTestId), CInt(gcnstNoteBookSubmissionId), CInt(gcnstSubjectEnrichmentActivityId)}
+            Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (?, 6, 1, 101, ?, ?)", a, a, a)
+            Exec("INSERT INTO USACoursePeriodicAssessmentDet (CoursePeriodicDetId, CoursePeriodicId, TrialId, ConvertScore, ConvertFunction) VALUES (?, ?, 105, 5, 'C')", a, a)
+        Next
+        Dim grade = Function(name As String) Exec("SELECT GradeId FROM USAGradeMaster WHERE GradeTypeId=3 AND GradeName=?", name)
+        For Each id In {1, 2}
+            Exec("INSERT INTO USAPeriodicAssessmentFinal (PAFinalId, CourseSubjectId, TermId, PeriodicAssessmentId) VALUES (?, ?, 1, 101)", id, {101, 104}(id - 1))
+            Exec("INSERT INTO USAPeriodicAssessmentFinalMark (PAFinalMarkId, PAFinalId, AdmissionNo, TotalMark, TotalMarkInPer, TotalMaxMark, InternalGradeId, PTInternalGradeId) VALUES (?, ?, 1001, 7, 70, 10, ?, ?)", id, id, grade("C1"), grade("C2"))
+            Exec("INSERT INTO USAPeriodicAssessmentFinalMarkDet (PAFinalMarkDetId, PAFinalMarkId, AssessmentId, Mark, MarkInPer, MaxMark, GradeId) VALUES (?, ?, ?, 4, 80, 5, ?)", id * 10 + 2, id, CInt(gcnstNoteBookSubmissionId), grade("B1"))
+            Exec("INSERT INTO USAPeriodicAssessmentFinalMarkDet (PAFinalMarkDetId, PAFinalMarkId, AssessmentId, Mark, MarkInPer, MaxMark, GradeId) VALUES (?, ?, ?, 3, 60, 5, ?)", id * 10 + 3, id, CInt(gcnstSubjectEnrichmentActivityId), grade("B2"))
+        Next
+        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "periodic.xlsx")
+        Dim f = OpenPeriodicCard()
+        f.chkShowOnlyGrade.Checked = True
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Dim cells As String = String.Join("|", SavedCells(dialogs.SaveAs))
+        ' The Periodical Test cell stays blank; the Note Book and Subject Enrichment grades follow,
+        ' then the internal and overall grades.
+        Assert.Contains("|English|B1|B2|C1|C2|", cells)
+        Assert.Contains("|Mathematics|B1|B2|C1|C2|", cells)
+    End Sub
+
     ''' <summary>The card of Periodic Assessment 1 of Term-1, class and students chosen as the user does.</summary>
     Private Function OpenPeriodicCard() As frmPeriodicalAssessmentReportCard
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentReportCard)
