@@ -127,22 +127,19 @@ Partial Public Class frmPeriodicalAssessmentReportCard
 
                             Exit For
                         Else
-                            ' Each blank write bumps assCol, so the next If also matches. A miss
-                            ' at column G blanks G through J, and the outer loop resumes after J.
+                            ' A miss blanks only this column's grade cell, so the next pass still
+                            ' looks up the next assessment.
                             If assCol = intFirstTermCol Then
                                 rgbColor = "183,222,232"
                                 setCellValues(shXl, getExcelColumnChar(assCol) & xRow, getExcelColumnChar(assCol) & xRow, False, False, 11, True, "", False, rgbColor)
-                                assCol = assCol + 1
                             End If
                             If assCol = intFirstTermCol + 1 Then
                                 rgbColor = "216,228,188"
                                 setCellValues(shXl, getExcelColumnChar(assCol) & xRow, getExcelColumnChar(assCol) & xRow, False, False, 11, True, "", False, rgbColor)
-                                assCol = assCol + 1
                             End If
                             If assCol = intFirstTermCol + 2 Then
                                 rgbColor = "216,228,188"
                                 setCellValues(shXl, getExcelColumnChar(assCol) & xRow, getExcelColumnChar(assCol) & xRow, False, False, 11, True, "", False, rgbColor)
-                                assCol = assCol + 1
                             End If
                             If assCol = intFirstTermCol + 3 Then
                                 rgbColor = "216,228,188"
@@ -276,17 +273,14 @@ Partial Public Class frmPeriodicalAssessmentReportCard
                             If assCol = intFirstTermCol Then
                                 rgbColor = "183,222,232"
                                 setCellValues(shXl, getExcelColumnChar(assCol) & xRow, getExcelColumnChar(assCol) & xRow, False, False, 11, True, "", False, rgbColor)
-                                assCol = assCol + 1
                             End If
                             If assCol = intFirstTermCol + 1 Then
                                 rgbColor = "216,228,188"
                                 setCellValues(shXl, getExcelColumnChar(assCol) & xRow, getExcelColumnChar(assCol) & xRow, False, False, 11, True, "", False, rgbColor)
-                                assCol = assCol + 1
                             End If
                             If assCol = intFirstTermCol + 2 Then
                                 rgbColor = "216,228,188"
                                 setCellValues(shXl, getExcelColumnChar(assCol) & xRow, getExcelColumnChar(assCol) & xRow, False, False, 11, True, "", False, rgbColor)
-                                assCol = assCol + 1
                             End If
                             If assCol = intFirstTermCol + 3 Then
                                 rgbColor = "216,228,188"

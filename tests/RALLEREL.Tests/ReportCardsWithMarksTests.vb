@@ -441,6 +441,48 @@ Public Class ReportCardsWithMarksTests
         Assert.Contains("|Mathematics|B1|B2|C1|C2|", cells)
     End Sub
 
+    <Fact>
+    Public Sub PeriodicalAssessmentReportCard_ExportOnlyGradeNewTabulation_ShowsLaterGradesWhenTheFirstAssessmentHasNone()
+        dialogs = MakeClass()
+        ' Course VI on the new tabulation, promotion by internal or terminal (PPT, MA + PF + SE
+        ' table), Periodic Assessment 1 made of the Pen Paper Test, the Multiple Assessment, the
+        ' Portfolio and the Subject Enrichment; Mathematics is an additional subject. Anu has MA (B1),
+        ' PF (B2) and SE (A2) grades in English and Mathematics but no Pen Paper Test row.
+        Exec("INSERT INTO USATabulationMethod (MethodId, CourseId, TabulationYear) VALUES (901, 6, ?)", gls2019AcademicYr)
+        Exec("UPDATE USACoursePromotionSetting SET PromotionMethod=?", CInt(genumPromotionMethod.proMtInternalorTerminal))
+        Dim assessments = {CInt(gcnstPenPaperTestId), CInt(gcnstMultipleAssessmentId), CInt(gcnstPortfolioId), CInt(gcnstSubjectEnrichmentActivityId)}
+        Exec("UPDATE USACourseSubjectAssessment SET ConsiderPromotion='N' WHERE CourseSubjectId=104")
+        For i As Integer = 0 To 3
+            ' The course's Subject Enrichment rows come third in order; the other three are added before it.
+            If i < 3 Then
+                For Each cs In {101, 104}
+                    Exec("INSERT INTO USACourseSubjectAssessment (CourseSubjectAssessmentId, CourseSubjectId, AssessmentId, Weightage, AssessmentOrder, ConsiderPromotion) VALUES (?, ?, ?, 10, ?, ?)", 9000 + cs * 10 + i, cs, assessments(i), i, If(cs = 101, "Y", "N"))
+                Next
+            End If
+            Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (?, 6, 1, 101, ?, ?)", i + 1, i + 1, assessments(i))
+            Exec("INSERT INTO USACoursePeriodicAssessmentDet (CoursePeriodicDetId, CoursePeriodicId, TrialId, ConvertScore, ConvertFunction) VALUES (?, ?, 105, 5, 'C')", i + 1, i + 1)
+        Next
+        Dim grade = Function(name As String) Exec("SELECT GradeId FROM USAGradeMaster WHERE GradeTypeId=3 AND GradeName=?", name)
+        For Each id In {1, 2}
+            Exec("INSERT INTO USAPeriodicAssessmentFinal (PAFinalId, CourseSubjectId, TermId, PeriodicAssessmentId) VALUES (?, ?, 1, 101)", id, {101, 104}(id - 1))
+            Exec("INSERT INTO USAPeriodicAssessmentFinalMark (PAFinalMarkId, PAFinalId, AdmissionNo, TotalMark, TotalMarkInPer, TotalMaxMark, InternalGradeId, PTInternalGradeId) VALUES (?, ?, 1001, 12, 80, 15, ?, ?)", id, id, grade("C1"), grade("C2"))
+            For i As Integer = 1 To 3
+                Exec("INSERT INTO USAPeriodicAssessmentFinalMarkDet (PAFinalMarkDetId, PAFinalMarkId, AssessmentId, Mark, MarkInPer, MaxMark, GradeId) VALUES (?, ?, ?, 4, 80, 5, ?)", id * 10 + i, id, assessments(i), grade({"B1", "B2", "A2"}(i - 1)))
+            Next
+        Next
+        dialogs.SaveAs = Path.Combine(TestData.RunFolder, "periodic.xlsx")
+        Dim f = OpenPeriodicCard()
+        f.chkShowOnlyGrade.Checked = True
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Dim cells As String = String.Join("|", SavedCells(dialogs.SaveAs))
+        ' The Pen Paper Test cell stays blank; the other three grades follow, then the internal and
+        ' overall grades.
+        Assert.Contains("|English|B1|B2|A2|C1|C2|", cells)
+        Assert.Contains("|Mathematics|B1|B2|A2|C1|C2|", cells)
+    End Sub
+
     ''' <summary>The card of Periodic Assessment 1 of Term-1, class and students chosen as the user does.</summary>
     Private Function OpenPeriodicCard() As frmPeriodicalAssessmentReportCard
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentReportCard)
