@@ -68,12 +68,17 @@ Partial Public Class frmPeriodicalAssessmentReportCard
     ''' <summary>
     ''' dtRank holds every ranked student for the selected course, term and assessment, whichever
     ''' rank mode is chosen. Only studentCount narrows to the selected division when division-wise
-    ''' ranking is chosen. That count is what getPercentileRank divides by.
+    ''' ranking is chosen. That count is what getPercentileRank divides by. TotalMark, which
+    ''' getPercentileRank compares, is the student's total of this periodic assessment over the
+    ''' promoted subjects, as the rank generation ranks by.
     ''' </summary>
     Private Sub getRank()
         Dim dt As New DataTable
         Dim strSql As String
-        strSql = "SELECT USAPeriodicRankList.CourseId, USAPeriodicRankList.AdmissionNo, USAPeriodicRankList.TermId, USAPeriodicRankList.DivisionRank, USAPeriodicRankList.CourseRank, USAPeriodicRankList.DivisionPercRank, USAPeriodicRankList.CoursePercRank, Students.DivisionID
+        strSql = "SELECT USAPeriodicRankList.CourseId, USAPeriodicRankList.AdmissionNo, USAPeriodicRankList.TermId, USAPeriodicRankList.DivisionRank, USAPeriodicRankList.CourseRank, USAPeriodicRankList.DivisionPercRank, USAPeriodicRankList.CoursePercRank, Students.DivisionID,
+                  (SELECT Sum(USAPeriodicAssessmentFinalMark.TotalMark) FROM USAPeriodicAssessmentFinal INNER JOIN USAPeriodicAssessmentFinalMark ON USAPeriodicAssessmentFinal.PAFinalId = USAPeriodicAssessmentFinalMark.PAFinalId
+                   WHERE USAPeriodicAssessmentFinalMark.AdmissionNo = USAPeriodicRankList.AdmissionNo AND USAPeriodicAssessmentFinal.TermId = USAPeriodicRankList.TermId AND USAPeriodicAssessmentFinal.PeriodicAssessmentId = USAPeriodicRankList.PeriodicAssessmentId
+                   AND USAPeriodicAssessmentFinal.CourseSubjectId In (SELECT CourseSubjectId FROM USACourseSubjectAssessment WHERE ConsiderPromotion='Y')) AS TotalMark
                   FROM USAPeriodicRankList INNER JOIN Students ON USAPeriodicRankList.AdmissionNo = Students.AdmissionNo
                   WHERE (((USAPeriodicRankList.CourseId)=" & cboCourse.SelectedValue & ") AND ((USAPeriodicRankList.TermId)=" & cboTerm.SelectedValue & ")) and PeriodicAssessmentId=" & cboPeriodicalAssessment.SelectedValue & ";"
         dtRank = getDataTable(strSql, conSchool)

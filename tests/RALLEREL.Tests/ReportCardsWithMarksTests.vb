@@ -483,6 +483,34 @@ Public Class ReportCardsWithMarksTests
         Assert.Contains("|Mathematics|B1|B2|A2|C1|C2|", cells)
     End Sub
 
+    <Fact>
+    Public Sub PeriodicalAssessmentReportCard_PercentileRank_CountsTheStudentsWithALowerTotal()
+        dialogs = MakeClass()
+        ' Periodic Assessment 1 of the Periodical Test with English and Mathematics totals of Anu
+        ' (8 + 9) and Binu (6 + 7), and the rank list generated for it (Anu 1, Binu 2).
+        Exec("INSERT INTO USACoursePeriodicAssessment (CoursePeriodicId, CourseId, TermId, PeriodicAssessmentId, PeriodicOrder, AssessmentId) VALUES (1, 6, 1, 101, 1, 1)")
+        Dim id As Integer = 0
+        For Each subj In {New With {.CourseSubjectId = 101, .Marks = {8D, 6D}}, New With {.CourseSubjectId = 104, .Marks = {9D, 7D}}}
+            id += 1
+            Exec("INSERT INTO USAPeriodicAssessmentFinal (PAFinalId, CourseSubjectId, TermId, PeriodicAssessmentId) VALUES (?, ?, 1, 101)", id, subj.CourseSubjectId)
+            For i As Integer = 0 To 1
+                Exec("INSERT INTO USAPeriodicAssessmentFinalMark (PAFinalMarkId, PAFinalId, AdmissionNo, TotalMark, TotalMarkInPer, TotalMaxMark) VALUES (?, ?, ?, ?, ?, 10)", id * 10 + i, id, 1001 + i, subj.Marks(i), subj.Marks(i) * 10)
+            Next
+        Next
+        For i As Integer = 0 To 1
+            Exec("INSERT INTO USAPeriodicRankList (RankListId, CourseId, PromotionSettingId, AdmissionNo, TermId, PeriodicAssessmentId, DivisionRank, CourseRank, DivisionPercRank, CoursePercRank) VALUES (?, 6, 1, ?, 1, 101, ?, ?, ?, ?)", i + 1, 1001 + i, i + 1, i + 1, 50 - i * 50, 50 - i * 50)
+        Next
+        Dim f = OpenPeriodicCard()
+        f.rdbCourseWiseRank.Checked = True
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(frmPeriodicalAssessmentReportCard).GetMethod("getRank", flags).Invoke(f, Nothing)
+        Dim percentile = Function(admNo As Integer) CDec(GetType(frmPeriodicalAssessmentReportCard).GetMethod("getPercentileRank", flags).Invoke(f, {admNo, 2}))
+        Dim anu = percentile(1001), binu = percentile(1002)
+        f.Close()
+        Assert.Equal(50D, anu)
+        Assert.Equal(0D, binu)
+    End Sub
+
     ''' <summary>The card of Periodic Assessment 1 of Term-1, class and students chosen as the user does.</summary>
     Private Function OpenPeriodicCard() As frmPeriodicalAssessmentReportCard
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmPeriodicalAssessmentReportCard)
