@@ -158,10 +158,10 @@ Public Class frmGradingScale
         End With
     End Sub
     Private Sub loadGrandType()
-        editMode = changeMode(Me, cnstformCaption, True)
         ' Filler rows have an empty serial cell, which compares equal to 0. Double-clicking them
-        ' switches the mode but loads no record.
+        ' loads no record and leaves the mode as it is.
         If dgvGradeType.CurrentRow.Cells(cxSlNo).Value <> 0 Then
+            editMode = changeMode(Me, cnstformCaption, True)
             gradetypeId = dgvGradeType.CurrentRow.Cells(cxGrandTypeId).Value
             txtGradeType.Text = dgvGradeType.CurrentRow.Cells(cxGrandType).Value
             btnSave.Enabled = isActionAvailable(cnstformCaption, gEnumAction.EditAction)

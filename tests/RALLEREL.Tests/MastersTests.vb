@@ -158,6 +158,20 @@ Public Class MastersTests
     End Sub
 
     <Fact>
+    Public Sub GradingScale_AddsAfterADoubleClickOnABlankRow()
+        TestData.StartPatched()
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmGradingScale)
+        Dim blank = f.dgvGradeType.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells(1).Value Is Nothing)
+        f.dgvGradeType.CurrentCell = blank.Cells(2)
+        GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(f.dgvGradeType, {New DataGridViewCellEventArgs(2, blank.Index)})
+        f.txtGradeType.Text = "Five Point"
+        f.btnSave.PerformClick()
+        f.Close()
+        Assert.Equal(1, Count("SELECT COUNT(*) FROM USAGradeTypeMaster WHERE GradeTypeName='Five Point'"))
+    End Sub
+
+    <Fact>
     Public Sub Remarks_AddsToACategory()
         TestData.StartPatched()
         Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmRemarks)
