@@ -85,6 +85,21 @@ Public Class CourseToolsPromotionAndOrderSettingsTests
     End Sub
 
     <Fact>
+    Public Sub CourseSubjectCriteria_HidesAnEmptyCriteriaListSoTheDownKeyStaysInTheCell()
+        StartPatched()
+        AddTool()
+        Dim f = ShowCriteria()
+        ' A criteria name that no criteria master row starts with, typed in the criteria cell's text box, then Down in it.
+        f.dgvCourseSubjectCriteria.CurrentCell = f.dgvCourseSubjectCriteria.Rows(0).Cells(4)
+        Dim typed As New TextBox With {.Text = "Zz"}
+        f.GetType().GetMethod("dgvTxbxCriteria_TextChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {typed, EventArgs.Empty})
+        Dim listShown = f.dgvList.Visible
+        f.GetType().GetMethod("dgvTxbxCriteria_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {typed, New KeyEventArgs(Keys.Down)})
+        f.Close()
+        Assert.False(listShown, All())
+    End Sub
+
+    <Fact>
     Public Sub CourseSubjectCriteria_RefusesToDeleteCriteriaWithMarks()
         StartPatched()
         AddTool()
