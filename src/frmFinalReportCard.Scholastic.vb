@@ -886,10 +886,10 @@ Partial Public Class frmFinalReportCard
                 If rdbCourseWiseRank.Checked = True Then
                     If IsDBNull(drRankTerm2(0).Item("CourseRank")) = False Then
                         If chkShowPercentileRank.Checked = True And chkShowRank.Checked = True Then
-                            setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 10, False, "Rank : " & drRankTerm2(0).Item("CourseRank") & "/" & studentCountTerm1 & ", Percentile Rank : " & drRankTerm2(0).Item("CoursePercRank"), True, rgbColor, False)
+                            setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 10, False, "Rank : " & drRankTerm2(0).Item("CourseRank") & "/" & studentCountTerm2 & ", Percentile Rank : " & drRankTerm2(0).Item("CoursePercRank"), True, rgbColor, False)
                         End If
                         If chkShowRank.Checked = True And chkShowPercentileRank.Checked = False Then
-                            setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, False, "Rank : " & drRankTerm2(0).Item("CourseRank") & "/" & studentCountTerm1, True, rgbColor, False)
+                            setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, False, "Rank : " & drRankTerm2(0).Item("CourseRank") & "/" & studentCountTerm2, True, rgbColor, False)
                         End If
                         If chkShowPercentileRank.Checked = True And chkShowRank.Checked = False Then
                             setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, False, "Percentile Rank : " & drRankTerm2(0).Item("CoursePercRank"), True, rgbColor, False)
@@ -900,10 +900,10 @@ Partial Public Class frmFinalReportCard
                 Else
                     If IsDBNull(drRankTerm2(0).Item("DivisionRank")) = False Then
                         If chkShowPercentileRank.Checked = True And chkShowRank.Checked = True Then
-                            setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 10, False, "Rank : " & drRankTerm2(0).Item("DivisionRank") & "/" & studentCountTerm1 & ", Percentile Rank : " & drRankTerm2(0).Item("DivisionPercRank"), True, rgbColor, False)
+                            setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 10, False, "Rank : " & drRankTerm2(0).Item("DivisionRank") & "/" & studentCountTerm2 & ", Percentile Rank : " & drRankTerm2(0).Item("DivisionPercRank"), True, rgbColor, False)
                         End If
                         If chkShowRank.Checked = True And chkShowPercentileRank.Checked = False Then
-                            setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, False, "Rank : " & drRankTerm2(0).Item("DivisionRank") & "/" & studentCountTerm1, True, rgbColor, False)
+                            setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, False, "Rank : " & drRankTerm2(0).Item("DivisionRank") & "/" & studentCountTerm2, True, rgbColor, False)
                         End If
                         If chkShowPercentileRank.Checked = True And chkShowRank.Checked = False Then
                             setCellValues(shXL, term2StartCol & xRow, term2ColSpan & xRow, True, True, 11, False, "Percentile Rank : " & drRankTerm2(0).Item("DivisionPercRank"), True, rgbColor, False)

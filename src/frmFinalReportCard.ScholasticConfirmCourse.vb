@@ -1859,10 +1859,10 @@ Partial Public Class frmFinalReportCard
 
                         If Not IsDBNull(drRank(0)("CourseRank")) Then
                             If chkShowRank.Checked And chkShowPercentileRank.Checked Then
-                                Call setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 10, False, "Rank : " & drRank(0)("CourseRank") & "/" & studentCountTerm1 & ", Percentile Rank : " & drRank(0)("CoursePercRank"), True, rgbColor, False)
+                                Call setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 10, False, "Rank : " & drRank(0)("CourseRank") & "/" & studentCountTerm2 & ", Percentile Rank : " & drRank(0)("CoursePercRank"), True, rgbColor, False)
                             End If
                             If chkShowRank.Checked And chkShowPercentileRank.Checked = False Then
-                                Call setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 11, True, "Rank : " & drRank(0)("CourseRank") & "/" & studentCountTerm1, True, rgbColor, False)
+                                Call setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 11, True, "Rank : " & drRank(0)("CourseRank") & "/" & studentCountTerm2, True, rgbColor, False)
 
 
                             End If
@@ -1880,11 +1880,11 @@ Partial Public Class frmFinalReportCard
 
                         If Not IsDBNull(drRank(0)("DivisionRank")) Then
                             If chkShowRank.Checked And chkShowPercentileRank.Checked Then
-                                Call setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 10, False, "Rank : " & drRank(0)("DivisionRank") & "/" & studentCountTerm1 & ", Percentile Rank : " & drRank(0)("DivisionPercRank"), True, rgbColor, False)
+                                Call setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 10, False, "Rank : " & drRank(0)("DivisionRank") & "/" & studentCountTerm2 & ", Percentile Rank : " & drRank(0)("DivisionPercRank"), True, rgbColor, False)
 
                             End If
                             If chkShowRank.Checked And chkShowPercentileRank.Checked = False Then
-                                Call setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 11, True, "Rank : " & drRank(0)("DivisionRank") & "/" & studentCountTerm1, True, rgbColor, False)
+                                Call setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 11, True, "Rank : " & drRank(0)("DivisionRank") & "/" & studentCountTerm2, True, rgbColor, False)
 
                             End If
                             If chkShowPercentileRank.Checked And chkShowRank.Checked = False Then

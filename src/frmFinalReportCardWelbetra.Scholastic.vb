@@ -856,10 +856,10 @@ Partial Public Class frmFinalReportCardWelbetra
                     ' A DBNull term-2 rank shows "Nil", as for term 1.
                     If Not IsDBNull(drRank2(0)("CourseRank")) Then
                         If chkShowPercentileRank.Checked And chkShowRank.Checked Then
-                            setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 10, False, "Rank : " & drRank2(0)("CourseRank") & "/" & studentCountTerm1 & ", Percentile Rank : " & drRank2(0)("CoursePercRank"), True, rgbColor, False)
+                            setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 10, False, "Rank : " & drRank2(0)("CourseRank") & "/" & studentCountTerm2 & ", Percentile Rank : " & drRank2(0)("CoursePercRank"), True, rgbColor, False)
                         End If
                         If chkShowRank.Checked And Not chkShowPercentileRank.Checked Then
-                            setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, False, "Rank : " & drRank2(0)("CourseRank") & "/" & studentCountTerm1, True, rgbColor, False)
+                            setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, False, "Rank : " & drRank2(0)("CourseRank") & "/" & studentCountTerm2, True, rgbColor, False)
                         End If
                         If chkShowPercentileRank.Checked And Not chkShowRank.Checked Then
                             setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, False, "Percentile Rank : " & drRank2(0)("CoursePercRank"), True, rgbColor, False)
@@ -871,10 +871,10 @@ Partial Public Class frmFinalReportCardWelbetra
                 Else
                     If Not IsDBNull(drRank2(0)("DivisionRank")) Then
                         If chkShowPercentileRank.Checked And chkShowRank.Checked Then
-                            setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 10, False, "Rank : " & drRank2(0)("DivisionRank") & "/" & studentCountTerm1 & ", Percentile Rank : " & drRank2(0)("DivisionPercRank"), True, rgbColor, False)
+                            setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 10, False, "Rank : " & drRank2(0)("DivisionRank") & "/" & studentCountTerm2 & ", Percentile Rank : " & drRank2(0)("DivisionPercRank"), True, rgbColor, False)
                         End If
                         If chkShowRank.Checked And Not chkShowPercentileRank.Checked Then
-                            setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, False, "Rank : " & drRank2(0)("DivisionRank") & "/" & studentCountTerm1, True, rgbColor, False)
+                            setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, False, "Rank : " & drRank2(0)("DivisionRank") & "/" & studentCountTerm2, True, rgbColor, False)
                         End If
                         If chkShowPercentileRank.Checked And Not chkShowRank.Checked Then
                             setCellValues(shXL, strTermCell & xRow, strTermCell2 & xRow, True, True, 11, False, "Percentile Rank : " & drRank2(0)("DivisionPercRank"), True, rgbColor, False)

@@ -1858,11 +1858,11 @@ Partial Public Class frmFinalReportCardWelbetra
                     If rdbCourseWiseRank.Checked = True Then
                         If Not IsDBNull(drrankTerm2(0)("CourseRank")) Then
                             If chkShowRank.Checked = True And chkShowPercentileRank.Checked = True Then
-                                setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 10, False, "Rank : " & drrankTerm2(0)("CourseRank") & "/" & studentCountTerm1 & ", Percentile Rank : " & drrankTerm2(0)("CoursePercRank"), True, rgbColor)
+                                setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 10, False, "Rank : " & drrankTerm2(0)("CourseRank") & "/" & studentCountTerm2 & ", Percentile Rank : " & drrankTerm2(0)("CoursePercRank"), True, rgbColor)
                             End If
 
                             If chkShowRank.Checked = True And chkShowPercentileRank.Checked = False Then
-                                setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 11, True, "Rank : " & drrankTerm2(0)("CourseRank") & "/" & studentCountTerm1, True, rgbColor)
+                                setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 11, True, "Rank : " & drrankTerm2(0)("CourseRank") & "/" & studentCountTerm2, True, rgbColor)
 
                             End If
 
@@ -1876,11 +1876,11 @@ Partial Public Class frmFinalReportCardWelbetra
                     Else
                         If Not IsDBNull(drrankTerm2(0)("DivisionRank")) Then
                             If chkShowRank.Checked = True And chkShowPercentileRank.Checked = True Then
-                                setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 10, False, "Rank : " & drrankTerm2(0)("DivisionRank") & "/" & studentCountTerm1 & ", Percentile Rank : " & drrankTerm2(0)("DivisionPercRank"), True, rgbColor)
+                                setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 10, False, "Rank : " & drrankTerm2(0)("DivisionRank") & "/" & studentCountTerm2 & ", Percentile Rank : " & drrankTerm2(0)("DivisionPercRank"), True, rgbColor)
                             End If
 
                             If chkShowRank.Checked = True And chkShowPercentileRank.Checked = False Then
-                                setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 11, True, "Rank : " & drrankTerm2(0)("DivisionRank") & "/" & studentCountTerm1, True, rgbColor)
+                                setCellValues(shXL, "E" & xRow, innerBorderEnd & xRow, True, True, 11, True, "Rank : " & drrankTerm2(0)("DivisionRank") & "/" & studentCountTerm2, True, rgbColor)
 
                             End If
                             If chkShowPercentileRank.Checked = True And chkShowRank.Checked = False Then

@@ -76,6 +76,21 @@ Public Class FinalAndCBSEReportCardsTests
     End Sub
 
     <Fact>
+    Public Sub FinalReportCard_ShowRank_WritesEachTermsRankOutOfThatTermsRankedStudents()
+        StartPatched()
+        CardClass.Make(True)
+        ' Both students ranked in Term-1, only Anu in Term-2.
+        For Each r In {New Object() {901, 1001, gcnstTerm1Id, 1}, New Object() {902, 1002, gcnstTerm1Id, 2}, New Object() {903, 1001, gcnstTerm2Id, 1}}
+            Exec("INSERT INTO USATermRankList (RankListId, CourseId, PromotionSettingId, AdmissionNo, TermId, DivisionRank, CourseRank) VALUES (?,?,?,?,?,?,?)", r(0), CardClass.CourseId, 901, r(1), CInt(r(2)), r(3), r(3))
+        Next
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmFinalReportCard)
+        f.chkShowRank.Checked = True
+        f.chkShowPercentileRank.Checked = False
+        Dim card = ExportCard(f, f.cboCourse, f.cboDivision, f.btnSelStudents, f.btnExport)
+        Assert.Equal({"Rank : 1/2", "Rank : 1/1", "Rank : 2/2"}, card.Where(Function(c) c.StartsWith("Rank : ")).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub FinalReportCard_UploadToeSSOnline_PutsEachStudentsCardInTheBucketAndSendsTheList()
         StartPatched()
         CardClass.Make(True)
