@@ -91,6 +91,40 @@ Public Class FinalAndCBSEReportCardsTests
     End Sub
 
     <Fact>
+    Public Sub FinalReportCard_CourseNineTerm2ShowRank_WritesTheRankOutOfTheTerm2RankedStudents()
+        StartPatched()
+        CardClass.Make(True)
+        Exec("UPDATE Courses SET ConfirmCourse=? WHERE CourseID=?", gcnstCourseNine, CardClass.CourseId)
+        For Each id In {901, 902}
+            Exec("INSERT INTO USACourseSubjectTrial (CourseSubjectTrialId, CourseSubjectAssessmentId, TermId, TrialId, TrialOrder, MaxMark) VALUES (?,?,?,?,?,?)", id + 10, id, CInt(gcnstTerm2Id), 110, 1, 80)
+        Next
+        ' The Term-2 conversion of each mark (final ids 900-903 of CardClass), as for Term-1.
+        For Each m In {New Object() {900, 60, 75, 9011}, New Object() {901, 36, 45, 9012}, New Object() {902, 40, 50, 9011}, New Object() {903, 20, 25, 9012}}
+            Exec("INSERT INTO USACourseFinalTerm (FinalTermId, FinalId, TermId, TerminalMark, TerminalMaxMark, TerminalMarkInPer, TermMark, TermMaxMark, TermMarkInPer, TermGradeId, PromotionGradeId) VALUES (?,?,?,?,?,?,?,?,?,?,?)",
+                 m(0) + 10, m(0), CInt(gcnstTerm2Id), m(1), 80, m(2), m(1), 80, m(2), m(3), m(3))
+            Exec("INSERT INTO USACourseFinalAssessment (FinalAssessmentId, FinalTermId, AssessmentId, Mark, MaxMark, AssessmentGradeId) VALUES (?,?,?,?,?,?)", m(0) + 10, m(0) + 10, 4, m(1), 80, m(3))
+        Next
+        For Each r In {New Object() {901, 1001, gcnstTerm1Id, 1}, New Object() {902, 1002, gcnstTerm1Id, 2}, New Object() {903, 1001, gcnstTerm2Id, 1}}
+            Exec("INSERT INTO USATermRankList (RankListId, CourseId, PromotionSettingId, AdmissionNo, TermId, DivisionRank, CourseRank) VALUES (?,?,?,?,?,?,?)", r(0), CardClass.CourseId, 901, r(1), CInt(r(2)), r(3), r(3))
+        Next
+        Dim f = Open(Global.RALLEREL.My.MyProject.Forms.frmFinalReportCard)
+        f.chkShowRank.Checked = True
+        f.chkShowPercentileRank.Checked = False
+        ' Course IX shows the chosen term alone (SHOW_SINGLE_TERM_9_AND_10, set by the patch); Term-2 is chosen.
+        dialogs = New CardDialogs
+        CardClass.Choose(f, f.cboCourse, CardClass.CourseId)
+        CardClass.Choose(f, f.cboDivision, CardClass.DivisionId)
+        CardClass.Choose(f, f.cboTerm, gcnstTerm2Id)
+        f.btnSelStudents.PerformClick()
+        dialogs.SaveAs = IO.Path.Combine(RunFolder, f.Name & ".xlsx")
+        f.btnExport.PerformClick()
+        f.Close()
+        Assert.Empty(Messages)
+        Dim card = CardClass.ReadBack(dialogs.SaveAs)
+        Assert.Equal({"Rank : 1/1"}, card.Where(Function(c) c.StartsWith("Rank : ")).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub FinalReportCard_UploadToeSSOnline_PutsEachStudentsCardInTheBucketAndSendsTheList()
         StartPatched()
         CardClass.Make(True)
