@@ -73,9 +73,12 @@ Partial Public Class frmTermReportCard
     Private Sub getRank()
         Dim dtStudentRank As New DataTable
         Dim qryStudentRank As String
+        ' TotalMark, read by getPercentileRank, is the student's term total of the promotion subjects,
+        ' the total the rank list was made from.
         qryStudentRank = "SELECT USATermRankList.CourseId, USATermRankList.AdmissionNo, USATermRankList.TermId, USATermRankList.DivisionRank, USATermRankList.CourseRank, " &
-            "USATermRankList.DivisionPercRank, USATermRankList.CoursePercRank, Students.DivisionID" & vbCrLf &
-            "                  FROM USATermRankList INNER JOIN Students ON USATermRankList.AdmissionNo = Students.AdmissionNo" & vbCrLf &
+            "USATermRankList.DivisionPercRank, USATermRankList.CoursePercRank, Students.DivisionID, T.TotalMark" & vbCrLf &
+            "                  FROM (USATermRankList INNER JOIN Students ON USATermRankList.AdmissionNo = Students.AdmissionNo)" & vbCrLf &
+            "                  LEFT JOIN (SELECT USACourseFinalOverAll.AdmissionNo, USACourseFinalTerm.TermId, Sum(USACourseFinalTerm.TermMark) AS TotalMark FROM USACourseFinalOverAll INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId WHERE USACourseFinalOverAll.CourseSubjectId In (SELECT CourseSubjectId FROM USACourseSubjectAssessment WHERE ConsiderPromotion='Y') GROUP BY USACourseFinalOverAll.AdmissionNo, USACourseFinalTerm.TermId) AS T ON (USATermRankList.AdmissionNo = T.AdmissionNo AND USATermRankList.TermId = T.TermId)" & vbCrLf &
             "                  WHERE (((USATermRankList.CourseId)=" & cboCourse.SelectedValue & ") AND ((USATermRankList.TermId)=" & cboTerm.SelectedValue & "));"
         dtRank = getDataTable(qryStudentRank, conSchool)
 

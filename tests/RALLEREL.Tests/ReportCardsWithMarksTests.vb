@@ -379,6 +379,21 @@ Public Class ReportCardsWithMarksTests
         Assert.Contains(cards, Function(c) c.Contains("Name  :  Binu") AndAlso c.Contains("(English    6  6    6    60)"))
     End Sub
 
+    <Fact>
+    Public Sub TermReportCard_PercentileRank_CountsTheRankedStudentsWithALowerTermTotal()
+        dialogs = MakeClass()
+        Dim f = OpenTermCard()
+        ' The Term-1 rank list as rank generation saves it: Anu (17 of 20) first, Binu (13) second.
+        Exec("INSERT INTO USATermRankList (RankListId, CourseId, PromotionSettingId, AdmissionNo, TermId, DivisionRank, CourseRank) VALUES (1, 6, 1, 1001, 1, 1, 1)")
+        Exec("INSERT INTO USATermRankList (RankListId, CourseId, PromotionSettingId, AdmissionNo, TermId, DivisionRank, CourseRank) VALUES (2, 6, 1, 1002, 1, 2, 2)")
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        f.GetType().GetMethod("getRank", flags).Invoke(f, Nothing)
+        Dim percentile = f.GetType().GetMethod("getPercentileRank", flags)
+        Assert.Equal(50D, CDec(percentile.Invoke(f, New Object() {1001, 2})))
+        Assert.Equal(0D, CDec(percentile.Invoke(f, New Object() {1002, 2})))
+        f.Close()
+    End Sub
+
     ''' <summary>
     ''' The term report card of Term-1 opened as mnuTermReportCard does, class and students chosen,
     ''' with the figures the final tabulation worked out from PT1 (internal, of 10) for English
