@@ -156,8 +156,11 @@ Partial Public Class frmTermReportCardAdvanced
     Private Sub getRank()
 
         Dim dtRank1 As New DataTable
-        Dim strQry1 As String = "SELECT USATermRankList.CourseId, USATermRankList.AdmissionNo, USATermRankList.TermId, USATermRankList.DivisionRank, USATermRankList.CourseRank, USATermRankList.DivisionPercRank, USATermRankList.CoursePercRank, Students.DivisionID
-                  FROM USATermRankList INNER JOIN Students ON USATermRankList.AdmissionNo = Students.AdmissionNo
+        ' TotalMark, read by getPercentileRank, is the student's term total of the promotion subjects,
+        ' the total the rank list was made from.
+        Dim strQry1 As String = "SELECT USATermRankList.CourseId, USATermRankList.AdmissionNo, USATermRankList.TermId, USATermRankList.DivisionRank, USATermRankList.CourseRank, USATermRankList.DivisionPercRank, USATermRankList.CoursePercRank, Students.DivisionID, T.TotalMark
+                  FROM (USATermRankList INNER JOIN Students ON USATermRankList.AdmissionNo = Students.AdmissionNo)
+                  LEFT JOIN (SELECT USACourseFinalOverAll.AdmissionNo, USACourseFinalTerm.TermId, Sum(USACourseFinalTerm.TermMark) AS TotalMark FROM USACourseFinalOverAll INNER JOIN USACourseFinalTerm ON USACourseFinalOverAll.FinalId = USACourseFinalTerm.FinalId WHERE USACourseFinalOverAll.CourseSubjectId In (SELECT CourseSubjectId FROM USACourseSubjectAssessment WHERE ConsiderPromotion='Y') GROUP BY USACourseFinalOverAll.AdmissionNo, USACourseFinalTerm.TermId) AS T ON (USATermRankList.AdmissionNo = T.AdmissionNo AND USATermRankList.TermId = T.TermId)
                   WHERE (((USATermRankList.CourseId)=" & cboCourse.SelectedValue & ") AND (USATermRankList.TermId) IN (" & cboTerm.Tag & "))"
         dtRank = getDataTable(strQry1, conSchool)
 

@@ -138,6 +138,19 @@ Public Class TermReportCardAdvancedTests
     End Sub
 
     <Fact>
+    Public Sub Advanced_PercentileRank_CountsTheRankedStudentsWithALowerTermTotal()
+        Dim f = OpenWithClass(True)
+        ' The Term-1 rank list as rank generation saves it: Anu (96 of 160) first, Binu (60) second.
+        Exec("INSERT INTO USATermRankList (RankListId, CourseId, PromotionSettingId, AdmissionNo, TermId, DivisionRank, CourseRank) VALUES (?,?,?,?,?,?,?)", 901, CardClass.CourseId, 901, 1001, CInt(gcnstTerm1Id), 1, 1)
+        Exec("INSERT INTO USATermRankList (RankListId, CourseId, PromotionSettingId, AdmissionNo, TermId, DivisionRank, CourseRank) VALUES (?,?,?,?,?,?,?)", 902, CardClass.CourseId, 901, 1002, CInt(gcnstTerm1Id), 2, 2)
+        Run(f, "getScholastic_TermId")
+        Run(f, "getRank")
+        Assert.Equal(50D, CDec(Run(f, "getPercentileRank", 1001, 2)))
+        Assert.Equal(0D, CDec(Run(f, "getPercentileRank", 1002, 2)))
+        f.Close()
+    End Sub
+
+    <Fact>
     Public Sub Advanced_ClassWithoutConvertedMarks_SaysMarkEntryNotGenerated()
         Dim f = OpenWithClass(False)
         f.btnSelStudents.PerformClick()
