@@ -205,7 +205,7 @@ Partial Public Class frmTermReportCardAdvanced
 
             Next
         ElseIf cboAttendanceTerm.SelectedValue = -9998 Then
-            cboAttendanceTerm.Tag = cboAttendanceTerm
+            cboAttendanceTerm.Tag = cboAttendanceTermId
         Else
             cboAttendanceTerm.Tag = cboAttendanceTerm.SelectedValue
         End If
