@@ -254,10 +254,11 @@ Public Class WebTests
         Assert.False(File.Exists(stored))
         Assert.Empty(Messages)
     End Sub
-    ''' <summary>A teacher (user 702, password "t") allotted the subject in division A.</summary>
-    Private Shared Sub AllotToTeacher()
+    ''' <summary>A teacher (user 702, password "t" unless given) allotted the subject in division A.</summary>
+    Private Shared Sub AllotToTeacher(Optional ByVal password As String = "t")
         Dim cmd = conReg.CreateCommand()
-        cmd.CommandText = "INSERT INTO Users (UserID, Name, UPassword, UserPowerID, StDefault) VALUES (702, 'teacher', '" & Encrypt("t") & "', 2, 0)"
+        cmd.CommandText = "INSERT INTO Users (UserID, Name, UPassword, UserPowerID, StDefault) VALUES (702, 'teacher', ?, 2, 0)"
+        cmd.Parameters.AddWithValue("@UPassword", Encrypt(password))
         cmd.ExecuteNonQuery()
         Exec("INSERT INTO USAUserPower (PowerId, UserId, CourseSubjectId, DivisionId) VALUES (?,?,?,?)", 701, 702, CourseSubjectId, DivisionId)
     End Sub
@@ -331,6 +332,37 @@ Public Class WebTests
         Assert.Equal({"Uploaded successfully", "Imported successfully"}, Messages.ToArray())
         Dim dt = getDataTable("SELECT AdmissionNo, Mark, Attendance FROM USATrialMarkEntryDet ORDER BY AdmissionNo", conSchool)
         Assert.Equal({"7001:21:P", "7002::A"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("AdmissionNo") & ":" & If(IsDBNull(r("Mark")), "", CStr(CDec(r("Mark")))) & ":" & r("Attendance")))
+    End Sub
+
+    ''' <summary>The teacher's password has characters that a query string reserves; the website gets it whole and the file names after it.</summary>
+    <Fact>
+    Public Sub MarkEntryUploadCancelAndImport_SendTheTeachersPasswordWhole()
+        Start()
+        AddMarks()
+        AllotToTeacher("t&1#+ %")
+        Dim folder As String = Path.Combine(web.Store, "website", "1", "1")
+        Dim upload = OpenMarkEntryUpload()
+        upload.btnUpload.PerformClick()
+        upload.Close()
+        Assert.Contains("Password=t&1#+ %&DivisionName=A&SubjectName=Maths", File.ReadAllText(Path.Combine(folder, "uploads.log")))
+        upload = OpenMarkEntryUpload()
+        upload.btnCancel.PerformClick()
+        upload.Close()
+        Assert.Empty(Directory.GetFiles(folder, "*.xlsx"))
+        upload = OpenMarkEntryUpload()
+        upload.btnUpload.PerformClick()
+        upload.Close()
+        Dim frm = Open(Global.RALLEREL.My.MyProject.Forms.frmMarkEntryImport)
+        Choose(frm, frm.cboUser, 702)
+        Choose(frm, frm.cboCourse, CourseId)
+        Choose(frm, frm.cboPart, CInt(gcnstPart1Id))
+        Choose(frm, frm.cboAssessment, AssessmentId)
+        Choose(frm, frm.cboTerm, TermId)
+        Choose(frm, frm.cboTrial, TrialId)
+        frm.btnImport.PerformClick()
+        frm.Close()
+
+        Assert.Equal({"Uploaded successfully", "Uploaded details and Online Mark entries of specified Criteria will be deleted!" & vbCrLf & "Do you want to continue ?", "Uploaded details deleted successfully", "Uploaded successfully", "Imported successfully"}, Messages.ToArray())
     End Sub
 
     ''' <summary>After the upload the teacher is also allotted a tool of an optional subject, in an allotment row of its own.</summary>
