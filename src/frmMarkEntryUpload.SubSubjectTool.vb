@@ -8,7 +8,7 @@ Partial Public Class frmMarkEntryUpload
 
     Dim dttool As DataTable
     Dim subSubjectTool As String = "SubSubjectTool"
-    Dim Alphabet As String
+    Dim Alphabet As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
     Private Sub SubSubjectToolView(Optional transObj As OleDb.OleDbTransaction = Nothing)
 
         Dim dt As DataTable = New DataTable

@@ -410,4 +410,30 @@ Public Class WebTests
 
         Assert.Equal({"Uploaded successfully", "Imported successfully"}, Messages.ToArray())
     End Sub
+
+    ''' <summary>The trial has two tools (Oral, max 10, and Written, max 15) whose marks were entered; the teacher's tool sheet goes to the website beside the trial's.</summary>
+    <Fact>
+    Public Sub MarkEntryUpload_SendsTheToolMarksSheet()
+        Start()
+        AddMarks()
+        Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 701, "Oral")
+        Exec("INSERT INTO USAToolMaster (ToolId, ToolName) VALUES (?,?)", 702, "Written")
+        Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder) VALUES (?,?,?,?,?)", 701, CourseSubjectTrialId, 701, 10, 1)
+        Exec("INSERT INTO USACourseSubjectTrialTool (CourseSubjectTrialToolId, CourseSubjectTrialId, ToolId, MaxMark, ToolOrder) VALUES (?,?,?,?,?)", 702, CourseSubjectTrialId, 702, 15, 2)
+        Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark) VALUES (?,?,?,?)", 7011, 7001, 701, 8)
+        Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark) VALUES (?,?,?,?)", 7012, 7001, 702, 10)
+        Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark) VALUES (?,?,?,?)", 7021, 7002, 701, 9)
+        Exec("INSERT INTO USAToolMarkEntryDet (ToolEntryDetId, TrialEntryDetId, CourseSubjectTrialToolId, Mark) VALUES (?,?,?,?)", 7022, 7002, 702, 11.5)
+        AllotToTeacher()
+        Dim frm = OpenMarkEntryUpload()
+
+        frm.btnUpload.PerformClick()
+        frm.Close()
+
+        Assert.Equal({"Uploaded successfully"}, Messages.ToArray())
+        Dim sent As String = Directory.GetFiles(Path.Combine(web.Store, "website", "1", "2"), "*.xlsx").Single()
+        Assert.Equal("A_Maths_Term 1_PT 1_Tool.xlsx", Path.GetFileName(sent))
+        Dim entries = CType(New Microsoft.Office.Interop.Excel.Application().Workbooks.Open(sent).Worksheets(2), Microsoft.Office.Interop.Excel.Worksheet)
+        Assert.Equal({"Oral", "10", "Written", "15", "1", "Anu", "P", "8", "10", "2", "Biju", "P", "9", "11.5"}, {"D4", "D5", "E4", "E5", "A6", "B6", "C6", "D6", "E6", "A7", "B7", "C7", "D7", "E7"}.Select(Function(c) CStr(entries.Range(c).Value)))
+    End Sub
 End Class
