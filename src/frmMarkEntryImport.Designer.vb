@@ -69,6 +69,7 @@ Partial Public Class frmMarkEntryImport
     Dim markImportExcelDir As String
     Dim entryMethod As String
     Dim userName As String
+    ' The user's password, encoded as the website's query strings take it.
     Dim userPswrd As String
     Dim subName As String
     Dim divName As String

@@ -202,14 +202,14 @@ Partial Public Class frmMarkEntryImport
             'Added for offline import
             If chkOfflineImport.Checked = False Then
                 If Dir(markImportExcelDir) <> "" Then Kill(markImportExcelDir)
-                toWeb("Mark Entry Import", "&EntryType=1&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_Assessment.xlsx&rand=55", "")
+                toWeb("Mark Entry Import", "&EntryType=1&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_Assessment.xlsx&rand=55", "")
             End If
         Else
             markImportExcelDir = "C:\LORRATRA\TOWEB\RALLEREL\markImport\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Assessment.xlsx"
             'Added for offline import
             If chkOfflineImport.Checked = False Then
                 If Dir(markImportExcelDir) <> "" Then Kill(markImportExcelDir)
-                toWeb("Mark Entry Import", "&EntryType=1&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Assessment.xlsx&rand=55", "")
+                toWeb("Mark Entry Import", "&EntryType=1&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Assessment.xlsx&rand=55", "")
             End If
         End If
 

@@ -26,7 +26,7 @@ Partial Public Class frmMarkEntryImport
             ' A stale copy is removed first, so a failed download shows up as a missing file
             ' instead of importing old marks.
             If Dir(markImportExcelDir) <> "" Then Kill(markImportExcelDir)
-            mdlGeneral.toWeb("Mark Entry Import", "&EntryType=5&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_SubSubjectTool.xlsx&rand=55", "")
+            mdlGeneral.toWeb("Mark Entry Import", "&EntryType=5&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_SubSubjectTool.xlsx&rand=55", "")
         End If
     End Sub
 

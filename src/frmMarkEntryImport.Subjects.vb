@@ -32,7 +32,7 @@ Partial Public Class frmMarkEntryImport
             divisionId = row("DivisionId")
             coursePartid = row("CoursePartId")
             userName = getUser2(userId)
-            If dt.Rows.Count > 0 Then userPswrd = Decrypt(dt.Rows(0)("UPassword"))
+            If dt.Rows.Count > 0 Then userPswrd = Uri.EscapeDataString(Decrypt(dt.Rows(0)("UPassword")))
             pgbImprtMrk.Visible = True
             lblPer.Visible = True
             lblUser.Visible = True

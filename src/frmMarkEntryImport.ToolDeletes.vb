@@ -101,7 +101,7 @@ Partial Public Class frmMarkEntryImport
                 If Dir(markImportExcelDir) <> "" Then
                     Kill(markImportExcelDir)
                 End If
-                toWeb("Mark Entry Import", "&EntryType=3&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_Criteria.xlsx&rand=55", "")
+                toWeb("Mark Entry Import", "&EntryType=3&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_Criteria.xlsx&rand=55", "")
             End If
         Else
             markImportExcelDir = "C:\SCPRN\TOWEB\RALLEREL\markImport\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Criteria.xlsx"
@@ -109,7 +109,7 @@ Partial Public Class frmMarkEntryImport
                 If Dir(markImportExcelDir) <> "" Then
                     Kill(markImportExcelDir)
                 End If
-                toWeb("Mark Entry Import", "&EntryType=3&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Criteria.xlsx&rand=55", "")
+                toWeb("Mark Entry Import", "&EntryType=3&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Criteria.xlsx&rand=55", "")
             End If
         End If
 

@@ -310,7 +310,7 @@ Partial Public Class frmMarkEntryUpload
                 inStudShtName.SaveAs(movedXFile & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx")
                 wbXl = appXL.Workbooks.Open(movedXFile & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx", False, False)
                 clearExcelObjects(appXL, wbXl, inStudShtName, inKeyShtName, misValue, Nothing)
-                toWeb("Mark Entry Upload", movedXFile & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx", "&EntryType=3&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&DivisionName=" & divName & "&SubjectName=" & optsubname & "&Term=" & termName & "&Assessment=" & assessmentName)
+                toWeb("Mark Entry Upload", movedXFile & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx", "&EntryType=3&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&DivisionName=" & divName & "&SubjectName=" & optsubname & "&Term=" & termName & "&Assessment=" & assessmentName)
 
                 If Dir(movedXFile & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx", FileAttribute.Normal) <> "" Then
                     Kill(movedXFile & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx")
@@ -322,7 +322,7 @@ Partial Public Class frmMarkEntryUpload
                 inStudShtName.SaveAs(movedXFile & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx")
                 wbXl = appXL.Workbooks.Open(movedXFile & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx", False, False)
                 clearExcelObjects(appXL, wbXl, inStudShtName, inKeyShtName, misValue, Nothing)
-                toWeb("Mark Entry Upload", movedXFile & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx", "&EntryType=3&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&DivisionName=" & divName & "&SubjectName=" & subName & "&Term=" & termName & "&Assessment=" & assessmentName)
+                toWeb("Mark Entry Upload", movedXFile & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx", "&EntryType=3&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&DivisionName=" & divName & "&SubjectName=" & subName & "&Term=" & termName & "&Assessment=" & assessmentName)
                 If Dir(movedXFile & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx", FileAttribute.Normal) <> "" Then
                     Kill(movedXFile & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx")
                 End If

@@ -340,7 +340,7 @@ Partial Public Class frmMarkEntryUpload
                 toWeb("Mark Entry Upload", pathName & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx", "&EntryType=3" & _
                           "&UserId=" & userId & _
                           "&UserName=" & userName & _
-                          "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & _
+                          "&Password=" & userPswrd & _
                           "&DivisionName=" & divName & _
                           "&SubjectName=" & optsubname & _
                           "&Term=" & termName & _
@@ -360,7 +360,7 @@ Partial Public Class frmMarkEntryUpload
                 toWeb("Mark Entry Upload", pathName & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & criteria & ".xlsx", "&EntryType=3" & _
                           "&UserId=" & userId & _
                           "&UserName=" & userName & _
-                          "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & _
+                          "&Password=" & userPswrd & _
                           "&DivisionName=" & divName & _
                           "&SubjectName=" & subName & _
                           "&Term=" & termName & _

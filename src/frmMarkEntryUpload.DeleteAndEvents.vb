@@ -93,16 +93,16 @@ Partial Public Class frmMarkEntryUpload
         End If
 
         If optsubname <> Nothing Then
-            toWeb("Mark Entry Upload Cancel", "&EntryType=1" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_Assessment" & ".xlsx" & "&rand=55", "")
-            toWeb("Mark Entry Upload Cancel", "&EntryType=2" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_Tool" & ".xlsx" & "&rand=55", "")
-            toWeb("Mark Entry Upload Cancel", "&EntryType=3" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_Criteria" & ".xlsx" & "&rand=55", "")
+            toWeb("Mark Entry Upload Cancel", "&EntryType=1" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_Assessment" & ".xlsx" & "&rand=55", "")
+            toWeb("Mark Entry Upload Cancel", "&EntryType=2" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_Tool" & ".xlsx" & "&rand=55", "")
+            toWeb("Mark Entry Upload Cancel", "&EntryType=3" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_Criteria" & ".xlsx" & "&rand=55", "")
         ElseIf subSubjectName <> Nothing Then
-            toWeb("Mark Entry Upload Cancel", "&EntryType=4" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubject & ".xlsx" & "&rand=55", "")
-            toWeb("Mark Entry Upload Cancel", "&EntryType=5" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubjectTool & ".xlsx" & "&rand=55", "")
+            toWeb("Mark Entry Upload Cancel", "&EntryType=4" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubject & ".xlsx" & "&rand=55", "")
+            toWeb("Mark Entry Upload Cancel", "&EntryType=5" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubjectTool & ".xlsx" & "&rand=55", "")
         Else
-            toWeb("Mark Entry Upload Cancel", "&EntryType=1" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Assessment" & ".xlsx" & "&rand=55", "")
-            toWeb("Mark Entry Upload Cancel", "&EntryType=2" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Tool" & ".xlsx" & "&rand=55", "")
-            toWeb("Mark Entry Upload Cancel", "&EntryType=3" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&filename=" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Criteria" & ".xlsx" & "&rand=55", "")
+            toWeb("Mark Entry Upload Cancel", "&EntryType=1" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Assessment" & ".xlsx" & "&rand=55", "")
+            toWeb("Mark Entry Upload Cancel", "&EntryType=2" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Tool" & ".xlsx" & "&rand=55", "")
+            toWeb("Mark Entry Upload Cancel", "&EntryType=3" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&filename=" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_Criteria" & ".xlsx" & "&rand=55", "")
         End If
 
     End Sub

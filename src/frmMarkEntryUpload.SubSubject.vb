@@ -217,7 +217,7 @@ Partial Public Class frmMarkEntryUpload
                 clearExcelObjects(appXL, wbXl, xlWorkSheet1, WorkSheet2, missVal, Nothing)
 
                 'uploading the file
-                toWeb("Mark Entry Upload", strPath1 & "\" & divName & "_" & subName & "(" & subSubjectName & ")" & "_" & termName & "_" & assessmentName & "_" & subSubject & ".xlsx", "&EntryType=4" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&DivisionName=" & divName & "&SubjectName=" & subName & "(" & subSubjectName & ")" & "&Term=" & termName & "&Assessment=" & assessmentName)
+                toWeb("Mark Entry Upload", strPath1 & "\" & divName & "_" & subName & "(" & subSubjectName & ")" & "_" & termName & "_" & assessmentName & "_" & subSubject & ".xlsx", "&EntryType=4" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&DivisionName=" & divName & "&SubjectName=" & subName & "(" & subSubjectName & ")" & "&Term=" & termName & "&Assessment=" & assessmentName)
                 ''1'PRIMARY TAB
 
                 If Dir(strPath1 & "\" & divName & "_" & subName & "(" & subSubjectName & ")" & "_" & termName & "_" & assessmentName & "_" & subSubject & ".xlsx") <> "" Then

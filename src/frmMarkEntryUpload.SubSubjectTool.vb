@@ -228,7 +228,7 @@ Partial Public Class frmMarkEntryUpload
 
                 wbXl = appXL.Workbooks.Open(path & "\" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubjectTool & ".xlsx", False, False)
                 clearExcelObjects(appXL, wbXl, wsToolMark, wsToolMarkDetails, FileNames)
-                toWeb("Mark Entry Upload", path & "\" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubjectTool & ".xlsx", "&EntryType=5&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&DivisionName=" & divName & "&SubjectName=" & subName & "(" & subSubjectName & ")&Term=" & termName & "&Assessment=" & assessmentName)
+                toWeb("Mark Entry Upload", path & "\" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubjectTool & ".xlsx", "&EntryType=5&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&DivisionName=" & divName & "&SubjectName=" & subName & "(" & subSubjectName & ")&Term=" & termName & "&Assessment=" & assessmentName)
                 If Dir(path & "\" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubjectTool & ".xlsx") <> "" Then
                     Kill(path & "\" & divName & "_" & subName & "(" & subSubjectName & ")_" & termName & "_" & assessmentName & "_" & subSubjectTool & ".xlsx")
                 End If

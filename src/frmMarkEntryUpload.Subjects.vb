@@ -26,6 +26,7 @@ Partial Public Class frmMarkEntryUpload
     Dim notUploaded As Integer
     Dim userId As Integer
     Dim userName As String
+    ' The user's password, encoded as the website's query strings take it.
     Dim userPswrd As String
     Dim courseid As Integer
     Dim courseSubid As Integer
@@ -489,7 +490,7 @@ Partial Public Class frmMarkEntryUpload
         If dt.Rows.Count > 0 Then
             For i As Integer = 0 To dt.Rows.Count - 1
                 userName = dt.Rows(i)("Name")
-                userPswrd = Decrypt(dt.Rows(i)("UPassword"))
+                userPswrd = Uri.EscapeDataString(Decrypt(dt.Rows(i)("UPassword")))
             Next
         End If
 

@@ -240,7 +240,7 @@ Partial Public Class frmMarkEntryUpload
                 xlWs.SaveAs(SubFolderPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", missing, missing, missing, missing, missing, missing, missing, missing, missing)
                 wbXl = appXL.Workbooks.Open(SubFolderPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", False, False, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing)
                 clearExcelObjects(appXL, wbXl, xlWs, xlWSGr, missing, Nothing)
-                toWeb("Mark Entry Upload", SubFolderPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", "&EntryType=2&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&DivisionName=" & divName & "&SubjectName=" & optsubname & "&Term=" & termName & "&Assessment=" & assessmentName)
+                toWeb("Mark Entry Upload", SubFolderPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", "&EntryType=2&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&DivisionName=" & divName & "&SubjectName=" & optsubname & "&Term=" & termName & "&Assessment=" & assessmentName)
                 If Dir(SubFolderPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx") <> "" Then
                     Kill(SubFolderPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx")
                 End If
@@ -251,7 +251,7 @@ Partial Public Class frmMarkEntryUpload
                 xlWs.SaveAs(SubFolderPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", missing, missing, missing, missing, missing, missing, missing, missing, missing)
                 wbXl = appXL.Workbooks.Open(SubFolderPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", False, False, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing)
                 clearExcelObjects(appXL, wbXl, xlWs, xlWSGr, missing, Nothing)
-                toWeb("Mark Entry Upload", SubFolderPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", "&EntryType=2&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&DivisionName=" & divName & "&SubjectName=" & subName & "&Term=" & termName & "&Assessment=" & assessmentName)
+                toWeb("Mark Entry Upload", SubFolderPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", "&EntryType=2&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&DivisionName=" & divName & "&SubjectName=" & subName & "&Term=" & termName & "&Assessment=" & assessmentName)
                 If Dir(SubFolderPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx") <> "" Then
                     Kill(SubFolderPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx")
                 End If

@@ -224,7 +224,7 @@ Partial Public Class frmMarkEntryUpload
 
                 wbXl = appXL.Workbooks.Open(fPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", False, False)
                 clearExcelObjects(appXL, wbXl, wsXl, wsXlAbs, misvalue, Nothing)
-                toWeb("Mark Entry Upload", fPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", "&EntryType=2&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&DivisionName=" & divName & "&SubjectName=" & optSubName & "&Term=" & termName & "&Assessment=" & assessmentName)
+                toWeb("Mark Entry Upload", fPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", "&EntryType=2&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&DivisionName=" & divName & "&SubjectName=" & optSubName & "&Term=" & termName & "&Assessment=" & assessmentName)
                 If Dir(fPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", FileAttribute.Normal) <> "" Then
                     Kill(fPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx")
                 End If
@@ -238,7 +238,7 @@ Partial Public Class frmMarkEntryUpload
 
                 wbXl = appXL.Workbooks.Open(fPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", False, False)
                 clearExcelObjects(appXL, wbXl, wsXl, wsXlAbs, misvalue, Nothing)
-                toWeb("Mark Entry Upload", fPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", "&EntryType=2&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&DivisionName=" & divName & "&SubjectName=" & subName & "&Term=" & termName & "&Assessment=" & assessmentName)
+                toWeb("Mark Entry Upload", fPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", "&EntryType=2&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&DivisionName=" & divName & "&SubjectName=" & subName & "&Term=" & termName & "&Assessment=" & assessmentName)
                 If Dir(fPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx", FileAttribute.Normal) <> "" Then
                     Kill(fPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & tool & ".xlsx")
                 End If

@@ -214,7 +214,7 @@ Partial Public Class frmMarkEntryUpload
                 xlEntrySheet.SaveAs(dirPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx")
                 wbXl = appXL.Workbooks.Open(dirPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx", False, False)
                 clearExcelObjects(appXL, wbXl, xlEntrySheet, xlStudSheet, miss, Nothing)
-                toWeb("Mark Entry Upload", dirPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx", "&EntryType=1" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&DivisionName=" & divName & "&SubjectName=" & optsubname & "&Term=" & termName & "&Assessment=" & assessmentName)
+                toWeb("Mark Entry Upload", dirPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx", "&EntryType=1" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&DivisionName=" & divName & "&SubjectName=" & optsubname & "&Term=" & termName & "&Assessment=" & assessmentName)
                 If Dir(dirPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx") <> "" Then
                     Kill(dirPath & "\" & divName & "_" & optsubname & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx")
                 End If
@@ -225,7 +225,7 @@ Partial Public Class frmMarkEntryUpload
                 xlEntrySheet.SaveAs(dirPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx")
                 wbXl = appXL.Workbooks.Open(dirPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx", False, False)
                 clearExcelObjects(appXL, wbXl, xlEntrySheet, xlStudSheet, miss, Nothing)
-                toWeb("Mark Entry Upload", dirPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx", "&EntryType=1" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & Uri.EscapeDataString(If(userPswrd, "")) & "&DivisionName=" & divName & "&SubjectName=" & subName & "&Term=" & termName & "&Assessment=" & assessmentName)
+                toWeb("Mark Entry Upload", dirPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx", "&EntryType=1" & "&UserId=" & userId & "&UserName=" & userName & "&Password=" & userPswrd & "&DivisionName=" & divName & "&SubjectName=" & subName & "&Term=" & termName & "&Assessment=" & assessmentName)
                 If Dir(dirPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx") <> "" Then
                     Kill(dirPath & "\" & divName & "_" & subName & "_" & termName & "_" & assessmentName & "_" & trial & ".xlsx")
                 End If
