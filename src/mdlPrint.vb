@@ -58,27 +58,27 @@ Module mdlPrint
 
     End Function
 
-    Public Function la(ByVal text As Microsoft.VisualBasic.VariantType, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
+    Public Function la(ByVal text As Object, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
         la = PADRR(text, fieldWidth, " ") & Space(TrailerSpace)
     End Function
 
-    Public Function ra(ByVal text As Microsoft.VisualBasic.VariantType, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
+    Public Function ra(ByVal text As Object, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
         ra = PADLL(text, fieldWidth, " ") & Space(TrailerSpace)
     End Function
 
-    Public Function ca(ByVal text As Microsoft.VisualBasic.VariantType, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
+    Public Function ca(ByVal text As Object, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
         ca = PadCC(text, fieldWidth, " ") & Space(TrailerSpace)
     End Function
 
-    Public Function lav(ByVal text As Microsoft.VisualBasic.VariantType, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
+    Public Function lav(ByVal text As Object, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
         lav = PADRR(Val(text), fieldWidth, " ") & Space(TrailerSpace)
     End Function
 
-    Public Function rav(ByVal text As Microsoft.VisualBasic.VariantType, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
+    Public Function rav(ByVal text As Object, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
         rav = PADLL(Val(text), fieldWidth, " ") & Space(TrailerSpace)
     End Function
 
-    Public Function cav(ByVal text As Microsoft.VisualBasic.VariantType, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
+    Public Function cav(ByVal text As Object, ByVal fieldWidth As Int64, Optional ByVal TrailerSpace As Int64 = 1) As String
         cav = PadCC(Val(text), fieldWidth, " ") & Space(TrailerSpace)
     End Function
     Public Function DosCenterBoldHeading(ByVal text, ByVal width) As String

@@ -28,6 +28,16 @@ Public Class HelpersTests
     End Sub
 
     <Fact>
+    Public Sub PaddingHelpersPadOrdinaryText()
+        StartBehindLicenceCheck()
+        ' As frmPatch's DeleteRelation puts a table name into its problems message.
+        Assert.Equal("USATrialRemarks ", la("USATrialRemarksEntry", 15, 1))
+        Assert.Equal("  Name ", ra("Name", 6))
+        Assert.Equal(" Name  ", ca("Name", 6))
+        Assert.Equal("  12.5 ", rav("12.5", 6))
+    End Sub
+
+    <Fact>
     Public Sub PickerReturnsTheTickedRows()
         StartBehindLicenceCheck()
         Exec("INSERT INTO Students (AdmissionNo, AdmissionNoActual, Name, ClassNo) VALUES (1, 'A1', 'Anu', 1)")
