@@ -653,9 +653,8 @@ Partial Public Class frmTermReportCardAdvanced
                 xChartEnd = xChartRow
                 ' Moves xChartRow past this block so the next call starts fresh.
                 xChartRow += 1
-                ' The default width is the column count innerBorder - termWiseLoop, read as
-                ' centimetres. It is recomputed on each call because Modified is reset at the end
-                ' of the function.
+                ' Unless the user has typed a width, the width is the column count
+                ' innerBorder - termWiseLoop, read as centimetres.
                 If txtGraphWidth.Modified = False Then
                     txtGraphWidth.Text = CStr(innerBorder - termWiseLoop)
                 End If
@@ -848,8 +847,6 @@ Partial Public Class frmTermReportCardAdvanced
 
         End If
 
-
-            txtGraphWidth.Modified = False
         ' When the Result block is written, its text row is returned unchanged. Otherwise one row
         ' is added.
         If chkPromotionalRemarks.Checked = False Then xRow = xRow + 1

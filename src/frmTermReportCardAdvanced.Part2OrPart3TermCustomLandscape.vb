@@ -590,8 +590,8 @@ Partial Public Class frmTermReportCardAdvanced
             Else
                 xlDrawLines(shXl, rowx, rowx + 2, 9, 17, 1, False, False, False, True, False, False, False, 2, rgbColor)
             End If
-            ' This branch returns here, so with tools shown the graph, remarks, result block and
-            ' the reset of txtGraphWidth.Modified further down are never reached.
+            ' This branch returns here, so with tools shown the graph, remarks and result block
+            ' further down are never reached.
             Return xRow
         Else
             'HERE PRINTING GRADE DESCRIPTION OF PART2 AND PART3
@@ -1098,8 +1098,6 @@ Partial Public Class frmTermReportCardAdvanced
             xRow = xRow + 1
         End If
 
-        ' Lets the next call recompute the default graph width unless the user edits it again.
-        txtGraphWidth.Modified = False
         part2OrPart3TermCustomLandScape = xRow
     End Function
 End Class
