@@ -99,8 +99,8 @@ Partial Public Class frmRankGeneration
         ' Overall and internal-plus-terminal promotion judge the combined InternalPlusTerminal
         ' grade. Every other setting judges InternalSlashTerminal.
         If strPromotionSetting = Val(genumPromotionMethod.proMtOverAll) Or strPromotionSetting = Val(genumPromotionMethod.proMtInternalandTerminal) Then
-            ' With no grades defined, Failed stays DBNull on every row, and no later step ranks
-            ' that row.
+            ' With no grades defined, Failed stays DBNull on every row; a run on such a course
+            ' has already stopped at getGradeId, which finds no grade band for the totals.
             If dtGrade.Rows.Count > 0 Then
                 drSelect = dtGrade.Select("MinPercentage<" & schoolMinPer)
                 For r As Integer = 0 To dtStud.Rows.Count - 1
