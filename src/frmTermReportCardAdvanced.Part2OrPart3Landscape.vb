@@ -847,6 +847,7 @@ Partial Public Class frmTermReportCardAdvanced
 
         End If
 
+
         ' When the Result block is written, its text row is returned unchanged. Otherwise one row
         ' is added.
         If chkPromotionalRemarks.Checked = False Then xRow = xRow + 1
